@@ -1,0 +1,427 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class BlkDetach
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim DataGridViewCellStyle3 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Dim DataGridViewCellStyle4 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Dim Dgc1 As System.Windows.Forms.DataGridViewCellStyle
+        Dim Dgc2 As System.Windows.Forms.DataGridViewCellStyle
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(BlkDetach))
+        Dgc1 = New System.Windows.Forms.DataGridViewCellStyle()
+        Dgc2 = New System.Windows.Forms.DataGridViewCellStyle()
+        Me.PrcGrd = New System.Windows.Forms.DataGridView()
+        Me.PrcFil = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.PrcFol = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Accept = New System.Windows.Forms.Button()
+        Me.Cancel = New System.Windows.Forms.Button()
+        Me.BtnLyo = New System.Windows.Forms.TableLayoutPanel()
+        Me.ShoHlp = New System.Windows.Forms.Button()
+        Me.FrmLyo = New System.Windows.Forms.TableLayoutPanel()
+        Me.SplCon = New System.Windows.Forms.SplitContainer()
+        Me.PrcFrm = New System.Windows.Forms.GroupBox()
+        Me.PrcBar = New System.Windows.Forms.ToolStrip()
+        Me.PrcNew = New System.Windows.Forms.ToolStripButton()
+        Me.PrcAdd = New System.Windows.Forms.ToolStripButton()
+        Me.DetFrm = New System.Windows.Forms.GroupBox()
+        Me.DetGrd = New System.Windows.Forms.DataGridView()
+        Me.BlkTog = New System.Windows.Forms.DataGridViewCheckBoxColumn()
+        Me.BlkNam = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DetBar = New System.Windows.Forms.ToolStrip()
+        Me.DetNew = New System.Windows.Forms.ToolStripButton()
+        Me.DetAdd = New System.Windows.Forms.ToolStripButton()
+        Me.DetDel = New System.Windows.Forms.ToolStripButton()
+        Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
+        Me.DetAll = New System.Windows.Forms.ToolStripButton()
+        Me.DetNon = New System.Windows.Forms.ToolStripButton()
+        Me.BtnLyo.SuspendLayout()
+        Me.FrmLyo.SuspendLayout()
+        Me.SplCon.Panel1.SuspendLayout()
+        Me.SplCon.Panel2.SuspendLayout()
+        Me.SplCon.SuspendLayout()
+        Me.PrcFrm.SuspendLayout()
+        Me.PrcBar.SuspendLayout()
+        Me.DetFrm.SuspendLayout()
+        Me.DetBar.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'PrcGrd
+        '
+        Me.PrcGrd.AllowUserToAddRows = False
+        Me.PrcGrd.AllowUserToDeleteRows = False
+        Me.PrcGrd.AllowUserToResizeRows = False
+        Me.PrcGrd.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
+        Me.PrcGrd.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        DataGridViewCellStyle3.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter
+        DataGridViewCellStyle3.BackColor = System.Drawing.SystemColors.Control
+        DataGridViewCellStyle3.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        DataGridViewCellStyle3.ForeColor = System.Drawing.SystemColors.WindowText
+        DataGridViewCellStyle3.SelectionBackColor = System.Drawing.SystemColors.Highlight
+        DataGridViewCellStyle3.SelectionForeColor = System.Drawing.SystemColors.HighlightText
+        DataGridViewCellStyle3.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.PrcGrd.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle3
+        Me.PrcGrd.ColumnHeadersHeight = 20
+        Me.PrcGrd.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.PrcFil, Me.PrcFol})
+        DataGridViewCellStyle4.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
+        DataGridViewCellStyle4.BackColor = System.Drawing.SystemColors.Window
+        DataGridViewCellStyle4.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        DataGridViewCellStyle4.ForeColor = System.Drawing.SystemColors.ControlText
+        DataGridViewCellStyle4.SelectionBackColor = System.Drawing.SystemColors.Highlight
+        DataGridViewCellStyle4.SelectionForeColor = System.Drawing.SystemColors.HighlightText
+        DataGridViewCellStyle4.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.PrcGrd.DefaultCellStyle = DataGridViewCellStyle4
+        Me.PrcGrd.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PrcGrd.Location = New System.Drawing.Point(6, 41)
+        Me.PrcGrd.Name = "PrcGrd"
+        Me.PrcGrd.RowHeadersVisible = False
+        Me.PrcGrd.RowTemplate.Height = 18
+        Me.PrcGrd.Size = New System.Drawing.Size(345, 211)
+        Me.PrcGrd.TabIndex = 1
+        '
+        'PrcFil
+        '
+        Me.PrcFil.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.AllCells
+        Me.PrcFil.HeaderText = "File"
+        Me.PrcFil.Name = "PrcFil"
+        Me.PrcFil.Width = 48
+        '
+        'PrcFol
+        '
+        Me.PrcFol.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.PrcFol.HeaderText = "Folder"
+        Me.PrcFol.Name = "PrcFol"
+        '
+        'Accept
+        '
+        Me.Accept.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Accept.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.Accept.Location = New System.Drawing.Point(3, 3)
+        Me.Accept.Name = "Accept"
+        Me.Accept.Size = New System.Drawing.Size(82, 26)
+        Me.Accept.TabIndex = 0
+        Me.Accept.Text = "OK"
+        Me.Accept.UseVisualStyleBackColor = True
+        '
+        'Cancel
+        '
+        Me.Cancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Cancel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Cancel.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.Cancel.Location = New System.Drawing.Point(91, 3)
+        Me.Cancel.Name = "Cancel"
+        Me.Cancel.Size = New System.Drawing.Size(82, 26)
+        Me.Cancel.TabIndex = 1
+        Me.Cancel.Text = "Cancel"
+        Me.Cancel.UseVisualStyleBackColor = True
+        '
+        'BtnLyo
+        '
+        Me.BtnLyo.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom), System.Windows.Forms.AnchorStyles)
+        Me.BtnLyo.ColumnCount = 3
+        Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
+        Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
+        Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
+        Me.BtnLyo.Controls.Add(Me.Accept, 0, 0)
+        Me.BtnLyo.Controls.Add(Me.Cancel, 1, 0)
+        Me.BtnLyo.Controls.Add(Me.ShoHlp, 2, 0)
+        Me.BtnLyo.Location = New System.Drawing.Point(48, 453)
+        Me.BtnLyo.Name = "BtnLyo"
+        Me.BtnLyo.RowCount = 1
+        Me.BtnLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.BtnLyo.Size = New System.Drawing.Size(266, 32)
+        Me.BtnLyo.TabIndex = 3
+        '
+        'ShoHlp
+        '
+        Me.ShoHlp.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ShoHlp.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.ShoHlp.Location = New System.Drawing.Point(179, 3)
+        Me.ShoHlp.Name = "ShoHlp"
+        Me.ShoHlp.Size = New System.Drawing.Size(84, 26)
+        Me.ShoHlp.TabIndex = 2
+        Me.ShoHlp.Text = "Help"
+        Me.ShoHlp.UseVisualStyleBackColor = True
+        '
+        'FrmLyo
+        '
+        Me.FrmLyo.ColumnCount = 1
+        Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.FrmLyo.Controls.Add(Me.BtnLyo, 0, 1)
+        Me.FrmLyo.Controls.Add(Me.SplCon, 0, 0)
+        Me.FrmLyo.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FrmLyo.Location = New System.Drawing.Point(3, 0)
+        Me.FrmLyo.Name = "FrmLyo"
+        Me.FrmLyo.RowCount = 2
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 38.0!))
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+        Me.FrmLyo.Size = New System.Drawing.Size(363, 488)
+        Me.FrmLyo.TabIndex = 4
+        '
+        'SplCon
+        '
+        Me.SplCon.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.SplCon.Location = New System.Drawing.Point(3, 3)
+        Me.SplCon.Name = "SplCon"
+        Me.SplCon.Orientation = System.Windows.Forms.Orientation.Horizontal
+        '
+        'SplCon.Panel1
+        '
+        Me.SplCon.Panel1.Controls.Add(Me.PrcFrm)
+        '
+        'SplCon.Panel2
+        '
+        Me.SplCon.Panel2.Controls.Add(Me.DetFrm)
+        Me.SplCon.Size = New System.Drawing.Size(357, 444)
+        Me.SplCon.SplitterDistance = 258
+        Me.SplCon.TabIndex = 5
+        '
+        'PrcFrm
+        '
+        Me.PrcFrm.Controls.Add(Me.PrcGrd)
+        Me.PrcFrm.Controls.Add(Me.PrcBar)
+        Me.PrcFrm.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PrcFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.PrcFrm.Location = New System.Drawing.Point(0, 0)
+        Me.PrcFrm.Name = "PrcFrm"
+        Me.PrcFrm.Padding = New System.Windows.Forms.Padding(6, 3, 6, 6)
+        Me.PrcFrm.Size = New System.Drawing.Size(357, 258)
+        Me.PrcFrm.TabIndex = 4
+        Me.PrcFrm.TabStop = False
+        Me.PrcFrm.Text = "Process Drawings"
+        '
+        'PrcBar
+        '
+        Me.PrcBar.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.PrcBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PrcNew, Me.PrcAdd})
+        Me.PrcBar.Location = New System.Drawing.Point(6, 16)
+        Me.PrcBar.Name = "PrcBar"
+        Me.PrcBar.RenderMode = System.Windows.Forms.ToolStripRenderMode.System
+        Me.PrcBar.Size = New System.Drawing.Size(345, 25)
+        Me.PrcBar.TabIndex = 4
+        Me.PrcBar.Text = "ToolStrip1"
+        '
+        'PrcNew
+        '
+        Me.PrcNew.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.PrcNew.Image = CType(resources.GetObject("PrcNew.Image"), System.Drawing.Image)
+        Me.PrcNew.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.PrcNew.ImageTransparentColor = System.Drawing.Color.White
+        Me.PrcNew.Name = "PrcNew"
+        Me.PrcNew.Size = New System.Drawing.Size(23, 22)
+        Me.PrcNew.Text = "Clear List"
+        '
+        'PrcAdd
+        '
+        Me.PrcAdd.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.PrcAdd.Image = CType(resources.GetObject("PrcAdd.Image"), System.Drawing.Image)
+        Me.PrcAdd.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.PrcAdd.ImageTransparentColor = System.Drawing.Color.White
+        Me.PrcAdd.Name = "PrcAdd"
+        Me.PrcAdd.Size = New System.Drawing.Size(23, 22)
+        Me.PrcAdd.Text = "Add Files"
+        '
+        'DetFrm
+        '
+        Me.DetFrm.Controls.Add(Me.DetGrd)
+        Me.DetFrm.Controls.Add(Me.DetBar)
+        Me.DetFrm.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.DetFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.DetFrm.Location = New System.Drawing.Point(0, 0)
+        Me.DetFrm.Name = "DetFrm"
+        Me.DetFrm.Padding = New System.Windows.Forms.Padding(6, 3, 6, 6)
+        Me.DetFrm.Size = New System.Drawing.Size(357, 182)
+        Me.DetFrm.TabIndex = 5
+        Me.DetFrm.TabStop = False
+        Me.DetFrm.Text = "Detach Blocks"
+        '
+        'DetGrd
+        '
+        Me.DetGrd.AllowUserToResizeRows = False
+        Me.DetGrd.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Dgc1.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter
+        Dgc1.BackColor = System.Drawing.SystemColors.Control
+        Dgc1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Dgc1.ForeColor = System.Drawing.SystemColors.WindowText
+        Dgc1.SelectionBackColor = System.Drawing.SystemColors.Highlight
+        Dgc1.SelectionForeColor = System.Drawing.SystemColors.HighlightText
+        Dgc1.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.DetGrd.ColumnHeadersDefaultCellStyle = Dgc1
+        Me.DetGrd.ColumnHeadersHeight = 20
+        Me.DetGrd.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.BlkTog, Me.BlkNam})
+        Dgc2.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
+        Dgc2.BackColor = System.Drawing.SystemColors.Window
+        Dgc2.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Dgc2.ForeColor = System.Drawing.SystemColors.ControlText
+        Dgc2.SelectionBackColor = System.Drawing.SystemColors.Highlight
+        Dgc2.SelectionForeColor = System.Drawing.SystemColors.HighlightText
+        Dgc2.WrapMode = System.Windows.Forms.DataGridViewTriState.[False]
+        Me.DetGrd.DefaultCellStyle = Dgc2
+        Me.DetGrd.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.DetGrd.Location = New System.Drawing.Point(6, 41)
+        Me.DetGrd.Name = "DetGrd"
+        Me.DetGrd.RowHeadersWidth = 24
+        Me.DetGrd.RowTemplate.Height = 18
+        Me.DetGrd.Size = New System.Drawing.Size(345, 135)
+        Me.DetGrd.TabIndex = 1
+        '
+        'BlkTog
+        '
+        Me.BlkTog.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.ColumnHeader
+        Me.BlkTog.HeaderText = "*"
+        Me.BlkTog.Name = "BlkTog"
+        Me.BlkTog.Width = 19
+        '
+        'BlkNam
+        '
+        Me.BlkNam.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.BlkNam.HeaderText = "Block Name"
+        Me.BlkNam.Name = "BlkNam"
+        '
+        'DetBar
+        '
+        Me.DetBar.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.DetBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DetNew, Me.DetAdd, Me.DetDel, Me.ToolStripSeparator1, Me.DetAll, Me.DetNon})
+        Me.DetBar.Location = New System.Drawing.Point(6, 16)
+        Me.DetBar.Name = "DetBar"
+        Me.DetBar.RenderMode = System.Windows.Forms.ToolStripRenderMode.System
+        Me.DetBar.Size = New System.Drawing.Size(345, 25)
+        Me.DetBar.TabIndex = 4
+        Me.DetBar.Text = "ToolStrip1"
+        '
+        'DetNew
+        '
+        Me.DetNew.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.DetNew.Image = CType(resources.GetObject("DetNew.Image"), System.Drawing.Image)
+        Me.DetNew.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.DetNew.ImageTransparentColor = System.Drawing.Color.White
+        Me.DetNew.Name = "DetNew"
+        Me.DetNew.Size = New System.Drawing.Size(23, 22)
+        Me.DetNew.Text = "Clear List"
+        '
+        'DetAdd
+        '
+        Me.DetAdd.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.DetAdd.Image = CType(resources.GetObject("DetAdd.Image"), System.Drawing.Image)
+        Me.DetAdd.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.DetAdd.ImageTransparentColor = System.Drawing.Color.White
+        Me.DetAdd.Name = "DetAdd"
+        Me.DetAdd.Size = New System.Drawing.Size(23, 22)
+        Me.DetAdd.Text = "Add Row"
+        '
+        'DetDel
+        '
+        Me.DetDel.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.DetDel.Image = CType(resources.GetObject("DetDel.Image"), System.Drawing.Image)
+        Me.DetDel.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.DetDel.ImageTransparentColor = System.Drawing.Color.White
+        Me.DetDel.Name = "DetDel"
+        Me.DetDel.Size = New System.Drawing.Size(23, 22)
+        Me.DetDel.Text = "Delete Row"
+        '
+        'ToolStripSeparator1
+        '
+        Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
+        Me.ToolStripSeparator1.Size = New System.Drawing.Size(6, 25)
+        '
+        'DetAll
+        '
+        Me.DetAll.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.DetAll.Image = CType(resources.GetObject("DetAll.Image"), System.Drawing.Image)
+        Me.DetAll.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.DetAll.ImageTransparentColor = System.Drawing.Color.White
+        Me.DetAll.Name = "DetAll"
+        Me.DetAll.Size = New System.Drawing.Size(23, 22)
+        Me.DetAll.Text = "Select All"
+        '
+        'DetNon
+        '
+        Me.DetNon.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.DetNon.Image = CType(resources.GetObject("DetNon.Image"), System.Drawing.Image)
+        Me.DetNon.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.DetNon.ImageTransparentColor = System.Drawing.Color.White
+        Me.DetNon.Name = "DetNon"
+        Me.DetNon.Size = New System.Drawing.Size(23, 22)
+        Me.DetNon.Text = "Clear All"
+        '
+        'BlkDetach
+        '
+        Me.AcceptButton = Me.Accept
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.CancelButton = Me.Cancel
+        Me.ClientSize = New System.Drawing.Size(369, 488)
+        Me.Controls.Add(Me.FrmLyo)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.MinimumSize = New System.Drawing.Size(300, 400)
+        Me.Name = "BlkDetach"
+        Me.Padding = New System.Windows.Forms.Padding(3, 0, 3, 0)
+        Me.ShowIcon = False
+        Me.ShowInTaskbar = False
+        Me.SizeGripStyle = System.Windows.Forms.SizeGripStyle.Hide
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.Text = "ToolPac Block Detach"
+        Me.BtnLyo.ResumeLayout(False)
+        Me.FrmLyo.ResumeLayout(False)
+        Me.SplCon.Panel1.ResumeLayout(False)
+        Me.SplCon.Panel2.ResumeLayout(False)
+        Me.SplCon.ResumeLayout(False)
+        Me.PrcFrm.ResumeLayout(False)
+        Me.PrcFrm.PerformLayout()
+        Me.PrcBar.ResumeLayout(False)
+        Me.PrcBar.PerformLayout()
+        Me.DetFrm.ResumeLayout(False)
+        Me.DetFrm.PerformLayout()
+        Me.DetBar.ResumeLayout(False)
+        Me.DetBar.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents PrcGrd As System.Windows.Forms.DataGridView
+    Friend WithEvents Accept As System.Windows.Forms.Button
+    Friend WithEvents Cancel As System.Windows.Forms.Button
+    Friend WithEvents BtnLyo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents ShoHlp As System.Windows.Forms.Button
+    Friend WithEvents FrmLyo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents PrcFrm As System.Windows.Forms.GroupBox
+    Friend WithEvents PrcBar As System.Windows.Forms.ToolStrip
+    Friend WithEvents SplCon As System.Windows.Forms.SplitContainer
+    Friend WithEvents PrcNew As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PrcAdd As System.Windows.Forms.ToolStripButton
+    Friend WithEvents DetFrm As System.Windows.Forms.GroupBox
+    Friend WithEvents DetGrd As System.Windows.Forms.DataGridView
+    Friend WithEvents DetBar As System.Windows.Forms.ToolStrip
+    Friend WithEvents DetNew As System.Windows.Forms.ToolStripButton
+    Friend WithEvents DetAdd As System.Windows.Forms.ToolStripButton
+    Friend WithEvents DetDel As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents DetAll As System.Windows.Forms.ToolStripButton
+    Friend WithEvents DetNon As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BlkTog As System.Windows.Forms.DataGridViewCheckBoxColumn
+    Friend WithEvents BlkNam As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents PrcFil As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents PrcFol As System.Windows.Forms.DataGridViewTextBoxColumn
+
+End Class

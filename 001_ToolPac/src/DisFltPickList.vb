@@ -1,0 +1,268 @@
+Imports Bricscad.ApplicationServices
+Imports Bricscad.EditorInput
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+
+Public Class DisFltPickList
+
+    Dim LspAct As Boolean = False
+    Dim FilAct As Boolean
+
+    Private Sub FloatingPickList_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+        RemoveHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
+        RemoveHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+    End Sub
+
+    Private Sub FloatingPickList_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' Each handler added here is removed again in FloatingPickList_Disposed.
+        AddHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+        AddHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
+        AddHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+
+        AddHandler Application.SystemVariableChanged, AddressOf SysVarChanged
+
+        OptPop.Items.Add("Layer States")
+        OptPop.Items.Add("Layer Freeze")
+        OptPop.Items.Add("Layer On/Off")
+        OptPop.Items.Add("Layout List")
+        OptPop.Items.Add("Named Views")
+        OptPop.Items.Add("UCS List")
+        ' Assigning Text to this DropDownList selects the matching item. That raises
+        ' SelectedIndexChanged, which fills the list and writes the value back to the registry.
+        OptPop.Text = RegGetValue("ToolPac", "PickList", "Option", "Layer Freeze")
+
+        ListFill()
+    End Sub
+    Private Sub RefBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefBtn.Click
+        ListFill()
+    End Sub
+    Private Sub SysVarChanged(ByVal sender As Object, ByVal e As SystemVariableChangedEventArgs)
+        If e.Name.ToUpper = "CLAYER" Then
+            ListFill()
+        ElseIf InStr(e.Name.ToUpper, "USERS5") Then
+            ListFill()
+        End If
+    End Sub
+
+    Private Sub OptPop_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OptPop.SelectedIndexChanged
+        ListFill()
+        RegPutValue("ToolPac", "PickList", "Option", OptPop.Text)
+    End Sub
+
+    Private Sub ListFill()
+        Dim Sy As ObjectId
+
+        ' Each option rebuilds the list from the active drawing. Checked means thawed for "Layer
+        ' Freeze" and on for "Layer On/Off".
+        Select Case OptPop.Text
+            Case "Layer Freeze", "Layer On/Off"
+                ' While this flag is set, ChkBox_ItemCheck does nothing, so ItemCheck events
+                ' raised while checked items are added do not write layers back.
+                FilAct = True
+                SetupMid("C")
+                Dim AcDb As Database = Application.DocumentManager.MdiActiveDocument.Database()
+                Using AcTrans As Transaction = AcDb.TransactionManager.StartTransaction()
+                    Using AcLayTab As LayerTable = AcDb.LayerTableId.GetObject(OpenMode.ForRead)
+                        For Each Sy In AcLayTab
+                            Dim LyTabRec As LayerTableRecord = AcTrans.GetObject(Sy, OpenMode.ForRead)
+                            If OptPop.Text = "Layer Freeze" Then
+                                ChkBox.Items.Add(LyTabRec.Name, Not LyTabRec.IsFrozen)
+                            Else
+                                ChkBox.Items.Add(LyTabRec.Name, Not LyTabRec.IsOff)
+                            End If
+                        Next
+                    End Using
+                End Using
+                FilAct = False
+
+            Case "Layer States"
+            Case "Layout List"
+                SetupMid("L")
+                Dim Db As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Using Trn As Transaction = Db.TransactionManager.StartTransaction()
+                    Using BtrTab As BlockTable = Db.BlockTableId.GetObject(OpenMode.ForRead)
+                        For Each Sy In BtrTab
+                            Dim Btr As BlockTableRecord = Trn.GetObject(Sy, OpenMode.ForRead)
+                            ' Only block records that belong to a layout are listed. The name
+                            ' comes from the Layout object, not from the block record.
+                            If Btr.IsLayout Then
+                                Dim Lyt As Layout = Trn.GetObject(Btr.LayoutId, OpenMode.ForRead)
+                                LstBox.Items.Add(Lyt.LayoutName)
+                            End If
+                        Next Sy
+                    End Using
+                End Using
+            Case "Named Views"
+                SetupMid("L")
+                Dim Db As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Using Trn As Transaction = Db.TransactionManager.StartTransaction()
+                    Dim AcViewTbl As ViewTable = Db.ViewTableId.GetObject(OpenMode.ForRead)
+                    For Each Sy In AcViewTbl
+                        Dim AcViewTr As ViewTableRecord = Trn.GetObject(Sy, OpenMode.ForRead)
+                        LstBox.Items.Add(AcViewTr.Name)
+                    Next
+                End Using
+            Case "UCS List"
+                SetupMid("L")
+                Dim Db As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Using Trn As Transaction = Db.TransactionManager.StartTransaction()
+                    Dim UcsTbl As UcsTable = Db.UcsTableId.GetObject(OpenMode.ForRead)
+                    For Each Sy In UcsTbl
+                        Dim UcstblRec As UcsTableRecord = Trn.GetObject(Sy, OpenMode.ForRead)
+                        LstBox.Items.Add(UcstblRec.Name)
+                    Next
+                End Using
+                ' "*World*" is not a UCS table record. LstBox_SelectedIndexChanged matches this
+                ' exact text and applies the identity matrix.
+                LstBox.Items.Add("*World*")
+        End Select
+
+    End Sub
+    Private Sub LstBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LstBox.SelectedIndexChanged
+
+        Select Case OptPop.Text
+            Case "Layer States"
+            Case "Layout List"
+                Using ThisLayoutManager As LayoutManager = LayoutManager.Current
+                    ThisLayoutManager.CurrentLayout = LstBox.Text
+                End Using
+            Case "Named Views"
+                Dim AcDB As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Using TRCUR As Transaction = AcDB.TransactionManager.StartTransaction()
+                    Using VTR As ViewTable = TRCUR.GetObject(AcDB.ViewTableId, OpenMode.ForRead)
+                        ' The view is looked up by the name shown in the list. The name must still
+                        ' exist in the view table.
+                        Dim VTRNew As ViewTableRecord = TRCUR.GetObject(VTR(LstBox.Text), OpenMode.ForRead)
+                        Application.DocumentManager.MdiActiveDocument.Editor().SetCurrentView(VTRNew)
+                    End Using
+                End Using
+            Case "UCS List"
+                If LstBox.Text = "*World*" Then
+                    Dim mat As Matrix3d = Matrix3d.Identity
+                    Application.DocumentManager.MdiActiveDocument.Editor().CurrentUserCoordinateSystem = mat
+                Else
+                    Dim AcDB As Database = Application.DocumentManager.MdiActiveDocument.Database
+                    Using TRCUR As Transaction = AcDB.TransactionManager.StartTransaction()
+                        Using UTR As UcsTable = TRCUR.GetObject(AcDB.UcsTableId, OpenMode.ForRead)
+                            Dim UTRNew As UcsTableRecord = TRCUR.GetObject(UTR(LstBox.Text), OpenMode.ForRead)
+                            Dim M As Matrix3d
+                            ' This maps world axes onto the stored UCS. The Z axis is rebuilt as X
+                            ' cross Y, so the result is right-handed.
+                            M = Matrix3d.AlignCoordinateSystem( _
+                                Point3d.Origin, _
+                                Vector3d.XAxis, _
+                                Vector3d.YAxis, _
+                                Vector3d.ZAxis, _
+                                UTRNew.Origin, _
+                                UTRNew.XAxis, _
+                                UTRNew.YAxis, _
+                                UTRNew.XAxis.CrossProduct(UTRNew.YAxis))
+                            Application.DocumentManager.MdiActiveDocument.Editor().CurrentUserCoordinateSystem = M
+                        End Using
+                    End Using
+                End If
+        End Select
+
+    End Sub
+    Private Sub ChkBox_ItemCheck(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles ChkBox.ItemCheck
+        ' Adding items during ListFill can raise ItemCheck, so those events are skipped here.
+        If Not FilAct Then
+            Dim NewState As Boolean, LyrName As String
+
+            ' NewValue is the state after the click. CheckState.Unchecked converts to False, so
+            ' unchecking freezes the layer or turns it off.
+            NewState = CBool(e.NewValue)
+            LyrName = ChkBox.Items(e.Index)
+            Dim AcDb As Database = Application.DocumentManager.MdiActiveDocument.Database()
+            Using AcTrans As Transaction = AcDb.TransactionManager.StartTransaction()
+                Using AcLayTab As LayerTable = AcDb.LayerTableId.GetObject(OpenMode.ForRead)
+                    ' The panel is modeless, so writing to the database needs a document lock.
+                    Using Doc As Bricscad.ApplicationServices.DocumentLock = Application.DocumentManager.MdiActiveDocument.LockDocument
+                        Using LyTabRec As LayerTableRecord = AcTrans.GetObject(AcLayTab.Item(LyrName), OpenMode.ForWrite)
+                            Select Case OptPop.Text
+                                Case "Layer Freeze"
+                                    If NewState = False Then
+                                        LyTabRec.IsFrozen = True
+                                    Else
+                                        LyTabRec.IsFrozen = False
+                                    End If
+                                    ' Regen makes the freeze change show in the drawing.
+                                    SupExtEditor.ActEdt().Regen()
+                                Case "Layer On/Off"
+                                    LyTabRec.IsOff = Not NewState
+                                    SupExtEditor.ActEdt().Regen()
+                            End Select
+
+                        End Using
+                    End Using
+                End Using
+                ' Without Commit the transaction is aborted when disposed, and the change is lost.
+                AcTrans.Commit()
+            End Using
+        End If
+    End Sub
+
+    Private Sub DocDestroyed(ByVal sender As Object, ByVal e As Bricscad.ApplicationServices.DocumentCollectionEventArgs)
+        ListFill()
+    End Sub
+
+    Private Sub DocActivated(ByVal sender As Object, ByVal e As Bricscad.ApplicationServices.DocumentCollectionEventArgs)
+        ListFill()
+    End Sub
+
+    Private Sub DocCreated(ByVal sender As Object, ByVal e As Bricscad.ApplicationServices.DocumentCollectionEventArgs)
+        ListFill()
+        ' Per-document events are attached to whichever document is active when DocumentCreated
+        ' fires.
+        AddDocEvents()
+    End Sub
+    Private Sub AddDocEvents()
+        AddHandler Application.DocumentManager.MdiActiveDocument().CommandEnded, AddressOf AppCommandEnded
+        AddHandler Application.DocumentManager.MdiActiveDocument().LispWillStart, AddressOf LspStarted
+        AddHandler Application.DocumentManager.MdiActiveDocument().LispCancelled, AddressOf LspEnded
+        AddHandler Application.DocumentManager.MdiActiveDocument().LispEnded, AddressOf LspEnded
+    End Sub
+
+    Private Sub LspEnded(ByVal sender As Object, ByVal e As System.EventArgs)
+        LspAct = False
+    End Sub
+    Private Sub LspStarted(ByVal sender As Object, ByVal e As LispWillStartEventArgs)
+        LspAct = True
+    End Sub
+    Private Sub AppCommandEnded(ByVal sender As Object, ByVal e As Bricscad.ApplicationServices.CommandEventArgs)
+        ' Commands that end while a LISP expression runs do not refresh the list. Either LispEnded
+        ' or LispCancelled clears the flag.
+        If LspAct = False Then
+            ' GlobalCommandName is the untranslated command name, so these checks do not depend on
+            ' the UI language.
+            If e.GlobalCommandName.ToUpper = "LAYER" Or e.GlobalCommandName.ToUpper = "LAYOUT" _
+                Or e.GlobalCommandName.ToUpper = "VIEW" Or e.GlobalCommandName.ToUpper = "U" Then
+                ListFill()
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' "C" shows the checked list and "L" the plain list. Both clear the visible list before it is
+    ''' refilled. Any other code leaves the controls unchanged.
+    ''' </summary>
+    Private Sub SetupMid(ByVal CtrOpt As String)
+        Select Case CtrOpt
+            Case "C"
+                LstBox.Visible = False
+                LstBox.Dock = DockStyle.None
+                ChkBox.Visible = True
+                ChkBox.Dock = DockStyle.Fill
+                ChkBox.Items.Clear()
+            Case "L"
+                ChkBox.Visible = False
+                ChkBox.Dock = DockStyle.None
+                LstBox.Visible = True
+                LstBox.Dock = DockStyle.Fill
+                LstBox.Items.Clear()
+        End Select
+
+    End Sub
+
+End Class

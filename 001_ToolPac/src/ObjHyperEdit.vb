@@ -1,0 +1,108 @@
+Imports Teigha.DatabaseServices
+
+Public Class ObjHyperEdit
+    'GENERAL DECLARATIONS 
+    Dim LstHnd As Long = -1
+    Dim AppNam As String = "PE_URL"
+    Dim ObjKey As String = "ObjHypEdt"
+    'ON FORM LOAD
+    Public Sub New()
+        InitializeComponent()
+        AddHandler Load, AddressOf MainForm_Load
+    End Sub
+    '------------------------------------------------------------ ON EXIT CLOSE 
+    'ON FORM CLOSING
+    Private Sub MainForm_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        ' Clears any remaining highlight so the object is not left highlighted in the drawing
+        ' after the dialog closes.
+        If LstHnd > -1 Then ObjHighlightX(LstHnd, False)
+    End Sub
+    '--------------------------------------------------------- DATAGRID BUTTONS 
+    Private Sub TbrWrd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrWrd.Click
+        SendToWord(PrcGrd, False)
+    End Sub
+    Private Sub TbrExl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrExl.Click
+        SendToExcel(PrcGrd, False)
+    End Sub
+    Private Sub TbrTbl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrTbl.Click
+        SendToTable(PrcGrd)
+    End Sub
+    Private Sub TbrPrt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrPrt.Click
+        SendToBrowser(PrcGrd)
+    End Sub
+    '----------------------------------------------------------------- TOP BAR 
+    Private Sub TblZom_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TblZom.Click
+        ' LstHnd is -1 until an object has been highlighted; the previous highlight is cleared
+        ' first so only one object stays highlighted.
+        If LstHnd > -1 Then ObjHighlightX(LstHnd, False)
+        Dim DwgMin, DwgMax As PointXYZ
+        Dim ObjPos As Integer = PrcGrd.CurrentCell.RowIndex
+        ' Each row's Tag holds the ObjectId of its drawing object; zooming and saving both rely on
+        ' it.
+        Dim ObjTag As ObjectId = CType(PrcGrd.Rows(ObjPos).Tag, ObjectId)
+        Dim ObjHnd As Long = ObjTag.Handle.Value
+        ObjBoundingBoxX(ObjHnd, DwgMin, DwgMax)
+        ZoomWindow(ActEdt(), XYZ2P3D(DwgMin), XYZ2P3D(DwgMax), 0.05)
+        ObjHighlightX(ObjHnd, True)
+        ActEdt().UpdateScreen()
+        ' Kept so the next zoom or closing the form can remove this highlight.
+        LstHnd = ObjHnd
+    End Sub
+    Private Sub FilSel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FilSel.Click
+        Using DiaBox As New OpenFileDialog With {.Filter = "All Files (*.*)|*.*", .Title = "Select File"}
+            If DiaBox.ShowDialog() = DialogResult.OK Then
+                Dim ObjRow As Integer = PrcGrd.CurrentCell.RowIndex
+                PrcGrd("UrlNam", ObjRow).Value = DiaBox.FileName
+            End If
+        End Using
+    End Sub
+    '------------------------------------------------------------- SAVE CHANGES 
+    'ON BUTTON CLICK
+    Private Sub Accept_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Accept.Click
+        Dim CurDwg As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        Using AddTrn As Transaction = CurDwg.TransactionManager.StartTransaction()
+            For CurRow As Integer = 0 To PrcGrd.RowCount - 1
+                Dim DatMod As Boolean = False
+                For ColFst As Integer = 0 To 2
+                    ' A row is written back when any of its three cells carries the red edit mark;
+                    ' unmarked rows are left untouched in the drawing.
+                    If PrcGrd(ColFst, CurRow).Style.ForeColor = Color.Red Then DatMod = True
+                Next
+                If DatMod Then
+                    Dim ObjIdx As ObjectId = CType(PrcGrd.Rows(CurRow).Tag, ObjectId)
+                    Dim ObjBlk As Entity = CType(AddTrn.GetObject(ObjIdx, OpenMode.ForWrite), Entity)
+                    Dim CelTxt As String = PrcGrd.Item("UrlNam", CurRow).Tag
+                    Using UrlLst As HyperLinkCollection = ObjBlk.Hyperlinks
+                        Dim OldUrl As HyperLink = UrlLst.Item(0)
+                        ' All existing links on the entity are removed first, so after saving it
+                        ' holds exactly one link built from this grid row.
+                        Do Until UrlLst.Count = 0
+                            UrlLst.RemoveAt(0)
+                        Loop
+                        Using LnkPnt As New Teigha.DatabaseServices.HyperLink
+                            LnkPnt.Name = CType(PrcGrd("UrlNam", CurRow).Value, String)
+                            LnkPnt.SubLocation = CType(PrcGrd.Item("UrlLoc", CurRow).Value, String)
+                            LnkPnt.Description = CType(PrcGrd("UrlDes", CurRow).Value, String)
+                            UrlLst.Add(LnkPnt)
+                        End Using
+                    End Using
+                End If
+            Next
+            ' Edits reach the drawing only here; Cancel closes without a transaction, so the
+            ' drawing stays unchanged.
+            AddTrn.Commit()
+        End Using
+        Me.Close()
+    End Sub
+    Private Sub Cancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cancel.Click
+        Me.Close()
+    End Sub
+    Private Sub CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PrcGrd.CellEndEdit
+        ' Red marks a cell as user-edited; Accept_Click reads only this colour to decide which
+        ' rows to write back.
+        PrcGrd(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Red
+    End Sub
+    Private Sub ShoHlp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShoHlp.Click
+        ShowHelp(ActEdt(), ObjKey)
+    End Sub
+End Class

@@ -1,0 +1,305 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class AnnEditMulti
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(AnnEditMulti))
+        Dim DataGridViewCellStyle11 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Dim DataGridViewCellStyle12 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Dim DataGridViewCellStyle13 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Me.TopBar = New System.Windows.Forms.ToolStrip()
+        Me.TbrCut = New System.Windows.Forms.ToolStripButton()
+        Me.TbrCpy = New System.Windows.Forms.ToolStripButton()
+        Me.TbrPst = New System.Windows.Forms.ToolStripButton()
+        Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
+        Me.TbrSav = New System.Windows.Forms.ToolStripButton()
+        Me.TbrPrt = New System.Windows.Forms.ToolStripButton()
+        Me.TbrTbl = New System.Windows.Forms.ToolStripButton()
+        Me.TbrExl = New System.Windows.Forms.ToolStripButton()
+        Me.TbrWrd = New System.Windows.Forms.ToolStripButton()
+        Me.Accept = New System.Windows.Forms.Button()
+        Me.Cancel = New System.Windows.Forms.Button()
+        Me.BtnLyo = New System.Windows.Forms.TableLayoutPanel()
+        Me.ShoHlp = New System.Windows.Forms.Button()
+        Me.FrmLyo = New System.Windows.Forms.TableLayoutPanel()
+        Me.PrcGrd = New System.Windows.Forms.DataGridView()
+        Me.AnnTrk = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.AnnCon = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.TopBar.SuspendLayout()
+        Me.BtnLyo.SuspendLayout()
+        Me.FrmLyo.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'TopBar
+        '
+        Me.TopBar.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.TopBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.TbrCut, Me.TbrCpy, Me.TbrPst, Me.ToolStripSeparator2, Me.TbrSav, Me.TbrPrt, Me.TbrTbl, Me.TbrExl, Me.TbrWrd})
+        Me.TopBar.Location = New System.Drawing.Point(0, 0)
+        Me.TopBar.Name = "TopBar"
+        Me.TopBar.RenderMode = System.Windows.Forms.ToolStripRenderMode.System
+        Me.TopBar.Size = New System.Drawing.Size(530, 25)
+        Me.TopBar.TabIndex = 3
+        Me.TopBar.Text = "ToolStrip1"
+        '
+        'TbrCut
+        '
+        Me.TbrCut.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TbrCut.Image = CType(resources.GetObject("TbrCut.Image"), System.Drawing.Image)
+        Me.TbrCut.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.TbrCut.ImageTransparentColor = System.Drawing.Color.White
+        Me.TbrCut.Name = "TbrCut"
+        Me.TbrCut.Size = New System.Drawing.Size(23, 22)
+        Me.TbrCut.Text = "Cut"
+        '
+        'TbrCpy
+        '
+        Me.TbrCpy.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TbrCpy.Image = CType(resources.GetObject("TbrCpy.Image"), System.Drawing.Image)
+        Me.TbrCpy.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.TbrCpy.ImageTransparentColor = System.Drawing.Color.White
+        Me.TbrCpy.Name = "TbrCpy"
+        Me.TbrCpy.Size = New System.Drawing.Size(23, 22)
+        Me.TbrCpy.Text = "Copy"
+        '
+        'TbrPst
+        '
+        Me.TbrPst.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TbrPst.Image = CType(resources.GetObject("TbrPst.Image"), System.Drawing.Image)
+        Me.TbrPst.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.TbrPst.ImageTransparentColor = System.Drawing.Color.White
+        Me.TbrPst.Name = "TbrPst"
+        Me.TbrPst.Size = New System.Drawing.Size(23, 22)
+        Me.TbrPst.Text = "Paste"
+        '
+        'ToolStripSeparator2
+        '
+        Me.ToolStripSeparator2.Name = "ToolStripSeparator2"
+        Me.ToolStripSeparator2.Size = New System.Drawing.Size(6, 25)
+        '
+        'TbrSav
+        '
+        Me.TbrSav.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TbrSav.Image = CType(resources.GetObject("TbrSav.Image"), System.Drawing.Image)
+        Me.TbrSav.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.TbrSav.ImageTransparentColor = System.Drawing.Color.White
+        Me.TbrSav.Name = "TbrSav"
+        Me.TbrSav.Size = New System.Drawing.Size(23, 22)
+        Me.TbrSav.Text = "Save to File ..."
+        '
+        'TbrPrt
+        '
+        Me.TbrPrt.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TbrPrt.Image = CType(resources.GetObject("TbrPrt.Image"), System.Drawing.Image)
+        Me.TbrPrt.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.TbrPrt.ImageTransparentColor = System.Drawing.Color.White
+        Me.TbrPrt.Name = "TbrPrt"
+        Me.TbrPrt.Size = New System.Drawing.Size(23, 22)
+        Me.TbrPrt.Text = "Print"
+        '
+        'TbrTbl
+        '
+        Me.TbrTbl.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TbrTbl.Image = CType(resources.GetObject("TbrTbl.Image"), System.Drawing.Image)
+        Me.TbrTbl.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.TbrTbl.ImageTransparentColor = System.Drawing.Color.White
+        Me.TbrTbl.Name = "TbrTbl"
+        Me.TbrTbl.Size = New System.Drawing.Size(23, 22)
+        Me.TbrTbl.Text = "Create AutoCAD Table"
+        '
+        'TbrExl
+        '
+        Me.TbrExl.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TbrExl.Image = CType(resources.GetObject("TbrExl.Image"), System.Drawing.Image)
+        Me.TbrExl.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.TbrExl.ImageTransparentColor = System.Drawing.Color.White
+        Me.TbrExl.Name = "TbrExl"
+        Me.TbrExl.Size = New System.Drawing.Size(23, 22)
+        Me.TbrExl.Text = "Export to Excel"
+        '
+        'TbrWrd
+        '
+        Me.TbrWrd.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.TbrWrd.Image = CType(resources.GetObject("TbrWrd.Image"), System.Drawing.Image)
+        Me.TbrWrd.ImageScaling = System.Windows.Forms.ToolStripItemImageScaling.None
+        Me.TbrWrd.ImageTransparentColor = System.Drawing.Color.White
+        Me.TbrWrd.Name = "TbrWrd"
+        Me.TbrWrd.Size = New System.Drawing.Size(23, 22)
+        Me.TbrWrd.Text = "Send to Word"
+        '
+        'Accept
+        '
+        Me.Accept.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Accept.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.Accept.Location = New System.Drawing.Point(3, 3)
+        Me.Accept.Name = "Accept"
+        Me.Accept.Size = New System.Drawing.Size(95, 26)
+        Me.Accept.TabIndex = 0
+        Me.Accept.Text = "OK"
+        Me.Accept.UseVisualStyleBackColor = True
+        '
+        'Cancel
+        '
+        Me.Cancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Cancel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Cancel.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.Cancel.Location = New System.Drawing.Point(104, 3)
+        Me.Cancel.Name = "Cancel"
+        Me.Cancel.Size = New System.Drawing.Size(95, 26)
+        Me.Cancel.TabIndex = 1
+        Me.Cancel.Text = "Cancel"
+        Me.Cancel.UseVisualStyleBackColor = True
+        '
+        'BtnLyo
+        '
+        Me.BtnLyo.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom), System.Windows.Forms.AnchorStyles)
+        Me.BtnLyo.ColumnCount = 3
+        Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
+        Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
+        Me.BtnLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
+        Me.BtnLyo.Controls.Add(Me.Accept, 0, 0)
+        Me.BtnLyo.Controls.Add(Me.Cancel, 1, 0)
+        Me.BtnLyo.Controls.Add(Me.ShoHlp, 2, 0)
+        Me.BtnLyo.Location = New System.Drawing.Point(113, 348)
+        Me.BtnLyo.Name = "BtnLyo"
+        Me.BtnLyo.RowCount = 1
+        Me.BtnLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.BtnLyo.Size = New System.Drawing.Size(304, 32)
+        Me.BtnLyo.TabIndex = 3
+        '
+        'ShoHlp
+        '
+        Me.ShoHlp.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ShoHlp.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.ShoHlp.Location = New System.Drawing.Point(205, 3)
+        Me.ShoHlp.Name = "ShoHlp"
+        Me.ShoHlp.Size = New System.Drawing.Size(96, 26)
+        Me.ShoHlp.TabIndex = 2
+        Me.ShoHlp.Text = "Help"
+        Me.ShoHlp.UseVisualStyleBackColor = True
+        '
+        'FrmLyo
+        '
+        Me.FrmLyo.ColumnCount = 1
+        Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.FrmLyo.Controls.Add(Me.PrcGrd, 0, 0)
+        Me.FrmLyo.Controls.Add(Me.BtnLyo, 0, 1)
+        Me.FrmLyo.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.FrmLyo.Location = New System.Drawing.Point(0, 25)
+        Me.FrmLyo.Name = "FrmLyo"
+        Me.FrmLyo.RowCount = 2
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 38.0!))
+        Me.FrmLyo.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 20.0!))
+        Me.FrmLyo.Size = New System.Drawing.Size(530, 383)
+        Me.FrmLyo.TabIndex = 4
+        '
+        'PrcGrd
+        '
+        Me.PrcGrd.AllowUserToAddRows = False
+        Me.PrcGrd.AllowUserToDeleteRows = False
+        Me.PrcGrd.AutoSizeRowsMode = System.Windows.Forms.DataGridViewAutoSizeRowsMode.AllCells
+        Me.PrcGrd.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        DataGridViewCellStyle11.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter
+        DataGridViewCellStyle11.BackColor = System.Drawing.SystemColors.Control
+        DataGridViewCellStyle11.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        DataGridViewCellStyle11.ForeColor = System.Drawing.SystemColors.WindowText
+        DataGridViewCellStyle11.SelectionBackColor = System.Drawing.SystemColors.Highlight
+        DataGridViewCellStyle11.SelectionForeColor = System.Drawing.SystemColors.HighlightText
+        DataGridViewCellStyle11.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.PrcGrd.ColumnHeadersDefaultCellStyle = DataGridViewCellStyle11
+        Me.PrcGrd.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.PrcGrd.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.AnnTrk, Me.AnnCon})
+        DataGridViewCellStyle12.Alignment = System.Windows.Forms.DataGridViewContentAlignment.TopLeft
+        DataGridViewCellStyle12.BackColor = System.Drawing.SystemColors.Window
+        DataGridViewCellStyle12.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        DataGridViewCellStyle12.ForeColor = System.Drawing.SystemColors.ControlText
+        DataGridViewCellStyle12.SelectionBackColor = System.Drawing.SystemColors.Highlight
+        DataGridViewCellStyle12.SelectionForeColor = System.Drawing.SystemColors.HighlightText
+        DataGridViewCellStyle12.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
+        Me.PrcGrd.DefaultCellStyle = DataGridViewCellStyle12
+        Me.PrcGrd.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PrcGrd.Location = New System.Drawing.Point(3, 3)
+        Me.PrcGrd.Name = "PrcGrd"
+        Me.PrcGrd.RowHeadersVisible = False
+        Me.PrcGrd.RowHeadersWidth = 24
+        Me.PrcGrd.RowTemplate.Height = 18
+        Me.PrcGrd.Size = New System.Drawing.Size(524, 339)
+        Me.PrcGrd.TabIndex = 6
+        '
+        'AnnTrk
+        '
+        Me.AnnTrk.HeaderText = "Tracker"
+        Me.AnnTrk.Name = "AnnTrk"
+        Me.AnnTrk.ReadOnly = True
+        Me.AnnTrk.Visible = False
+        Me.AnnTrk.Width = 75
+        '
+        'AnnCon
+        '
+        Me.AnnCon.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        DataGridViewCellStyle13.Alignment = System.Windows.Forms.DataGridViewContentAlignment.TopLeft
+        Me.AnnCon.DefaultCellStyle = DataGridViewCellStyle13
+        Me.AnnCon.HeaderText = "Contents"
+        Me.AnnCon.Name = "AnnCon"
+        '
+        'AnnEditMulti
+        '
+        Me.AcceptButton = Me.Accept
+        Me.CancelButton = Me.Cancel
+        Me.ClientSize = New System.Drawing.Size(530, 408)
+        Me.Controls.Add(Me.FrmLyo)
+        Me.Controls.Add(Me.TopBar)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "AnnEditMulti"
+        Me.ShowIcon = False
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.Text = "ToolPac Annotation Edit Multiple"
+        Me.TopBar.ResumeLayout(False)
+        Me.TopBar.PerformLayout()
+        Me.BtnLyo.ResumeLayout(False)
+        Me.FrmLyo.ResumeLayout(False)
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents TopBar As System.Windows.Forms.ToolStrip
+    Friend WithEvents TbrCut As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TbrCpy As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TbrPst As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TbrSav As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TbrPrt As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TbrTbl As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TbrExl As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TbrWrd As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Accept As System.Windows.Forms.Button
+    Friend WithEvents Cancel As System.Windows.Forms.Button
+    Friend WithEvents BtnLyo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents ShoHlp As System.Windows.Forms.Button
+    Friend WithEvents FrmLyo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents PrcGrd As System.Windows.Forms.DataGridView
+    Friend WithEvents AnnTrk As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents AnnCon As System.Windows.Forms.DataGridViewTextBoxColumn
+End Class

@@ -1,0 +1,4 @@
+Partial Class LayManager
+    Inherits Form
+
+End Class

@@ -1,0 +1,55 @@
+Partial Class LayManager
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents Cancel As System.Windows.Forms.Button
+    Public WithEvents Accept As System.Windows.Forms.Button
+    Friend WithEvents BtnLyo As Windows.Forms.TableLayoutPanel
+    Public WithEvents ShoHlp As System.Windows.Forms.Button
+    Friend WithEvents FrmLyo As TableLayoutPanel
+    Friend WithEvents SplCon As SplitContainer
+    Friend WithEvents TreBar As ToolStrip
+    Friend WithEvents PrcGrd As DataGridView
+    Friend WithEvents LayBar As ToolStrip
+    Friend WithEvents LayTwo As ToolStripSeparator
+    Friend WithEvents LayFiv As ToolStripSeparator
+    Friend WithEvents TbrDel As ToolStripButton
+    Friend WithEvents LayOne As ToolStripSeparator
+    Friend WithEvents TbrNew As ToolStripButton
+    Friend WithEvents TbrCur As ToolStripButton
+    Friend WithEvents TbrClk As ToolStripButton
+    Friend WithEvents TbrPrt As ToolStripButton
+    Friend WithEvents LaySix As ToolStripSeparator
+    Friend WithEvents TbrCpy As ToolStripButton
+    Friend WithEvents TbrTbl As ToolStripButton
+    Friend WithEvents TbrExl As ToolStripButton
+    Friend WithEvents TbrWrd As ToolStripButton
+    Friend WithEvents TbrPrv As ToolStripButton
+    Friend WithEvents LaySev As ToolStripSeparator
+    Friend WithEvents LayMnu As ContextMenuStrip
+    Friend WithEvents LftPan As ToolStripButton
+    Friend WithEvents SetFly As ToolStripMenuItem
+    Friend WithEvents PltFly As ToolStripMenuItem
+    Friend WithEvents PltTru As ToolStripMenuItem
+    Friend WithEvents PltFal As ToolStripMenuItem
+    Friend WithEvents SelFly As ToolStripMenuItem
+    Friend WithEvents SelAll As ToolStripMenuItem
+    Friend WithEvents SelNon As ToolStripMenuItem
+    Friend WithEvents OffFly As ToolStripMenuItem
+    Friend WithEvents OffFal As ToolStripMenuItem
+    Friend WithEvents OffTru As ToolStripMenuItem
+    Friend WithEvents FrzFly As ToolStripMenuItem
+    Friend WithEvents FrzTru As ToolStripMenuItem
+    Friend WithEvents FrzFal As ToolStripMenuItem
+    Friend WithEvents LokFly As ToolStripMenuItem
+    Friend WithEvents LokTru As ToolStripMenuItem
+    Friend WithEvents LokFal As ToolStripMenuItem
+    Friend WithEvents NvfFly As ToolStripMenuItem
+    Friend WithEvents NvfTru As ToolStripMenuItem
+    Friend WithEvents NvfFal As ToolStripMenuItem
+    Friend WithEvents SetDes As ToolStripMenuItem
+    Friend WithEvents SetCol As ToolStripMenuItem
+    Friend WithEvents SetLtp As ToolStripMenuItem
+    Friend WithEvents SetLwt As ToolStripMenuItem
+    Friend WithEvents MnuOne As ToolStripSeparator
+    Friend WithEvents InvFly As ToolStripMenuItem
+End Class

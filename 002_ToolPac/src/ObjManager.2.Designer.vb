@@ -1,0 +1,57 @@
+Partial Class ObjManager
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Accept As System.Windows.Forms.Button
+    Friend WithEvents Cancel As System.Windows.Forms.Button
+    Friend WithEvents ShoHlp As System.Windows.Forms.Button
+    Friend WithEvents TreLyo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents TrePan As System.Windows.Forms.Panel
+    Friend WithEvents TreVue As System.Windows.Forms.TreeView
+    Friend WithEvents TreImg As System.Windows.Forms.ImageList
+    Friend WithEvents TreBar As System.Windows.Forms.ToolStrip
+    Friend WithEvents PurAll As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SplCon As System.Windows.Forms.SplitContainer
+    Friend WithEvents FrmLyo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents PrcLyo As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents PrcPan As System.Windows.Forms.Panel
+    Friend WithEvents PrcGrd As System.Windows.Forms.DataGridView
+    Friend WithEvents PrcBar As System.Windows.Forms.ToolStrip
+    Friend WithEvents PrcPrt As System.Windows.Forms.ToolStripButton
+    Friend WithEvents LayCol As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents LayDea As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LayItm As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents LayDei As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PrcExp As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SepOne As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents PrcCpy As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PrcTbl As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PrcExl As System.Windows.Forms.ToolStripButton
+    Friend WithEvents PrcWrd As System.Windows.Forms.ToolStripButton
+    Friend WithEvents XrfCol As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents XrfDea As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XrfItm As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents TbrClk As System.Windows.Forms.ToolStripButton
+    Friend WithEvents XrfUni As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XrfDei As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XriOne As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents XrfRei As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XrcOne As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents XrfRea As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XrfUna As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XrfBni As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XrfBna As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XrfAtt As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XrfOvl As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XrcTwo As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents XrcThr As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents XrfPta As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImgItm As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ImgDei As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImgCol As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ImgDea As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ComCol As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ComDea As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ComItm As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ComDei As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ComCur As System.Windows.Forms.ToolStripMenuItem
+End Class
