@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 
@@ -42,3 +43,56 @@ Public Class HostSession
         End Try
     End Sub
 End Class
+
+''' Answers the windows that the code opens while a job runs, as a user would: a file dialog takes the next
+''' answer (several files separated by "|") and OK, a folder dialog takes it as the folder and OK; any other
+''' window is recorded (its title, a message box's text and the texts of its controls) and closed, or handed to `onForm` when given.
+Public Module DialogAnswers
+    Private ReadOnly Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+    Private ReadOnly DialogFormType As Type = GetType(CommonDialog).Assembly.GetType("System.Windows.Forms.CommonDialog+DialogForm")
+
+    Public Function RunAnswering(job As Action, ParamArray answers As String()) As List(Of String)
+        Return RunAnswering(job, Nothing, answers)
+    End Function
+
+    Public Function RunAnswering(job As Action, onForm As Action(Of Form), ParamArray answers As String()) As List(Of String)
+        Dim seen As New List(Of String), nextAnswer As Integer = 0
+        Using t As New Timer() With {.Interval = 300}
+            AddHandler t.Tick, Sub()
+                                   For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
+                                       If DialogFormType.IsInstanceOfType(f) Then
+                                           Dim dialog = DialogFormType.GetField("owner", Hidden).GetValue(f)
+                                           Dim answer = If(nextAnswer < answers.Length, answers(nextAnswer), Nothing)
+                                           nextAnswer += 1
+                                           seen.Add(f.Text & ": " & answer)
+                                           If TypeOf dialog Is FileDialog AndAlso answer IsNot Nothing Then
+                                               GetType(FileDialog).GetField("fileNames", Hidden).SetValue(dialog, answer.Split("|"c))
+                                               GetType(FileDialog).GetField("disable_form_closed_event", Hidden).SetValue(dialog, True)
+                                           ElseIf answer IsNot Nothing Then
+                                               GetType(FolderBrowserDialog).GetField("selectedPath", Hidden).SetValue(dialog, answer)
+                                           End If
+                                           f.DialogResult = If(answer Is Nothing, DialogResult.Cancel, DialogResult.OK)
+                                       ElseIf onForm IsNot Nothing Then
+                                           onForm(f)
+                                       Else
+                                           Dim message = f.GetType().GetField("msgbox_text", Hidden)
+                                           seen.Add(f.Text & ": " & If(message Is Nothing, "", message.GetValue(f) & " ") & String.Join(" ", Texts(f)))
+                                           f.Close()
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            job()
+        End Using
+        Return seen
+    End Function
+
+    Public Iterator Function Texts(c As Control) As IEnumerable(Of String)
+        For Each child As Control In c.Controls
+            If child.Text <> "" Then Yield child.Text
+            For Each s In Texts(child)
+                Yield s
+            Next
+        Next
+    End Function
+End Module
