@@ -222,7 +222,7 @@ Public Class ImageTests
                 f.SclApp.Checked = True
                 f.SclVal.Text = "2"
                 f.RotApp.Checked = True
-                f.RotVal.Text = Math.PI.ToString("R")
+                f.RotVal.Text = "180"
                 f.StartStop.PerformClick()
                 f.Close()
             End Using

@@ -118,9 +118,9 @@ Public Class PolySurfaceTests
             PolyCmdUtils.Proportional()
             Dim p = Ent(Of Polyline)(s, &H60)
             Assert.Equal(2.0, p.GetStartWidthAt(0), 9)
-            Assert.Equal(5.0, p.GetEndWidthAt(0), 9)
-            Assert.Equal(5.0, p.GetStartWidthAt(1), 9)
-            Assert.Equal(8.0, p.GetEndWidthAt(1), 9)
+            Assert.Equal(5.5, p.GetEndWidthAt(0), 9)
+            Assert.Equal(5.5, p.GetStartWidthAt(1), 9)
+            Assert.Equal(9.0, p.GetEndWidthAt(1), 9)
         End Using
     End Sub
 

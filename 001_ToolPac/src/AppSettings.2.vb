@@ -48,8 +48,7 @@ Partial Public Class AppSettings
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "BlkZsc", BlkElv.Text)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "BlkRot", BlkRot.Text)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LeaGrp", IIf(LeaGrp.Checked, "1", "0"))
-        ' The value is inverted: "0" means horizontal is checked and "1" means it is not.
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LeaAli", IIf(LeaHor.Checked, "0", "1"))
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LeaAli", IIf(LeaHor.Checked, "1", "0"))
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LeaBub", LeaBub.Text)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LeaArr", LeaArr.Text)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LeaPrx", LeaPrx.Text)

@@ -268,7 +268,7 @@ Public Class ImgBindSng
     ''' <summary>
     ''' Persists the toolbar settings under ObjKey and releases the working bitmap.
     ''' </summary>
-    Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         SupExtRegistry.RegPutValue("ToolPac", ObjKey, "ColTol", ColTol.Text)
         SupExtRegistry.RegPutValue("ToolPac", ObjKey, "InsTog", InsTog.Checked)
         SupExtRegistry.RegPutValue("ToolPac", ObjKey, "OptMth", OptMth.SelectedIndex)
@@ -282,7 +282,7 @@ Public Class ImgBindSng
     ''' <summary>
     ''' The picture box starts at zero size so nothing shows before an image is loaded.
     ''' </summary>
-    Private Sub MainForm_Load(sender As Object, e As EventArgs)
+    Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         PicBox.Width = 0
         PicBox.Height = 0
@@ -303,7 +303,7 @@ Public Class ImgBindSng
 
     End Sub
 
-    Private Sub MainForm_Shown(sender As Object, e As EventArgs)
+    Private Sub MainForm_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         ViewClip()
     End Sub
 

@@ -71,7 +71,7 @@ Public Class ImgFax
             Dim AllPag As Short
             '
             Me.Cursor = Cursors.WaitCursor
-            AllNme = System.IO.Path.GetDirectoryName(FaxFil) & "\" & System.IO.Path.GetFileNameWithoutExtension(FaxFil)
+            AllNme = System.IO.Path.GetDirectoryName(FaxFil) & System.IO.Path.DirectorySeparatorChar & System.IO.Path.GetFileNameWithoutExtension(FaxFil)
             '   
             SupExtEditor.ProgressInit(SupExtEditor.ActEdt(), "Processing", PagLst.Items.Count)
             Using Src As New Bitmap(FaxFil)

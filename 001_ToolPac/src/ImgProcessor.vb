@@ -222,8 +222,9 @@ Partial Public Class ImgProcessor
         'PURPOSE: Returns the coordinates of points rotated around the 0,0 point
         Dim X As Integer, Y As Integer, RetPnt As Point
 
-        ' Math.Cos and Math.Sin take NewAng as radians. For example, p = (10, 0) at NewAng = π/2
-        ' gives (0, -10).
+        ' NewAng is in degrees; Math.Cos and Math.Sin take radians. For example, p = (10, 0) at
+        ' NewAng = 90 gives (0, -10).
+        NewAng *= Math.PI / 180
         X = CInt(p.X * Math.Cos(NewAng) + p.Y * Math.Sin(NewAng))
         Y = CInt((0 - p.X) * Math.Sin(NewAng) + p.Y * Math.Cos(NewAng))
         RetPnt = New Point(X, Y)

@@ -61,7 +61,7 @@ Public Class ImgSplit
                     Dim XRect As Rectangle = New Rectangle(C1, Rw1, C2 - C1 + 1, Rw2 - Rw1 + 1)
                     Using WB As Bitmap = WrkBmp.Clone(XRect, WrkBmp.PixelFormat)
                         ' The tile is saved next to the source, e.g. "pic (R01-C02).png".
-                        T = DNam + "\" + FNam + " (R" + Format(J + 1, "00") + "-C" + Format(I + 1, "00") + ")" + Ext.ToLower
+                        T = DNam + Path.DirectorySeparatorChar + FNam + " (R" + Format(J + 1, "00") + "-C" + Format(I + 1, "00") + ")" + Ext.ToLower
                         WB.Save(T)
                     End Using
                     ProgressBump(ActEdt)

@@ -1310,10 +1310,7 @@ Public Module PathCmdUtils
                     Dim pntOpt As New PromptPointOptions(vbCrLf & "DS> Base Point:")
                     Dim pntRes As PromptPointResult = ActEdt.GetPoint(pntOpt)
                     If pntRes.Status = PromptStatus.OK Then
-                        Using lin3d As New Line
-                            lin3d.StartPoint = pntRes.Value
-                            lin3d.EndPoint = pntRes.Value
-                        End Using
+                        crvObj = New Line(pntRes.Value, pntRes.Value)
                     End If
                 End If
 

@@ -939,9 +939,9 @@ Public Module PolyCmdUtils
 
                                         Dim SrcPly As Polyline = SelObjId.GetObject(OpenMode.ForWrite)
 
-                                        'Add difference to total line width
-                                        Dim TotWid As Double = (InsEnd.Value - InsBeg.Value) + InsBeg.Value
-                                        Dim WidDif As Double = TotWid / SrcPly.NumberOfVertices
+                                        'Width step from vertex to vertex, begin to end width
+                                        Dim TotWid As Double = InsEnd.Value - InsBeg.Value
+                                        Dim WidDif As Double = TotWid / (SrcPly.NumberOfVertices - 1)
 
                                         Dim BegVal As Double = InsBeg.Value
                                         For SrcVtx As Integer = 0 To SrcPly.NumberOfVertices - 1
@@ -988,8 +988,8 @@ Public Module PolyCmdUtils
                                     For Each SelObjId As ObjectId In SelLst
                                         Dim AcSrcPly As Polyline = SelObjId.GetObject(OpenMode.ForWrite)
 
-                                        'Add difference to total line width
-                                        Dim WidDif As Double = ((InsEnd.Value - InsBeg.Value) + InsBeg.Value) / AcSrcPly.NumberOfVertices
+                                        'Width step from vertex to vertex, begin to end width
+                                        Dim WidDif As Double = (InsEnd.Value - InsBeg.Value) / (AcSrcPly.NumberOfVertices - 1)
 
                                         ' The loop stops at the second-to-last vertex, so only
                                         ' segments between consecutive vertices get widths.

@@ -221,10 +221,15 @@ Public Module SupExtDataGrid
 					Dim ColNsl() As String
 					'
 					WrkGrd.Rows.Clear()
+					ColNsl = FilDat.ReadLine.Split("¦")
+					' A grid that lacks the file's named columns (a new, empty grid) gets them first,
+					' since rows can only be added once columns exist.
+					For Each ColNam As String In ColNsl
+						If Not WrkGrd.Columns.Contains(ColNam) Then WrkGrd.Columns.Add(ColNam, ColNam)
+					Next
 					' The file's row count must be at least one, since Rows.Add rejects a count
 					' below one.
 					WrkGrd.Rows.Add(RowCnt)
-					ColNsl = FilDat.ReadLine.Split("¦")
 					For RowInd As Integer = 0 To RowCnt - 1
 						Dim RowStr As String = FilDat.ReadLine
 						Dim ColVal As String()

@@ -82,7 +82,7 @@ Namespace Bricscad.ApplicationServices
                 Case "DWGTITLED" : Return If(db IsNot Nothing AndAlso db.Filename <> "", 1, 0)
                 Case "DBMOD" : Return 0
                 Case "ACADPREFIX" : Return GetSystemVariable("SRCHPATH")
-                Case "ROAMABLEROOTPREFIX" : Return AppDomain.CurrentDomain.BaseDirectory
+                Case "ROAMABLEROOTPREFIX" : Return AppDomain.CurrentDomain.BaseDirectory.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
                 Case "MYDOCUMENTSPREFIX" : Return Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
                 Case "CLAYER" : Return RecordName(db, db.Clayer)
                 Case "TEXTSTYLE" : Return RecordName(db, db.Textstyle)

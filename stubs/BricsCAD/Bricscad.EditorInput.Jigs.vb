@@ -165,15 +165,15 @@ Namespace Bricscad.EditorInput
     Partial Public Class Editor
 
         ''' Samples the jig once (its prompts read one answer line), updates it when the sample changed something, and
-        ''' returns the answer's status: OK, or the Cancel/None/Keyword of the answer, or Cancel when the sampler cancels.
+        ''' returns the answer (a point answer as its PromptPointResult): OK, or the Cancel/None/Keyword of the answer, or Cancel when the sampler cancels.
         Public Function Drag(jig As Jig) As PromptResult
             Dim prompts As New JigPrompts(Me)
             Dim status = jig.Sampler(prompts)
             Dim r = prompts.LastResult
-            If r IsNot Nothing AndAlso r.Status <> PromptStatus.OK Then Return New PromptResult(r.Status, r.StringResult)
+            If r IsNot Nothing AndAlso r.Status <> PromptStatus.OK Then Return r
             If status = SamplerStatus.Cancel Then Return New PromptResult(PromptStatus.Cancel, "")
             If status = SamplerStatus.OK Then jig.Refresh()
-            Return New PromptResult(PromptStatus.OK, "")
+            Return If(r, New PromptResult(PromptStatus.OK, ""))
         End Function
 
         ' ------------------------------------------------------------ point monitor

@@ -552,13 +552,14 @@ End Namespace
 Namespace Teigha.DatabaseServices
     Partial Public Class Database
         Private mLayerFilters As New Teigha.LayerManager.LayerFilterTree()
-        ''' A copy of the drawing's layer filter tree; assigning a tree stores a copy of it.
+        ''' A copy of the drawing's layer filter tree; assigning a tree stores a copy of it (also in the drawing, Teigha.LayerFilterStore.vb).
         Public Property LayerFilters As Teigha.LayerManager.LayerFilterTree
             Get
-                Return mLayerFilters.Copy()
+                Return If(StoredLayerFilters(), mLayerFilters).Copy()
             End Get
             Set(value As Teigha.LayerManager.LayerFilterTree)
                 mLayerFilters = value.Copy()
+                StoreLayerFilters(mLayerFilters)
             End Set
         End Property
     End Class

@@ -35,6 +35,7 @@ Namespace Teigha.DatabaseServices
         End Function
 
         Friend Sub WriteData(obj As Object, data As Dictionary(Of String, String))
+            If TypeOf obj Is DBObject AndAlso DirectCast(obj, DBObject).Db IsNot Nothing Then LoadingDb = DirectCast(obj, DBObject).Db
             For Each f In DataFields(obj.GetType())
                 Dim text As String = Nothing
                 If data.TryGetValue(f.Name.Substring(2), text) Then f.SetValue(obj, Parse(text, f.FieldType))
@@ -162,6 +163,7 @@ Namespace Teigha.DatabaseServices
             If t Is GetType(Long) Then Return Convert.ToInt64(If(s = "", "0", s), 16)
             If t.IsEnum Then Return [Enum].Parse(t, s, True)
             If t Is GetType(Boolean) Then Return s.Trim().ToUpperInvariant() = "TRUE" OrElse s.Trim() = "1"
+            If t Is GetType(ObjectId) Then Return If(s = "" OrElse s = "0", ObjectId.Null, New ObjectId(LoadingDb, Convert.ToInt64(s, 16)))
             If GetType(IConvertible).IsAssignableFrom(t) Then Return Convert.ChangeType(s, t, Inv)
             If t Is GetType(TypedValue) Then
                 Dim p = s.Split(New Char() {":"c}, 3)

@@ -252,6 +252,66 @@ Namespace Teigha.DatabaseServices
                 m_Dimasz = value
             End Set
         End Property
+        ' arrow blocks (0 = the built-in arrow), dimension/extension line and text colours, dimension/extension linetypes (0 = none)
+        Friend m_Dimblk, m_Dimblk1, m_Dimblk2, m_Dimldrblk, m_Dimltype, m_Dimltex1, m_Dimltex2 As Long
+        Friend m_Dimclrd As Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
+        Friend m_Dimclre As Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
+        Friend m_Dimclrt As Color = Color.FromColorIndex(ColorMethod.ByBlock, 0)
+        Public ReadOnly Property Dimblk As ObjectId
+            Get
+                Return IdOf(Me, m_Dimblk)
+            End Get
+        End Property
+        Public ReadOnly Property Dimblk1 As ObjectId
+            Get
+                Return IdOf(Me, m_Dimblk1)
+            End Get
+        End Property
+        Public ReadOnly Property Dimblk2 As ObjectId
+            Get
+                Return IdOf(Me, m_Dimblk2)
+            End Get
+        End Property
+        Public ReadOnly Property Dimldrblk As ObjectId
+            Get
+                Return IdOf(Me, m_Dimldrblk)
+            End Get
+        End Property
+        Public ReadOnly Property Dimltype As ObjectId
+            Get
+                Return IdOf(Me, m_Dimltype)
+            End Get
+        End Property
+        Public ReadOnly Property Dimltex1 As ObjectId
+            Get
+                Return IdOf(Me, m_Dimltex1)
+            End Get
+        End Property
+        Public ReadOnly Property Dimltex2 As ObjectId
+            Get
+                Return IdOf(Me, m_Dimltex2)
+            End Get
+        End Property
+        Public ReadOnly Property Dimclrd As Color
+            Get
+                Return m_Dimclrd
+            End Get
+        End Property
+        Public ReadOnly Property Dimclre As Color
+            Get
+                Return m_Dimclre
+            End Get
+        End Property
+        Public ReadOnly Property Dimclrt As Color
+            Get
+                Return m_Dimclrt
+            End Get
+        End Property
+        Public ReadOnly Property Dimtfillclr As Color
+            Get
+                Return m_Dimtfillclr
+            End Get
+        End Property
     End Class
 
     ' ---------------------------------------------------------------- groups and draw order
@@ -840,7 +900,7 @@ Namespace Teigha.DatabaseServices
         Public Sub RenameLayout(oldName As String, newName As String)
             Dim id = GetLayoutId(oldName)
             If id.IsNull Then Throw New Teigha.Runtime.Exception(ErrorStatus.KeyNotFound, "eKeyNotFound")
-            If Dict.Contains(newName) Then Throw New Teigha.Runtime.Exception(ErrorStatus.DuplicateRecordName, "eDuplicateRecordName")
+            If Dict.Contains(newName) AndAlso Not String.Equals(oldName, newName, StringComparison.OrdinalIgnoreCase) Then Throw New Teigha.Runtime.Exception(ErrorStatus.DuplicateRecordName, "eDuplicateRecordName")
             Dim wasCurrent = CurrentLayout = oldName
             Dict.SetName(oldName, newName)
             DirectCast(Db.Objects(id.Handle.Value), Layout).m_Name = newName

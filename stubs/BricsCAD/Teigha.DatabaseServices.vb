@@ -558,8 +558,14 @@ Namespace Teigha.DatabaseServices
                 Return IdOf(ModelSpaceHandle)
             End Get
         End Property
+        ''' The block of the current paper space layout (CTAB), which the host names *Paper_Space.
         Public ReadOnly Property PaperSpaceId As ObjectId
             Get
+                Dim name As Object = Nothing, d = DirectCast(Objects(LayoutDictHandle), DBDictionary)
+                If Vars.TryGetValue("CTAB", name) AndAlso d.Contains(CStr(name)) Then
+                    Dim lay = DirectCast(Objects(d.GetAt(CStr(name)).Handle.Value), Layout)
+                    If Not lay.ModelType Then Return IdOf(lay.m_BlockTableRecord)
+                End If
                 Return IdOf(PaperSpaceHandle)
             End Get
         End Property

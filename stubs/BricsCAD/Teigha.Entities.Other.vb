@@ -2712,8 +2712,11 @@ Namespace Teigha.DatabaseServices
             End Get
             Set(value As ObjectId)
                 m_ImageDef = value.Handle.Value
+                DefDb = value.Database
             End Set
         End Property
+        ''' The drawing of the definition, read while the image is in no drawing yet.
+        Private DefDb As Database
         Public Property Orientation As CoordinateSystem3d
             Get
                 Return New CoordinateSystem3d(m_Origin, m_U, m_V)
@@ -2728,7 +2731,8 @@ Namespace Teigha.DatabaseServices
         End Function
         Friend ReadOnly Property Pixels As Vector2d
             Get
-                Dim d = TryCast(If(m_ImageDef = 0 OrElse DbOf(Me) Is Nothing, Nothing, DbOf(Me).Objects(m_ImageDef)), RasterImageDef)
+                Dim db = If(Me.Db, If(DefDb, DbOf(Me)))
+                Dim d = TryCast(If(m_ImageDef = 0 OrElse db Is Nothing, Nothing, db.Objects(m_ImageDef)), RasterImageDef)
                 Return If(d Is Nothing OrElse d.m_PixelsX = 0, New Vector2d(1, 1), d.Size)
             End Get
         End Property

@@ -157,6 +157,12 @@ Namespace Teigha.Geometry
                 Return mZ
             End Get
         End Property
+        ''' A coordinate by index: 0 X, 1 Y, 2 Z.
+        Default Public ReadOnly Property Item(index As Integer) As Double
+            Get
+                Return {mX, mY, mZ}(index)
+            End Get
+        End Property
         Public Shared ReadOnly Property Origin As Point3d
             Get
                 Return New Point3d(0, 0, 0)
