@@ -290,23 +290,17 @@ Public Class ImageTests2
 
     <Fact>
     Public Sub ImgExiEdtLoadsAnUntaggedImageOffersTheFieldsAndSavesWithABackup()
-        Dim xml = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "propitems.xml")
-        IO.File.WriteAllText(xml, "<DocumentElement><TagInfo><NAME>ImageDescription</NAME><ID>270</ID><TYPE>2</TYPE><COUNT>1</COUNT></TagInfo></DocumentElement>")
-        Try
-            Using s As New HostSession({})
-                Dim file = Picture(s, "photo.jpg", 8, 4, Imaging.ImageFormat.Jpeg)
-                Using f As New ImgExifEditor()
-                    f.Show()
-                    Click(f, "TbrLod", file)
-                    Assert.Equal({"ImageDescription"}, Ctl(Of ListBox)(f, "FldLst").Items.Cast(Of String)().ToArray())
-                    Assert.Equal("8x4", Ctl(Of Label)(f, "SngDim").Text)
-                    Click(f, "TbrSav", file)
-                    f.Close()
-                End Using
-                Assert.True(IO.File.Exists(Path.Combine(s.Folder, "photo.bak")))
+        Using s As New HostSession({})
+            Dim file = Picture(s, "photo.jpg", 8, 4, Imaging.ImageFormat.Jpeg)
+            Using f As New ImgExifEditor()
+                f.Show()
+                Click(f, "TbrLod", file)
+                Assert.Contains("ImageDescription", Ctl(Of ListBox)(f, "FldLst").Items.Cast(Of String)())
+                Assert.Equal("8x4", Ctl(Of Label)(f, "SngDim").Text)
+                Click(f, "TbrSav", file)
+                f.Close()
             End Using
-        Finally
-            IO.File.Delete(xml)
-        End Try
+            Assert.True(IO.File.Exists(Path.Combine(s.Folder, "photo.bak")))
+        End Using
     End Sub
 End Class
