@@ -251,6 +251,30 @@ Public Class DwgTests3
         End Using
     End Sub
 
+    ' DisFltSta
+    <Fact>
+    Public Sub LayerStatePaletteListsTheStatesAndRestoresTheChosenOne()
+        Using s As New HostSession({"LayerTableRecord|30|2|Name=Walls|Color=1"})
+            Using m = s.Database.LayerStateManager
+                m.SaveLayerState("Plan", LayerStateMasks.On, ObjectId.Null)
+            End Using
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                CType(tr.GetObject(s.Database.GetObjectId(False, New Handle(&H30), 0), OpenMode.ForWrite), LayerTableRecord).IsOff = True
+                tr.Commit()
+            End Using
+            Using f As New Form(), palette As New DisFltLayerState()
+                f.Controls.Add(palette)
+                f.Show()
+                Dim states = Find(Of ComboBox)(f, "StaLst")
+                Assert.Equal({"", "Plan"}, states.Items.Cast(Of String)().ToArray())
+                states.SelectedIndex = 1
+            End Using
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Assert.False(CType(tr.GetObject(s.Database.GetObjectId(False, New Handle(&H30), 0), OpenMode.ForRead), LayerTableRecord).IsOff)
+            End Using
+        End Using
+    End Sub
+
     ' DwgPusObj
     <Fact>
     Public Sub PushObjectsCopiesTheCheckedLayerIntoTheListedDrawing()

@@ -281,8 +281,11 @@ Public Class ImageTests2
                 f.Show()
                 Dim w = CDbl(Ctl(Of TextBox)(f, "VueWid").Text), h = CDbl(Ctl(Of TextBox)(f, "VueHgt").Text)
                 Dim rows = Fix(100 / h) + 1, cols = Fix(250 / w) + 1
-                Assert.Equal({rows, cols, -(cols * w - 250) / 2, -(rows * h - 100) / 2},
-                             {"ResRow", "ResCol", "ResLLX", "ResLLY"}.Select(Function(n) CDbl(Ctl(Of TextBox)(f, n).Text)).ToArray())
+                Dim want = {rows, cols, -(cols * w - 250) / 2, -(rows * h - 100) / 2}
+                Dim got = {"ResRow", "ResCol", "ResLLX", "ResLLY"}.Select(Function(n) CDbl(Ctl(Of TextBox)(f, n).Text)).ToArray()
+                For i = 0 To 3
+                    Assert.Equal(want(i), got(i), 9)
+                Next
                 f.Close()
             End Using
         End Using

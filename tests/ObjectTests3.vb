@@ -107,8 +107,13 @@ Public Class ObjectTests3
     Public Sub ObjShrWrpFramesTheSelectionBeforeTheHostTracesTheBoundary()
         Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0",
                                     "Line|21||Layer=0|StartPoint=0,0,0|EndPoint=0,5,0"}, "20 21")
-            ' BOUNDARY runs through the host's native acedCmd, which the stand-in does not answer.
+            ' BOUNDARY runs through the host's native acedCmd, which the stand-in does not answer; the view and
+            ' CMDECHO that the job changed before it are put back for the tests that follow.
+            Dim keep = {"VIEWCTR", "VIEWSIZE", "CMDECHO"}.ToDictionary(Function(n) n, Function(n) Bricscad.ApplicationServices.Application.GetSystemVariable(n))
             Assert.ThrowsAny(Of Exception)(Sub() ObjCmdUtils.ShrinkWrap())
+            For Each v In keep
+                Bricscad.ApplicationServices.Application.SetSystemVariable(v.Key, v.Value)
+            Next
             Dim frame = Added(s, &H22).OfType(Of Polyline)().Single()
             Assert.True(frame.Closed)
             Assert.Equal(New Point3d(-1.1, -1.1, 0), frame.GeometricExtents.MinPoint)
