@@ -35,6 +35,10 @@ Public Class HostSession
     End Property
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' Lines the job sent to the command line and nobody read go with the session.
+        Console.SetIn(New StringReader(""))
+        While HostInput.ReadLine() IsNot Nothing
+        End While
         Console.SetOut(mOldOut)
         Console.SetIn(mOldIn)
         Try

@@ -91,7 +91,9 @@ Public Class LayerSurfaceTests
             f.Show()
             If job IsNot Nothing Then job()
         End Using
-        Return Text.RegularExpressions.Regex.Split(IO.File.ReadAllText(ReportFile), "<tr>").Skip(2).Select(
+        Dim html = IO.File.ReadAllText(ReportFile)
+        f.Close()
+        Return Text.RegularExpressions.Regex.Split(html, "<tr>").Skip(2).Select(
             Function(r) String.Join(" ", Text.RegularExpressions.Regex.Matches(r, "<td[^>]*>(.*?)</td>").Cast(Of Text.RegularExpressions.Match)().
                 Select(Function(m) Text.RegularExpressions.Regex.Replace(m.Groups(1).Value, "<[^>]*>|&nbsp;", "").Trim()))).ToList()
     End Function
