@@ -51,6 +51,7 @@ End Class
 ''' Answers the windows that the code opens while a job runs, as a user would: a file dialog takes the next
 ''' answer (several files separated by "|") and OK, a folder dialog takes it as the folder and OK; any other
 ''' window is recorded (its title, a message box's text and the texts of its controls) and closed, or handed to `onForm` when given.
+''' Mono has no browser engine here: a WebBrowser is told that its page has loaded, so the code that waits for it goes on.
 Public Module DialogAnswers
     Private ReadOnly Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
     Private ReadOnly DialogFormType As Type = GetType(CommonDialog).Assembly.GetType("System.Windows.Forms.CommonDialog+DialogForm")
@@ -64,6 +65,9 @@ Public Module DialogAnswers
         Using t As New Timer() With {.Interval = 300}
             AddHandler t.Tick, Sub()
                                    For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
+                                       For Each browser In Controls(f).OfType(Of WebBrowser)()
+                                           GetType(WebBrowser).GetField("documentReady", Hidden).SetValue(browser, True)
+                                       Next
                                        If DialogFormType.IsInstanceOfType(f) Then
                                            Dim dialog = DialogFormType.GetField("owner", Hidden).GetValue(f)
                                            Dim answer = If(nextAnswer < answers.Length, answers(nextAnswer), Nothing)
@@ -89,6 +93,15 @@ Public Module DialogAnswers
             job()
         End Using
         Return seen
+    End Function
+
+    Private Iterator Function Controls(c As Control) As IEnumerable(Of Control)
+        For Each child As Control In c.Controls
+            Yield child
+            For Each grandChild In Controls(child)
+                Yield grandChild
+            Next
+        Next
     End Function
 
     Public Iterator Function Texts(c As Control) As IEnumerable(Of String)
