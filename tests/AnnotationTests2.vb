@@ -231,4 +231,26 @@ Public Class AnnotationTests2
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DimStyRepTabulatesTheVariablesOfEachStyle()
+        Using s As New HostSession({"BlockTableRecord|60|1|Name=_ArchTick",
+                                    "DimStyleTableRecord|61|9|Name=Arch|Dimscale=48|Dimblk=60|Dimclrd=1"})
+            Dim report = Path.GetTempPath() & "tempfile.htm", html = ""
+            File.Delete(report)
+            DialogAnswers.RunAnswering(Sub() Bricscad.ApplicationServices.Application.ShowModalDialog(New DimReport()),
+                                       Sub(f)
+                                           If html = "" AndAlso File.Exists(report) Then html = File.ReadAllText(report)
+                                           If html <> "" Then f.BeginInvoke(Sub() f.Close())
+                                       End Sub)
+            ' Each report row as its non-empty cell texts: the variable, then its value in Arch and in Standard.
+            Dim rows = html.Split({"<tr>"}, StringSplitOptions.None).Select(Function(r) String.Join(" ",
+                Text.RegularExpressions.Regex.Replace(r, "<[^>]*>", "|").Split("|"c).
+                Select(Function(c) c.Replace("&nbsp;", "").Trim()).Where(Function(c) c <> ""))).ToList()
+            Assert.Contains("Variable Arch Standard", rows)
+            Assert.Contains("DIMBLK _ArchTick", rows)
+            Assert.Contains("DIMCLRD red BYBLOCK", rows)
+            Assert.Contains("DIMSCALE 48 1", rows)
+        End Using
+    End Sub
+
 End Class
