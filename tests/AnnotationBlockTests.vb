@@ -34,27 +34,7 @@ Public Class AnnotationBlockTests
 
     ''' Runs a host command line while a timer records each dialog it opens (title and texts) and closes it.
     Private Shared Function RunClosingDialogs(commandLine As String) As List(Of String)
-        Dim seen As New List(Of String)
-        Using t As New Timer() With {.Interval = 300}
-            AddHandler t.Tick, Sub()
-                                   For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
-                                       seen.Add(f.Text & ": " & String.Join(" ", AllTexts(f)))
-                                       f.Close()
-                                   Next
-                               End Sub
-            t.Start()
-            HostProgram.RunCommand(commandLine)
-        End Using
-        Return seen
-    End Function
-
-    Private Shared Iterator Function AllTexts(c As Control) As IEnumerable(Of String)
-        For Each child As Control In c.Controls
-            If child.Text <> "" Then Yield child.Text
-            For Each s In AllTexts(child)
-                Yield s
-            Next
-        Next
+        Return RunAnswering(Sub() HostProgram.RunCommand(commandLine))
     End Function
 
     ' ---- issue 4: annotation

@@ -39,10 +39,6 @@ Public Class AnnotationTests
         End Using
     End Sub
 
-    Private Shared Function Ctl(Of T As Control)(f As Control, name As String) As T
-        Return DirectCast(f.Controls.Find(name, True).First(), T)
-    End Function
-
     ''' Runs body, closing each message box it shows; returns their titles and texts.
     Private Shared Function MessagesOf(body As Action) As List(Of String)
         Dim seen As New List(Of String)
@@ -613,15 +609,6 @@ Public Class AnnotationTests
     Private Shared Sub ClickItem(f As Form, name As String)
         AllControls(f).OfType(Of ToolStrip)().SelectMany(Function(t) t.Items.Find(name, True)).First().PerformClick()
     End Sub
-
-    Private Shared Iterator Function AllControls(c As Control) As IEnumerable(Of Control)
-        For Each child As Control In c.Controls
-            Yield child
-            For Each x In AllControls(child)
-                Yield x
-            Next
-        Next
-    End Function
 
     <Fact>
     Public Sub TblMakNewDrawsTheGridAsATable()

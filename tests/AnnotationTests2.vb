@@ -17,10 +17,6 @@ Public Class AnnotationTests2
         Return ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of T)().ToList()
     End Function
 
-    Private Shared Function Ctl(Of T As Control)(f As Control, name As String) As T
-        Return DirectCast(f.Controls.Find(name, True).First(), T)
-    End Function
-
     ''' A designer member by name (tool strip items are no controls).
     Private Shared Function Member(Of T)(o As Object, name As String) As T
         Return DirectCast(o.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(o), T)

@@ -33,19 +33,6 @@ Public Class CommandTableTests
         End Using
     End Sub
 
-    Private Shared Function Ctl(Of T As Control)(f As Control, name As String) As T
-        Return DirectCast(f.Controls.Find(name, True).First(), T)
-    End Function
-
-    Private Shared Iterator Function AllControls(c As Control) As IEnumerable(Of Control)
-        For Each child As Control In c.Controls
-            Yield child
-            For Each grand In AllControls(child)
-                Yield grand
-            Next
-        Next
-    End Function
-
     ' ---- palettes: each command's body (behind the gate) shows a palette window holding its control
 
     <Fact>

@@ -58,23 +58,19 @@ Public Class DwgTests2
         End Using
     End Sub
 
-    Private Shared Function Find(Of T As Control)(f As Form, name As String) As T
-        Return DirectCast(f.Controls.Find(name, True)(0), T)
-    End Function
-
     ''' Runs the batch processor opened as the command opens it (FrmOpt = task) on one drawing, setup filling the task's page,
     ''' and returns the status it shows for it; disposes the task pages its Load took off the form.
     Private Shared Function RunProcess(task As String, dwg As String, setup As Action(Of DwgProcess)) As String
         AppSupport.FrmOpt = task
         Using f As New DwgProcess()
-            Dim pages = Find(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()
+            Dim pages = Ctl(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()
             Try
                 f.Show()
-                Find(Of CheckBox)(f, "DwgBak").Checked = False
+                Ctl(Of CheckBox)(f, "DwgBak").Checked = False
                 setup(f)
-                Dim grid = Find(Of DataGridView)(f, "PrcLst")
+                Dim grid = Ctl(Of DataGridView)(f, "PrcLst")
                 grid.Rows.Add(dwg, "", "", "")
-                Find(Of Button)(f, "StartStop").PerformClick()
+                Ctl(Of Button)(f, "StartStop").PerformClick()
                 Return CStr(grid.Rows(0).Cells(3).Value)
             Finally
                 For Each p In pages
@@ -96,7 +92,7 @@ Public Class DwgTests2
         Using s As New HostSession({"TextStyleTableRecord|40|3|Name=Notes|FileName=C:\\Old\\romans.shx"})
             Dim dwg = Path.Combine(s.Folder, "job.dwg")
             File.Copy(Path.Combine(s.Folder, "test.dwg"), dwg)
-            Dim res = RunProcess("Repath", dwg, Sub(f) Find(Of DataGridView)(f, "RepathPrcGrd").Rows.Add("Style", "Left", "C:\Old", "D:\New"))
+            Dim res = RunProcess("Repath", dwg, Sub(f) Ctl(Of DataGridView)(f, "RepathPrcGrd").Rows.Add("Style", "Left", "C:\Old", "D:\New"))
             Assert.Equal("Processed, Drawing File Updated!", res)
             Using db = ReadBack(dwg), tr = db.TransactionManager.StartTransaction()
                 Dim st = DirectCast(tr.GetObject(db.TextStyleTableId, OpenMode.ForRead), TextStyleTable)
@@ -114,7 +110,7 @@ Public Class DwgTests2
             File.Copy(Path.Combine(s.Folder, "test.dwg"), dwg)
             Dim src = Path.Combine(s.Folder, "door.dwg")
             File.WriteAllLines(src, {"Circle|20||Layer=0|Center=0,0,0|Radius=3"})
-            Dim res = RunProcess("Redefine", dwg, Sub(f) Find(Of DataGridView)(f, "RedGrd").Rows.Add("DOOR", src))
+            Dim res = RunProcess("Redefine", dwg, Sub(f) Ctl(Of DataGridView)(f, "RedGrd").Rows.Add("DOOR", src))
             Assert.Equal("Processed, Drawing File Updated!", res)
             Using db = ReadBack(dwg), tr = db.TransactionManager.StartTransaction()
                 Dim bt = DirectCast(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)

@@ -26,10 +26,6 @@ Public Class DwgTests3
         Return dfc
     End Function
 
-    Private Shared Function Find(Of T As Control)(f As Control, name As String) As T
-        Return DirectCast(f.Controls.Find(name, True)(0), T)
-    End Function
-
     ''' A toolbar or menu item of the form (drop-down items included), found by name.
     Private Shared Function Item(Of T As ToolStripItem)(f As Control, name As String) As T
         Return Strips(f).SelectMany(Function(b) Items(b.Items)).OfType(Of T)().First(Function(i) i.Name = name)
@@ -62,7 +58,7 @@ Public Class DwgTests3
             parts.Insert(0, d)
             d = Path.GetDirectoryName(d)
         End While
-        Dim tree = Find(Of TreeView)(f, "FolTre"), node As TreeNode = tree.Nodes("Root")
+        Dim tree = Ctl(Of TreeView)(f, "FolTre"), node As TreeNode = tree.Nodes("Root")
         For Each part In parts
             node = node.Nodes(part)
             node.Expand()
@@ -219,7 +215,7 @@ Public Class DwgTests3
             Using f As New DwgOpen()
                 f.Show()
                 PickFolder(f, s.Folder)
-                Dim list = Find(Of ListView)(f, "LstVue")
+                Dim list = Ctl(Of ListView)(f, "LstVue")
                 Assert.Equal({"plan.dwg", "test.dwg"}, list.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
                 list.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "plan.dwg").Selected = True
                 f.Accept.PerformClick()
@@ -242,7 +238,7 @@ Public Class DwgTests3
                 f.Controls.Add(strip)
                 f.Show()
                 strip.Refresh()
-                Dim tabs = Find(Of TabControl)(f, "TabStr")
+                Dim tabs = Ctl(Of TabControl)(f, "TabStr")
                 Assert.Equal({"b", "test"}, tabs.TabPages.Cast(Of TabPage)().Select(Function(t) t.Text).OrderBy(Function(t) t).ToArray())
                 tabs.SelectedTab = tabs.TabPages("test")
                 GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tabs, {EventArgs.Empty})
@@ -265,7 +261,7 @@ Public Class DwgTests3
             Using f As New Form(), palette As New DisFltLayerState()
                 f.Controls.Add(palette)
                 f.Show()
-                Dim states = Find(Of ComboBox)(f, "StaLst")
+                Dim states = Ctl(Of ComboBox)(f, "StaLst")
                 Assert.Equal({"", "Plan"}, states.Items.Cast(Of String)().ToArray())
                 states.SelectedIndex = 1
             End Using
@@ -283,9 +279,9 @@ Public Class DwgTests3
             File.WriteAllLines(dwg, {"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0"})
             Using f As New DwgPushObjs()
                 f.Show()
-                Find(Of TreeView)(f, "ObjTre").Nodes("LayTop").Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Walls").Checked = True
-                Find(Of CheckBox)(f, "DwgBak").Checked = False
-                Dim grid = Find(Of DataGridView)(f, "PrcLst")
+                Ctl(Of TreeView)(f, "ObjTre").Nodes("LayTop").Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Walls").Checked = True
+                Ctl(Of CheckBox)(f, "DwgBak").Checked = False
+                Dim grid = Ctl(Of DataGridView)(f, "PrcLst")
                 grid.Rows.Add(dwg, "", "", "")
                 f.StartStop.PerformClick()
                 Assert.Equal("Processed, Drawing File Updated!", CStr(grid.Rows(0).Cells(3).Value))
@@ -307,15 +303,15 @@ Public Class DwgTests3
             File.WriteAllLines(rules, {"1", "ObjLine", "Layer»=»Old", "Layer»=»New"}, Text.Encoding.Default)
             AppSupport.FrmOpt = "Replace"
             Using f As New DwgProcess()
-                Dim pages = Find(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()
+                Dim pages = Ctl(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()
                 Try
                     f.Show()
-                    Find(Of CheckBox)(f, "DwgBak").Checked = False
-                    DialogAnswers.RunAnswering(Sub() Find(Of Button)(f, "ReplaceLoad").PerformClick(), Sub(x) Return, rules)
-                    Assert.Equal({"ObjLine"}, Find(Of ListBox)(f, "ReplacePrcLst").Items.Cast(Of String)().ToArray())
-                    Dim grid = Find(Of DataGridView)(f, "PrcLst")
+                    Ctl(Of CheckBox)(f, "DwgBak").Checked = False
+                    DialogAnswers.RunAnswering(Sub() Ctl(Of Button)(f, "ReplaceLoad").PerformClick(), Sub(x) Return, rules)
+                    Assert.Equal({"ObjLine"}, Ctl(Of ListBox)(f, "ReplacePrcLst").Items.Cast(Of String)().ToArray())
+                    Dim grid = Ctl(Of DataGridView)(f, "PrcLst")
                     grid.Rows.Add(dwg, "", "", "")
-                    Find(Of Button)(f, "StartStop").PerformClick()
+                    Ctl(Of Button)(f, "StartStop").PerformClick()
                     Assert.Equal("Processed, Drawing File Updated!", CStr(grid.Rows(0).Cells(3).Value))
                 Finally
                     For Each p In pages
@@ -344,11 +340,11 @@ Public Class DwgTests3
             Using f As New DwgCompMulti()
                 f.Show()
                 DialogAnswers.RunAnswering(Sub()
-                                               Find(Of Button)(f, "OrgSel").PerformClick()
-                                               Find(Of Button)(f, "CmpSel").PerformClick()
+                                               Ctl(Of Button)(f, "OrgSel").PerformClick()
+                                               Ctl(Of Button)(f, "CmpSel").PerformClick()
                                            End Sub, Sub(x) Return, org, cmp)
-                Find(Of Button)(f, "StartStop").PerformClick()
-                Dim rows = Find(Of DataGridView)(f, "PrcGrd").Rows.Cast(Of DataGridViewRow)().
+                Ctl(Of Button)(f, "StartStop").PerformClick()
+                Dim rows = Ctl(Of DataGridView)(f, "PrcGrd").Rows.Cast(Of DataGridViewRow)().
                     Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)))).ToArray()
                 Assert.Equal({"?|No Matching File.|gone.dwg", "N|Compared, No Match|plan.dwg", "?|Extra File in Compare|new.dwg"}, rows)
             End Using
@@ -366,10 +362,10 @@ Public Class DwgTests3
                 Item(Of ToolStripMenuItem)(f, "TogCir").Checked = True
                 Item(Of ToolStripMenuItem)(f, "DwgBak").Checked = False
                 DialogAnswers.RunAnswering(Sub() Item(Of ToolStripButton)(f, "FilOpn").PerformClick(), Sub(x) Return, dwg)
-                Dim grid = Find(Of DataGridView)(f, "CirGrd")
+                Dim grid = Ctl(Of DataGridView)(f, "CirGrd")
                 Assert.Equal({"1|48", "1|49"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)).ToArray())
                 Assert.Equal("2", CStr(grid(2, 0).Value))
-                Find(Of TabControl)(f, "TabCon").SelectedIndex = 2
+                Ctl(Of TabControl)(f, "TabCon").SelectedIndex = 2
                 grid.CurrentCell = grid(2, 0)
                 grid.BeginEdit(True)
                 grid.EditingControl.Text = "5"
@@ -403,7 +399,7 @@ Public Class DwgTests3
             Using f As New DwgSaveClose()
                 f.Show()
                 Assert.EndsWith("Close", f.Text)
-                Assert.Equal(0, Find(Of DataGridView)(f, "DwgGrd").Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
+                Assert.Equal(0, Ctl(Of DataGridView)(f, "DwgGrd").Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
             End Using
             Assert.Contains(s.Document, Application.DocumentManager.Cast(Of Document)())
         End Using
@@ -438,7 +434,7 @@ Public Class DwgTests3
             Using f As New DwgImpFilter()
                 f.Show()
                 DialogAnswers.RunAnswering(Sub() Item(Of ToolStripButton)(f, "FilOpn").PerformClick(), Sub(x) Return, src)
-                Dim rows = Find(Of DataGridView)(f, "PrcGrd").Rows.Cast(Of DataGridViewRow)().
+                Dim rows = Ctl(Of DataGridView)(f, "PrcGrd").Rows.Cast(Of DataGridViewRow)().
                     Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value)))).ToArray()
                 Assert.Equal({"True|Red|Filter|COLOR==""1""", "True|Plants|Group|Trees"}, rows)
                 Item(Of ToolStripButton)(f, "Accept").PerformClick()

@@ -65,7 +65,7 @@ Public Module DialogAnswers
         Using t As New Timer() With {.Interval = 300}
             AddHandler t.Tick, Sub()
                                    For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
-                                       For Each browser In Controls(f).OfType(Of WebBrowser)()
+                                       For Each browser In AllControls(f).OfType(Of WebBrowser)()
                                            GetType(WebBrowser).GetField("documentReady", Hidden).SetValue(browser, True)
                                        Next
                                        If DialogFormType.IsInstanceOfType(f) Then
@@ -95,10 +95,18 @@ Public Module DialogAnswers
         Return seen
     End Function
 
-    Private Iterator Function Controls(c As Control) As IEnumerable(Of Control)
+    ''' A control of a form by name: its designer member (tool strip items too), else a control of that name inside it
+    ''' (the controls of a palette's user control).
+    Public Function Ctl(Of T)(form As Object, name As String) As T
+        Dim member = form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+        If member IsNot Nothing Then Return DirectCast(member.GetValue(form), T)
+        Return DirectCast(CObj(DirectCast(form, Control).Controls.Find(name, True).First()), T)
+    End Function
+
+    Public Iterator Function AllControls(c As Control) As IEnumerable(Of Control)
         For Each child As Control In c.Controls
             Yield child
-            For Each grandChild In Controls(child)
+            For Each grandChild In AllControls(child)
                 Yield grandChild
             Next
         Next

@@ -122,15 +122,7 @@ Public Class ImageTests
 
     ''' Runs a job while a timer presses the OK button of each dialog it opens.
     Private Shared Sub RunAccepting(job As Action)
-        Using t As New System.Windows.Forms.Timer() With {.Interval = 300}
-            AddHandler t.Tick, Sub()
-                                   For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().ToList()
-                                       If f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.Close()
-                                   Next
-                               End Sub
-            t.Start()
-            job()
-        End Using
+        RunAnswering(job, Sub(f) If f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.Close())
     End Sub
 
     <Fact>

@@ -47,9 +47,6 @@ Public Class ImageTests2
     End Function
 
     ''' A control of a dialog by its field name (the designers declare them Friend or Public).
-    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
-        Return DirectCast(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(form), T)
-    End Function
 
     Private Shared Sub Click(form As Object, name As String, ParamArray answers As String())
         DialogAnswers.RunAnswering(Sub() Ctl(Of Object)(form, name).PerformClick(), answers)

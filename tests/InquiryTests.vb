@@ -92,9 +92,6 @@ Public Class InquiryTests
         End Using
     End Sub
     ''' A control of a dialog by its field name (the designer declares them Friend).
-    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
-        Return DirectCast(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(form), T)
-    End Function
 
     Private Shared Function Cells(grid As DataGridView) As List(Of String)
         Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) System.Convert.ToString(c.Value)))).ToList()

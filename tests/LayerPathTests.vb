@@ -31,9 +31,6 @@ Public Class LayerPathTests
     End Function
 
     ''' A dialog's control (its designer fields are Friend).
-    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
-        Return DirectCast(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form), T)
-    End Function
 
     <Fact>
     Public Sub LayTblFrzFreezesPickedLayersAndLayTblThwThawsThem()

@@ -12,9 +12,6 @@ Public Class LayerSurfaceTests
     End Sub
 
     ''' A dialog's control (its designer fields are Friend).
-    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
-        Return DirectCast(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form), T)
-    End Function
 
     ''' Answers a pick list (GenSelectCls) with the given item and OK.
     Private Shared Sub Pick(f As Form, item As String)
@@ -80,17 +77,15 @@ Public Class LayerSurfaceTests
 
     Private Shared ReadOnly ReportFile As String = IO.Path.GetTempPath() & "tempfile.htm"
 
-    ''' Shows a report dialog and runs job, while a timer tells its WebBrowser that the page has loaded
+    ''' Shows a report dialog and runs job, while RunAnswering tells its WebBrowser that the page has loaded
     ''' (Mono has no browser engine, so the dialog's wait for the page would never end). Returns the
     ''' report's rows, each as its cell texts joined by spaces.
     Private Shared Function ShowReport(f As Form, Optional job As Action = Nothing) As List(Of String)
-        Dim web = Ctl(Of WebBrowser)(f, "WebWin")
-        Using t As New Timer() With {.Interval = 100}
-            AddHandler t.Tick, Sub() GetType(WebBrowser).GetField("documentReady", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(web, True)
-            t.Start()
-            f.Show()
-            If job IsNot Nothing Then job()
-        End Using
+        RunAnswering(Sub()
+                         f.Show()
+                         If job IsNot Nothing Then job()
+                     End Sub, Sub(other)
+                              End Sub)
         Dim html = IO.File.ReadAllText(ReportFile)
         f.Close()
         Return Text.RegularExpressions.Regex.Split(html, "<tr>").Skip(2).Select(

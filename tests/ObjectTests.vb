@@ -258,9 +258,6 @@ Public Class ObjectTests
         End Using
     End Sub
     ''' A control or tool-strip item of a shown dialog, by its field name.
-    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
-        Return DirectCast(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(form), T)
-    End Function
 
     <Fact>
     Public Sub GenLtpSclSetsLtscaleFromTheDialog()

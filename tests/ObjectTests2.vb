@@ -254,9 +254,6 @@ Public Class ObjectTests2
         End Using
     End Sub
     ''' A control of a shown dialog, by its field name.
-    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
-        Return DirectCast(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(form), T)
-    End Function
 
     Private Shared ReadOnly Apps As String() = {
         "RegAppTableRecord|40|8|Name=USED", "RegAppTableRecord|41|8|Name=SPARE1", "RegAppTableRecord|42|8|Name=SPARE2",

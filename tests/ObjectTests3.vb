@@ -33,10 +33,6 @@ Public Class ObjectTests3
         Return res
     End Function
 
-    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
-        Return DirectCast(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(form), T)
-    End Function
-
     <Fact>
     Public Sub GenPtsImpAddsAPointForEachThreeFieldLine()
         Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"})

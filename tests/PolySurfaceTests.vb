@@ -258,9 +258,6 @@ Public Class PolySurfaceTests
     End Sub
 
     ''' A dialog's Friend control.
-    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
-        Return DirectCast(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form), T)
-    End Function
 
     <Fact>
     Public Sub PlnSetDirTurnsOpenPolylinesUphill()

@@ -10,9 +10,6 @@ Public Class ReportTests
     Private Shared ReadOnly ReportFile As String = IO.Path.GetTempPath() & "tempfile.htm"
 
     ''' A dialog's control or menu item (its designer fields are Friend).
-    Private Shared Function Ctl(Of T)(form As Object, name As String) As T
-        Return DirectCast(form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form), T)
-    End Function
 
     ''' Runs job (a command body that opens the report dialog of type T), answering its file dialogs. Once the dialog
     ''' shows (its second timer tick, so its Load has ended), act does what the user does; when the report file is

@@ -39,10 +39,6 @@ Public Class XrefLinkTests
         Return found
     End Function
 
-    Private Shared Function Ctl(Of T As Control)(f As Control, name As String) As T
-        Return DirectCast(f.Controls.Find(name, True).First(), T)
-    End Function
-
     ' ---- xrefs (issue 5)
 
     <Fact>
