@@ -780,8 +780,8 @@ Partial Public Module ObjCmdUtils
                                                         newObject.SetPropertiesFrom(oldObject)
                                                         ' The construction line passes through both points
                                                         ' and extends without limit in both directions.
-                                                        newObject.StartPoint = oldObject.StartPoint
-                                                        newObject.EndPoint = oldObject.EndPoint
+                                                        newObject.BasePoint = oldObject.StartPoint
+                                                        newObject.SecondPoint = oldObject.EndPoint
                                                         btr.AppendEntity(newObject)
                                                         tr.AddNewlyCreatedDBObject(newObject, True)
 
