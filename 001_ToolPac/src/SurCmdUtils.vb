@@ -34,11 +34,6 @@ Module SurCmdUtils
         Dim psRes As PromptSelectionResult = SupExtEditor.ActEdt.GetSelection(ssFlt)
         If psRes.Status <> PromptStatus.OK Then Exit Sub
 
-        ' This list is created once, outside the figure loop, so it keeps points from every figure
-        ' processed so far.
-        Dim ptInt As List(Of Point3d) = New List(Of Point3d)
-
-
         Using tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
 
             Dim sfSur As Surface = CType(peRes.ObjectId.GetObject(OpenMode.ForRead), Surface)
@@ -47,6 +42,7 @@ Module SurCmdUtils
                 Dim enBrk As Entity = CType(id.GetObject(OpenMode.ForRead), Entity)
                 Dim edBrk As List(Of Vertex3d) = SupExtFigures.GetData(enBrk)
                 Dim pt3dBrk As List(Of Point3d) = Vertex3dList.Points(edBrk)
+                Dim ptInt As List(Of Point3d) = New List(Of Point3d)
                 ' Each consecutive vertex pair is tested as one straight segment. With fewer than
                 ' two points, nothing is tested.
                 For ivi As Integer = 0 To pt3dBrk.Count - 2
