@@ -82,7 +82,7 @@ Public Class AnnEncrypt
                                 Next
                                 'unpack
                                 Dim InpStr As String = System.Text.Encoding.Unicode.GetString(BteArr)
-                                Dim OpsStr As String = CStr(Decompressed(InpStr)(CInt(KeyTxt.Text)))
+                                Dim OpsStr As String = Decrypted(InpStr, KeyTxt.Text)
                                 If SupExtStrings.IsValid(OpsStr) Then
                                     'set string
                                     Select Case AcEnt.GetType.Name
