@@ -708,23 +708,23 @@ Public Module SupExtRichTextBox
 
 
             If (PrcOpt And 1) <> 0 Then
-                OrgTxt = SupExtStrings.Remove(OrgTxt, "\pi-", ";", False)
-                OrgTxt = SupExtStrings.Remove(OrgTxt, "\pxi-", ";", False)
+                OrgTxt = SupExtStrings.Remove(OrgTxt, "\pi-", ";", True)
+                OrgTxt = SupExtStrings.Remove(OrgTxt, "\pxi-", ";", True)
             End If
             If (PrcOpt And 2) <> 0 Then
-                OrgTxt = SupExtStrings.Remove(OrgTxt, "\H", ";", False)
+                OrgTxt = SupExtStrings.Remove(OrgTxt, "\H", ";", True)
             End If
             If (PrcOpt And 4) <> 0 Then
                 ' The braced form is removed before the bare code so the bare removals do not
                 ' leave its braces behind.
                 OrgTxt = SupExtStrings.Remove(OrgTxt, "{\C", ";", "}")
-                OrgTxt = SupExtStrings.Remove(OrgTxt, "\C", ";", False)
-                OrgTxt = SupExtStrings.Remove(OrgTxt, "\c", ";", False)
+                OrgTxt = SupExtStrings.Remove(OrgTxt, "\C", ";", True)
+                OrgTxt = SupExtStrings.Remove(OrgTxt, "\c", ";", True)
             End If
             If (PrcOpt And 8) <> 0 Then
                 OrgTxt = SupExtStrings.Remove(OrgTxt, "{\f", ";", "}")
-                OrgTxt = SupExtStrings.Remove(OrgTxt, "\F", ";", False)
-                OrgTxt = SupExtStrings.Remove(OrgTxt, "\f", ";", False)
+                OrgTxt = SupExtStrings.Remove(OrgTxt, "\F", ";", True)
+                OrgTxt = SupExtStrings.Remove(OrgTxt, "\f", ";", True)
             End If
             If (PrcOpt And 16) <> 0 Then
                 ' Braced underline groups go first, then the \L on and \l off codes are
@@ -758,7 +758,7 @@ Public Module SupExtRichTextBox
                 OrgTxt = OrgTxt.Replace("\n", vbCrLf)
             End If
             If (PrcOpt And 4096) <> 0 Then
-                OrgTxt = SupExtStrings.Remove(OrgTxt, "\A", ";", False)
+                OrgTxt = SupExtStrings.Remove(OrgTxt, "\A", ";", True)
             End If
             If (PrcOpt And 8192) <> 0 Then
                 SclVal = SupExtStrings.Remove(OrgTxt, "\S", ";", False)

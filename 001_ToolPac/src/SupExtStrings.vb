@@ -71,6 +71,8 @@ Public Module SupExtStrings
 					Dim RemInd As Integer = IIf(RemPrm, RemBeg, RemBeg + BegStr.Length)
 					Dim EndInd As Integer = IIf(RemPrm, RemEnd + EndStr.Length, RemEnd)
 					TmpRem = TmpRem.Substring(0, RemInd) & TmpRem.Substring(EndInd)
+					' The next search starts where the removed text was, so an occurrence right after it is not skipped.
+					RemEnd = RemInd
 				End If
 				If TmpRem.Length > RemEnd Then
 					RemBeg = TmpRem.IndexOf(BegStr, RemEnd)
