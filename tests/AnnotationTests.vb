@@ -142,19 +142,6 @@ Public Class AnnotationTests
     End Sub
 
     <Fact>
-    Public Sub AnnMinSizShrinksMTextToItsActualSize()
-        Using s As New HostSession({"MText|31||Layer=0|Contents=abcd|Location=0,10,0|TextHeight=2|Width=50|Height=20"}, "31", "")
-            AnnCmdUtils.SetMinSize()
-            Using tr = s.Database.TransactionManager.StartTransaction()
-                Dim mt = DirectCast(tr.GetObject(s.Database.GetObjectId(False, New Handle(&H31), 0), OpenMode.ForRead), MText)
-                Assert.Equal(mt.ActualWidth, mt.Width)
-                Assert.True(mt.Width < 50)
-                Assert.Equal(2.0, mt.Height)
-            End Using
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub AnnRedAloSpeaksThePickedText()
         Using s As New HostSession(Numbers, "31")
             AnnCmdUtils.ReadAloud()

@@ -842,10 +842,10 @@ Public Module AnnCmdUtils
               Dim intRowQty As Integer = acTbl.Rows.Count
               Dim intColQty As Integer = acTbl.Columns.Count
               '//
-              Dim lstInsTxt As New List(Of String)(strPstTxt.Split(CChar(vbCr)))
+              Dim lstInsTxt As New List(Of String)(strPstTxt.Split(New String() {vbCrLf}, StringSplitOptions.None))
               '//
               For r As Integer = 0 To intRowQty - 1
-                ' Rows come from the CR-separated lines, and cells from "|" once " | " is
+                ' Rows come from the CrLf-joined lines, and cells from "|" once " | " is
                 ' collapsed. Text with fewer rows or cells than the table makes the index throw,
                 ' and the object is counted as an error.
                 Dim strInpTxt As String = lstInsTxt(r).Replace(" | ", "|")
@@ -1503,7 +1503,7 @@ Public Module AnnCmdUtils
 
   ''' <summary>
   ''' Sets the Width and Height of selected MText and dimension MText from their ActualWidth and
-  ''' ActualHeight.
+  ''' ActualHeight times the Scale Factor asked for.
   ''' </summary>
   Public Sub SetMinSize()
     '//
@@ -1556,8 +1556,8 @@ Public Module AnnCmdUtils
           ' Objects were opened for read, so UpgradeOpen comes before the sizes are written.
           .UpgradeOpen()
           '//
-          .Width = .ActualWidth
-          .Height = .ActualHeight
+          .Width = .ActualWidth * acPdbRes.Value
+          .Height = .ActualHeight * acPdbRes.Value
           '//
         End With
         '//
