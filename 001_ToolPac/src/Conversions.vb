@@ -126,7 +126,7 @@ Public Module Conversions
                         mld.SetDogleg(idx, Vector3d.XAxis)
                     Else
                         pntEndDogLeg_XYZ = GenTypeDef.P3D2XYZ(SupExtPoint3d.HalfWayTo(GenTypeDef.XYZ2P3D(dlgPathCoords(2)), GenTypeDef.XYZ2P3D(dlgPathCoords(3))))
-                        pnt1_XYZ = GenMath.PntPolarX(pntEndDogLeg_XYZ, GenMath.AzimuthX(dlgPathCoords(1), dlgPathCoords(1)), doglegPlus)
+                        pnt1_XYZ = GenMath.PntPolarX(pntEndDogLeg_XYZ, GenMath.AzimuthX(dlgPathCoords(1), dlgPathCoords(2)), doglegPlus)
                         mld.SetDogleg(idx, Vector3d.XAxis.MultiplyBy(-1))
                     End If
 
@@ -422,7 +422,7 @@ Public Module Conversions
                 mld.SetDogleg(idx, Vector3d.XAxis)
             Else
                 EndExtLine_XYZ = GenTypeDef.P3D2XYZ(SupExtPoint3d.HalfWayTo(GenTypeDef.XYZ2P3D(lstVerts(2)), GenTypeDef.XYZ2P3D(lstVerts(3))))
-                pnt1_XYZ = GenMath.PntPolarX(EndExtLine_XYZ, GenMath.AzimuthX(lstVerts(1), lstVerts(1)), doglegPlus)
+                pnt1_XYZ = GenMath.PntPolarX(EndExtLine_XYZ, GenMath.AzimuthX(lstVerts(1), lstVerts(2)), doglegPlus)
                 mld.SetDogleg(idx, Vector3d.XAxis.MultiplyBy(-1))
             End If
 
