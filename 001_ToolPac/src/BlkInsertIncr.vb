@@ -8,7 +8,7 @@ Public Class BlkInsertIncr
         Dim InsDat As GenTypeDef.DsInsertX = Nothing
         InsDat.BlkNam = BlkLst.Text
         InsDat.Scale = XYZ2PNT(SclHor.Text, SclVer.Text, SclElv.Text)
-        InsDat.Rotate = Rad2Deg(InsRot.Text)
+        InsDat.Rotate = Deg2Rad(InsRot.Text)
         Dim Tst As Boolean = False
         Cnt = BegVal.Text
         While Not Tst

@@ -57,7 +57,7 @@ Public Class BlkInsertOnObj
                                 BlckRec.InsPnt = P3D2XYZ(Pnt)
                                 BlckRec.Color = 256
                                 BlckRec.Scale = XYZ2PNT(HorScl.Text, VerScl.Text, 1)
-                                BlckRec.Rotate = RotAng.Text
+                                BlckRec.Rotate = Deg2Rad(RotAng.Text)
                                 Dim Properties As New Dictionary(Of String, String)
                                 ' ELEVATION is always filled; the dot attributes are filled only
                                 ' when FilDot is checked.
