@@ -38,10 +38,12 @@ Public Class AttMultiline
                                 If Not AttDef.IsMTextAttributeDefinition Then
                                     If SngLst.SelectedItems.Contains(AttTag) Then
                                         ' The flag is set and the definition updated before the
-                                        ' width is assigned to its multiline text.
+                                        ' width is set on a copy of its multiline text, which is put back.
                                         AttDef.IsMTextAttributeDefinition = True
                                         AttDef.UpdateMTextAttributeDefinition()
-                                        AttDef.MTextAttributeDefinition.Width = AttWid
+                                        Dim AttMtx As TDA.MText = AttDef.MTextAttributeDefinition
+                                        AttMtx.Width = AttWid
+                                        AttDef.MTextAttributeDefinition = AttMtx
                                     End If
                                 ElseIf MulLst.SelectedItems.Contains(AttTag) Then
                                     ' Switching back to single line leaves the width untouched.
