@@ -137,8 +137,8 @@ Module ImpCmdUtils
 
     ''' <summary>
     ''' Chooses a reader by the uppercased file extension and draws into BlkSpc. It returns True
-    ''' once a CGM, SHP or SLD file has been read through. Any other extension, including SVG,
-    ''' leaves the result False. Read errors propagate to the caller.
+    ''' once a CGM, SHP, SLD or SVG file has been read through. Any other extension leaves the
+    ''' result False. Read errors propagate to the caller.
     ''' </summary>
     Public Function LoadFileData(ByVal BlkSpc As BlockTableRecord, ByVal FilNam As String) As Boolean
 
@@ -2190,6 +2190,8 @@ Module ImpCmdUtils
             Next
 
 #End Region
+
+            LoadFileData = True
 
         End If
 
