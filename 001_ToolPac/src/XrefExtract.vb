@@ -91,7 +91,18 @@ Partial Public Class XrefExtract
             Dim BlkId As ObjectId = CurTbl.Item(BlockTableRecord.ModelSpace)
             ' The objects are cloned into model space with Replace before any detach. Detaching
             ' first would remove the source records being cloned.
-            .WblockCloneObjects(ObjIdX, BlkId, New IdMapping, DuplicateRecordCloning.Replace, False)
+            Dim IdMap As New IdMapping
+            .WblockCloneObjects(ObjIdX, BlkId, IdMap, DuplicateRecordCloning.Replace, False)
+            ' Each copy takes the transform of its xref's (first) insert, so it lands where the xref showed it.
+            For Each IdPar As IdPair In IdMap
+              If ObjIdX.Contains(IdPar.Key) Then
+                Dim XrfRcd As BlockTableRecord = Tx.GetObject(Tx.GetObject(IdPar.Key, OpenMode.ForRead).OwnerId, OpenMode.ForRead)
+                For Each RefId As ObjectId In XrfRcd.GetBlockReferenceIds(True, False)
+                  CType(Tx.GetObject(IdPar.Value, OpenMode.ForWrite), Entity).TransformBy(CType(Tx.GetObject(RefId, OpenMode.ForRead), BlockReference).BlockTransform)
+                  Exit For
+                Next
+              End If
+            Next
           End With
           If DetXrf.Checked Then
             For Each Id As ObjectId In RetLst
