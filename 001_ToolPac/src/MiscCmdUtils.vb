@@ -456,13 +456,11 @@ Public Module MiscCmdUtils
 
                     End If
 
-                    'extents box
-                    locTxtBox = "viewbox='"
+                    'extents box: the elements are written from its corner, so it starts at 0 0
+                    locTxtBox = "viewBox='0 0 "
                     locVewBox = ScaledBy(locCdbBox, 1)
-                    locTxtBox += CDbl(locVewBox.MinPoint.X).ToString("F3") + " "
-                    locTxtBox += CDbl(locVewBox.MinPoint.Y).ToString("F3") + " "
-                    locTxtBox += CDbl(locVewBox.MaxPoint.X).ToString("F3") + " "
-                    locTxtBox += CDbl(locVewBox.MaxPoint.Y).ToString("F3") + "'"
+                    locTxtBox += CDbl(locVewBox.MaxPoint.X - locVewBox.MinPoint.X).ToString("F3") + " "
+                    locTxtBox += CDbl(locVewBox.MaxPoint.Y - locVewBox.MinPoint.Y).ToString("F3") + "'"
 
                     locObjLst = New List(Of ObjectId)
 
