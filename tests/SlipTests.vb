@@ -1,0 +1,231 @@
+Imports System.Windows.Forms
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports ToolPac
+
+''' The slips of issue 18 (wrong results), each through its command as AppCommands calls it behind the
+''' licence gate, on the input that showed the fault.
+Public Class SlipTests
+
+    Private Shared Function Obj(Of T As DBObject)(db As Database, handle As Long) As T
+        Using tr = db.TransactionManager.StartTransaction()
+            Return DirectCast(tr.GetObject(db.GetObjectId(False, New Handle(handle), 0), OpenMode.ForRead, True), T)
+        End Using
+    End Function
+
+    ''' The entities of model space that are not erased.
+    Private Shared Function ModelSpace(db As Database) As List(Of Entity)
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim ms = DirectCast(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForRead), BlockTableRecord)
+            Return ms.Cast(Of ObjectId)().Select(Function(i) DirectCast(tr.GetObject(i, OpenMode.ForRead), Entity)).ToList()
+        End Using
+    End Function
+
+    ''' A body of a Friend module, called by name as AppCommands calls it.
+    Private Shared Sub Run(moduleName As String, method As String)
+        GetType(AppCommands).Assembly.GetType("ToolPac." & moduleName).GetMethod(method).Invoke(Nothing, Nothing)
+    End Sub
+
+    Private Shared Sub Click(f As Form, name As String)
+        Ctl(Of Button)(f, name).PerformClick()
+    End Sub
+
+    ' ---- objects and surfaces
+
+    <Fact>
+    Public Sub ObjCnvTypTurnsALineIntoAnXlineThroughBothPoints()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,5,0"}, "Line", "Xline", "20")
+            ObjCmdUtils.Convert()
+            Assert.True(Obj(Of Line)(s.Database, &H20).IsErased)
+            Dim xl = ModelSpace(s.Database).OfType(Of Xline)().Single()
+            Assert.Equal(Point3d.Origin, xl.BasePoint)
+            Assert.Equal(New Vector3d(10, 5, 0).GetNormal(), xl.UnitDir)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SurBrkObjCutsEachFigureOnlyWhereItCrossesTheSurface()
+        Using s As New HostSession({"Surface|90||Vertices=5,-100,-100;5,100,-100;5,100,100;5,-100,100|FaceArray=4;0;1;2;3",
+                                    "Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0",
+                                    "Line|21||Layer=0|StartPoint=0,10,0|EndPoint=10,0,0"}, "90", "20 21")
+            Run("SurCmdUtils", "Break")
+            Dim pieces = ModelSpace(s.Database).OfType(Of Line)().Where(Function(l) l.Handle.Value > &H90).ToList()
+            Assert.Equal(4, pieces.Count)
+            Assert.Equal({New Point3d(0, 10, 0), New Point3d(5, 5, 0)}, pieces.Where(Function(l) l.EndPoint.Y > 0 OrElse l.StartPoint.Y > 0).Select(Function(l) l.StartPoint).ToArray())
+        End Using
+    End Sub
+
+    ' ---- annotation
+
+    <Fact>
+    Public Sub AnnEncTxtDecryptsWithTheKeyItWasEncryptedWith()
+        Using s As New HostSession({"DBText|30||Layer=0|TextString=12.345 m 7|Position=0,0,0|Height=2.5"}, "30", "30", "30")
+            For Each key In {"1234", "9876", "1234"}
+                Using f As New AnnEncrypt()
+                    f.Show()
+                    Click(f, "ObjSel")
+                    Ctl(Of TextBox)(f, "KeyTxt").Text = key
+                    Ctl(Of TextBox)(f, "ConTxt").Text = key
+                    Ctl(Of TextBox)(f, "DisTxt").Text = "SECRET"
+                    Click(f, "Accept")
+                End Using
+                If key = "9876" Then
+                    Assert.Contains("DS> Object (30) Encryption Key Mismatch !!!", s.Output)
+                    Assert.Equal("SECRET", Obj(Of DBText)(s.Database, &H30).TextString)
+                End If
+            Next
+            Assert.Equal("12.345 m 7", Obj(Of DBText)(s.Database, &H30).TextString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnnStrCodLeavesNoCodeMarkersBehind()
+        Using s As New HostSession({"MText|31||Layer=0|Contents=\\fArial\|b1\;Boxed note|Location=0,10,0|TextHeight=2.5",
+                                    "MText|32||Layer=0|Contents=\\H2x\;\\LBig Under|Location=0,20,0|TextHeight=2.5"}, "31 32"),
+              f As New AnnStripCodes()
+            f.Show()
+            Click(f, "ObjSel")
+            For Each c In f.Controls.Find("FntCod", True).First().Parent.Controls.OfType(Of CheckBox)()
+                c.Checked = True
+            Next
+            Click(f, "Accept")
+            Assert.Equal("Boxed note", Obj(Of MText)(s.Database, &H31).Contents)
+            Assert.Equal("Big Under", Obj(Of MText)(s.Database, &H32).Contents)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TblModDecStripsRepeatedCodesWithTheirMarkers()
+        Using s As New HostSession({"Table|50||Layer=0|Position=0,0,0|NumRows=1|NumColumns=2|RowHeights=1|ColumnWidths=5;5|CellTexts=\\fTimes\;E;\\C1\;R\\C3\;G\\C5\;B"}, "50")
+            TblCmdUtils.StripCodes()
+            Dim t = Obj(Of Table)(s.Database, &H50)
+            Assert.Equal({"E", "RGB"}, {t.TextString(0, 0), t.TextString(0, 1)})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnnMinSizSetsTheActualSizeTimesTheScaleFactor()
+        Using s As New HostSession({"MText|31||Layer=0|Contents=abcd|Location=0,10,0|TextHeight=2|Width=50|Height=20"}, "31", "2")
+            AnnCmdUtils.SetMinSize()
+            Dim mt = Obj(Of MText)(s.Database, &H31)
+            Assert.True(mt.ActualWidth < 25)
+            Assert.Equal(2 * mt.ActualWidth, mt.Width, 9)
+            Assert.Equal(2 * mt.ActualHeight, mt.Height, 9)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnnHndPstPutsEachCopiedTableRowBackWithoutALineFeed()
+        Using s As New HostSession({"Table|50||Layer=0|Position=0,0,0|NumRows=2|NumColumns=2|RowHeights=1;1|ColumnWidths=5;5|CellTexts=A;B;C;D"}, "Normal", "50")
+            AnnCmdUtils.HandleCopy()
+            Clipboard.SetText(Clipboard.GetText().Replace("C | D", "E | F"))
+            AnnCmdUtils.HandlePaste()
+            Dim t = Obj(Of Table)(s.Database, &H50)
+            Assert.Equal({"A", "B", "E", "F"}, {t.TextString(0, 0), t.TextString(0, 1), t.TextString(1, 0), t.TextString(1, 1)})
+        End Using
+    End Sub
+
+    ''' With the arrow right of the text, the leader lands on the text's right edge from the east.
+    <Fact>
+    Public Sub CnvLeaMleAndCnvTxtLeaLandEastOfTextLeftOfTheArrow()
+        Using s As New HostSession({"Leader|31||Layer=0|Vertices=20,0,0;13.2,5.2,0",
+                                    "MText|32||Layer=0|Contents=TAG|Location=10,6,0|TextHeight=1",
+                                    "DBText|33||Layer=0|TextString=NOTE|Position=10,20,0|Height=1"}, "31", "33", "20,15")
+            Conversions.LeaderToMleader()
+            Conversions.TextToLeader()
+            Dim made = ModelSpace(s.Database).OfType(Of MLeader)().OrderBy(Function(m) m.Handle.Value).ToList()
+            Assert.Equal(2, made.Count)
+            Dim tag = made(0).MText, note = made(1).MText
+            Assert.Equal(New Point3d(10 + tag.ActualWidth + made(0).DoglegLength + made(0).LandingGap, 5.5, 0), made(0).GetLastVertex(0))
+            Assert.Equal(New Point3d(10 + note.ActualWidth + made(1).DoglegLength + made(1).LandingGap, 20.5, 0), made(1).GetLastVertex(0))
+        End Using
+    End Sub
+
+    ' ---- blocks
+
+    ''' DOOR holds a line and the attribute definition NUM; line 62 runs from 0,5 to 10,5.
+    Private Shared ReadOnly Door As String() = {
+        "BlockTableRecord|40|1|Name=DOOR",
+        "Line|41|40|Layer=0|StartPoint=0,0,0|EndPoint=1,0,0",
+        "AttributeDefinition|44|40|Layer=0|Tag=NUM|Prompt=Number|TextString=|Position=0,1,0|Height=1",
+        "Line|62||Layer=0|StartPoint=0,5,0|EndPoint=10,5,0"}
+
+    ''' A rotation typed in degrees is stored in radians, by BlkInsInc and by BlkInsObj.
+    <Fact>
+    Public Sub BlkInsIncAndBlkInsObjTurnTheTypedDegreesIntoRadians()
+        Using s As New HostSession(Door, "1,1", "", "62")
+            Using f As New BlkInsertIncr()
+                f.Show()
+                Ctl(Of ListBox)(f, "BlkLst").SelectedItem = "DOOR"
+                Ctl(Of ListBox)(f, "AttLst").SelectedItem = "NUM"
+                Ctl(Of TextBox)(f, "InsRot").Text = "90"
+                Click(f, "Accept")
+            End Using
+            Using f As New BlkInsertOnObj()
+                f.Show()
+                Ctl(Of RadioButton)(f, "InsBlk").Checked = True
+                Ctl(Of ListBox)(f, "BlkLst").SelectedItem = "DOOR"
+                Ctl(Of TextBox)(f, "RotAng").Text = "90"
+                Click(f, "ObjSel")
+                Click(f, "Accept")
+            End Using
+            Dim made = ModelSpace(s.Database).OfType(Of BlockReference)().ToList()
+            Assert.Equal(3, made.Count)
+            Assert.All(made, Sub(r) Assert.Equal(Math.PI / 2, r.Rotation, 9))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlkAttMulKeepsTheTypedWidth()
+        Using s As New HostSession(Door), f As New AttMultiline()
+            f.Show()
+            Dim blocks = Ctl(Of ListBox)(f, "BlkLst")
+            blocks.SetSelected(blocks.Items.IndexOf("DOOR"), True)
+            Dim tags = Ctl(Of ListBox)(f, "SngLst")
+            tags.SetSelected(tags.Items.IndexOf("DOOR|NUM"), True)
+            Ctl(Of TextBox)(f, "WidVal").Text = "25"
+            Click(f, "Accept")
+            Dim def = Obj(Of AttributeDefinition)(s.Database, &H44)
+            Assert.True(def.IsMTextAttributeDefinition)
+            Assert.Equal(25.0, def.MTextAttributeDefinition.Width)
+        End Using
+    End Sub
+
+    ' ---- xrefs, import and export
+
+    <Fact>
+    Public Sub XrfExtMulPutsTheObjectsWhereTheXrefInsertShowsThem()
+        Using s As New HostSession({"LayerTableRecord|60|2|Name=SITE\|WALL",
+                                    "BlockTableRecord|40|1|Name=SITE|PathName=site.dwg",
+                                    "Line|41|40|Layer=SITE\|WALL|StartPoint=0,0,0|EndPoint=5,0,0",
+                                    "BlockReference|50||Layer=0|BlockTableRecord=40|Position=100,0,0"}),
+              f As New XrefExtract()
+            f.Show()
+            Click(f, "Accept")
+            Dim line = ModelSpace(s.Database).OfType(Of Line)().Single()
+            Assert.Equal(New Point3d(100, 0, 0), line.StartPoint)
+            Assert.Equal(New Point3d(105, 0, 0), line.EndPoint)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImpGraFilInsertsTheBlockMadeFromAnSvgFile()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"}, "100,50")
+            Dim svg = Path.Combine(s.Folder, "plan.svg")
+            File.WriteAllText(svg, "<svg xmlns=""http://www.w3.org/2000/svg""><circle cx=""50"" cy=""50"" r=""5"" /></svg>")
+            RunAnswering(Sub() Run("ImpCmdUtils", "VectorBlock"), svg)
+            Dim ref = ModelSpace(s.Database).OfType(Of BlockReference)().Single()
+            Assert.Equal("plan", ref.Name)
+            Assert.Equal(New Point3d(100, 50, 0), ref.Position)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExpGraFilWritesAViewBoxFromTheCornerOfTheObjects()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=10,10,0|EndPoint=30,10,0", "Circle|21||Layer=0|Center=20,20,0|Radius=2"}, "20 21", "1")
+            Dim svg = Path.Combine(s.Folder, "out.svg")
+            RunAnswering(AddressOf MiscCmdUtils.SvgExport, svg)
+            Assert.Contains("viewBox='0 0 20.000 12.000'", File.ReadAllText(svg))
+        End Using
+    End Sub
+End Class
