@@ -3089,7 +3089,7 @@ Namespace Teigha.DatabaseServices
     End Enum
 
     ''' A planar region: its boundary loops as polylines (vertices, bulges) at an elevation; a loop inside an odd number of others is a hole.
-    ''' Boolean operations handle loops that are apart or inside one another; loops whose edges cross are refused (eNotImplementedYet).
+    ''' Boolean operations cut the loops where they meet and keep the pieces that bound the result.
     Partial Public Class Region
         Inherits Entity
         Friend m_LoopCounts As New List(Of Integer)
@@ -3151,51 +3151,184 @@ Namespace Teigha.DatabaseServices
                 Return m_Normal
             End Get
         End Property
-        Private Shared Function Crosses(a As List(Of Point2d), b As List(Of Point2d)) As Boolean
-            For i = 0 To a.Count - 1
-                Dim p1 = a(i), p2 = a((i + 1) Mod a.Count)
-                For j = 0 To b.Count - 1
-                    Dim q1 = b(j), q2 = b((j + 1) Mod b.Count)
-                    Dim d1 = (q2.X - q1.X) * (p1.Y - q1.Y) - (q2.Y - q1.Y) * (p1.X - q1.X)
-                    Dim d2 = (q2.X - q1.X) * (p2.Y - q1.Y) - (q2.Y - q1.Y) * (p2.X - q1.X)
-                    Dim d3 = (p2.X - p1.X) * (q1.Y - p1.Y) - (p2.Y - p1.Y) * (q1.X - p1.X)
-                    Dim d4 = (p2.X - p1.X) * (q2.Y - p1.Y) - (p2.Y - p1.Y) * (q2.X - p1.X)
-                    If d1 * d2 < 0 AndAlso d3 * d4 < 0 Then Return True
-                Next
-            Next
-            Return False
-        End Function
+        ''' The boundary of the result: the edges of both regions are cut where they meet, a piece stays where the result lies
+        ''' on one side of it only (once where both regions have it), turned to have the result on its left, and the pieces
+        ''' are joined into loops, straight pieces in line and arcs of one circle made one.
         Public Sub BooleanOperation(operation As BooleanOperationType, otherRegion As Region)
             Dim mine = LoopList(), theirs = otherRegion.LoopList()
-            For Each a In mine
-                For Each b In theirs
-                    If Crosses(a.Item1, b.Item1) Then Throw New Teigha.Runtime.Exception(ErrorStatus.NotImplementedYet, "stand-in: crossing region boundaries")
-                Next
-            Next
-            Dim inOther = Function(l As Tuple(Of List(Of Point2d), List(Of Double))) InsideArea(l.Item1(0), theirs)
-            Dim inMine = Function(l As Tuple(Of List(Of Point2d), List(Of Double))) InsideArea(l.Item1(0), mine)
-            Dim keep As New List(Of Tuple(Of List(Of Point2d), List(Of Double)))
+            Dim inResult As Func(Of Point2d, Boolean)
             Select Case operation
                 Case BooleanOperationType.BoolUnite
-                    keep.AddRange(mine.Where(Function(l) Not inOther(l)))
-                    keep.AddRange(theirs.Where(Function(l) Not inMine(l)))
+                    inResult = Function(p) InsideArea(p, mine) OrElse InsideArea(p, theirs)
                 Case BooleanOperationType.BoolSubtract
-                    keep.AddRange(mine.Where(Function(l) Not inOther(l)))
-                    keep.AddRange(theirs.Where(Function(l) inMine(l)))
-                Case BooleanOperationType.BoolIntersect
-                    keep.AddRange(mine.Where(Function(l) inOther(l)))
-                    keep.AddRange(theirs.Where(Function(l) inMine(l)))
+                    inResult = Function(p) InsideArea(p, mine) AndAlso Not InsideArea(p, theirs)
+                Case Else
+                    inResult = Function(p) InsideArea(p, mine) AndAlso InsideArea(p, theirs)
             End Select
-            m_LoopCounts.Clear() : m_LoopVertices.Clear() : m_LoopBulges.Clear()
-            For Each l In keep
-                AddLoop(l.Item1, l.Item2)
+            Dim all = mine.Concat(theirs).SelectMany(Function(l) l.Item1).ToList()
+            Dim tol = 0.0000000001 * (1 + all.Select(Function(p) Math.Max(Math.Abs(p.X), Math.Abs(p.Y))).DefaultIfEmpty(0).Max())
+            ' points closer than tol are one point
+            Dim pool As New List(Of Point2d)
+            Dim snap = Function(p As Point2d) As Point2d
+                           Dim k = pool.FindIndex(Function(x) x.GetDistanceTo(p) <= tol)
+                           If k >= 0 Then Return pool(k)
+                           pool.Add(p)
+                           Return p
+                       End Function
+            Dim edgesOf = Function(loops As List(Of Tuple(Of List(Of Point2d), List(Of Double)))) As List(Of Piece)
+                              Dim res As New List(Of Piece)
+                              For Each l In loops
+                                  For i = 0 To l.Item1.Count - 1
+                                      Dim e As New Piece(snap(l.Item1(i)), snap(l.Item1((i + 1) Mod l.Item1.Count)), l.Item2(i))
+                                      If e.A.GetDistanceTo(e.B) > tol Then res.Add(e)
+                                  Next
+                              Next
+                              Return res
+                          End Function
+            Dim edgesA = edgesOf(mine), edgesB = edgesOf(theirs)
+            For Each e In edgesA
+                For Each f In edgesB
+                    For Each p In Piece.Meets(e, f, tol).Concat({e.A, e.B, f.A, f.B})
+                        If e.Holds(p, tol) AndAlso f.Holds(p, tol) Then
+                            Dim q = snap(p)
+                            e.Cuts.Add(q) : f.Cuts.Add(q)
+                        End If
+                    Next
+                Next
             Next
+            Dim kept As New List(Of Piece)
+            For Each e In edgesA.Concat(edgesB)
+                Dim sweep = 4 * Math.Atan(e.Bulge)
+                Dim stops = e.Cuts.Where(Function(p) p.GetDistanceTo(e.A) > tol AndAlso p.GetDistanceTo(e.B) > tol).Distinct().OrderBy(Function(p) e.At(p)).ToList()
+                stops.Insert(0, e.A) : stops.Add(e.B)
+                For i = 0 To stops.Count - 2
+                    Dim g As New Piece(stops(i), stops(i + 1), If(e.Bulge = 0, 0, Math.Tan(sweep * (e.At(stops(i + 1)) - e.At(stops(i))) / 4)))
+                    Dim c = g.A.GetDistanceTo(g.B), m = g.Mid(), eps = Math.Min(1000 * tol, c / 4)
+                    If c <= tol Then Continue For
+                    ' a point on each side of the piece's middle
+                    Dim n As New Vector2d(-(g.B.Y - g.A.Y) / c * eps, (g.B.X - g.A.X) / c * eps)
+                    Dim left = inResult(m + n)
+                    If left = inResult(m - n) Then Continue For
+                    If Not left Then g = New Piece(g.B, g.A, -g.Bulge)
+                    If Not kept.Any(Function(k) k.A.GetDistanceTo(g.A) <= tol AndAlso k.B.GetDistanceTo(g.B) <= tol AndAlso k.Mid().GetDistanceTo(g.Mid()) <= eps) Then kept.Add(g)
+                Next
+            Next
+            m_LoopCounts.Clear() : m_LoopVertices.Clear() : m_LoopBulges.Clear()
+            While kept.Count > 0
+                Dim lp As New List(Of Piece) From {kept(0)}
+                kept.RemoveAt(0)
+                Do While lp.Last().B.GetDistanceTo(lp(0).A) > tol
+                    Dim k = kept.FindIndex(Function(x) x.A.GetDistanceTo(lp.Last().B) <= tol)
+                    If k < 0 Then Exit Do
+                    lp.Add(kept(k)) : kept.RemoveAt(k)
+                Loop
+                Dim i = 0
+                While lp.Count > 2 AndAlso i < lp.Count
+                    Dim p = lp(i), q = lp((i + 1) Mod lp.Count)
+                    Dim joined = (p.Bulge = 0 AndAlso q.Bulge = 0 AndAlso Math.Abs(Cross(p.A, p.B, q.B)) <= tol * p.A.GetDistanceTo(q.B) AndAlso
+                                  (p.B.X - p.A.X) * (q.B.X - q.A.X) + (p.B.Y - p.A.Y) * (q.B.Y - q.A.Y) > 0) OrElse
+                                 (p.Bulge * q.Bulge > 0 AndAlso p.Center().GetDistanceTo(q.Center()) <= 1000 * tol AndAlso Math.Abs(p.Radius() - q.Radius()) <= 1000 * tol)
+                    If joined Then
+                        lp(i) = New Piece(p.A, q.B, Math.Tan(Math.Atan(p.Bulge) + Math.Atan(q.Bulge)))
+                        lp.RemoveAt((i + 1) Mod lp.Count)
+                        i = 0
+                    Else
+                        i += 1
+                    End If
+                End While
+                AddLoop(lp.Select(Function(g) g.A).ToList(), lp.Select(Function(g) g.Bulge).ToList())
+            End While
             otherRegion.m_LoopCounts.Clear() : otherRegion.m_LoopVertices.Clear() : otherRegion.m_LoopBulges.Clear()
         End Sub
         ''' Whether a point lies in the area of the loops (inside an odd number of them).
         Private Shared Function InsideArea(p As Point2d, loops As List(Of Tuple(Of List(Of Point2d), List(Of Double)))) As Boolean
-            Return loops.Where(Function(l) l.Item1.Count > 2 AndAlso DatabaseServices.Loops.Inside(p, l.Item1)).Count() Mod 2 = 1
+            Return loops.Where(Function(l) InsideLoop(p, l)).Count() Mod 2 = 1
         End Function
+        ''' Inside the loop's polygon of chords, turned over by each arc whose segment (between chord and arc) holds the point.
+        Private Shared Function InsideLoop(p As Point2d, l As Tuple(Of List(Of Point2d), List(Of Double))) As Boolean
+            Dim v = l.Item1, res = v.Count > 2 AndAlso Loops.Inside(p, v)
+            For i = 0 To v.Count - 1
+                If l.Item2(i) = 0 Then Continue For
+                Dim e As New Piece(v(i), v((i + 1) Mod v.Count), l.Item2(i))
+                ' a point on the chord is taken as the polygon test takes it: moved a little to the right, else a little up
+                Dim s = Cross(e.A, e.B, p)
+                If s = 0 Then s = If(e.A.Y <> e.B.Y, e.A.Y - e.B.Y, e.B.X - e.A.X)
+                If e.Center().GetDistanceTo(p) < e.Radius() AndAlso s * Cross(e.A, e.B, e.Mid()) > 0 Then res = Not res
+            Next
+            Return res
+        End Function
+        ' (a - o) × (b - o): positive when b lies left of the way from o to a.
+        Private Shared Function Cross(o As Point2d, a As Point2d, b As Point2d) As Double
+            Return (a.X - o.X) * (b.Y - o.Y) - (a.Y - o.Y) * (b.X - o.X)
+        End Function
+        ''' A piece of boundary from A to B: straight, or an arc turning 4·atan(Bulge) (counterclockwise positive); Cuts: where it is to be cut.
+        Private Class Piece
+            Public ReadOnly A, B As Point2d
+            Public ReadOnly Bulge As Double
+            Public ReadOnly Cuts As New List(Of Point2d)
+            Public Sub New(a As Point2d, b As Point2d, bulge As Double)
+                Me.A = a : Me.B = b : Me.Bulge = bulge
+            End Sub
+            Public Function Center() As Point2d
+                Dim c = A.GetDistanceTo(B), d = c / (2 * Math.Tan(2 * Math.Atan(Bulge)))
+                Return New Point2d((A.X + B.X) / 2 - (B.Y - A.Y) / c * d, (A.Y + B.Y) / 2 + (B.X - A.X) / c * d)
+            End Function
+            Public Function Radius() As Double
+                Return Center().GetDistanceTo(A)
+            End Function
+            ''' The middle of the piece.
+            Public Function Mid() As Point2d
+                Return New Point2d((A.X + B.X) / 2 + Bulge / 2 * (B.Y - A.Y), (A.Y + B.Y) / 2 - Bulge / 2 * (B.X - A.X))
+            End Function
+            ''' Where p lies along the piece: 0 at A, 1 at B (on an arc: the share of its turn).
+            Public Function At(p As Point2d) As Double
+                If Bulge = 0 Then Return ((p.X - A.X) * (B.X - A.X) + (p.Y - A.Y) * (B.Y - A.Y)) / A.GetDistanceTo(B) ^ 2
+                Dim o = Center(), sweep = 4 * Math.Atan(Bulge)
+                Dim f = Math.Atan2(Cross(o, A, p), (A.X - o.X) * (p.X - o.X) + (A.Y - o.Y) * (p.Y - o.Y))
+                If sweep > 0 AndAlso f < 0 Then f += 2 * Math.PI
+                If sweep < 0 AndAlso f > 0 Then f -= 2 * Math.PI
+                Return f / sweep
+            End Function
+            Public Function Holds(p As Point2d, tol As Double) As Boolean
+                If p.GetDistanceTo(A) <= tol OrElse p.GetDistanceTo(B) <= tol Then Return True
+                Dim s = At(p)
+                If s < 0 OrElse s > 1 Then Return False
+                If Bulge <> 0 Then Return Math.Abs(Center().GetDistanceTo(p) - Radius()) <= tol
+                Return p.GetDistanceTo(New Point2d(A.X + (B.X - A.X) * s, A.Y + (B.Y - A.Y) * s)) <= tol
+            End Function
+            ''' Where the lines or circles of two pieces meet (a touching counts once).
+            Public Shared Function Meets(e As Piece, f As Piece, tol As Double) As List(Of Point2d)
+                Dim res As New List(Of Point2d)
+                If e.Bulge = 0 AndAlso f.Bulge = 0 Then
+                    Dim det = (e.B.X - e.A.X) * (f.B.Y - f.A.Y) - (e.B.Y - e.A.Y) * (f.B.X - f.A.X)
+                    If det = 0 Then Return res
+                    Dim t = ((f.A.X - e.A.X) * (f.B.Y - f.A.Y) - (f.A.Y - e.A.Y) * (f.B.X - f.A.X)) / det
+                    res.Add(New Point2d(e.A.X + (e.B.X - e.A.X) * t, e.A.Y + (e.B.Y - e.A.Y) * t))
+                ElseIf e.Bulge = 0 OrElse f.Bulge = 0 Then
+                    Dim ln = If(e.Bulge = 0, e, f), o = If(e.Bulge = 0, f, e).Center(), r = If(e.Bulge = 0, f, e).Radius()
+                    Dim c = ln.A.GetDistanceTo(ln.B), ux = (ln.B.X - ln.A.X) / c, uy = (ln.B.Y - ln.A.Y) / c
+                    Dim s = (o.X - ln.A.X) * ux + (o.Y - ln.A.Y) * uy
+                    Dim foot As New Point2d(ln.A.X + ux * s, ln.A.Y + uy * s)
+                    Dim h = foot.GetDistanceTo(o)
+                    If Math.Abs(h - r) <= tol Then
+                        res.Add(foot)
+                    ElseIf h < r Then
+                        Dim w = Math.Sqrt(r * r - h * h)
+                        res.Add(New Point2d(foot.X + ux * w, foot.Y + uy * w)) : res.Add(New Point2d(foot.X - ux * w, foot.Y - uy * w))
+                    End If
+                Else
+                    Dim o1 = e.Center(), o2 = f.Center(), r1 = e.Radius(), r2 = f.Radius(), d = o1.GetDistanceTo(o2)
+                    If d <= tol Then Return res
+                    Dim a = (d * d + r1 * r1 - r2 * r2) / (2 * d), ux = (o2.X - o1.X) / d, uy = (o2.Y - o1.Y) / d
+                    Dim h2 = r1 * r1 - a * a
+                    If Math.Abs(d - r1 - r2) <= tol OrElse Math.Abs(d - Math.Abs(r1 - r2)) <= tol Then h2 = 0
+                    If h2 < 0 Then Return res
+                    Dim h = Math.Sqrt(h2)
+                    res.Add(New Point2d(o1.X + ux * a - uy * h, o1.Y + uy * a + ux * h)) : res.Add(New Point2d(o1.X + ux * a + uy * h, o1.Y + uy * a - ux * h))
+                End If
+                Return res
+            End Function
+        End Class
         ''' The boundary as curves: a Line for each straight edge, an Arc for each bulged one.
         Public Overrides Sub Explode(entitySet As DBObjectCollection)
             For Each l In LoopList()

@@ -423,7 +423,7 @@ Namespace Teigha.DatabaseServices
             Return m_Closed
         End Function
         Friend Overrides Sub AdoptChild(handle As Long)
-            If TypeOf Db.Objects(handle) Is Vertex2d AndAlso Not m_VertexIds.Contains(handle) Then m_VertexIds.Add(handle)
+            If TypeOf Db.Objects(handle) Is Vertex2d AndAlso Not Db.Objects(handle).IsErased AndAlso Not m_VertexIds.Contains(handle) Then m_VertexIds.Add(handle)
         End Sub
         Friend Overrides Sub DropChild(handle As Long)
             m_VertexIds.Remove(handle)
@@ -626,6 +626,19 @@ Namespace Teigha.DatabaseServices
                 If pl IsNot Nothing Then Touch(pl) : pl.m_EndWidths(i) = value
             End Set
         End Property
+        ''' An erased vertex leaves its polyline: its data go from the polyline's lists (and stay on the vertex object).
+        Public Overrides Sub [Erase](erasing As Boolean)
+            Dim i As Integer, pl = Owner(i)
+            If erasing AndAlso pl IsNot Nothing Then
+                Touch(pl)
+                m_Position = pl.m_Positions(i)
+                For Each l In {pl.m_Bulges, pl.m_StartWidths, pl.m_EndWidths}
+                    If i < l.Count Then l.RemoveAt(i)
+                Next
+                pl.m_Positions.RemoveAt(i) : pl.m_VertexIds.RemoveAt(i)
+            End If
+            MyBase.Erase(erasing)
+        End Sub
         Friend Overrides Function BoundingPoints() As IEnumerable(Of Point3d)
             Return New Point3d() {Position}
         End Function
@@ -659,7 +672,7 @@ Namespace Teigha.DatabaseServices
             Return m_Closed
         End Function
         Friend Overrides Sub AdoptChild(handle As Long)
-            If TypeOf Db.Objects(handle) Is PolylineVertex3d AndAlso Not m_VertexIds.Contains(handle) Then m_VertexIds.Add(handle)
+            If TypeOf Db.Objects(handle) Is PolylineVertex3d AndAlso Not Db.Objects(handle).IsErased AndAlso Not m_VertexIds.Contains(handle) Then m_VertexIds.Add(handle)
         End Sub
         Friend Overrides Sub DropChild(handle As Long)
             m_VertexIds.Remove(handle)
@@ -778,6 +791,16 @@ Namespace Teigha.DatabaseServices
                 If pl IsNot Nothing Then Touch(pl) : pl.m_Positions(i) = value
             End Set
         End Property
+        ''' An erased vertex leaves its polyline: its position goes from the polyline's list (and stays on the vertex object).
+        Public Overrides Sub [Erase](erasing As Boolean)
+            Dim i As Integer, pl = Owner(i)
+            If erasing AndAlso pl IsNot Nothing Then
+                Touch(pl)
+                m_Position = pl.m_Positions(i)
+                pl.m_Positions.RemoveAt(i) : pl.m_VertexIds.RemoveAt(i)
+            End If
+            MyBase.Erase(erasing)
+        End Sub
         Friend Overrides Function BoundingPoints() As IEnumerable(Of Point3d)
             Return New Point3d() {Position}
         End Function

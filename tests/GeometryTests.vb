@@ -1,0 +1,50 @@
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports System.Windows.Forms
+Imports ToolPac
+
+''' Commands whose results rest on the host's geometry (vertex erasing, region union), run behind the licence gate
+''' as AppCommands calls them.
+Public Class GeometryTests
+
+    ''' Runs a command body of a module that the plug-in keeps Friend.
+    Private Shared Sub Run(moduleName As String, method As String)
+        GetType(AppCommands).Assembly.GetType("ToolPac." & moduleName).GetMethod(method).Invoke(Nothing, Nothing)
+    End Sub
+
+    ''' The polylines of model space that are not erased, other than those of the given handles.
+    Private Shared Function Outlines(s As HostSession, ParamArray skip As Long()) As List(Of Polyline)
+        Using tr = s.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(s.Database), OpenMode.ForRead)
+            Return ms.Cast(Of ObjectId)().Select(Function(id) TryCast(tr.GetObject(id, OpenMode.ForRead), Polyline)).
+                Where(Function(p) p IsNot Nothing AndAlso Not p.IsErased AndAlso Not skip.Contains(p.Handle.Value)).ToList()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub PlnVtxDelTakesTheVertexOutOfA3dPolyline()
+        Using s As New HostSession({"Polyline3d|70||Positions=0,0,0;10,0,0;20,5,0"}, "70@10.2,0", "")
+            PolyCmdUtils.VertexDelete()
+            Dim p As Polyline3d = s.Database.GetObjectId(False, New Handle(&H70), 0).GetObject(OpenMode.ForRead)
+            Assert.Equal(1.0, p.EndParam)
+            Assert.Equal(New Point3d(20, 5, 0), p.EndPoint)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DrwNetBufAndSurDrwEdgDissolveDrawOneOutlineOfOverlappingOrAdjoiningShapes()
+        ' the buffer of an L: two strips that overlap, and a circle at each vertex
+        Using s As New HostSession({"Polyline|40||Points=0,20;10,20;10,30|Bulges=0;0;0"}, "40", "1")
+            DrawCmdUtils.Buffer()
+            Dim outline = Outlines(s, &H40).Single()
+            Assert.Equal(39 + 1.25 * Math.PI, outline.Area, 9)
+        End Using
+        ' two triangles of a mesh that share an edge
+        Using s As New HostSession({"SubDMesh|90||Vertices=0,0,0;10,0,10;10,10,10;0,10,0|FaceArray=3;0;1;2;3;0;2;3"}, "90", "Dissolve")
+            Run("MesCmdUtils", "Edges")
+            Dim outline = Outlines(s).Single()
+            Assert.Equal(100.0, outline.Area, 9)
+            Assert.Equal(4, Enumerable.Range(0, outline.NumberOfVertices).Select(Function(i) outline.GetPoint2dAt(i)).Distinct().Count())
+        End Using
+    End Sub
+End Class
