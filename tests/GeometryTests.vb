@@ -3,8 +3,8 @@ Imports Teigha.Geometry
 Imports System.Windows.Forms
 Imports ToolPac
 
-''' Commands whose results rest on the host's geometry (vertex erasing, region union), run behind the licence gate
-''' as AppCommands calls them.
+''' Commands whose results rest on the host's geometry (vertex erasing, region union), the polyline editor's widths
+''' and the mesh converter's binary STL, run behind the licence gate as AppCommands calls them.
 Public Class GeometryTests
 
     ''' Runs a command body of a module that the plug-in keeps Friend.
@@ -45,6 +45,36 @@ Public Class GeometryTests
             Dim outline = Outlines(s).Single()
             Assert.Equal(100.0, outline.Area, 9)
             Assert.Equal(4, Enumerable.Range(0, outline.NumberOfVertices).Select(Function(i) outline.GetPoint2dAt(i)).Distinct().Count())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PlnEdtDiaShowsAndSavesTheWidthsInTheirColumns()
+        Using s As New HostSession({"Polyline|60||Points=0,0;10,0;20,0|StartWidths=1;1;0|EndWidths=2;2;0"}, "60")
+            Using f As New PolyEditor()
+                f.Show()
+                System.Windows.Forms.Application.DoEvents()
+                Ctl(Of ToolStripButton)(f, "PlnLod").PerformClick()
+                Dim grd = Ctl(Of DataGridView)(f, "PrcGrd")
+                Assert.Equal({1.0, 2.0}, {CDbl(grd("BegWid", 0).Value), CDbl(grd("EndWid", 0).Value)})
+                grd("BegWid", 1).Value = 3.0
+                Ctl(Of ToolStripButton)(f, "PlnSav").PerformClick()
+            End Using
+            Dim p As Polyline = s.Database.GetObjectId(False, New Handle(&H60), 0).GetObject(OpenMode.ForRead)
+            Assert.Equal({1.0, 2.0, 3.0, 2.0}, {p.GetStartWidthAt(0), p.GetEndWidthAt(0), p.GetStartWidthAt(1), p.GetEndWidthAt(1)})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SurMesCnvWritesBinaryStlWhenItsFileTypeIsPicked()
+        Using s As New HostSession({})
+            Dim src = Path.Combine(s.Folder, "in.obj"), dst = Path.Combine(s.Folder, "out.stl")
+            File.WriteAllLines(src, {"v 0 0 0", "v 10 0 0", "v 10 10 0", "v 0 10 0", "f 1 2 3 4"})
+            DialogAnswers.RunAnswering(Sub() Run("MesCmdUtils", "ConvertFile"), src, "Stereolithography Surface Mesh Binary (*.stl)>" & dst)
+            Dim stl = File.ReadAllBytes(dst)
+            ' an 80-byte header, the triangle count, then 50 bytes a triangle
+            Assert.Equal(2, BitConverter.ToInt32(stl, 80))
+            Assert.Equal(84 + 2 * 50, stl.Length)
         End Using
     End Sub
 End Class

@@ -49,8 +49,9 @@ Public Class HostSession
 End Class
 
 ''' Answers the windows that the code opens while a job runs, as a user would: a file dialog takes the next
-''' answer (several files separated by "|") and OK, a folder dialog takes it as the folder and OK; any other
-''' window is recorded (its title, a message box's text and the texts of its controls) and closed, or handed to `onForm` when given.
+''' answer (several files separated by "|"; "type>file" picks that file type first) and OK, a folder dialog takes it as
+''' the folder and OK; any other window is recorded (its title, a message box's text and the texts of its controls)
+''' and closed, or handed to `onForm` when given.
 ''' Mono has no browser engine here: a WebBrowser is told that its page has loaded, so the code that waits for it goes on.
 Public Module DialogAnswers
     Private ReadOnly Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
@@ -73,7 +74,13 @@ Public Module DialogAnswers
                                            Dim answer = If(nextAnswer < answers.Length, answers(nextAnswer), Nothing)
                                            nextAnswer += 1
                                            seen.Add(f.Text & ": " & answer)
-                                           If TypeOf dialog Is FileDialog AndAlso answer IsNot Nothing Then
+                                           If TypeOf dialog Is FileDialog AndAlso answer IsNot Nothing AndAlso answer.Contains(">") Then
+                                               ' "type>file": the file type picked in the dialog's list, the name typed and the dialog's button pressed
+                                               Dim boxes = AllControls(f).OfType(Of ComboBox)().ToList()
+                                               boxes.First(Function(b) b.Items.Contains(answer.Split(">"c)(0))).SelectedItem = answer.Split(">"c)(0)
+                                               boxes.First(Function(b) b.DropDownStyle = ComboBoxStyle.DropDown).Text = answer.Split(">"c)(1)
+                                               f.AcceptButton.PerformClick()
+                                           ElseIf TypeOf dialog Is FileDialog AndAlso answer IsNot Nothing Then
                                                GetType(FileDialog).GetField("fileNames", Hidden).SetValue(dialog, answer.Split("|"c))
                                                GetType(FileDialog).GetField("disable_form_closed_event", Hidden).SetValue(dialog, True)
                                            ElseIf answer IsNot Nothing Then

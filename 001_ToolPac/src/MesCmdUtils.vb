@@ -121,8 +121,8 @@ Module MesCmdUtils
                         ' reported.
                         If objCloudFile.IsValid Then
                             Dim int_MesOpt As Integer = 0
-                            ' The export format is chosen from the output file name.
-                            int_MesOpt = MeshSupport.MesOutputOption(objDialog2.FileName)
+                            ' The export format is chosen from the filter picked in the save dialog.
+                            int_MesOpt = MeshSupport.MesOutputOption(SupGenForms.FilterString(objDialog2))
                             objCloudFile.Export(objDialog2.FileName, int_MesOpt)
                         End If
                         objCloudFile = Nothing

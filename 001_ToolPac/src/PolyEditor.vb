@@ -70,8 +70,8 @@ Public Class PolyEditor
           PrcGrd.Rows.Add(New Object() {PntObj.X, PntObj.Y, PntObj.Z})
         Next
         For Indx = 0 To PlnObj.VtxPts.Length - 1
-          PrcGrd("BegWid", Indx).Value = PlnObj.WidEnd(Indx)
-          PrcGrd("EndWid", Indx).Value = PlnObj.WidBeg(Indx)
+          PrcGrd("BegWid", Indx).Value = PlnObj.WidBeg(Indx)
+          PrcGrd("EndWid", Indx).Value = PlnObj.WidEnd(Indx)
           PrcGrd("BulFac", Indx).Value = PlnObj.HorBul(Indx)
         Next
         Me.PrcGrd.ResumeLayout()
@@ -109,8 +109,8 @@ Public Class PolyEditor
         Else
           PlnObj.VtxPts(Indx).Z = CDbl(PrcGrd("VtxElv", Indx).Value)
         End If
-        PlnObj.WidEnd(Indx) = CDbl(PrcGrd("BegWid", Indx).Value)
-        PlnObj.WidBeg(Indx) = CDbl(PrcGrd("EndWid", Indx).Value)
+        PlnObj.WidBeg(Indx) = CDbl(PrcGrd("BegWid", Indx).Value)
+        PlnObj.WidEnd(Indx) = CDbl(PrcGrd("EndWid", Indx).Value)
         PlnObj.HorBul(Indx) = CDbl(PrcGrd("BulFac", Indx).Value)
       Next Indx
       ' -1 means no drawing entity yet. Keeping the returned handle makes later saves update the
