@@ -48,7 +48,13 @@ Public Class AppCommands
     <CommandMethod("SupMaiPac")>
     Public Shared Sub SupMaiPac()
         Dim DotCor As String = "mailto:support@toolpac.example"
-        Diagnostics.Process.Start(DotCor)
+        ' Mono 6.8 finds the desktop's opener (xdg-open) for a link or a document but never starts it, so on
+        ' Unix what Mono can't start goes to xdg-open by name.
+        Try
+            Diagnostics.Process.Start(DotCor)
+        Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+            Diagnostics.Process.Start("xdg-open", """" & DotCor & """")
+        End Try
     End Sub
 
     <CommandMethod("AboutToolPac")>

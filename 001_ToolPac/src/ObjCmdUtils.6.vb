@@ -28,7 +28,13 @@ Partial Public Module ObjCmdUtils
                         name = ht.Name
                         If IsRelativeName(ht.Name) Then name = GetRelativeRev(FullName(ActEdt), name)
                         ActEdt.WriteMessage(vbLf & "DS> [" & name & "]")
-                        System.Diagnostics.Process.Start(name)
+                        ' Mono 6.8 finds the desktop's opener (xdg-open) for a link or a document but never
+                        ' starts it, so on Unix what Mono can't start goes to xdg-open by name.
+                        Try
+                            System.Diagnostics.Process.Start(name)
+                        Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+                            System.Diagnostics.Process.Start("xdg-open", """" & name & """")
+                        End Try
                     Next ht
                 End If
             End Using 'transaction

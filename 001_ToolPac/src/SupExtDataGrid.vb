@@ -1040,7 +1040,13 @@ Public Module SupExtDataGrid
 			WrkGrd.RowHeadersVisible = HasRow
 			'
 			'   Starts the navigator with the file
-			System.Diagnostics.Process.Start(TmpFil)
+			' Mono 6.8 finds the desktop's opener (xdg-open) for a document but never starts it, so on Unix
+			' what Mono can't start goes to xdg-open by name.
+			Try
+				System.Diagnostics.Process.Start(TmpFil)
+			Catch ex As Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+				System.Diagnostics.Process.Start("xdg-open", """" & TmpFil & """")
+			End Try
 		End If
 	End Sub
 
