@@ -51,7 +51,6 @@ End Class
 ''' Answers the windows that the code opens while a job runs, as a user would: a file dialog takes the next
 ''' answer (several files separated by "|") and OK, a folder dialog takes it as the folder and OK; any other
 ''' window is recorded (its title, a message box's text and the texts of its controls) and closed, or handed to `onForm` when given.
-''' Mono has no browser engine here: a WebBrowser is told that its page has loaded, so the code that waits for it goes on.
 Public Module DialogAnswers
     Private ReadOnly Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
     Private ReadOnly DialogFormType As Type = GetType(CommonDialog).Assembly.GetType("System.Windows.Forms.CommonDialog+DialogForm")
@@ -65,9 +64,6 @@ Public Module DialogAnswers
         Using t As New Timer() With {.Interval = 300}
             AddHandler t.Tick, Sub()
                                    For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
-                                       For Each browser In AllControls(f).OfType(Of WebBrowser)()
-                                           GetType(WebBrowser).GetField("documentReady", Hidden).SetValue(browser, True)
-                                       Next
                                        If DialogFormType.IsInstanceOfType(f) Then
                                            Dim dialog = DialogFormType.GetField("owner", Hidden).GetValue(f)
                                            Dim answer = If(nextAnswer < answers.Length, answers(nextAnswer), Nothing)

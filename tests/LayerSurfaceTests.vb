@@ -77,8 +77,7 @@ Public Class LayerSurfaceTests
 
     Private Shared ReadOnly ReportFile As String = IO.Path.GetTempPath() & "tempfile.htm"
 
-    ''' Shows a report dialog and runs job, while RunAnswering tells its WebBrowser that the page has loaded
-    ''' (Mono has no browser engine, so the dialog's wait for the page would never end). Returns the
+    ''' Shows a report dialog and runs job, while RunAnswering answers the windows it opens. Returns the
     ''' report's rows, each as its cell texts joined by spaces.
     Private Shared Function ShowReport(f As Form, Optional job As Action = Nothing) As List(Of String)
         RunAnswering(Sub()

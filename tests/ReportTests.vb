@@ -135,4 +135,33 @@ Public Class ReportTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DimStyRepSendsItsReportAsMTextToThePickedCorner()
+        Using s As New HostSession({"DimStyleTableRecord|60|9|Name=Arch|Dimasz=0.25"}, "10,20")
+            ' The dialog runs on a thread of its own: where Mono's WebBrowser has no engine, the dialog's wait for its
+            ' page never ends, and the test fails instead of holding the run.
+            Dim failure As Exception = Nothing
+            Dim dialog As New Threading.Thread(Sub()
+                                                   Try
+                                                       Report(Of DimReport)(Sub() Bricscad.ApplicationServices.Application.ShowModalDialog(New DimReport()),
+                                                           Sub(f) Ctl(Of ToolStripButton)(Ctl(Of CtlDataReport)(f, "DatRep"), "TbrMtx").PerformClick())
+                                                   Catch ex As Exception
+                                                       failure = ex
+                                                   End Try
+                                               End Sub) With {.IsBackground = True}
+            dialog.Start()
+            Assert.True(dialog.Join(60000), "the report's page never finished loading")
+            If failure IsNot Nothing Then Throw failure
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim ms As BlockTableRecord = tr.GetObject(s.Database.CurrentSpaceId, OpenMode.ForRead)
+                Dim text = ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of MText)().Single()
+                Assert.Equal(New Teigha.Geometry.Point3d(10, 20, 0), text.Location)
+                ' one paragraph a row of the report, its cells apart by tabs
+                Dim lines = text.Contents.Replace(" ", "").Split({"\P"}, StringSplitOptions.None)
+                Assert.Contains("Variable" & vbTab & "Arch" & vbTab & "Standard", lines)
+                Assert.Contains("DIMASZ" & vbTab & "0.25" & vbTab & "0.18", lines)
+            End Using
+        End Using
+    End Sub
+
 End Class
