@@ -34,7 +34,7 @@ Public Class ImgEditor
     Private ScrRec As Rectangle 'screen rectangle for user input drawing
 
     Private CurPos As Point 'current cursor position
-    Private CurCol As Color 'current color
+    Private CurCol As Color = Color.Black 'current color
     Private CurWid As Single 'current line width
 
     Private ObjKey As String
@@ -539,7 +539,7 @@ Public Class ImgEditor
         Dim pxlVal As String = PicBox.Image.PixelFormat.ToString
         If pxlVal.Contains("1bpp") Then
             StaBpp.Text = "1bit"
-        ElseIf pxlVal.Contains("4bpp") Then
+        ElseIf pxlVal.Contains("Format4bpp") Then
             StaBpp.Text = "4bit"
         ElseIf pxlVal.Contains("8bpp") Then
             StaBpp.Text = "8bit"
