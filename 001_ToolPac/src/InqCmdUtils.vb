@@ -333,9 +333,8 @@ Public Module InqCmdUtils
                                 ' parameter is read from a point that lies on it.
                                 Dim myClosestPoint As Point3d = myLwPolyline.GetClosestPointTo(m_EresF.PickedPoint, False)
                                 ' A polyline parameter counts vertices: 2.4 lies between vertex 2
-                                ' and vertex 3. The parameter is turned into an integer here to
-                                ' index the segment.
-                                iSegment = SupGenDouble.ToInteger(myLwPolyline.GetParameterAtPoint(myClosestPoint))
+                                ' and vertex 3. Its whole part indexes the segment.
+                                iSegment = Fix(myLwPolyline.GetParameterAtPoint(myClosestPoint))
 
                                 ' Only Arc and Line segments change the total; any other segment
                                 ' type leaves it as it was.
