@@ -2023,10 +2023,10 @@ Partial Public Class DwgProcess
                                             Using TblLyr
                                                 TblLtp = tr.GetObject(TblLyr.LinetypeObjectId, OpenMode.ForRead)
                                                 Using TblLtp
-                                                    ' Layer fields in order: name, off, frozen, locked,
+                                                    ' Layer fields in order: name, on, frozen, locked,
                                                     ' color, linetype name, lineweight text, plot style,
                                                     ' plottable, description, in use, path.
-                                                    TablesDatLst.Add(String.Format("Layer¦{0}¦{1}¦{2}¦{3}¦{4}¦{5}¦{6}¦{7}¦{8}¦{9}¦{10}¦{11}", TblLyr.Name, TblLyr.IsOff.ToString, TblLyr.IsFrozen.ToString, TblLyr.IsLocked.ToString, TblLyr.Color.ColorNameForDisplay, TblLtp.Name, SupGenWeights.WeightToString(TblLyr.LineWeight, -1, True), TblLyr.PlotStyleName, TblLyr.IsPlottable.ToString, TblLyr.Description, TblLyr.IsUsed.ToString, DwgFil))
+                                                    TablesDatLst.Add(String.Format("Layer¦{0}¦{1}¦{2}¦{3}¦{4}¦{5}¦{6}¦{7}¦{8}¦{9}¦{10}¦{11}", TblLyr.Name, (Not TblLyr.IsOff).ToString, TblLyr.IsFrozen.ToString, TblLyr.IsLocked.ToString, TblLyr.Color.ColorNameForDisplay, TblLtp.Name, SupGenWeights.WeightToString(TblLyr.LineWeight, -1, True), TblLyr.PlotStyleName, TblLyr.IsPlottable.ToString, TblLyr.Description, TblLyr.IsUsed.ToString, DwgFil))
                                                 End Using
                                             End Using
                                         Next
