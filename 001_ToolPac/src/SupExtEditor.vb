@@ -613,6 +613,7 @@ Public Module SupExtEditor
         '
         Dim SucFul As Boolean = False, NewDoc As Object
         NewDoc = Application.AcadApplication.Documents.Open(DwgNam, False)
+        SucFul = NewDoc IsNot Nothing
         If SetAct Then Activate(ActEdt, DwgNam)
         Return SucFul
     End Function
