@@ -38,6 +38,15 @@ Public Class AppCommands
 
     <CommandMethod("TPCUI")>
     Public Shared Sub TPCuiLod()
+        ' The menu file is expected beside the assembly and named after the product. For product
+        ' name P, the group P is unloaded and "<assembly folder>/P.cuix" is loaded.
+        Dim DpaStr As String = My.Application.Info.DirectoryPath & "/"
+        Dim CuiFil As String = My.Application.Info.ProductName
+
+        ' Unloading first makes the following load read the .cuix file from disk again instead of
+        ' keeping the group already loaded.
+        Application.UnloadPartialMenu(CuiFil)
+        Application.LoadPartialMenu(DpaStr & CuiFil & ".cuix")
     End Sub
 
     <CommandMethod("SupShoHlp")>

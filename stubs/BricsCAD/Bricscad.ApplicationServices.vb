@@ -175,6 +175,19 @@ Namespace Bricscad.ApplicationServices
                 Return HostAutomation.Instance
             End Get
         End Property
+
+        ''' Partial menus are the automation object's menu groups, each named after its file; a file that isn't there loads none.
+        Public Shared Function LoadPartialMenu(menuFile As String) As Boolean
+            If Not IO.File.Exists(menuFile) Then
+                Console.WriteLine("Menu file not found: " & menuFile)
+                Return False
+            End If
+            Console.WriteLine("Menu group " & HostAutomation.Instance.MenuGroups.Load(menuFile).Name & " loaded from " & menuFile)
+            Return True
+        End Function
+        Public Shared Function UnloadPartialMenu(menuGroupName As String) As Boolean
+            Return HostAutomation.Instance.MenuGroups.Remove(menuGroupName)
+        End Function
     End Class
 
     ''' The host's main window, as far as the plug-in asks of it.
@@ -239,6 +252,9 @@ Namespace Bricscad.ApplicationServices
                 Return mGroups.Count
             End Get
         End Property
+        Friend Function Remove(name As String) As Boolean
+            Return mGroups.RemoveAll(Function(g) String.Equals(g.Name, name, StringComparison.OrdinalIgnoreCase)) > 0
+        End Function
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return mGroups.GetEnumerator()
         End Function
