@@ -451,6 +451,24 @@ Partial Public Class LayManager
 
     End Function
 
+    Private Sub LayGrd_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PrcGrd.MouseDown
+
+        'Only during draw order enabled
+        If OrdTog.Checked = True Then
+
+            'Remember the row pressed and a drag size box centred on the press point
+            DrgInd = PrcGrd.HitTest(e.X, e.Y).RowIndex
+            If DrgInd <> -1 Then
+                Dim DrgSiz As Size = SystemInformation.DragSize
+                DrgBox = New Rectangle(New Point(e.X - (DrgSiz.Width \ 2), e.Y - (DrgSiz.Height \ 2)), DrgSiz)
+            Else
+                DrgBox = Rectangle.Empty
+            End If
+
+        End If
+
+    End Sub
+
     Private Sub LayGrd_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PrcGrd.MouseMove
 
         'Only during draw order enabled
