@@ -266,14 +266,15 @@ Public Class ImgBindSng
     End Sub
 
     ''' <summary>
-    ''' Persists the toolbar settings under ObjKey and releases the working bitmap.
+    ''' Persists the toolbar settings under ObjKey and releases the working bitmap, unless OK closes
+    ''' the form: Mono raises FormClosing before the OK button's Click, which still reads it.
     ''' </summary>
     Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         SupExtRegistry.RegPutValue("ToolPac", ObjKey, "ColTol", ColTol.Text)
         SupExtRegistry.RegPutValue("ToolPac", ObjKey, "InsTog", InsTog.Checked)
         SupExtRegistry.RegPutValue("ToolPac", ObjKey, "OptMth", OptMth.SelectedIndex)
 
-        If WrkBmp IsNot Nothing Then
+        If WrkBmp IsNot Nothing AndAlso DialogResult <> Windows.Forms.DialogResult.OK Then
             WrkBmp.Dispose()
         End If
 
