@@ -992,7 +992,7 @@ Public Module SupExtDataGrid
 	<Extension()> _
 	Public Function Selected(ByVal WrkGrd As DataGridView) As List(Of Integer)
 		Selected = New List(Of Integer)
-		Dim SelCel As Integer = WrkGrd.GetCellCount(DataGridViewElementStates.Selected)
+		Dim SelCel As Integer = WrkGrd.SelectedCells.Count
 		If SelCel > 0 Then
 			For CelInd As Integer = 0 To SelCel - 1
 				' Each row index appears once, in selection-collection order, not sorted.
