@@ -611,7 +611,7 @@ Public Module PathCmdUtils
                             Dim offStr As String = Format(disDif, "0.00")
                             Dim rizStr As String = Format(eleDif, "0.00")
                             Dim hypStr As String = Format(hypInt, "0.000")
-                            dgdTbl.Rows.Add("", "", slpStr, angStr, ratStr, offStr, rizStr, hypStr, "")
+                            dgdTbl.Rows.Add("", "", slpStr, angStr, ratStr, offStr, rizStr, hypStr)
                             'Next Line Items to show as Gray
                             dgdTbl.Item(0, dgdTbl.Rows.Count - 1).Style.BackColor = Drawing.Color.Gainsboro
                             dgdTbl.Item(1, dgdTbl.Rows.Count - 1).Style.BackColor = Drawing.Color.Gainsboro
