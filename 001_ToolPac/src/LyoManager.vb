@@ -1012,7 +1012,7 @@ Public Class LyoManager
             For i As Integer = 0 To PrcGrd.RowCount - 1
                 If PrcGrd(2, i).Value = LyoMng.CurrentLayout Then
                     PrcGrd.Rows(i).Selected = True
-                    PrcGrd.FirstDisplayedCell = PrcGrd.CurrentCell
+                    If PrcGrd.CurrentCell IsNot Nothing Then PrcGrd.FirstDisplayedCell = PrcGrd.CurrentCell
                     Exit For
                 End If
             Next
