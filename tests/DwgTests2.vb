@@ -7,56 +7,9 @@ Imports ToolPac
 Public Class DwgTests2
     Private Shared ReadOnly TwoLines As String() = {"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0", "Line|21||Layer=0|StartPoint=0,0,0|EndPoint=0,5,0"}
 
-    ''' Runs body while a timer answers the file or folder dialog it shows: the path typed into the dialog's name box
-    ''' (a folder dialog keeps the path it was opened on), then its Open/Save/OK button pressed.
-    Private Shared Sub AnswerDialog(answer As String, body As Action)
-        Dim ticks = 0
-        Using t As New Timer() With {.Interval = 300}
-            AddHandler t.Tick, Sub()
-                                   ticks += 1
-                                   PressDialog(answer, ticks > 10)
-                               End Sub
-            t.Start()
-            body()
-        End Using
-    End Sub
-
-    Private Shared Sub PressDialog(answer As String, giveUp As Boolean)
-        For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
-            If giveUp Then f.Close() : Continue For
-            Dim box = All(f).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-            If box IsNot Nothing AndAlso answer IsNot Nothing Then box.Text = answer
-            Dim ok = All(f).OfType(Of Button)().FirstOrDefault(Function(b) {"open", "save", "ok"}.Contains(b.Text.Replace("&", "").ToLower()))
-            If ok IsNot Nothing Then ok.PerformClick()
-        Next
-    End Sub
-
-    Private Shared Iterator Function All(c As Control) As IEnumerable(Of Control)
-        For Each child As Control In c.Controls
-            Yield child
-            For Each x In All(child)
-                Yield x
-            Next
-        Next
-    End Function
-
     Private Shared Function OpenNames() As String()
         Return Bricscad.ApplicationServices.Application.DocumentManager.Cast(Of Document)().Select(Function(d) Path.GetFileName(d.Name)).ToArray()
     End Function
-
-    ' DwgPurDwl (Mono's file system has no Recycle Bin, so each lock file found is reported as not deleted)
-    <Fact>
-    Public Sub PurgeLocksFindsTheLockFilesOfTheDrawingFolderAndReportsEach()
-        Using s As New HostSession(TwoLines, "No")
-            File.WriteAllText(Path.Combine(s.Folder, "test.dwl"), "lock")
-            File.WriteAllText(Path.Combine(s.Folder, "test.dwl2"), "lock")
-            AnswerDialog(Nothing, Sub() DwgCmdUtils.PurgeLocks())
-            Assert.Contains("DS> Searching Designated Folders ... Done.", s.Output)
-            Assert.Contains("lock file [" & Path.Combine(s.Folder, "test.dwl") & "]", s.Output, StringComparison.OrdinalIgnoreCase)
-            Assert.Contains("lock file [" & Path.Combine(s.Folder, "test.dwl2") & "]", s.Output, StringComparison.OrdinalIgnoreCase)
-            Assert.DoesNotContain("test.dwg]", s.Output)
-        End Using
-    End Sub
 
     ''' Runs the batch processor opened as the command opens it (FrmOpt = task) on one drawing, setup filling the task's page,
     ''' and returns the status it shows for it; disposes the task pages its Load took off the form.

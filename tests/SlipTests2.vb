@@ -1,0 +1,259 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Cad = Bricscad.ApplicationServices
+Imports Teigha.DatabaseServices
+Imports Teigha.Geometry
+Imports ToolPac
+
+''' Slips and Mono WinForms differences of issue 18 (from ImgPikEdt on), each through its command's body as AppCommands
+''' calls it behind the licence gate.
+Public Class SlipTests2
+
+    ''' What the mouse does to a control: raises its mouse event (name "MouseDown", "CellDoubleClick"...) with those arguments.
+    Private Shared Sub Mouse(target As Control, name As String, args As EventArgs)
+        target.GetType().GetMethod("On" & name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(target, {args})
+    End Sub
+
+    ''' Answers the dialogs that job opens while the form f stays open; closes any other window.
+    Private Shared Function Answering(f As Form, job As Action, ParamArray answers As String()) As List(Of String)
+        Return DialogAnswers.RunAnswering(job, Sub(w) If w IsNot f Then w.Close(), answers)
+    End Function
+
+    ' ImgPikEdt
+    <Fact>
+    Public Sub ImgPikEdtDrawsPointsBlackAndNamesA24BitImage()
+        Using s As New HostSession({})
+            Dim file = Path.Combine(s.Folder, "rgb.bmp")
+            Using bmp As New Bitmap(6, 4, Imaging.PixelFormat.Format24bppRgb)
+                Using g = Graphics.FromImage(bmp)
+                    g.Clear(Color.White)
+                End Using
+                bmp.Save(file, Imaging.ImageFormat.Bmp)
+            End Using
+            Using f As New ImgEditor()
+                f.Show()
+                Answering(f, Sub() Ctl(Of ToolStripButton)(f, "ImgOpn").PerformClick(), file)
+                Assert.Equal("24bit", Ctl(Of ToolStripStatusLabel)(f, "StaBpp").Text)
+                Ctl(Of ToolStripButton)(f, "ModPnt").PerformClick()
+                Dim pic = Ctl(Of PictureBox)(f, "PicBox")
+                Mouse(pic, "MouseDown", New MouseEventArgs(MouseButtons.Left, 1, 2, 3, 0))
+                Assert.Equal(Color.Black.ToArgb(), DirectCast(pic.Image, Bitmap).GetPixel(2, 3).ToArgb())
+                f.Close()
+            End Using
+        End Using
+    End Sub
+
+    ' InqDisCal, Fragment: a pick near the end of the second edge measures that edge
+    <Fact>
+    Public Sub InqDisCalFragmentMeasuresThePickedSegment()
+        Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,5;30,5|Bulges=0;0;0;0"}, "Fragment", "60@10,4", "")
+            InqCmdUtils.DistCalculator()
+            Assert.Contains("DS> Line Segment Length: 5.0", s.Output)
+            Assert.Contains("DS> Running Distance Value: 5.0", s.Output)
+        End Using
+    End Sub
+
+    ' DwgExtTbl
+    <Fact>
+    Public Sub DwgExtTblShowsTrueInTheOnColumnForALayerThatIsOn()
+        Using s As New HostSession({"LayerTableRecord|31|2|Name=Walls", "LayerTableRecord|32|2|Name=Doors|IsOff=True"})
+            Dim dwg = Path.Combine(s.Folder, "job.dwg")
+            File.Copy(Path.Combine(s.Folder, "test.dwg"), dwg)
+            AppSupport.FrmOpt = "Tables"
+            Using f As New DwgProcess()
+                Dim pages = Ctl(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()
+                f.Show()
+                Ctl(Of DataGridView)(f, "PrcLst").Rows.Add(dwg, "", "", "")
+                Ctl(Of Button)(f, "StartStop").PerformClick()
+                DirectCast(Ctl(Of ToolStrip)(f, "TblBar").Items("TablesObjTyp"), ToolStripComboBox).Text = "Layer"
+                Dim grid = Ctl(Of DataGridView)(f, "TablesResGrd")
+                Dim onOf = Function(name As String) CStr(grid.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = name).Cells("_On").Value)
+                Assert.Equal("True", onOf("Walls"))
+                Assert.Equal("False", onOf("Doors"))
+                For Each p In pages
+                    p.Dispose()
+                Next
+            End Using
+        End Using
+    End Sub
+
+    ' DwgOpnBak and DwgHisDia's double-click open the drawing without saying that it failed
+    <Fact>
+    Public Sub DwgOpnBakAndDwgHisDiaOpenTheDrawingWithoutAFailure()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0"})
+            Dim bak = Path.Combine(s.Folder, "plan.bak")
+            File.Copy(Path.Combine(s.Folder, "test.dwg"), bak)
+            Dim seen = DialogAnswers.RunAnswering(Sub() DwgCmdUtils.OpenBackup(), bak)
+            Dim plan = Path.Combine(s.Folder, "plan.dwg")
+            Assert.Equal(plan, Cad.Application.DocumentManager.MdiActiveDocument.Name)
+            Cad.Application.DocumentManager.MdiActiveDocument.CloseAndDiscard()
+            Using pal As New Bricscad.Windows.PaletteSet("DwgHisDia", Guid.NewGuid()), his As New DwgHistory()
+                pal.Add("DwgHistory", his)
+                pal.Visible = True
+                Cad.Application.DocumentManager.Open(plan, False).CloseAndDiscard()
+                Dim grid = Ctl(Of DataGridView)(his, "PrcGrd")
+                Dim row = grid.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells("File").Value) = "plan.dwg" AndAlso CStr(r.Cells("Path").Value) = s.Folder)
+                grid.CurrentCell = row.Cells("File")
+                DialogAnswers.RunAnswering(Sub() Mouse(grid, "CellDoubleClick", New DataGridViewCellEventArgs(row.Cells("File").ColumnIndex, row.Index)),
+                                           Sub(w) If w IsNot his.FindForm() Then seen.Add(w.Text) : w.Close())
+                pal.Close()
+            End Using
+            Assert.Equal(plan, Cad.Application.DocumentManager.MdiActiveDocument.Name)
+            Assert.Equal({"Select Drawing Backup File: " & bak}, seen)
+        End Using
+    End Sub
+
+    ' DisFltPik, Layer States: lists the drawing's layer states and restores the one chosen
+    <Fact>
+    Public Sub DisFltPikListsAndRestoresTheLayerStates()
+        Using s As New HostSession({"LayerTableRecord|30|2|Name=Walls"})
+            s.Database.LayerStateManager.SaveLayerState("Plan", LayerStateMasks.All, ObjectId.Null)
+            Dim walls = s.Database.GetObjectId(False, New Handle(&H30), 0)
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                DirectCast(tr.GetObject(walls, OpenMode.ForWrite), LayerTableRecord).IsOff = True
+                tr.Commit()
+            End Using
+            Using pal As New Bricscad.Windows.PaletteSet("DisFltPik", Guid.NewGuid()), pick As New DisFltPickList()
+                pal.Add("Picklist", pick)
+                pal.Visible = True
+                Ctl(Of ComboBox)(pick, "OptPop").Text = "Layer States"
+                Dim lst = Ctl(Of ListBox)(pick, "LstBox")
+                Assert.Equal({"Plan"}, lst.Items.Cast(Of String)().ToArray())
+                lst.SelectedIndex = 0
+                pal.Close()
+            End Using
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Assert.False(DirectCast(tr.GetObject(walls, OpenMode.ForRead), LayerTableRecord).IsOff)
+            End Using
+        End Using
+    End Sub
+
+    ' TPCUI (not gated): reloads the partial menu beside the plug-in
+    <Fact>
+    Public Sub TpcuiReloadsThePartialMenuBesideThePlugIn()
+        Using s As New HostSession({})
+            Dim menu = Path.Combine(Path.GetDirectoryName(GetType(AppCommands).Assembly.Location), "ToolPac.cuix")
+            File.WriteAllText(menu, "")
+            Try
+                AppCommands.TPCuiLod()
+            Finally
+                File.Delete(menu)
+            End Try
+            Dim groups = DirectCast(Cad.Application.AcadApplication, Cad.HostAutomation).MenuGroups.Cast(Of Cad.HostMenuGroup)()
+            Assert.Equal({menu}, groups.Where(Function(g) g.Name = "ToolPac").Select(Function(g) g.MenuFileName).ToArray())
+        End Using
+    End Sub
+
+    ' ImgBndBlk, modal as the command shows it: Mono closes the form before the OK button's Click runs
+    <Fact>
+    Public Sub ImgBndBlkBuildsTheBlockFromTheModalDialog()
+        Using s As New HostSession({})
+            Dim file = Path.Combine(s.Folder, "dot.png")
+            Using bmp As New Bitmap(3, 2)
+                Using g = Graphics.FromImage(bmp)
+                    g.Clear(Color.Red)
+                End Using
+                bmp.Save(file, Imaging.ImageFormat.Png)
+            End Using
+            Dim acted = False, result As DialogResult, failure As Exception = Nothing
+            DialogAnswers.RunAnswering(Sub()
+                                           Using DiaBox As New ImgBindSng
+                                               result = Cad.Application.ShowModalDialog(DiaBox)
+                                           End Using
+                                       End Sub,
+                                       Sub(f)
+                                           If acted Then Return
+                                           acted = True
+                                           f.BeginInvoke(Sub()
+                                                             Try
+                                                                 Ctl(Of ToolStripItem)(f, "ImgOpn").PerformClick()
+                                                                 Ctl(Of ToolStripComboBox)(f, "OptMth").SelectedIndex = 0
+                                                                 Ctl(Of ToolStripButton)(f, "InsTog").Checked = False
+                                                                 Ctl(Of Button)(f, "Accept").PerformClick()
+                                                             Catch ex As Exception
+                                                                 failure = ex
+                                                                 f.Close()
+                                                             End Try
+                                                         End Sub)
+                                       End Sub, file)
+            If failure IsNot Nothing Then Throw New Exception("The user's steps failed", failure)
+            Assert.Equal(DialogResult.OK, result)
+            Assert.Contains("Block Complete: 1 Objects", s.Output)
+        End Using
+    End Sub
+
+    ' LayTblLib: Create on whole selected rows
+    <Fact>
+    Public Sub LayTblLibCreatesTheLayerOfAWholeSelectedRow()
+        Using s As New HostSession({})
+            Dim library = Path.Combine(s.Folder, "std.lld")
+            File.WriteAllLines(library, {"", "ToolPac Layer Librarian", "1", "", "Walls|Y|N|N|1|Continuous|Default|Y||Outer walls|Arch",
+                                         "Doors|Y|N|N|2|Continuous|Default|Y||Doors|Arch"})
+            Using f As New LayLibrarian()
+                f.Show()
+                Dim seen = Answering(f, Sub() Ctl(Of Button)(f, "FilLod").PerformClick(), library)
+                Dim grd = Ctl(Of DataGridView)(f, "PrcGrd")
+                grd.ClearSelection()
+                grd.Rows(1).Selected = True
+                seen.AddRange(Answering(f, Sub() Ctl(Of Button)(f, "CreSel").PerformClick()))
+                Ctl(Of Button)(f, "Accept").PerformClick()
+                Assert.DoesNotContain(seen, Function(x) x.Contains("No Rows Selected"))
+            End Using
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim lt As LayerTable = tr.GetObject(s.Database.LayerTableId, OpenMode.ForRead)
+                Assert.True(lt.Has("Doors"))
+                Assert.False(lt.Has("Walls"))
+            End Using
+        End Using
+    End Sub
+
+    ' PthGrdElv, Report
+    <Fact>
+    Public Sub PthGrdElvReportListsTheGradeOfEachSegment()
+        Using s As New HostSession({"Polyline3d|70||Positions=0,0,100;50,0,101"}, "70", "Report", "List")
+            PathCmdUtils.Grade()
+            Assert.Contains("2.0%", s.Output)
+            Assert.Contains("50:1", s.Output)
+        End Using
+    End Sub
+
+    ' LyoMgrDia, Set Current
+    <Fact>
+    Public Sub LyoMgrDiaSetsTheChosenLayoutCurrent()
+        Using s As New HostSession({})
+            LayoutManager.Current.CreateLayout("plan view")
+            Using pal As New Bricscad.Windows.PaletteSet("LyoMgrDia", Guid.NewGuid()), mgr As New LyoManager()
+                pal.Add("LyoMgrDia", mgr)
+                pal.Visible = True
+                System.Windows.Forms.Application.DoEvents()
+                Dim grd = Ctl(Of DataGridView)(mgr, "PrcGrd")
+                grd.CurrentCell = grd.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(2).Value) = "plan view").Cells(2)
+                Ctl(Of ToolStripItem)(mgr, "SetCur").PerformClick()
+                pal.Close()
+            End Using
+            Assert.Equal("plan view", LayoutManager.Current.CurrentLayout)
+        End Using
+    End Sub
+
+    ' DwgPurDwl: the lock files (.dwl, .dwl2) of the chosen folder go to the desktop's trash folder, the drawing stays
+    <Fact>
+    Public Sub DwgPurDwlSendsTheLockFilesToTheTrash()
+        Using s As New HostSession({}, "No")
+            Dim oldData = Environment.GetEnvironmentVariable("XDG_DATA_HOME")
+            Environment.SetEnvironmentVariable("XDG_DATA_HOME", s.Folder)
+            Dim dwl = Path.Combine(s.Folder, "test.dwl")
+            File.WriteAllText(dwl, "lock")
+            File.WriteAllText(dwl & "2", "lock2")
+            Try
+                DialogAnswers.RunAnswering(Sub() DwgCmdUtils.PurgeLocks(), s.Folder)
+            Finally
+                Environment.SetEnvironmentVariable("XDG_DATA_HOME", oldData)
+            End Try
+            Assert.Contains("DS> Lock File [" & dwl & "] Deleted.", s.Output)
+            Assert.Contains("DS> Lock File [" & dwl & "2] Deleted.", s.Output)
+            Assert.Equal({"test.dwg"}, Directory.GetFiles(s.Folder).Select(Function(f) Path.GetFileName(f)))
+            Assert.Equal("lock2", File.ReadAllText(Path.Combine(s.Folder, "Trash", "files", "test.dwl2")))
+            Assert.Contains("Path=" & dwl, File.ReadAllLines(Path.Combine(s.Folder, "Trash", "info", "test.dwl.trashinfo")))
+        End Using
+    End Sub
+End Class
