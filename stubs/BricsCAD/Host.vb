@@ -108,7 +108,12 @@ Public Module HostProgram
     Private Sub RunCommandLine()
         Do
             Console.Write(vbLf & "Command: ")
-            Dim line = HostInput.ReadLine()
+            ' Like the real host, it keeps its palettes working while it waits for a command.
+            Dim reading = Threading.Tasks.Task.Run(Function() HostInput.ReadLine())
+            While Not reading.Wait(20)
+                If System.Windows.Forms.Application.OpenForms.Count > 0 Then System.Windows.Forms.Application.DoEvents()
+            End While
+            Dim line = reading.Result
             If line Is Nothing Then Exit Do
             line = line.Trim()
             If line = "" Then Continue Do
