@@ -77,6 +77,20 @@ Public Class DisFltPickList
                 FilAct = False
 
             Case "Layer States"
+                SetupMid("L")
+                Dim Db As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Using Trn As Transaction = Db.TransactionManager.StartTransaction()
+                    Try
+                        ' False asks for the dictionary without creating it: a drawing without layer
+                        ' states leaves the list empty.
+                        Using LstDic As DBDictionary = Trn.GetObject(Db.LayerStateManager.LayerStatesDictionaryId(False), OpenMode.ForRead)
+                            For Each LayStaDic As DBDictionaryEntry In LstDic
+                                LstBox.Items.Add(LayStaDic.Key.ToString)
+                            Next
+                        End Using
+                    Catch ex As Exception
+                    End Try
+                End Using
             Case "Layout List"
                 SetupMid("L")
                 Dim Db As Database = Application.DocumentManager.MdiActiveDocument.Database
@@ -123,6 +137,12 @@ Public Class DisFltPickList
 
         Select Case OptPop.Text
             Case "Layer States"
+                Using LayStaMan As LayerStateManager = Application.DocumentManager.MdiActiveDocument.Database.LayerStateManager
+                    Using Application.DocumentManager.MdiActiveDocument.LockDocument()
+                        LayStaMan.RestoreLayerState(LstBox.Text, ObjectId.Null, 0, CType(1023, LayerStateMasks))
+                        SupExtEditor.ActEdt().Regen()
+                    End Using
+                End Using
             Case "Layout List"
                 Using ThisLayoutManager As LayoutManager = LayoutManager.Current
                     ThisLayoutManager.CurrentLayout = LstBox.Text

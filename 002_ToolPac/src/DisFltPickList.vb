@@ -2,9 +2,9 @@ Imports System.Xml.XPath
 Imports Teigha.Colors
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
-Imports Bricscad.EditorInput
+Imports IntelliCAD.EditorInput
 
-Imports Bricscad.ApplicationServices
+Imports IntelliCAD.ApplicationServices
 
 Public Class DisFltPickList
 
@@ -23,10 +23,10 @@ Public Class DisFltPickList
     ''' document has become current.
     ''' </summary>
     Private Sub AddDocEvents()
-        AddHandler Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf AppCommandEnded
-        AddHandler Application.DocumentManager.MdiActiveDocument.LispWillStart, AddressOf LspStarted
-        AddHandler Application.DocumentManager.MdiActiveDocument.LispCancelled, AddressOf LspEnded
-        AddHandler Application.DocumentManager.MdiActiveDocument.LispEnded, AddressOf LspEnded
+        AddHandler Core.Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf AppCommandEnded
+        AddHandler Core.Application.DocumentManager.MdiActiveDocument.LispWillStart, AddressOf LspStarted
+        AddHandler Core.Application.DocumentManager.MdiActiveDocument.LispCancelled, AddressOf LspEnded
+        AddHandler Core.Application.DocumentManager.MdiActiveDocument.LispEnded, AddressOf LspEnded
     End Sub
 
     Private Sub AppCommandEnded(sender As Object, e As CommandEventArgs)
@@ -49,14 +49,14 @@ Public Class DisFltPickList
 
             Dim SelLay As String = ChkBox.Items(e.Index)
 
-            Dim WorDat As Database = Application.DocumentManager.MdiActiveDocument.Database
+            Dim WorDat As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
             Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
                 Using LayTbl As LayerTable = WorDat.LayerTableId.GetObject(OpenMode.ForRead)
 
                     ' The document is locked before the layer record is opened for write, because
                     ' the panel acts outside a running command.
-                    Using Application.DocumentManager.MdiActiveDocument.LockDocument()
+                    Using Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
                         Using LayTblRec As LayerTableRecord = WorTrn.GetObject(LayTbl(SelLay), OpenMode.ForWrite)
                             Select Case OptPop.Text
                                 Case "Layer Freeze"
@@ -80,32 +80,32 @@ Public Class DisFltPickList
         End If
     End Sub
 
-    Private Sub DocActivated(sender As System.Object, e As Bricscad.ApplicationServices.DocumentCollectionEventArgs)
+    Private Sub DocActivated(sender As System.Object, e As IntelliCAD.ApplicationServices.DocumentCollectionEventArgs)
         ListFill()
     End Sub
 
-    Private Sub DocDestroyed(sender As Object, e As Bricscad.ApplicationServices.DocumentCollectionEventArgs)
+    Private Sub DocDestroyed(sender As Object, e As IntelliCAD.ApplicationServices.DocumentCollectionEventArgs)
         ListFill()
     End Sub
 
-    Private Sub DocCreated(sender As Object, e As Bricscad.ApplicationServices.DocumentCollectionEventArgs)
+    Private Sub DocCreated(sender As Object, e As IntelliCAD.ApplicationServices.DocumentCollectionEventArgs)
         ListFill()
         AddDocEvents()
     End Sub
 
     Private Sub FloatingPickList_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
-        RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
-        RemoveHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
-        RemoveHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+        RemoveHandler Core.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+        RemoveHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
+        RemoveHandler Core.Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
 
     End Sub
 
     Private Sub FloatingPickList_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        AddHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
-        AddHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
-        AddHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+        AddHandler Core.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+        AddHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
+        AddHandler Core.Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
 
-        AddHandler Application.SystemVariableChanged, AddressOf SysVarChanged
+        AddHandler Core.Application.SystemVariableChanged, AddressOf SysVarChanged
 
         Me.OptPop.Items.Add("Layer States")
         Me.OptPop.Items.Add("Layer Freeze")
@@ -133,9 +133,9 @@ Public Class DisFltPickList
     Private Sub LstBox_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles LstBox.SelectedIndexChanged
         Select Case OptPop.Text
             Case "Layer States"
-                Using LayStaMan As LayerStateManager = Application.DocumentManager.MdiActiveDocument.Database.LayerStateManager
+                Using LayStaMan As LayerStateManager = Core.Application.DocumentManager.MdiActiveDocument.Database.LayerStateManager
 
-                    Using Application.DocumentManager.MdiActiveDocument.LockDocument()
+                    Using Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
                         LayStaMan.RestoreLayerState(LstBox.Text, ObjectId.Null, 0, CType(1023, LayerStateMasks))
                         ActEdt.Regen()
                     End Using
@@ -147,23 +147,23 @@ Public Class DisFltPickList
                 End Using
 
             Case "Named Views"
-                Dim WorDat As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Dim WorDat As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
                 Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
                     Using ViwTbl As ViewTable = WorTrn.GetObject(WorDat.ViewTableId, OpenMode.ForRead)
 
                         Dim ViwTblRec As ViewTableRecord = WorTrn.GetObject(ViwTbl(LstBox.Text), OpenMode.ForRead)
-                        Application.DocumentManager.MdiActiveDocument.Editor.SetCurrentView(ViwTblRec)
+                        Core.Application.DocumentManager.MdiActiveDocument.Editor.SetCurrentView(ViwTblRec)
 
                     End Using
                 End Using
             Case "UCS List"
                 ' The world system has no UCS table record, so it is set as the identity matrix.
                 If LstBox.Text = "*World*" Then
-                    Application.DocumentManager.MdiActiveDocument.Editor.CurrentUserCoordinateSystem = Teigha.Geometry.Matrix3d.Identity
+                    Core.Application.DocumentManager.MdiActiveDocument.Editor.CurrentUserCoordinateSystem = Teigha.Geometry.Matrix3d.Identity
                 Else
 
-                    Dim WorDat As Database = Application.DocumentManager.MdiActiveDocument.Database
+                    Dim WorDat As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
                     Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
                         Using UcsTbl As UcsTable = WorTrn.GetObject(WorDat.UcsTableId, OpenMode.ForRead)
@@ -174,7 +174,7 @@ Public Class DisFltPickList
                             ' and axes.
                             Dim MtrOld As Matrix3d = Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, UcsTblRec.Origin, UcsTblRec.XAxis, UcsTblRec.YAxis, UcsTblRec.XAxis.CrossProduct(UcsTblRec.YAxis))
 
-                            Application.DocumentManager.MdiActiveDocument.Editor.CurrentUserCoordinateSystem = MtrOld
+                            Core.Application.DocumentManager.MdiActiveDocument.Editor.CurrentUserCoordinateSystem = MtrOld
                         End Using
                     End Using
                 End If
@@ -194,7 +194,7 @@ Public Class DisFltPickList
                 FilAct = True
                 SetupMid("C")
 
-                Dim WorDat As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Dim WorDat As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
                 Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
                     Using LayTbl As LayerTable = WorDat.LayerTableId.GetObject(OpenMode.ForRead)
@@ -214,7 +214,7 @@ Public Class DisFltPickList
             Case "Layer States"
                 SetupMid("L")
 
-                Dim WorDat As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Dim WorDat As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
                 Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
                     Try
@@ -234,7 +234,7 @@ Public Class DisFltPickList
             Case "Layout List"
                 SetupMid("L")
 
-                Dim WorDat As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Dim WorDat As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
                 Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
                     Using BlkTbl As BlockTable = WorDat.BlockTableId.GetObject(OpenMode.ForRead)
@@ -254,7 +254,7 @@ Public Class DisFltPickList
             Case "Named Views"
                 SetupMid("L")
 
-                Dim WorDat As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Dim WorDat As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
                 Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
                     Dim ViwTbl As ViewTable = WorDat.ViewTableId.GetObject(OpenMode.ForRead)
@@ -266,7 +266,7 @@ Public Class DisFltPickList
                 End Using
             Case "UCS List"
                 SetupMid("L")
-                Dim WorDat As Database = Application.DocumentManager.MdiActiveDocument.Database
+                Dim WorDat As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
                 Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
                     Dim UcsTbl As UcsTable = WorDat.UcsTableId.GetObject(OpenMode.ForRead)
@@ -316,7 +316,7 @@ Public Class DisFltPickList
         End Select
     End Sub
 
-    Private Sub SysVarChanged(sender As System.Object, e As Bricscad.ApplicationServices.SystemVariableChangedEventArgs)
+    Private Sub SysVarChanged(sender As System.Object, e As IntelliCAD.ApplicationServices.SystemVariableChangedEventArgs)
         If e.Name.ToUpper = "CLAYER" Then
             ListFill()
         ElseIf InStr(e.Name.ToUpper(), "USERS5") Then
