@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports ToolPac
 
 ''' Exports to Excel and Word: the plug-in's CreateObject makes the stand-ins (stubs/Office), which save what they are
@@ -25,6 +26,20 @@ Public Class OfficeTests
             TblCmdUtils.ExportTo(TblCmdUtils.TblPrcFmt.Word)
         End Using
         Assert.Equal({"Name" & vbTab & "Qty", "bolt" & vbTab & "4"}, IO.File.ReadAllLines(Document))
+    End Sub
+
+    <Fact>
+    Public Sub DimStyRepExcelButtonPastesTheReportsCellsIntoANewWorkbook()
+        IO.File.Delete(Workbook)
+        Using s As New HostSession({"DimStyleTableRecord|60|9|Name=Arch|Dimasz=0.25"})
+            Try
+                ReportTests.Report(Of DimReport)(Sub() Bricscad.ApplicationServices.Application.ShowModalDialog(New DimReport()),
+                    Sub(f) Ctl(Of ToolStripButton)(Ctl(Of CtlDataReport)(f, "DatRep"), "TbrExl").PerformClick())
+            Catch ex As Exception When TypeOf ex.InnerException Is ArgumentException
+                ' Once the paste is done, Marshal.ReleaseComObject refuses the stand-in, which is no COM object.
+            End Try
+        End Using
+        Assert.Contains("DIMASZ" & vbTab & "0.25" & vbTab & "0.18", IO.File.ReadAllLines(Workbook).Select(Function(l) l.Replace(" ", "")))
     End Sub
 
 End Class

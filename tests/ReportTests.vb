@@ -15,7 +15,7 @@ Public Class ReportTests
     ''' shows (its second timer tick, so its Load has ended), act does what the user does; when the report file is
     ''' written, it is read and the dialog closed (after some 12 s at most). Returns the report's rows of cells,
     ''' each as its cell texts joined by spaces.
-    Private Shared Function Report(Of T As Form)(job As Action, act As Action(Of T), ParamArray answers As String()) As List(Of String)
+    Friend Shared Function Report(Of T As Form)(job As Action, act As Action(Of T), ParamArray answers As String()) As List(Of String)
         IO.File.Delete(ReportFile)
         Dim html As String = "", ticks As Integer = 0, acted As Boolean = False, failure As Exception = Nothing
         DialogAnswers.RunAnswering(job, Sub(f)

@@ -517,11 +517,9 @@ Public Module SupExtWebBrowser
     '———————————————————————————————————————————————————————— 19.0.2.0
 
     If SupExtStrings.IsValid(WrkWeb.DocumentText) = True Then
-      ' ExecCommand copies the rendered selection, so the clipboard gets formatted content rather
-      ' than raw markup. Unselect keeps the view from staying highlighted.
-      WrkWeb.Document.ExecCommand("SelectAll", True, Nothing)
-      WrkWeb.Document.ExecCommand("Copy", False, Nothing)
-      WrkWeb.Document.ExecCommand("Unselect", False, Nothing)
+      ' The clipboard gets the page's text as shown rather than raw markup: a line a row, a tab
+      ' between cells, which Excel pastes as cells (Mono's Document lacks ExecCommand).
+      Clipboard.SetText(TextString(WrkWeb))
     Else
       Beep()
     End If
