@@ -27,7 +27,7 @@ Public Class AnnotationTests
 
     ''' Runs body while a timer hands each newly opened form to onForm (once per form).
     Private Shared Sub WithForms(body As Action, onForm As Action(Of Form))
-        Dim done As New HashSet(Of Form)
+        Dim done As New HashSet(Of Form)(System.Windows.Forms.Application.OpenForms.Cast(Of Form)())
         Using t As New Timer() With {.Interval = 300}
             AddHandler t.Tick, Sub()
                                    For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()

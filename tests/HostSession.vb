@@ -48,9 +48,27 @@ Public Class HostSession
     End Sub
 End Class
 
+''' Standard input of a user who types each line after a pause, while the host answers its windows; then the input ends.
+Public Class TypedLater
+    Inherits TextReader
+    Private ReadOnly mPause As Integer
+    Private ReadOnly mLines As Queue(Of String)
+
+    Public Sub New(pauseMilliseconds As Integer, ParamArray lines As String())
+        mPause = pauseMilliseconds
+        mLines = New Queue(Of String)(lines)
+    End Sub
+
+    Public Overrides Function ReadLine() As String
+        Threading.Thread.Sleep(mPause)
+        Return If(mLines.Count > 0, mLines.Dequeue(), Nothing)
+    End Function
+End Class
+
 ''' Answers the windows that the code opens while a job runs, as a user would: a file dialog takes the next
 ''' answer (several files separated by "|") and OK, a folder dialog takes it as the folder and OK; any other
-''' window is recorded (its title, a message box's text and the texts of its controls) and closed, or handed to `onForm` when given.
+''' window but the host's main window is recorded (its title, a message box's text and the texts of its controls) and closed,
+''' or handed to `onForm` when given.
 ''' Mono has no browser engine here: a WebBrowser is told that its page has loaded, so the code that waits for it goes on.
 Public Module DialogAnswers
     Private ReadOnly Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
@@ -65,6 +83,7 @@ Public Module DialogAnswers
         Using t As New Timer() With {.Interval = 300}
             AddHandler t.Tick, Sub()
                                    For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
+                                       If f.Handle = Bricscad.ApplicationServices.Application.MainWindow.Handle Then Continue For
                                        For Each browser In AllControls(f).OfType(Of WebBrowser)()
                                            GetType(WebBrowser).GetField("documentReady", Hidden).SetValue(browser, True)
                                        Next

@@ -172,8 +172,7 @@ Public Class ObjectTests3
     Public Sub ObjDatMgrExportsTextToATableAndWritesItsEditBack()
         Using s As New HostSession({"DBText|40||Layer=0|TextString=old|Position=0,0,0|Height=1",
                                     "Line|41||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"}, "40 41", "40")
-            ' The panel brings the host's main window forward (by its title) before each pick.
-            Using f As New Form() With {.Text = Bricscad.ApplicationServices.Application.MainWindow.Text}, c As New ObjDataEdit()
+            Using f As New Form(), c As New ObjDataEdit()
                 f.Controls.Add(c)
                 f.Show()
                 Ctl(Of ToolStripButton)(c, "DatNew").PerformClick()

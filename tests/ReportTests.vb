@@ -121,12 +121,12 @@ Public Class ReportTests
 
     <Fact>
     Public Sub InqDetLstListsThePropertiesOfTheSelectedObject()
-        Using s As New HostSession({"Line|30||Layer=0|StartPoint=1,1,0|EndPoint=4,5,0"}, "30")
+        Using s As New HostSession({"Line|30||Layer=0|StartPoint=1,1,0|EndPoint=4,5,0"})
             Dim rows = Report(Of InqDetailList)(Sub() Bricscad.ApplicationServices.Application.ShowModalDialog(New InqDetailList()),
                 Sub(f)
+                    ' the user picks a while after the dialog hides; shown again, it is activated and builds its report
+                    Console.SetIn(New TypedLater(500, "30"))
                     Ctl(Of ToolStripButton)(f, "ObjSel").PerformClick()
-                    ' the dialog, shown again after the pick, is activated: Xvfb has no window manager to do it
-                    GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {EventArgs.Empty})
                 End Sub)
             Assert.Equal("Line", rows(0))
             Assert.Contains("Length : 5", rows)

@@ -416,9 +416,9 @@ Public Class InqDetailList
     End Sub
 
     Private Sub ObjSel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ObjSel.Click
-        ' Disabling and hiding the form lets the user pick in the drawing and keeps this handler
-        ' from running again until the pick ends.
-        Me.Enabled = False
+        ' Hiding the form lets the user pick in the drawing and keeps this handler from running again
+        ' until the pick ends. (Not disabled as well: Mono then never deactivates the hidden modal
+        ' dialog, so showing it again raises no Activated.)
         Me.Hide()
         Dim ed As Editor = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         Dim objSet As PromptSelectionResult = Nothing
@@ -437,7 +437,6 @@ Public Class InqDetailList
             GenRep = True
         End If
         SelTbr.Focus()
-        Me.Enabled = True
         Me.Show()
     End Sub
 

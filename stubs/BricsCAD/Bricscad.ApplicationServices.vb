@@ -49,15 +49,21 @@ Namespace Bricscad.ApplicationServices
         Private Shared ReadOnly mDocs As New DocumentCollection()
         Private Shared ReadOnly mVars As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase) From {
             {"OSMODE", 4133}, {"LUPREC", 4}, {"LUNITS", 2}, {"AUNITS", 0}, {"AUPREC", 0}, {"ORTHOMODE", 0}, {"SNAPMODE", 0},
-            {"PICKSTYLE", 1}, {"DELOBJ", 1}, {"CMDNAMES", ""}, {"_VERNUM", "19.2.14"}, {"LOGINNAME", Environment.UserName},
+            {"PICKSTYLE", 1}, {"DELOBJ", 1}, {"CMDNAMES", ""}, {"_VERNUM", "19.1.06"}, {"LOGINNAME", Environment.UserName},
             {"CVPORT", 2}, {"CTABLESTYLE", "Standard"}, {"UCSICON", 3}, {"SNAPUNIT", "1,1"}, {"RIBBONSTATE", 0},
             {"REFEDITNAME", ""}, {"PSTYLEMODE", 1}, {"PDSIZE", 0.0}, {"OSNAPZ", 0}, {"OFFSETDIST", -1.0}, {"NAVVCUBEDISPLAY", 0},
             {"NAVBARDISPLAY", 0}, {"MLEADERSCALE", 1.0}, {"MENUBAR", 0}, {"LAYOUTREGENCTL", 2}, {"HPSCALE", 1.0},
             {"HPNAME", "ANSI31"}, {"HPANG", 0.0}, {"FILLETRAD", 0.0}, {"FIELDDISPLAY", 1}, {"DYNMODE", 0}, {"DIMTXSTY", "Standard"},
             {"DIMTAD", 0}, {"DIMSCALE", 1.0}, {"COLORTHEME", 0}, {"CMLSCALE", 1.0}, {"BKGCOLOR", 0}, {"APERTURE", 10},
-            {"LWUNITS", 1}, {"VPCONTROL", 1}, {"FILEDIA", 1}, {"CMDECHO", 1}, {"SCREENSIZE", New Teigha.Geometry.Point2d(800, 600)}, {"VIEWSIZE", 10.0},
-            {"VIEWCTR", New Teigha.Geometry.Point3d(0, 0, 0)}, {"LIMMIN", "0,0"}, {"LIMMAX", "12,9"},
+            {"LWUNITS", 1}, {"VPCONTROL", 1}, {"FILEDIA", 1}, {"CMDECHO", 1}, {"SCREENSIZE", New Teigha.Geometry.Point3d(800, 600, 0)}, {"VIEWSIZE", 10.0},
+            {"VIEWCTR", New Teigha.Geometry.Point3d(0, 0, 0)}, {"LIMMIN", New Teigha.Geometry.Point2d(0, 0)}, {"LIMMAX", New Teigha.Geometry.Point2d(12, 9)},
             {"SRCHPATH", AppDomain.CurrentDomain.BaseDirectory}, {"MODEMACRO", ""}}
+
+        ''' An error thrown in a dialog's or a palette's event handler is reported on the command line, as the host
+        ''' does, and the session goes on.
+        Shared Sub New()
+            AddHandler System.Windows.Forms.Application.ThreadException, Sub(sender, e) Console.WriteLine(vbLf & "; error: " & e.Exception.Message)
+        End Sub
 
         Public Shared Event SystemVariableChanged As SystemVariableChangedEventHandler
 
@@ -69,7 +75,7 @@ Namespace Bricscad.ApplicationServices
 
         Public Shared ReadOnly Property Version As Version
             Get
-                Return New Version(19, 2)
+                Return New Version(19, 1)
             End Get
         End Property
 
@@ -82,7 +88,11 @@ Namespace Bricscad.ApplicationServices
                 Case "DWGTITLED" : Return If(db IsNot Nothing AndAlso db.Filename <> "", 1, 0)
                 Case "DBMOD" : Return 0
                 Case "ACADPREFIX" : Return GetSystemVariable("SRCHPATH")
-                Case "ROAMABLEROOTPREFIX" : Return AppDomain.CurrentDomain.BaseDirectory.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
+                Case "ROAMABLEROOTPREFIX"
+                    ' The host's support folder, with the plot styles folder that the host keeps in it.
+                    Dim root = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
+                    IO.Directory.CreateDirectory(IO.Path.Combine(root, "Plotters", "Plot Styles"))
+                    Return root
                 Case "MYDOCUMENTSPREFIX" : Return Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
                 Case "CLAYER" : Return RecordName(db, db.Clayer)
                 Case "TEXTSTYLE" : Return RecordName(db, db.Textstyle)
@@ -177,13 +187,35 @@ Namespace Bricscad.ApplicationServices
         End Property
     End Class
 
-    ''' The host's main window, as far as the plug-in asks of it.
+    ''' The host's main window, as far as the plug-in asks of it: a plain window with the host's title, shown from
+    ''' start-up on. It stays while the host runs (the end of input ends the host).
     Public Class Window
-        Public Property Text As String = "BricsCAD"
-        ''' The stand-in shows no drawing window, so its handle is the null (desktop) handle.
-        Public ReadOnly Property Handle As IntPtr = IntPtr.Zero
+        Private ReadOnly mForm As New Form() With {.Text = "BricsCAD", .Size = New System.Drawing.Size(1280, 1024)}
+        Friend Sub New()
+            AddHandler mForm.FormClosing, Sub(sender, e) e.Cancel = True
+            mForm.Show()
+        End Sub
+        ''' The shown window, which the host's palettes float over.
+        Friend ReadOnly Property HostForm As Form
+            Get
+                Return mForm
+            End Get
+        End Property
+        Public Property Text As String
+            Get
+                Return mForm.Text
+            End Get
+            Set(value As String)
+                mForm.Text = value
+            End Set
+        End Property
+        Public ReadOnly Property Handle As IntPtr
+            Get
+                Return mForm.Handle
+            End Get
+        End Property
         Public Function GetSize() As System.Drawing.Size
-            Return New System.Drawing.Size(1280, 1024)
+            Return mForm.Size
         End Function
     End Class
 

@@ -29,7 +29,7 @@ Namespace Bricscad.Windows
         End Sub
     End Class
 
-    ''' A palette window: a plain form with one tab page for each control added to it.
+    ''' A palette window: a plain form with one tab page for each control added to it, floating over the main window.
     Partial Public Class PaletteSet
         Inherits Form
         Private ReadOnly mTabs As New TabControl With {.Dock = DockStyle.Fill}
@@ -46,6 +46,7 @@ Namespace Bricscad.Windows
             Id = toolId
             FormBorderStyle = FormBorderStyle.SizableToolWindow
             ShowInTaskbar = False
+            Owner = Bricscad.ApplicationServices.Application.MainWindow.HostForm
             Controls.Add(mTabs)
         End Sub
 

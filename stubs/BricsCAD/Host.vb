@@ -1,5 +1,6 @@
-' Stand-in for the host program: loads the plug-in named on its command line, runs its IExtensionApplication,
-' opens the drawing named after it, then reads command names and (lisp-function args) from standard input.
+' Stand-in for the host program: shows its main window, loads the plug-in named on its command line, runs its
+' IExtensionApplication, opens the drawing named after it, then reads command names and (lisp-function args) from
+' standard input.
 Imports System.Reflection
 Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
@@ -15,12 +16,29 @@ Public Module HostInput
         Next
     End Sub
 
-    ''' The next answer, or Nothing at the end of input.
+    ''' The line that standard input is being read for, on a worker thread.
+    Private Reading As Threading.Tasks.Task(Of String)
+
+    ''' The next answer, or Nothing at the end of input. While it waits for a line, the host's windows go on
+    ''' answering (a palette's click), as on the host's command line. A line that starts with ' runs that
+    ''' command transparently, and the answer that it queues (or else the next line) answers in its place.
     Public Function ReadLine() As String
-        If Pending.Count > 0 Then Return Pending.Dequeue()
-        Dim line = Console.In.ReadLine()
-        If line IsNot Nothing AndAlso Console.IsInputRedirected Then Console.WriteLine(line)
-        Return line
+        Do
+            If Pending.Count > 0 Then Return Pending.Dequeue()
+            If Reading Is Nothing Then
+                Dim input = Console.In
+                Reading = Threading.Tasks.Task.Run(Function() input.ReadLine())
+            End If
+            If Reading.Wait(20) Then
+                Dim line = Reading.Result
+                Reading = Nothing
+                If line IsNot Nothing AndAlso Console.IsInputRedirected Then Console.WriteLine(line)
+                If line Is Nothing OrElse Not line.TrimStart().StartsWith("'") Then Return line
+                HostProgram.RunCommand(line.Trim())
+            Else
+                System.Windows.Forms.Application.DoEvents()
+            End If
+        Loop
     End Function
 End Module
 
@@ -111,7 +129,8 @@ Public Module HostProgram
             Dim line = HostInput.ReadLine()
             If line Is Nothing Then Exit Do
             line = line.Trim()
-            If line = "" Then Continue Do
+            ' Esc (ChrW(27)), which the plug-in sends to bring the prompt back, cancels nothing at the command line.
+            If line = "" OrElse line = ChrW(27) Then Continue Do
             If line.StartsWith("(") Then
                 Console.WriteLine(RunLisp(line))
             Else

@@ -26,6 +26,12 @@ Namespace Teigha.Geometry
                 Return mY
             End Get
         End Property
+        ''' A coordinate by index: 0 X, 1 Y.
+        Default Public ReadOnly Property Item(index As Integer) As Double
+            Get
+                Return {mX, mY}(index)
+            End Get
+        End Property
         Public Function GetDistanceTo(p As Point2d) As Double
             Return GetVectorTo(p).Length
         End Function

@@ -1,0 +1,117 @@
+Imports Bricscad.ApplicationServices
+Imports Bricscad.EditorInput
+Imports Teigha.Geometry
+Imports ToolPac
+
+''' The host stand-in runs as the host does: window messages while the command line waits, errors in a dialog's
+''' handler that don't end the session, transparent commands, and the folders and values that the plug-in asks of it.
+''' Each through the command that showed the fault, behind the licence gate.
+Public Class HostRuntimeTests
+
+    ''' DO2's body, run transparently from a prompt as the host runs the command.
+    <Teigha.Runtime.CommandMethod("B_DO2")>
+    Public Shared Sub BehindTheGateDO2()
+        InqCmdUtils.PntStaOffset()
+    End Sub
+
+    ' DisFltNum
+    <Fact>
+    Public Sub APaletteAnswersAClickWhileTheCommandLineWaits()
+        Using s As New HostSession({}), pal As New Bricscad.Windows.PaletteSet("DisFltNum", Guid.NewGuid()), pad As New DisFltNumPad()
+            pal.Add("NumPad", pad)
+            pal.Visible = True
+            Console.SetIn(New TypedLater(2000))
+            pal.BeginInvoke(Sub() Ctl(Of System.Windows.Forms.Button)(pad, "N1").PerformClick())
+            Assert.Equal("1", HostInput.ReadLine())
+        End Using
+    End Sub
+
+    ' PlnEdtElv: Apply with an empty value throws in the dialog's click handler (CDbl of "").
+    <Fact>
+    Public Sub AnErrorInADialogsHandlerIsReportedAndTheDialogAndSessionGoOn()
+        Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10;0,10|Bulges=0;0;0;0|Closed=True|Elevation=1"}, "60")
+            Dim ticks = 0, picking = False, openAfterError = False
+            DialogAnswers.RunAnswering(
+                Sub() Application.ShowModalDialog(New PolyEditElev()),
+                Sub(f)
+                    If picking Then Return
+                    ticks += 1
+                    If ticks = 1 Then
+                        picking = True
+                        Ctl(Of System.Windows.Forms.ToolStripButton)(f, "TbrSel").PerformClick()
+                        picking = False
+                        Dim grid = Ctl(Of System.Windows.Forms.DataGridView)(f, "PrcGrd")
+                        grid.ClearSelection()
+                        grid.Item(3, 0).Selected = True
+                        Ctl(Of System.Windows.Forms.ToolStripComboBox)(f, "TbrCmd").Text = "Set"
+                        Ctl(Of System.Windows.Forms.ToolStripTextBox)(f, "TbrVal").Text = ""
+                    ElseIf ticks = 3 Then
+                        ' the user clicks Apply
+                        Dim apply = Ctl(Of System.Windows.Forms.ToolStripButton)(f, "TbrPrc")
+                        Dim p = apply.Owner.PointToScreen(New Drawing.Point(apply.Bounds.X + apply.Width \ 2, apply.Bounds.Y + apply.Height \ 2))
+                        Process.Start("xdotool", $"mousemove --sync {p.X} {p.Y} click 1")
+                    ElseIf s.Output.Contains("; error:") OrElse ticks > 40 Then
+                        openAfterError = f.Visible
+                        f.Close()
+                    End If
+                End Sub)
+            Assert.Contains("; error: Conversion from string """" to type 'Double' is not valid.", s.Output)
+            Assert.True(openAfterError)
+        End Using
+    End Sub
+
+    ' DO2, typed as 'B_DO2 while a point is asked
+    <Fact>
+    Public Sub ATransparentCommandAnswersThePromptInProgress()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0"}, "'B_DO2", "20", "4", "2")
+            HostProgram.LoadPlugin(GetType(HostRuntimeTests).Assembly.Location)
+            Dim r = s.Document.Editor.GetPoint(New PromptPointOptions(vbLf & "Specify point: "))
+            Assert.Equal(PromptStatus.OK, r.Status)
+            Assert.Equal(4.0, r.Value.X, 9)
+            Assert.Equal(-2.0, r.Value.Y, 9)
+        End Using
+    End Sub
+
+    ' InqPstLst on a machine where the plot styles folder was never made
+    <Fact>
+    Public Sub InqPstLstListsTheTablesOfTheHostsPlotStylesFolder()
+        Using s As New HostSession({})
+            Dim plotters = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Plotters")
+            If Directory.Exists(plotters) Then Directory.Delete(plotters, True)
+            Dim table = Path.Combine(CStr(Application.GetSystemVariable("ROAMABLEROOTPREFIX")), "Plotters", "Plot Styles", "hostrun.ctb")
+            File.WriteAllText(table, "")
+            Try
+                Using f As New InqPstList()
+                    f.Show()
+                    Assert.Equal({"hostrun.ctb"}, Ctl(Of System.Windows.Forms.ToolStripComboBox)(f, "FndLst").Items.Cast(Of String)())
+                End Using
+            Finally
+                File.Delete(table)
+            End Try
+        End Using
+    End Sub
+
+    ' GenVarEdt (its own dialog, behind the gate)
+    <Fact>
+    Public Sub GenVarEdtListsTheVariablesOfTheHostsVersion()
+        Using s As New HostSession({})
+            Using f As New VariableEdit()
+                f.Show()
+                Dim names = Ctl(Of System.Windows.Forms.ListBox)(f, "VarLst").Items.Cast(Of String)().ToList()
+                Assert.Contains("OSMODE", names)
+                Assert.Contains("LIMMIN", names)
+            End Using
+        End Using
+    End Sub
+
+    ' DisZomCmd
+    <Fact>
+    Public Sub ZoomLimitsShowsTheDrawingLimits()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=100,0,0"}, "Limits")
+            DisCmdUtils.ZoomCommand()
+            Dim v = s.Document.Editor.GetCurrentView()
+            Assert.Equal(New Point2d(6, 4.5), v.CenterPoint)
+        End Using
+    End Sub
+
+End Class
