@@ -60,6 +60,25 @@ Public Class HostRuntimeTests
         End Using
     End Sub
 
+    ' ImgBndBlk: OK on the dialog that the host shows builds the block before the dialog closes.
+    <Fact>
+    Public Sub ImgBndBlkBuildsTheBlockWhenOKClosesItsDialog()
+        Using s As New HostSession({})
+            Dim file = Path.Combine(s.Folder, "pix.png")
+            Using bmp As New Drawing.Bitmap(2, 1)
+                bmp.Save(file, Drawing.Imaging.ImageFormat.Png)
+            End Using
+            Dim result As System.Windows.Forms.DialogResult
+            DialogAnswers.RunAnswering(Sub() result = Application.ShowModalDialog(New ImgBindSng()),
+                Sub(f)
+                    DialogAnswers.RunAnswering(Sub() Ctl(Of System.Windows.Forms.ToolStripButton)(f, "ImgOpn").PerformClick(), file)
+                    Ctl(Of System.Windows.Forms.Button)(f, "Accept").PerformClick()
+                End Sub)
+            Assert.Equal(System.Windows.Forms.DialogResult.OK, result)
+            Assert.Contains("Block Complete: 1 Objects", s.Output)
+        End Using
+    End Sub
+
     ' DO2, typed as 'B_DO2 while a point is asked
     <Fact>
     Public Sub ATransparentCommandAnswersThePromptInProgress()

@@ -107,7 +107,6 @@ Partial Class ImgBindSng
         Me.Accept.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Accept.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Accept.Enabled = False
         Me.Accept.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.Accept.Location = New System.Drawing.Point(3, 3)

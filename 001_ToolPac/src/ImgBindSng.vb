@@ -239,6 +239,10 @@ Public Class ImgBindSng
 
         End If
 
+        ' OK is given here rather than by the button: Mono closes a modal dialog as soon as its result is set,
+        ' before this handler runs, and FormClosing disposes WrkBmp.
+        DialogResult = Windows.Forms.DialogResult.OK
+
     End Sub
 
     Private Sub BlkFld_TextChanged(sender As Object, e As EventArgs) Handles BlkFld.TextChanged
