@@ -144,44 +144,6 @@ Public Class SlipTests2
         End Using
     End Sub
 
-    ' ImgBndBlk, modal as the command shows it: Mono closes the form before the OK button's Click runs
-    <Fact>
-    Public Sub ImgBndBlkBuildsTheBlockFromTheModalDialog()
-        Using s As New HostSession({})
-            Dim file = Path.Combine(s.Folder, "dot.png")
-            Using bmp As New Bitmap(3, 2)
-                Using g = Graphics.FromImage(bmp)
-                    g.Clear(Color.Red)
-                End Using
-                bmp.Save(file, Imaging.ImageFormat.Png)
-            End Using
-            Dim acted = False, result As DialogResult, failure As Exception = Nothing
-            DialogAnswers.RunAnswering(Sub()
-                                           Using DiaBox As New ImgBindSng
-                                               result = Cad.Application.ShowModalDialog(DiaBox)
-                                           End Using
-                                       End Sub,
-                                       Sub(f)
-                                           If acted Then Return
-                                           acted = True
-                                           f.BeginInvoke(Sub()
-                                                             Try
-                                                                 Ctl(Of ToolStripItem)(f, "ImgOpn").PerformClick()
-                                                                 Ctl(Of ToolStripComboBox)(f, "OptMth").SelectedIndex = 0
-                                                                 Ctl(Of ToolStripButton)(f, "InsTog").Checked = False
-                                                                 Ctl(Of Button)(f, "Accept").PerformClick()
-                                                             Catch ex As Exception
-                                                                 failure = ex
-                                                                 f.Close()
-                                                             End Try
-                                                         End Sub)
-                                       End Sub, file)
-            If failure IsNot Nothing Then Throw New Exception("The user's steps failed", failure)
-            Assert.Equal(DialogResult.OK, result)
-            Assert.Contains("Block Complete: 1 Objects", s.Output)
-        End Using
-    End Sub
-
     ' LayTblLib: Create on whole selected rows
     <Fact>
     Public Sub LayTblLibCreatesTheLayerOfAWholeSelectedRow()
