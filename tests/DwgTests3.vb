@@ -220,7 +220,7 @@ Public Class DwgTests3
                 list.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "plan.dwg").Selected = True
                 f.Accept.PerformClick()
             End Using
-            Assert.Equal({s.Folder & "\plan.dwg"}, AppSupport.OpnCol.ToArray())
+            Assert.Equal({Path.Combine(s.Folder, "plan.dwg")}, AppSupport.OpnCol.ToArray())
         End Using
     End Sub
 

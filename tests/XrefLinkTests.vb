@@ -44,7 +44,7 @@ Public Class XrefLinkTests
     <Fact>
     Public Sub XrfPthTypMakesRelativeXrefPathsAbsoluteAndKeepsABackup()
         Using s As New HostSession(Plain, "Absolute")
-            Dim host = Dwg(s, "host.dwg", "BlockTableRecord|40|1|Name=SITE|PathName=sub\\site.dwg")
+            Dim host = Dwg(s, "host.dwg", "BlockTableRecord|40|1|Name=SITE|PathName=sub/site.dwg")
             RunAnswering(AddressOf XrefCmdUtils.ChangePathType, host)
             Dim site = Objects(host).OfType(Of BlockTableRecord)().Single(Function(b) b.Name = "SITE")
             Assert.Equal(Path.Combine(s.Folder, "sub", "site.dwg"), site.PathName)
@@ -75,15 +75,15 @@ Public Class XrefLinkTests
     <Fact>
     Public Sub XrfDetMulDetachesOnlyTheListedXrefAndItsInserts()
         Using s As New HostSession(Plain)
-            Dim host = Dwg(s, "host.dwg", "BlockTableRecord|40|1|Name=SITE|PathName=C:\\proj\\site.dwg",
-                           "BlockTableRecord|42|1|Name=GRID|PathName=C:\\proj\\grid.dwg",
+            Dim host = Dwg(s, "host.dwg", "BlockTableRecord|40|1|Name=SITE|PathName=/proj/site.dwg",
+                           "BlockTableRecord|42|1|Name=GRID|PathName=/proj/grid.dwg",
                            "BlockReference|50||Layer=0|BlockTableRecord=40|Position=0,0,0",
                            "BlockReference|51||Layer=0|BlockTableRecord=42|Position=0,0,0")
             Using f As New XrefDetach()
                 f.Show()
                 Ctl(Of RadioButton)(f, "DetSel").Checked = True
                 Ctl(Of DataGridView)(f, "PrcGrd").Rows.Add("host.dwg", s.Folder)
-                Ctl(Of DataGridView)(f, "DetGrd").Rows.Add("site.dwg", "C:\proj")
+                Ctl(Of DataGridView)(f, "DetGrd").Rows.Add("site.dwg", "/proj")
                 Ctl(Of Button)(f, "Accept").PerformClick()
             End Using
             Dim objs = Objects(host)
@@ -122,12 +122,12 @@ Public Class XrefLinkTests
     <Fact>
     Public Sub XrfRevRefFindsTheDrawingsThatReferenceTheLookupFile()
         Using s As New HostSession(Plain)
-            Dwg(s, "a.dwg", "BlockTableRecord|40|1|Name=SITE|PathName=C:\\proj\\site.dwg")
-            Dwg(s, "b.dwg", "BlockTableRecord|40|1|Name=PLAN|PathName=D:\\old\\site.dwg")
-            Dwg(s, "c.dwg", "BlockTableRecord|40|1|Name=GRID|PathName=C:\\proj\\grid.dwg")
+            Dwg(s, "a.dwg", "BlockTableRecord|40|1|Name=SITE|PathName=/proj/site.dwg")
+            Dwg(s, "b.dwg", "BlockTableRecord|40|1|Name=PLAN|PathName=/old/site.dwg")
+            Dwg(s, "c.dwg", "BlockTableRecord|40|1|Name=GRID|PathName=/proj/grid.dwg")
             Using f As New XrefLookup()
                 f.Show()
-                Ctl(Of DataGridView)(f, "FndGrd").Rows.Add("site.dwg", "C:\proj")
+                Ctl(Of DataGridView)(f, "FndGrd").Rows.Add("site.dwg", "/proj")
                 Ctl(Of TextBox)(f, "SrcFol").Text = s.Folder
                 Ctl(Of Button)(f, "PrcTog").PerformClick()
                 Dim rows = Ctl(Of DataGridView)(f, "ResGrd").Rows.Cast(Of DataGridViewRow)().

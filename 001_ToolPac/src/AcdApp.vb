@@ -109,9 +109,9 @@ Public Module AcdApp
         ' Documents and GetVariable are reached by late binding on Object, which needs Option
         ' Strict Off.
         Dim BrxApp As Object = Marshal.GetActiveObject(ComAppString(ActEdt))
-        ' A name containing a backslash is taken as a full path and compared ignoring case; if no
+        ' A name containing a folder separator is taken as a full path and compared ignoring case; if no
         ' open drawing matches, Nothing is returned.
-        If DwgNam.Contains("\") Then
+        If DwgNam.Contains(IO.Path.DirectorySeparatorChar) Then
             For Each Doc In BrxApp.Documents
                 If UCase(Doc.FullName) = DwgNam.ToUpper Then
                     GetVariableX = Doc.GetVariable(VarNam)

@@ -167,7 +167,7 @@ Public Class AnnFindReplace
             ' The grid is saved after the edit whenever it has at least one entered row, whichever
             ' tab was used.
             If MulGrd.RowCount > 1 Then
-                Dim FilNam As String : FilNam = My.Application.Info.DirectoryPath & "\Data\MtxReplace.dat"
+                Dim FilNam As String : FilNam = My.Application.Info.DirectoryPath & "/Data/MtxReplace.dat"
                 ' The file is overwritten each time. It is written in the same Encoding.Default
                 ' that MainForm_Load reads it with, one row per line, with find and replace
                 ' separated by "¦".
@@ -200,7 +200,7 @@ Public Class AnnFindReplace
         OutChg.Checked = CBool(SupExtRegistry.RegGetValue("ToolPac", ObjKey, "OutChg", False))
         ' When nothing is stored yet, Outline Changes defaults to off and Ignore Case to on.
         IgnCas.Checked = CBool(SupExtRegistry.RegGetValue("ToolPac", ObjKey, "IgnCas", True))
-        Dim FilNam As String : FilNam = My.Application.Info.DirectoryPath & "\Data\MtxReplace.dat"
+        Dim FilNam As String : FilNam = My.Application.Info.DirectoryPath & "/Data/MtxReplace.dat"
         If File.Exists(FilNam) Then
             Using MtxFil As New StreamReader(FilNam, System.Text.Encoding.Default)
                 Do While MtxFil.Peek() >= 0

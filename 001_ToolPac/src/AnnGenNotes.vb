@@ -202,7 +202,7 @@ Public Class AnnGenNotes
         End If
 
         ' GET AVAILABLE TEMPLATE TEXT FILES (RTF)
-        FolPat = My.Application.Info.DirectoryPath & "\Data"
+        FolPat = My.Application.Info.DirectoryPath & "/Data"
 
         ' CHECK FOR DEFAULT FILES INCLUDED W/ PROGRAM
         If Directory.Exists(FolPat) Then

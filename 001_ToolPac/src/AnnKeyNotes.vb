@@ -449,7 +449,7 @@ Partial Public Class AnnKeyNotes
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim DefFil As String = My.Application.Info.DirectoryPath & "\Data\default.kds.xml"
+        Dim DefFil As String = My.Application.Info.DirectoryPath & "/Data/default.kds.xml"
         ' The default text "DIMSCALE" is not numeric, so CmdPrc falls back to the DIMSCALE system
         ' variable unless a number is entered.
         BlkScl.Text = CStr(RegGetValue("ToolPac", ObjKey, "BlkScl", "DIMSCALE"))

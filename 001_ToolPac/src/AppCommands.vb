@@ -562,7 +562,7 @@ Public Class AppCommands
                 If SupExtStrings.IsValid(AppSupport.DiaRes) = True Then
                     Dim VarTil As Integer = CInt(Application.GetSystemVariable("TILEMODE"))
                     Dim VarSca As String = IIf(VarTil = 1, "1.0", "0.1")
-                    Dim DrgPat As String = My.Application.Info.DirectoryPath & "\Data\" & AppSupport.DiaRes & ".dwg"
+                    Dim DrgPat As String = My.Application.Info.DirectoryPath & "/Data/" & AppSupport.DiaRes & ".dwg"
                     Dim VarCmd As String = "_-Insert" & vbCr & DrgPat & vbCr & "_S" & vbCr & VarSca & vbCr
                     AppActivate(SupExtEditor.Caption(SupExtEditor.ActEdt))
                     Application.DocumentManager.MdiActiveDocument.SendStringToExecute(VarCmd, False, True, True)
@@ -639,7 +639,7 @@ Public Class AppCommands
     <CommandMethod("BlkStpIns")>
     Public Shared Sub BlkStpIns()
         If AppLicense.SysLicValidate(0) = True Then
-            Dim DocPat As String = My.Application.Info.DirectoryPath & "\Data\InfoBlok.dwg"
+            Dim DocPat As String = My.Application.Info.DirectoryPath & "/Data/InfoBlok.dwg"
             Dim CadCmd As String = "_-Insert" & vbCr & DocPat & vbCr & "_S 1.0" & vbCr
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(CadCmd, False, True, True)
         End If

@@ -90,7 +90,7 @@ Partial Public Class AppSettings
         ' An empty grid leaves CmdLayer.dat untouched, so clearing all rows and accepting keeps
         ' the old file.
         If CmdGrd.RowCount > 1 Then
-            Dim FilNam As String = My.Application.Info.DirectoryPath & "\Data\CmdLayer.dat"
+            Dim FilNam As String = My.Application.Info.DirectoryPath & "/Data/CmdLayer.dat"
             ' False overwrites the whole file. The encoding is the system ANSI code page.
             Using FilStrBlk As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
                 ' The loop stops at RowCount - 2, so the last grid row is never written. With 3
@@ -132,7 +132,7 @@ Partial Public Class AppSettings
         ' is.
         If VarChg = True Then
             ' The default path is assigned to VarFil itself, so it stays in place for later saves.
-            If VarFil.Length = 0 Then VarFil = AppPth & "\data\toolpac.vsf"
+            If VarFil.Length = 0 Then VarFil = AppPth & "/Data/toolpac.vsf"
             Using FilStrVar As New StreamWriter(VarFil, False, System.Text.Encoding.Default)
                 Dim VarTyp As String
                 Dim VarNam As String

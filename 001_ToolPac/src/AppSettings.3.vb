@@ -368,7 +368,7 @@ Partial Public Class AppSettings
       If True Then
 
         'LOAD COMMAND LAYER LIST FROM DATAFILE INTO DATA GRID (IF EXISTS)
-        Dim AppCmd As String = My.Application.Info.DirectoryPath & "\Data\CmdLayer.dat"
+        Dim AppCmd As String = My.Application.Info.DirectoryPath & "/Data/CmdLayer.dat"
         Dim FleStr As String
         Dim FleSpl() As String
         ' No file means an empty grid; nothing is created here.
@@ -454,7 +454,7 @@ Partial Public Class AppSettings
       If True Then
 
         'LOAD VARIABLE LIST FROM DATAFILE INTO DATA GRID (IF EXISTS)
-        VarFil = AppPth & "\Data\toolpac.vsf"
+        VarFil = AppPth & "/Data/toolpac.vsf"
         Dim FleStr As String
         Dim FleSpl() As String
         If File.Exists(VarFil) Then

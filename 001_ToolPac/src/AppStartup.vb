@@ -67,7 +67,7 @@ Public Class AppStartup
 
         'WRITE REGISTRY CU-SOFTWARE-BRX-APPLICATIONS-TOOLPAC FOR AUTOLOAD
         Dim ToolDes As String = My.Application.Info.Description                    'SET APPLICATION DESCRIPTION (MAX 32 CHARS)
-        Dim ToolDir As String = My.Application.Info.DirectoryPath & "\"
+        Dim ToolDir As String = My.Application.Info.DirectoryPath & "/"
         Dim ToolAss As String = ToolDir &
                                 My.Application.Info.AssemblyName & ".dll"          'SET APPLICATION ASSEMBLY FILE NAME
 
@@ -138,7 +138,7 @@ Public Class AppStartup
         If AppSupport.CmdLay = True Then
             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Command Layers Reactors Initializing", True)
             'READ CSV FILE AND FILL DICTIONARY
-            Dim CsvPth As String = My.Application.Info.DirectoryPath & "\Data\CmdLayer.dat"
+            Dim CsvPth As String = My.Application.Info.DirectoryPath & "/Data/CmdLayer.dat"
             If File.Exists(CsvPth) Then
                 Dim FilStr As New IO.StreamReader(CsvPth, System.Text.Encoding.Default)
                 Dim RowTmp As String
@@ -443,7 +443,7 @@ Public Class AppStartup
             '***  LOAD EMBEDDED ALREMEX SYSTEM CONFIG VARIABLES ***
             Dim VarCfg As String  'SYSTEM VARIABLES FILE
             If LodVar Then
-                VarCfg = My.Application.Info.DirectoryPath & "\Data\toolpac.vsf"
+                VarCfg = My.Application.Info.DirectoryPath & "/Data/toolpac.vsf"
                 If File.Exists(VarCfg) Then
                     Dim FilStr As New IO.StreamReader(VarCfg, System.Text.Encoding.Default)
                     Dim RowTmp As String

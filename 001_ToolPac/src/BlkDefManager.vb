@@ -156,7 +156,7 @@ Public Class BlkDefManager
     End Sub
 
     ''' <summary>
-    ''' Rebuilds the grid from the block table. Layouts, blocks whose PathName contains a backslash,
+    ''' Rebuilds the grid from the block table. Layouts, blocks whose PathName holds a separator,
     ''' and names starting with "*" are left out. Each row Tag holds the record's ObjectId, which
     ''' survives renames and re-sorting.
     ''' </summary>
@@ -170,7 +170,7 @@ Public Class BlkDefManager
         For Each ObjId As Teigha.DatabaseServices.ObjectId In SymTab
             Dim BlkRec As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(ObjId, Teigha.DatabaseServices.OpenMode.ForRead)
             If Not BlkRec.IsLayout Then
-                If Not BlkRec.PathName.Contains("\") Then
+                If Not BlkRec.PathName.Contains(IO.Path.DirectorySeparatorChar) Then
                     If Not BlkRec.Name.StartsWith("*") Then
                         Dim IndRow As Integer = PrcGrd.Rows.Add() 'Index of new row
                         PrcGrd("BlkNam", IndRow).Value = BlkRec.Name 'Name of Block record
@@ -408,7 +408,7 @@ Public Class BlkDefManager
                 Dim SymTab As Teigha.DatabaseServices.BlockTable = TrnAct.GetObject(Me.DatBas.BlockTableId, Teigha.DatabaseServices.OpenMode.ForRead, False)
                 For Each DatRow As DataGridViewRow In PrcGrd.SelectedRows
                     Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(DatRow.Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
-                    Dim BlkPat As String = BlkFol.SelectedPath & "\" & BlkLay.Name & ".dwg" 'create path file for export
+                    Dim BlkPat As String = BlkFol.SelectedPath & "/" & BlkLay.Name & ".dwg" 'create path file for export
                     Dim BlkBrk As Teigha.DatabaseServices.Database = DatBas.Wblock(BlkLay.ObjectId)
                     Using (BlkBrk) 'new block database (size optimized)
                         ' The block's preview icon, when there is one, becomes the thumbnail of

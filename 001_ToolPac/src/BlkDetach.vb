@@ -15,7 +15,7 @@ Public Class BlkDetach
         For LstPrt = 0 To PrcGrd.RowCount - 1
             UpgOpn = False
             ' Column 1 holds the folder and column 0 the file name.
-            PrcNam = PrcGrd.Item(1, LstPrt).Value & "\" & PrcGrd.Item(0, LstPrt).Value
+            PrcNam = PrcGrd.Item(1, LstPrt).Value & "/" & PrcGrd.Item(0, LstPrt).Value
             Try
                 Using DwgDb As New Teigha.DatabaseServices.Database(False, False)
                     DwgDb.ReadDwgFile(PrcNam, IO.FileShare.ReadWrite, False, Nothing)
@@ -80,13 +80,13 @@ Public Class BlkDetach
                             DwgTrn.Commit()
                             ' The backup copies the file before it is saved; any older backup is
                             ' replaced.
-                            Dim BakFil As String = IO.Path.GetDirectoryName(PrcNam) & "\" & IO.Path.GetFileNameWithoutExtension(PrcNam) & ".bak"
+                            Dim BakFil As String = IO.Path.GetDirectoryName(PrcNam) & "/" & IO.Path.GetFileNameWithoutExtension(PrcNam) & ".bak"
                             IO.File.Delete(BakFil)
                             IO.File.Copy(PrcNam, BakFil)
                             DwgDb.RetainOriginalThumbnailBitmap = True
                             ' Saving to a temporary file first means the drawing is only deleted
                             ' after SaveAs has succeeded.
-                            Dim TmpFil As String = IO.Path.GetDirectoryName(PrcNam) & "\" & IO.Path.GetFileNameWithoutExtension(PrcNam) & ".tmp"
+                            Dim TmpFil As String = IO.Path.GetDirectoryName(PrcNam) & "/" & IO.Path.GetFileNameWithoutExtension(PrcNam) & ".tmp"
                             DwgDb.SaveAs(TmpFil, DwgVersion.Current)
                             IO.File.Delete(PrcNam)
                             IO.File.Move(TmpFil, PrcNam)
@@ -102,7 +102,7 @@ Public Class BlkDetach
         Next
         ProgressStop(ActEdt)
         ' The block list is saved after every run, whatever the processing outcome.
-        DatFil = My.Application.Info.DirectoryPath & "\Data\" & "BlkDetach.dat"
+        DatFil = My.Application.Info.DirectoryPath & "/Data/" & "BlkDetach.dat"
         Using OutFil As New IO.StreamWriter(DatFil, False, System.Text.Encoding.Default)
             For LstPrt = 0 To DetGrd.RowCount - 2
                 ' Each line holds the tick state and block name split by a broken bar, which
@@ -140,7 +140,7 @@ Public Class BlkDetach
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim DatFil As String = My.Application.Info.DirectoryPath & "\Data\" & "BlkDetach.dat"
+        Dim DatFil As String = My.Application.Info.DirectoryPath & "/Data/" & "BlkDetach.dat"
         If IO.File.Exists(DatFil) Then
             Using DatStr As New IO.StreamReader(DatFil, System.Text.Encoding.Default)
                 Do While DatStr.Peek >= 0

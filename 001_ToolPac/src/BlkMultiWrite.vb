@@ -20,7 +20,7 @@ Public Class BlkMultiWrite
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
         ' The separator is appended to the text box itself, so the path saved on closing keeps it
         ' too.
-        If Not FolNam.Text.EndsWith("\") Then FolNam.Text &= "\" 'Add \ at end if Required
+        If Not FolNam.Text.EndsWith(IO.Path.DirectorySeparatorChar) Then FolNam.Text &= "/" 'Add / at end if Required
         If ObjLst.CheckedItems.Count > 0 Then
 
             Dim tmpFil As String

@@ -24,7 +24,7 @@ Public Module DwgCmdUtils
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Backing up current drawing to [" & BakFol & "]", True)
                 Dim NewNam As String
                 Dim CurNam As String = SupExtEditor.FullName(SupExtEditor.ActEdt)
-                NewNam = BakFol & "\" & Path.GetFileName(CurNam)
+                NewNam = BakFol & "/" & Path.GetFileName(CurNam)
                 ' File.Copy without overwrite throws if the target exists, so any earlier copy is
                 ' deleted first. File.Delete does not throw when the file is missing.
                 File.Delete(NewNam)
@@ -52,7 +52,7 @@ Public Module DwgCmdUtils
                 For Each CurNam As String In OpnDrg
                     ' Only the file name is kept, so open drawings with the same name from
                     ' different folders overwrite each other here, and the last one copied wins.
-                    NewNam = BakFol & "\" & Path.GetFileName(CurNam)
+                    NewNam = BakFol & "/" & Path.GetFileName(CurNam)
                     File.Delete(NewNam)
                     File.Copy(CurNam, NewNam)
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
@@ -146,7 +146,7 @@ Public Module DwgCmdUtils
     End Sub
 
     Public Sub CollectionQuickSave()
-        SaveShared(My.Application.Info.DirectoryPath & "\Data\QuickSave.dfc")
+        SaveShared(My.Application.Info.DirectoryPath & "/Data/QuickSave.dfc")
     End Sub
 
     Public Sub Convert()
@@ -236,7 +236,7 @@ Public Module DwgCmdUtils
                             ' beside it as name.bak. This is always the case when a file is
                             ' converted to its own format, e.g. plan.dwg to plan.dwg.
                             If File.Exists(ConDno) Then
-                                BakPth = Path.GetDirectoryName(CurPic) & "\" & Path.GetFileNameWithoutExtension(CurPic) & ".bak"
+                                BakPth = Path.GetDirectoryName(CurPic) & "/" & Path.GetFileNameWithoutExtension(CurPic) & ".bak"
                                 File.Delete(BakPth)
                                 File.Copy(CurPic, BakPth)
                             End If

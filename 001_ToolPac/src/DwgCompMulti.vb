@@ -134,7 +134,7 @@ Public Class DwgCompMulti
             ' (length 4) and "C:\A\sub\x.dwg" give "sub\x.dwg". This relies on GetFiles returning
             ' paths that start with the folder text exactly.
             SubStr = OrgPath.Substring(OrgLen + 1, OrgPath.Length - OrgLen - 1)
-            CmpPath = CmpFol.Text & "\" & SubStr
+            CmpPath = CmpFol.Text & "/" & SubStr
             If System.IO.File.Exists(OrgPath) = True Then
                 If System.IO.File.Exists(CmpPath) = True Then
                     Dim OrgFI As System.IO.FileInfo = New System.IO.FileInfo(OrgPath)
@@ -175,7 +175,7 @@ Public Class DwgCompMulti
         For K As Integer = 0 To CmbFulLst.Count - 1
             Dim FulStr As String = CmbFulLst.Item(K)
             SubStr = FulStr.Substring(CmpLen + 1, FulStr.Length - CmpLen - 1)
-            OrgPath = OrgFol.Text & "\" & SubStr
+            OrgPath = OrgFol.Text & "/" & SubStr
             If System.IO.File.Exists(OrgPath) = False Then
                 PrcGrd.Rows.Add("?", "Extra File in Compare", SubStr)
             End If

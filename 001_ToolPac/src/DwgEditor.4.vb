@@ -343,7 +343,7 @@ Partial Public Class DwgEditor
               Trans.Commit()
 
               If DwgBak.Checked = True Then
-                Dim BakDwg As String = (GetDirectoryName(Fi) & "\" & GetFileNameWithoutExtension(Fi) & ".bak")
+                Dim BakDwg As String = (GetDirectoryName(Fi) & "/" & GetFileNameWithoutExtension(Fi) & ".bak")
                 ' File.Copy does not overwrite, so the old backup is removed first; the copy holds
                 ' the file as it was before this save.
                 File.Delete(BakDwg)
@@ -356,7 +356,7 @@ Partial Public Class DwgEditor
               ' The drawing is saved to a .tmp file and then swapped in, so the original file
               ' stays untouched if SaveAs fails. It is always written in AC1032 format, whatever
               ' the file's own version was.
-              Dim TmpDwg As String = GetDirectoryName(Fi) & "\" & GetFileNameWithoutExtension(Fi) & ".tmp"
+              Dim TmpDwg As String = GetDirectoryName(Fi) & "/" & GetFileNameWithoutExtension(Fi) & ".tmp"
               Db.SaveAs(TmpDwg, DwgVersion.AC1032)
 
               File.Delete(Fi)

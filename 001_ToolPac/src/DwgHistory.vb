@@ -9,8 +9,8 @@ Public Class DwgHistory
     Private LstRow As Integer = 0
     Private ComNam As String = Environ("COMPUTERNAME")
     Private LogNam As String = Application.GetSystemVariable("LOGINNAME")
-    Private XmlFil As String = My.Application.Info.DirectoryPath & "\Data\dwghist.xml"
-    Private XsdFil As String = My.Application.Info.DirectoryPath & "\Data\dwghist.xsd"
+    Private XmlFil As String = My.Application.Info.DirectoryPath & "/Data/dwghist.xml"
+    Private XsdFil As String = My.Application.Info.DirectoryPath & "/Data/dwghist.xsd"
     Private ObjKey As String = "DwgHisDia"
     Private DocCol As DocumentCollection
     Private WrkDic As New Dictionary(Of String, Date)
@@ -124,7 +124,7 @@ Public Class DwgHistory
     Private Sub PrcGrd_CellDoubleClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PrcGrd.CellDoubleClick
         Dim DwgPth As String = PrcGrd("Path", PrcGrd.CurrentCell.RowIndex).Value
         Dim DwgFil As String = PrcGrd("File", PrcGrd.CurrentCell.RowIndex).Value
-        Dim DwgReq As String = DwgPth & "\" & DwgFil
+        Dim DwgReq As String = DwgPth & IO.Path.DirectorySeparatorChar & DwgFil
         Dim DatEdt As List(Of String) = SupExtEditor.Documents(SupExtEditor.ActEdt)
         If DatEdt.Contains(DwgReq) Then
             SupExtEditor.Activate(SupExtEditor.ActEdt, DwgReq)
@@ -202,7 +202,7 @@ Public Class DwgHistory
             PreImg.Image = Nothing
             DwgPth = PrcGrd("Path", PrcGrd.CurrentCell.RowIndex).Value
             DwgFil = PrcGrd("File", PrcGrd.CurrentCell.RowIndex).Value
-            DwgReq = DwgPth & "\" & DwgFil
+            DwgReq = DwgPth & "/" & DwgFil
             If File.Exists(DwgReq) Then
                 BmpImg = SupExtEditor.DwgBitmap(DwgReq, 1.0F)
                 If Not BmpImg Is Nothing Then
@@ -231,7 +231,7 @@ Public Class DwgHistory
         For Idx As Integer = PrcGrd.RowCount - 1 To 0 Step -1
             DwgPth = PrcGrd("Path", Idx).Value
             DwgFil = PrcGrd("File", Idx).Value
-            DwgReq = DwgPth & "\" & DwgFil
+            DwgReq = DwgPth & "/" & DwgFil
             If Not File.Exists(DwgReq) Then
                 ' On a bound grid this also removes the DataRow, so the record is gone from the
                 ' next save.
@@ -254,10 +254,10 @@ Public Class DwgHistory
         If PrcGrd.CurrentCell Is Nothing Then Exit Sub
         Dim DwgPth As String = PrcGrd("Path", PrcGrd.CurrentCell.RowIndex).Value
         Dim DwgFil As String = PrcGrd("File", PrcGrd.CurrentCell.RowIndex).Value
-        Dim DwgReq As String = DwgPth & "\" & DwgFil
+        Dim DwgReq As String = DwgPth & "/" & DwgFil
         If File.Exists(DwgReq) Then
             Dim DwgInf As New AcdDwgDetails
-            DwgInf.SetDrawing(DwgPth & "\" & DwgFil)
+            DwgInf.SetDrawing(DwgPth & "/" & DwgFil)
             DwgInf.ShowDialog()
         End If
     End Sub

@@ -43,7 +43,7 @@ Public Class DwgInsMulti
                 Dim SsNam As String = CStr(PrcGrd("AddSpc", RowNbr).Value)
                 Dim FlNam As String = CStr(PrcGrd("PrcFil", RowNbr).Value)
                 Dim Folder As String = CStr(PrcGrd("PrcFol", RowNbr).Value)
-                Dim FlPt2 As String = Folder & "\" & FlNam
+                Dim FlPt2 As String = Folder & "/" & FlNam
                 LoNam = Path.GetFileNameWithoutExtension(FlPt2)
                 ' The DXF import log goes beside the source file, e.g. C:\a\b.dxf gives
                 ' C:\a\b.log.

@@ -24,15 +24,15 @@ Public Class DwgOpen
         Select Case OptTab.SelectedTab.Text
             Case "List"
                 For ObjCnt = 0 To LstVue.SelectedItems.Count - 1
-                    ' The full path is the folder, a backslash, then the displayed file name.
-                    AppSupport.OpnCol.Add(DirTre.Path & "\" & LstVue.SelectedItems(ObjCnt).Text)
+                    ' The full path is the folder, a separator, then the displayed file name.
+                    AppSupport.OpnCol.Add(DirTre.Path & "/" & LstVue.SelectedItems(ObjCnt).Text)
                 Next
             Case "Details"
                 ' Details queues files in grid row order, not the order in which rows were
                 ' selected.
                 For DrwCnt = 0 To FilGrd.Rows.Count - 1
                     If FilGrd.Rows(DrwCnt).Selected Then
-                        AppSupport.OpnCol.Add(DirTre.Path & "\" & FilGrd.Item("_Name", DrwCnt).Value)
+                        AppSupport.OpnCol.Add(DirTre.Path & "/" & FilGrd.Item("_Name", DrwCnt).Value)
                     End If
                 Next
         End Select
@@ -236,7 +236,7 @@ Public Class DwgOpen
     Private Sub LstVue_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LstVue.SelectedIndexChanged
         If LstVue.SelectedItems.Count > 0 Then
             Me.Cursor = Cursors.WaitCursor
-            Dim FilPth As String = DirTre.Path & "\" & LstVue.SelectedItems.Item(0).Text, W() As String
+            Dim FilPth As String = DirTre.Path & "/" & LstVue.SelectedItems.Item(0).Text, W() As String
             If File.Exists(FilPth) Then
                 Using UseBmp = DwgThumbImage(FilPth)
                     If UseBmp IsNot Nothing Then
@@ -338,9 +338,9 @@ Public Class DwgOpen
         If OptTab.SelectedTab.Text <> "Settings" Then
             RegPutValue("ToolPac", ObjKey, "LstPag", OptTab.SelectedTab.Text)
         End If
-        ' Only a real folder path is kept. The tree's "Root" and paths without a backslash are not
+        ' Only a real folder path is kept. The tree's "Root" and paths without a separator are not
         ' saved.
-        If DirTre.Path <> "Root" And InStr(DirTre.Path, "\") > 0 Then
+        If DirTre.Path <> "Root" And InStr(DirTre.Path, IO.Path.DirectorySeparatorChar) > 0 Then
             RegPutValue("ToolPac", ObjKey, "WrkPth", DirTre.Path)
         End If
     End Sub
@@ -398,7 +398,7 @@ Public Class DwgOpen
     End Sub
     Private Sub PrvCpy_Click(sender As Object, e As EventArgs) Handles PrvCpy.Click
         If PreImg.Image IsNot Nothing AndAlso LstVue.SelectedItems.Count > 0 Then
-            Dim DrwNam As String = DirTre.Path & "\" & LstVue.SelectedItems(0).Text
+            Dim DrwNam As String = DirTre.Path & "/" & LstVue.SelectedItems(0).Text
             If File.Exists(DrwNam) Then
                 ' Drawings with a version above DwgVersMax are not read; the user gets a message
                 ' instead.

@@ -1899,7 +1899,7 @@ Partial Public Class DwgProcess
                                                         EsdDbd = tr.GetObject(DwgDb.LayerStateManager.LayerStatesDictionaryId(False), OpenMode.ForRead)
                                                         If EsdDbd.Count > 0 Then
                                                             For Each EsdDby In EsdDbd
-                                                                StaLys.ExportLayerState(EsdDby.Key.ToString, String.Concat(StaIdk, "\", EsdDby.Key.ToString, ".las"))
+                                                                StaLys.ExportLayerState(EsdDby.Key.ToString, String.Concat(StaIdk, "/", EsdDby.Key.ToString, ".las"))
                                                             Next
                                                         End If
                                                     Catch ex As System.Exception
@@ -2156,13 +2156,13 @@ Partial Public Class DwgProcess
                             ' .bak is deleted first, since File.Copy does not overwrite.
                             If DwgBak.Checked Then
                                 ' backup original file
-                                Dim DwgBck As String = IO.Path.GetDirectoryName(DwgFil) & "\" & IO.Path.GetFileNameWithoutExtension(DwgFil) & ".bak"
+                                Dim DwgBck As String = IO.Path.GetDirectoryName(DwgFil) & "/" & IO.Path.GetFileNameWithoutExtension(DwgFil) & ".bak"
                                 File.Delete(DwgBck)
                                 File.Copy(DwgFil, DwgBck)
                             End If
                             DwgDb.RetainOriginalThumbnailBitmap = True  ' true will always take original thumbnail bitmaps
                             ' save the DWG database to disk
-                            Dim DwgTmp As String = IO.Path.GetDirectoryName(DwgFil) & "\" & IO.Path.GetFileNameWithoutExtension(DwgFil) & ".tmp"
+                            Dim DwgTmp As String = IO.Path.GetDirectoryName(DwgFil) & "/" & IO.Path.GetFileNameWithoutExtension(DwgFil) & ".tmp"
                             ' Saving to Plan.tmp next to Plan.dwg and then swapping the files
                             ' means the original is deleted only after SaveAs has succeeded. The
                             ' version text picks the format: "2013" writes AC1027, and any

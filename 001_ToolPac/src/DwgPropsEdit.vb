@@ -66,7 +66,7 @@ Public Class DwgPropsEdit
             FieldsReset()
             ValuesClear()
 
-            Dim DwgNam As String = DirTre.Path & "\" & FilLst.Text
+            Dim DwgNam As String = DirTre.Path & "/" & FilLst.Text
 
             If File.Exists(DwgNam) = True Then
 
@@ -266,7 +266,7 @@ Public Class DwgPropsEdit
                              ByVal e As System.EventArgs) _
                              Handles TbrSav.Click
 
-        Dim DwgNam As String = DirTre.Path & "\" & FilLst.Text
+        Dim DwgNam As String = DirTre.Path & "/" & FilLst.Text
         ' The time is captured before the save so it can be written back afterwards when PreDat is
         ' checked.
         Dim DwgDat As DateTime = Directory.GetLastWriteTime(DwgNam)

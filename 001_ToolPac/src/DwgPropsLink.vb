@@ -63,7 +63,7 @@ Public Class DwgPropsLink
                                 bdbSrc.RetainOriginalThumbnailBitmap = True
                                 ' The save goes to a .tmp file first, so the original is deleted
                                 ' only after a complete copy exists.
-                                Dim strTmp As String = Path.GetDirectoryName(strDwg) + "\" +
+                                Dim strTmp As String = Path.GetDirectoryName(strDwg) + "/" +
                                   Path.GetFileNameWithoutExtension(strDwg) + ".tmp"
                                 bdbSrc.SaveAs(strTmp, DwgVersion.Newest)
                                 File.Delete(strDwg)

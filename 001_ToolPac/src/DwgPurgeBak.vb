@@ -12,7 +12,7 @@ Public Class DwgPurgeBak
         For I = 0 To FilGrd.RowCount - 1
             ' Unset or False values are skipped.
             If FilGrd("_Purge", I).Value = True Then
-                Dwg = FilGrd("_Folder", I).Value & "\" & FilGrd("_Name", I).Value
+                Dwg = FilGrd("_Folder", I).Value & "/" & FilGrd("_Name", I).Value
                 File.Delete(Dwg)
             End If ' PURGE
             ProgressBump(ActEdt())

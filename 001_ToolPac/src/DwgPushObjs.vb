@@ -166,7 +166,7 @@ Public Class DwgPushObjs
                         ' content. The old .bak is deleted first because File.Copy without
                         ' overwrite throws if the target exists.
                         If DwgBak.Checked Then
-                            Dim BakFil As String = Path.GetDirectoryName(DwgPth) & "\" & Path.GetFileNameWithoutExtension(DwgPth) & ".bak"
+                            Dim BakFil As String = Path.GetDirectoryName(DwgPth) & "/" & Path.GetFileNameWithoutExtension(DwgPth) & ".bak"
                             File.Delete(BakFil)
                             File.Copy(DwgPth, BakFil)
                         End If
@@ -174,7 +174,7 @@ Public Class DwgPushObjs
 
                         ' The drawing is saved to a .tmp file first. The original is only deleted
                         ' and replaced after SaveAs has returned.
-                        Dim tmpFil As String = Path.GetDirectoryName(DwgPth) & "\" & Path.GetFileNameWithoutExtension(DwgPth) & ".tmp"
+                        Dim tmpFil As String = Path.GetDirectoryName(DwgPth) & "/" & Path.GetFileNameWithoutExtension(DwgPth) & ".tmp"
                         DstDwg.SaveAs(tmpFil, DwgVersion.Current)
 
                         File.Delete(DwgPth)

@@ -157,19 +157,19 @@ Public Class DwgRename
                                 ' The new name comes from drawing data and can hold "..\" or a
                                 ' rooted path. InFolder rejects any target that would land outside
                                 ' the chosen folder.
-                                If InFolder(FolNam.Text, FolNam.Text & "\" & Txtx & ".dwg") Then
+                                If InFolder(FolNam.Text, FolNam.Text & "/" & Txtx & ".dwg") Then
                                     ' Overwrite is on, so when two drawings produce the same name,
                                     ' the later one replaces the earlier copy.
-                                    IO.File.Copy(Pthx, FolNam.Text & "\" & Txtx & ".dwg", True)
-                                    RepLst.Rows.Add(Pthx, "Copied To", FolNam.Text & "\" & Txtx & ".dwg")
+                                    IO.File.Copy(Pthx, FolNam.Text & "/" & Txtx & ".dwg", True)
+                                    RepLst.Rows.Add(Pthx, "Copied To", FolNam.Text & "/" & Txtx & ".dwg")
                                 Else
                                     Msgx = "Skipped, Target Name Outside Folder!"
                                 End If
                             ElseIf TarRen.Checked Then
-                                If InFolder(IO.Path.GetDirectoryName(Pthx), IO.Path.GetDirectoryName(Pthx) & "\" & Txtx & ".dwg") Then
+                                If InFolder(IO.Path.GetDirectoryName(Pthx), IO.Path.GetDirectoryName(Pthx) & "/" & Txtx & ".dwg") Then
                                     ' File.Move throws when the destination already exists.
-                                    IO.File.Move(Pthx, IO.Path.GetDirectoryName(Pthx) & "\" & Txtx & ".dwg")
-                                    RepLst.Rows.Add(Pthx, "Renamed To", IO.Path.GetDirectoryName(Pthx) & "\" & Txtx & ".dwg")
+                                    IO.File.Move(Pthx, IO.Path.GetDirectoryName(Pthx) & "/" & Txtx & ".dwg")
+                                    RepLst.Rows.Add(Pthx, "Renamed To", IO.Path.GetDirectoryName(Pthx) & "/" & Txtx & ".dwg")
                                 Else
                                     Msgx = "Skipped, Target Name Outside Folder!"
                                 End If

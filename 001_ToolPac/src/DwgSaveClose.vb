@@ -16,7 +16,7 @@ Public Class DwgSaveClose
                 DwgNam = DwgGrd.Rows(i).Cells(2).Value 'name
                 CurDir = DwgGrd.Rows(i).Cells(3).Value 'path
                 ' If IsValid rejects the directory, only the file name is passed on.
-                If SupExtStrings.IsValid(CurDir) Then FulNam = CurDir + "\" + DwgNam Else FulNam = DwgNam
+                If SupExtStrings.IsValid(CurDir) Then FulNam = CurDir + IO.Path.DirectorySeparatorChar + DwgNam Else FulNam = DwgNam
                 ' With any FrmOpt other than "Close" or "Save", ticked rows are ignored and the
                 ' dialog still closes.
                 If FrmOpt = "Close" Then

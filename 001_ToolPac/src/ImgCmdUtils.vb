@@ -1079,7 +1079,7 @@ Public Module ImgCmdUtils
                         If File.Exists(WorFil) Then
                             ' Only the first backup is kept: a .bak that already exists is never
                             ' overwritten, while the world file itself is rewritten on every run.
-                            Dim BakFil As String = Path.GetDirectoryName(WorFil) & "\" & Path.GetFileNameWithoutExtension(WorFil) & ".bak"
+                            Dim BakFil As String = Path.GetDirectoryName(WorFil) & "/" & Path.GetFileNameWithoutExtension(WorFil) & ".bak"
                             If Not File.Exists(BakFil) Then File.Copy(WorFil, BakFil)
                         End If
                         ' Written in world-file line order from the pixel-to-model transform: X

@@ -152,7 +152,7 @@ Public Class ImgExifEditor
     Me.KeyPreview = True
 
     Text = TitTxt
-    XmlFil = My.Application.Info.DirectoryPath + "\Data\propitems.xml"
+    XmlFil = My.Application.Info.DirectoryPath + "/Data/propitems.xml"
 
     If (File.Exists(XmlFil)) Then
 

@@ -93,7 +93,7 @@ Partial Public Class ImgProcessor
             If Not PrcAct Then Return
             PrcLst.SetSelected(ImgAdd, True)
             NamFrmFil = CStr(PrcLst.Items.Item(ImgAdd))
-            NamToDir = Path.GetDirectoryName(NamFrmFil) + "\" + Path.GetFileNameWithoutExtension(NamFrmFil)
+            NamToDir = Path.GetDirectoryName(NamFrmFil) + "/" + Path.GetFileNameWithoutExtension(NamFrmFil)
             If ConApp.Checked = True Then
                 If ConPNG.Checked = True Then
                     NamToFil = NamToDir + ".png"
@@ -120,7 +120,7 @@ Partial Public Class ImgProcessor
                 ' case-insensitively. A conversion that writes a new extension leaves the original
                 ' untouched anyway.
                 If NamFrmFil.ToUpper = NamToFil.ToUpper Then
-                    NamToBak = Path.GetDirectoryName(NamFrmFil) + "\" + Path.GetFileNameWithoutExtension(NamFrmFil) + ".bak"
+                    NamToBak = Path.GetDirectoryName(NamFrmFil) + "/" + Path.GetFileNameWithoutExtension(NamFrmFil) + ".bak"
                     ' This removes a .bak left by an earlier run, because File.Copy without
                     ' overwrite fails when the target exists. File.Delete does not throw when the
                     ' file is missing.

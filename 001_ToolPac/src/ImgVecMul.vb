@@ -20,7 +20,7 @@ Public Class ImgVecMul
                             Call DoEvents()
                             ' Every image uses the same temporary output file, so images must be
                             ' processed one at a time.
-                            Dim ExpVar As String = IO.Path.GetTempPath & "\" & "tempvect.ivo"
+                            Dim ExpVar As String = IO.Path.GetTempPath & "/" & "tempvect.ivo"
                             Dim NPrc As New Process
                             With NPrc
                                 .StartInfo.UseShellExecute = False  'bunun kapatılması çıktının alınabilmesi için gerekli.
@@ -80,7 +80,7 @@ Public Class ImgVecMul
 
     Private Sub ImgVectMul_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Accept will not run unless this default file, or one the user picks, exists.
-        TvsFil.Text = My.Application.Info.DirectoryPath & "\Data\default.tvs"
+        TvsFil.Text = My.Application.Info.DirectoryPath & "/Data/default.tvs"
     End Sub
 
     Private Sub PrcAdd_Click(sender As Object, e As EventArgs) Handles PrcAdd.Click
@@ -114,7 +114,7 @@ Public Class ImgVecMul
         With OpnFrm
             .Filter = "ToolPac Vectorize Settings (*.tvs)|*.tvs"
             .Title = "Select Settings File"
-            .InitialDirectory = My.Application.Info.DirectoryPath & "\Data"
+            .InitialDirectory = My.Application.Info.DirectoryPath & "/Data"
             .RestoreDirectory = True
             If .ShowDialog() = Windows.Forms.DialogResult.OK Then
                 TvsFil.Text = .FileName

@@ -9,12 +9,12 @@ Public Class ImgVecSng
         Dim TmpDir, ImgFil, VctFil, PrmFil As String
         ImgFil = FilTxt.Text
         TmpDir = My.Computer.FileSystem.SpecialDirectories.Temp
-        VctFil = TmpDir & "\tempvect.tmp"
-        PrmFil = TmpDir & "\tempdata.tmp"
+        VctFil = TmpDir & "/tempvect.tmp"
+        PrmFil = TmpDir & "/tempdata.tmp"
         ' Removes numbered output files left by earlier runs, suffixes 0 to 9. File.Delete does
         ' not fail when a file is absent.
         For Idx As Short = 0 To 9
-            File.Delete(TmpDir & "\tempvect" & "_" & Idx.ToString & ".tmp")
+            File.Delete(TmpDir & "/tempvect" & "_" & Idx.ToString & ".tmp")
         Next
 
         ' The tracer reads this file, so it must be written before the process starts.
@@ -94,7 +94,7 @@ Public Class ImgVecSng
         StrVal.Text = "1.0"
         FilPat.SelectedIndex = 0
 
-        Dim FilNam As String = My.Application.Info.DirectoryPath + "\data\default.tvs"
+        Dim FilNam As String = My.Application.Info.DirectoryPath + "/Data/default.tvs"
 
         If File.Exists(FilNam) Then
             ParamLoad(FilNam)
@@ -168,7 +168,7 @@ Public Class ImgVecSng
         Dim LodSetDlg As New OpenFileDialog
         LodSetDlg.Filter = "ToolPac Vectorize Settings (*.tvs)|*.tvs"
         LodSetDlg.Title = "Select Settings File"
-        LodSetDlg.InitialDirectory = My.Application.Info.DirectoryPath + "\Data"
+        LodSetDlg.InitialDirectory = My.Application.Info.DirectoryPath + "/Data"
         LodSetDlg.RestoreDirectory = True
         If LodSetDlg.ShowDialog() = DialogResult.OK Then
             ParamLoad(LodSetDlg.FileName)
@@ -179,7 +179,7 @@ Public Class ImgVecSng
         Dim SavSetDlg As New SaveFileDialog
         SavSetDlg.Filter = "ToolPac Vectorize Settings (*.tvs)|*.tvs"
         SavSetDlg.Title = "Designate Settings File"
-        SavSetDlg.InitialDirectory = My.Application.Info.DirectoryPath + "\Data"
+        SavSetDlg.InitialDirectory = My.Application.Info.DirectoryPath + "/Data"
         SavSetDlg.RestoreDirectory = True
         If SavSetDlg.ShowDialog() = DialogResult.OK Then
             ParamSave(SavSetDlg.FileName)

@@ -31,7 +31,7 @@ Public Class InqPstComp
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' The prefix is joined without a separator, so it has to end with one. StyPth is also used
         ' to turn list picks into full paths.
-        StyPth = Bricscad.ApplicationServices.Application.GetSystemVariable("ROAMABLEROOTPREFIX") & "Plotters\Plot Styles"
+        StyPth = Bricscad.ApplicationServices.Application.GetSystemVariable("ROAMABLEROOTPREFIX") & "Plotters/Plot Styles"
         ' Both lists are sorted, so the ctb/stb load order does not affect what is shown.
         Dim PriArr As String() = Directory.GetFiles(StyPth, "*.ctb", SearchOption.TopDirectoryOnly)
         For Each CtbFil As String In PriArr
@@ -66,7 +66,7 @@ Public Class InqPstComp
     End Sub
     Private Sub PriLst_SelectedIndexChanged(sender As Object, e As EventArgs) Handles PriLst.SelectedIndexChanged
         If PriLst.SelectedIndex > -1 Then
-            PriFil = StyPth & "\" & PriLst.Text
+            PriFil = StyPth & "/" & PriLst.Text
         End If
     End Sub
     Private Sub ProcessGrid()
@@ -311,7 +311,7 @@ Public Class InqPstComp
     End Sub
     Private Sub SecLst_SelectedIndexChanged(sender As Object, e As EventArgs) Handles SecLst.SelectedIndexChanged
         If SecLst.SelectedIndex > -1 Then
-            SecFil = StyPth & "\" & SecLst.Text
+            SecFil = StyPth & "/" & SecLst.Text
         End If
     End Sub
     Private Sub ShoHlp_Click(sender As Object, e As EventArgs) Handles ShoHlp.Click

@@ -53,7 +53,7 @@ Public Class InqPstList
 
         If FndLst.SelectedIndex > -1 Then
             ' The list holds bare file names, so the folder is prefixed here.
-            StyFil = StyPth & "\" & FndLst.Text
+            StyFil = StyPth & "/" & FndLst.Text
             ProcessGrid()
         End If
 
@@ -71,7 +71,7 @@ Public Class InqPstList
         Dim FilArr() As String
         ' The system variable value is joined without a separator, so it must end with one.
         ' Directory.GetFiles throws if the folder does not exist.
-        StyPth = Bricscad.ApplicationServices.Application.GetSystemVariable("ROAMABLEROOTPREFIX") & "Plotters\Plot Styles"
+        StyPth = Bricscad.ApplicationServices.Application.GetSystemVariable("ROAMABLEROOTPREFIX") & "Plotters/Plot Styles"
         FilArr = Directory.GetFiles(StyPth, "*.ctb", SearchOption.TopDirectoryOnly)
         For Each FilNam As String In FilArr
             FndLst.Items.Add(Path.GetFileName(FilNam))

@@ -142,7 +142,7 @@ Public Class LayLibrarian
         With Dlg
             .Filter = "ToolPac Layer Libraries (*.lld)|*.lld"
             .Title = "Select Layer Library"
-            .InitialDirectory = My.Application.Info.DirectoryPath & "\Data"
+            .InitialDirectory = My.Application.Info.DirectoryPath & "/Data"
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 LoadLibrary(.FileName)
                 ' The grid is shown unfiltered before the group list is rebuilt from the loaded
@@ -160,7 +160,7 @@ Public Class LayLibrarian
         With Dlg
             .Filter = "ToolPac Layer Libraries (*.lld)|*.lld"
             .Title = "Save Layer Library"
-            .InitialDirectory = My.Application.Info.DirectoryPath & "\Data"
+            .InitialDirectory = My.Application.Info.DirectoryPath & "/Data"
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 Me.Cursor = Cursors.WaitCursor
                 SupGenSystem.DoEvents()

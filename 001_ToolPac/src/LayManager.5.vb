@@ -63,7 +63,7 @@ Partial Public Class LayManager
             Laytb = TrnAct.GetObject(KvpLay.Key, OpenMode.ForRead)
             ' The file name is the layer name, e.g. layer Walls becomes Walls.dwg in the chosen
             ' folder.
-            Pthfn = PthInf.SelectedPath & "\" & Laytb.Name & ".dwg"
+            Pthfn = PthInf.SelectedPath & "/" & Laytb.Name & ".dwg"
             ' This builds a new default drawing that is not attached to any document.
             Using Datx As New Database(True, False)
                 With Datx

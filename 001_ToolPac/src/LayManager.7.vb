@@ -375,7 +375,7 @@ Final:
                 For Each Nod As TreeNode In StaTop.Nodes
                     Dim FilNam As String = Nod.Text
                     ' Each state goes to its own file, "<folder>\<state name>.las".
-                    Dim FilStr As String = FilPat & "\" & FilNam & ".las"
+                    Dim FilStr As String = FilPat & "/" & FilNam & ".las"
                     StaMgr.ExportLayerState(FilNam, FilStr)
                 Next Nod
             End If

@@ -41,7 +41,7 @@ Partial Public Class PdfManager
         LstPag = TabCon.SelectedTab.Text
         Process.Enabled = False
         IsInit = False
-        If File.Exists(My.Application.Info.DirectoryPath & "\" & "tesseract.exe") Then
+        If File.Exists(My.Application.Info.DirectoryPath & "/" & "tesseract.exe") Then
             WebLod.Enabled = False
         Else
             ImgOcr.Enabled = False
@@ -276,7 +276,7 @@ Partial Public Class PdfManager
                 Dim selNod As TreeNode = PdfTre.SelectedNode
                 Dim filNam As String = selNod.Name
                 Dim filPth As String = selNod.Tag
-                Dim pdfFil As String = filPth & "\" & filNam & ".pdf"
+                Dim pdfFil As String = filPth & "/" & filNam & ".pdf"
                 For Each pagNod As TreeNode In selNod.Nodes
                     If pagNod.ImageKey = "PagAdd" Then
                         pagNod.ImageKey = "PagCog"
@@ -345,7 +345,7 @@ Partial Public Class PdfManager
             Dim tagNod As TreeNode = pagNod.Parent
             Dim filNam As String = tagNod.Name
             Dim filPth As String = tagNod.Tag
-            Dim pdfFil As String = filPth & "\" & filNam & ".pdf"
+            Dim pdfFil As String = filPth & "/" & filNam & ".pdf"
             If pdfFil <> LstFil Then
                 VueDoc.Load(pdfFil)
                 LstFil = pdfFil

@@ -284,7 +284,7 @@ Partial Public Class PdfManager
 
         PdfNam = PdfNod.Name
         FilNam = PdfNod.Tag
-        FilPth = FilNam & "\" & PdfNam & ".pdf"
+        FilPth = FilNam & "/" & PdfNam & ".pdf"
 
         PdfTre.SuspendLayout()
         Using PdfDoc As New PDFDocument(FilPth)
@@ -394,7 +394,7 @@ Partial Public Class PdfManager
                     If PdfNod.Nodes.Count > 0 Then
                         PdfNam = PdfNod.Name
                         PdfPth = PdfNod.Tag
-                        FilNam = PdfPth & "\" & PdfNam & ".pdf"
+                        FilNam = PdfPth & "/" & PdfNam & ".pdf"
                         NewFil = PDFFile.PDFFile.FromFile(FilNam)
                         For Each PagNod As TreeNode In PdfNod.Nodes
                             If PagNod.ImageKey = "PagAdd" Then
@@ -511,7 +511,7 @@ Partial Public Class PdfManager
         FilIdx = 0
         PdfNam = PdfNod.Name
         FilNam = PdfNod.Tag
-        FilPth = FilNam & "\" & PdfNam & ".pdf"
+        FilPth = FilNam & "/" & PdfNam & ".pdf"
         For Each PagNod As TreeNode In PdfNod.Nodes
             ' Only page nodes marked PagAdd are handled. Each shows PagCog while it is worked on
             ' and ends as PagStd, which also clears its mark, so a second run skips it.
@@ -525,7 +525,7 @@ Partial Public Class PdfManager
                     GenDrawObjs.DbDrawObjects(Dbf, "Model", Vcts, "DSMW_XDATA")
                     ' Each page goes to its own drawing beside the source, named with the
                     ' one-based page number: index 0 of "Plan" gives "Plan (001).dwg".
-                    FilDwg = FilNam & "\" & PdfNam & " (" & Format(PagNod.Index + 1, "000") & ").dwg"
+                    FilDwg = FilNam & "/" & PdfNam & " (" & Format(PagNod.Index + 1, "000") & ").dwg"
                     ' Zooming to extents before saving makes the drawing open showing everything
                     ' drawn.
                     GenDrawObjs.DbZoomExtents(Dbf)
@@ -559,7 +559,7 @@ Partial Public Class PdfManager
         FilIdx = 0
         PdfNam = PdfNod.Name
         FilNam = PdfNod.Tag
-        FilPth = FilNam & "\" & PdfNam & ".pdf"
+        FilPth = FilNam & "/" & PdfNam & ".pdf"
         PdfFil = O2S.Components.PDFRender4NET.PDFFile.Open(FilPth)
         PdfFil.SerialNumber = My.Resources.PdfNetSer
         For Each PagNod As TreeNode In PdfNod.Nodes
@@ -568,7 +568,7 @@ Partial Public Class PdfManager
                 DoEvents()
                 ' ImgFmt serves both as the lowercase file extension and as the key passed to
                 ' FormatByExt.
-                FilImg = FilNam & "\" & PdfNam & " (" & Format(PagNod.Index + 1, "000") & ")." & ImgFmt.ToLower
+                FilImg = FilNam & "/" & PdfNam & " (" & Format(PagNod.Index + 1, "000") & ")." & ImgFmt.ToLower
                 ImgBmp = PdfFil.GetPageImage(PagNod.Index, ImgRes)
                 ImgBmp.Save(FilImg, FormatByExt(ImgFmt))
                 PagNod.ImageKey = "PagStd"
@@ -607,7 +607,7 @@ Partial Public Class PdfManager
                     Dim PagImg As PDFFile.PDFImportedPage = PdfDoc.Pages.Item(PagNod.Index)
                     Dim ImgBmps() As System.Drawing.Bitmap = PagImg.ExtractImages
                     For Each ImgBmp As System.Drawing.Bitmap In ImgBmps
-                        ImgNam = FilNam & "\" & PdfNam
+                        ImgNam = FilNam & "/" & PdfNam
                         ' Slashes are stripped from the image's tag because it becomes part of the
                         ' file name, where a slash would act as a folder separator.
                         ImgNam = ImgNam & (" (" & Format(PagNod.Index + 1, "000") & "-" & ImgBmp.Tag.Replace("/", "") & ")")
@@ -643,7 +643,7 @@ Partial Public Class PdfManager
         FilIdx = 0
         PdfNam = PdfNod.Name
         FilNam = PdfNod.Tag
-        FilPth = FilNam & "\" & PdfNam & ".pdf"
+        FilPth = FilNam & "/" & PdfNam & ".pdf"
         ' FileShare.ReadWrite lets the source be opened while another program holds it open for
         ' writing.
         Using FilStr As New FileStream(FilPth, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
@@ -655,7 +655,7 @@ Partial Public Class PdfManager
                     Using PdfSgl As New PDFDocument
                         PdfSgl.SerialNumber = My.Resources.PdfNetSer
                         PdfSgl.Pages.Add(RdrFil.ExtractPage(PagNod.Index))
-                        FilPdf = FilNam & "\" & PdfNam & " (" & Format(PagNod.Index + 1, "000") & ").pdf"
+                        FilPdf = FilNam & "/" & PdfNam & " (" & Format(PagNod.Index + 1, "000") & ").pdf"
                         PdfSgl.Save(FilPdf)
                     End Using
                     PagNod.ImageKey = "PagStd"

@@ -36,7 +36,7 @@ Partial Public Class PdfManager
         AllCnt = 0
         FilNam = PdfNod.Name
         FolPat = PdfNod.Tag
-        PdfFil = FolPat & "\" & FilNam & ".pdf"
+        PdfFil = FolPat & "/" & FilNam & ".pdf"
         Using doc As PDFDocument = New PDFDocument
             doc.Load(PdfFil)
             For Each PagNod As TreeNode In PdfNod.Nodes
@@ -50,7 +50,7 @@ Partial Public Class PdfManager
                     Dim textRunCollection As PDFTextRunCollection = pdfPage.ExtractTextRuns
                     If textRunCollection.Count > 0 Then
                         Dim TxtFil As String
-                        TxtFil = FolPat & "\" & FilNam & " (" & Format(PagNod.Index + 1, "000") & ").txt"
+                        TxtFil = FolPat & "/" & FilNam & " (" & Format(PagNod.Index + 1, "000") & ").txt"
                         Using sw As New StreamWriter(TxtFil)
                             For Each textrun As PDFTextRun In textRunCollection
                                 ' Runs that are blank after trimming are dropped; each kept run
@@ -141,7 +141,7 @@ Partial Public Class PdfManager
         For Each FilNod As TreeNode In TopNod.Nodes
             FilNam = FilNod.Name
             FolPat = FilNod.Tag
-            PdfFil = FolPat & "\" & FilNam & ".pdf"
+            PdfFil = FolPat & "/" & FilNam & ".pdf"
             Using doc As PDFDocument = New PDFDocument
                 doc.Load(PdfFil)
                 For Each PagNod As TreeNode In FilNod.Nodes

@@ -344,7 +344,7 @@ Partial Public Module PdfReader
                     ' Only images with more than TotPix pixels are imported; smaller ones are
                     ' dropped silently.
                     If pdfObImg.Image.Height * pdfObImg.Image.Width > CurSpc.TotPix Then
-                        Dim ImgNam As String = FilDir & "\" & FilNam
+                        Dim ImgNam As String = FilDir & "/" & FilNam
                         ' The file name carries the page and image tag. For example, page 3 with
                         ' tag /Im1 gives "<name> (003-Im1).<ext>". Commas anywhere in the path
                         ' become dashes.
@@ -1101,7 +1101,7 @@ Partial Public Module PdfReader
                             .StartInfo.CreateNoWindow = True
                             .StartInfo.Arguments = SupExtStrings.InQuotes(DsImg.ImgFil, """") & " " &
                                                     SupExtStrings.InQuotes(SvgFil, """")
-                            .StartInfo.WorkingDirectory = My.Application.Info.DirectoryPath & "\"
+                            .StartInfo.WorkingDirectory = My.Application.Info.DirectoryPath & "/"
                             ' path of the vectorize*.exe files
                             .StartInfo.FileName = "imagvect.exe"
                             .Start()       'start the process

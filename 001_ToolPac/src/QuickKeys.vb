@@ -52,7 +52,7 @@ Public Class QuickKeys
         Dim Dsc As String
         Dim Mld As String
         Dim cnt As Integer
-        Dim DefFil As String = My.Application.Info.DirectoryPath & "\quikrun.lsp"
+        Dim DefFil As String = My.Application.Info.DirectoryPath & "/quikrun.lsp"
 
         ' File number 1 is shared by every method here, so each FileOpen(1) must be closed before
         ' the next one.
@@ -129,7 +129,7 @@ Public Class QuickKeys
         ' out by Accept.
         PrcGrd.AllowUserToAddRows = False
         PrcGrd.AllowUserToDeleteRows = False
-        Dim SrcFolder As String = My.Application.Info.DirectoryPath & "\"
+        Dim SrcFolder As String = My.Application.Info.DirectoryPath & "/"
 
         ' The user file takes precedence over the source file.
         If System.IO.File.Exists(SrcFolder & "quikusr.dat") Then
@@ -251,7 +251,7 @@ Public Class QuickKeys
         Dim fileDlg As New OpenFileDialog
         fileDlg.Filter = "QuickKeys Import File (*.qk?)|*.qk?"
         fileDlg.Title = "Select File to Import"
-        fileDlg.InitialDirectory = My.Application.Info.DirectoryPath & "\Data"
+        fileDlg.InitialDirectory = My.Application.Info.DirectoryPath & "/Data"
 
         Dim DatStr As String
         Dim impFil As String

@@ -224,17 +224,17 @@ Public Class SupCtlDirTree
 
                 ' For example, "D:\Work\Cad" builds "D:\", then "D:\Work", then "D:\Work\Cad",
                 ' matching the FullName keys of the nodes.
-                CurFolApr = TarFol.Split({"\"c})
+                CurFolApr = TarFol.Split(IO.Path.DirectorySeparatorChar)
 
 
                 For CurIdx As Integer = 0 To CurFolApr.Length - 1
 
                     If CurIdx = 0 Then
-                        CurPth &= CurFolApr(CurIdx) & "\"
+                        CurPth &= CurFolApr(CurIdx) & IO.Path.DirectorySeparatorChar
                     ElseIf CurIdx = 1 Then
                         CurPth &= CurFolApr(CurIdx)
                     Else
-                        CurPth &= "\" & CurFolApr(CurIdx)
+                        CurPth &= IO.Path.DirectorySeparatorChar & CurFolApr(CurIdx)
                     End If
 
                     SubNodLst = FolTre.Nodes.Find(CurPth, True)

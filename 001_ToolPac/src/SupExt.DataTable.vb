@@ -337,8 +337,8 @@ Public Module SupExtDataTable
             'Unpack the zip folder in the temp folder
             GenCompression.DecompressZip(FilNam, TmpFol)
 
-            XsdPth = TmpFol & "\datafile.xsd"
-            DatPth = TmpFol & "\datafile.xml"
+            XsdPth = TmpFol & "/datafile.xsd"
+            DatPth = TmpFol & "/datafile.xml"
 
             ' Returns False unless both schema and data are present.
             If File.Exists(XsdPth) Then
@@ -757,8 +757,8 @@ Public Module SupExtDataTable
         ' A folder per call, named by DateTimeKey, keeps the fixed inner file names apart.
         Directory.CreateDirectory(TmpFol)
         'Files to contain the schema and table
-        XsdPth = TmpFol & "\datafile.xsd"
-        DatPth = TmpFol & "\datafile.xml"
+        XsdPth = TmpFol & "/datafile.xsd"
+        DatPth = TmpFol & "/datafile.xml"
         'Write the data
         DatTbl.WriteXmlSchema(XsdPth)
         ' LoadData needs the schema as well as the data to restore the column types.

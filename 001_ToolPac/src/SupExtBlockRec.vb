@@ -1288,7 +1288,7 @@ Public Module SupExtBlockRec
         Using TR1 As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction
             Dim BlkTbl As BlockTable = SupExtDatabase.ActDbs().BlockTableId.GetObject(OpenMode.ForRead, False)
             If BlkTbl.Has(BlkNam) = False Then
-                LoadBlock = SupExtDatabase.BlockLoad(SupExtDatabase.ActDbs, DefFol & "\" & BlkNam & ".dwg", BlkNam)
+                LoadBlock = SupExtDatabase.BlockLoad(SupExtDatabase.ActDbs, DefFol & "/" & BlkNam & ".dwg", BlkNam)
                 TR1.Commit()
             Else
                 LoadBlock = True

@@ -1079,7 +1079,7 @@ Public Module SupExtEditor
         Else
             Dim SupPth As String = SupportPath(ActEdt)                            'Get the current support folders
             Dim DwgPth As String = Application.GetSystemVariable("DWGPREFIX")    'Get the folder of the current drawing
-            If DwgPth.EndsWith("\") Then DwgPth = DwgPth.Substring(0, DwgPth.Length - 1)
+            If DwgPth.EndsWith(IO.Path.DirectorySeparatorChar) Then DwgPth = DwgPth.Substring(0, DwgPth.Length - 1)
             ' The drawing's own folder is searched last here. FindInPath and FindFilesInPath
             ' search it first.
             SupPth &= ";" & DwgPth                                                'Add the folder of the drawing to the search
@@ -1105,14 +1105,14 @@ Public Module SupExtEditor
         Dim SupLst As New List(Of String)
         If IncDwg Then
             Dim DwgPth As String = DwgPath(ActEdt)                                  'Get the folder of the current drawing
-            If DwgPth.EndsWith("\") Then DwgPth = DwgPth.Substring(0, DwgPth.Length - 1)
+            If DwgPth.EndsWith(IO.Path.DirectorySeparatorChar) Then DwgPth = DwgPth.Substring(0, DwgPth.Length - 1)
             SupLst.Add(DwgPth)                                                      'Always add the active drawing path to searcrh list
         End If
         SupLst.AddRange(SupportPaths(ActEdt).ToArray)
         '
         For Each PthVal As String In SupLst
             If Directory.Exists(PthVal) Then
-                Dim FndStr As String = PthVal & "\" & FndFil
+                Dim FndStr As String = PthVal & "/" & FndFil
                 If File.Exists(FndStr) Then
                     RetVal = FndStr
                     Exit For
@@ -1129,7 +1129,7 @@ Public Module SupExtEditor
         Dim SupLst As New List(Of String)
         If IncDwg Then
             Dim DwgPth As String = DwgPath(ActEdt)                                  'Get the folder of the current drawing
-            If DwgPth.EndsWith("\") Then DwgPth = DwgPth.Substring(0, DwgPth.Length - 1)
+            If DwgPth.EndsWith(IO.Path.DirectorySeparatorChar) Then DwgPth = DwgPth.Substring(0, DwgPth.Length - 1)
             SupLst.Add(DwgPth)                                                      'Always add the active drawing path to searcrh list
         End If
         SupLst.AddRange(SupportPaths(ActEdt).ToArray)
@@ -1393,14 +1393,14 @@ Public Module SupExtEditor
         Dim RetVal As String = ""
         ' HlpFil is a base name. The folder and ".chm" are added here.
         If HlpFil.IsValid Then
-            RetVal = My.Application.Info.DirectoryPath & "\" & HlpFil & ".chm"
+            RetVal = My.Application.Info.DirectoryPath & "/" & HlpFil & ".chm"
         ElseIf Not My.Application.Info.DirectoryPath.Contains(".bundle") Then
-            RetVal = My.Application.Info.DirectoryPath & "\ToolPac.chm"
+            RetVal = My.Application.Info.DirectoryPath & "/ToolPac.chm"
         Else
             ' Inside a .bundle, "\Windows" is removed and Help is used. Example:
             ' "...\ToolPac.bundle\Contents\Windows" becomes
             ' "...\ToolPac.bundle\Contents\Help\ToolPac.chm".
-            RetVal = My.Application.Info.DirectoryPath.Replace("\Windows", "") & "\Help\ToolPac.chm"
+            RetVal = My.Application.Info.DirectoryPath.Replace(IO.Path.DirectorySeparatorChar & "Windows", "") & "/Help/ToolPac.chm"
         End If
         Return RetVal
     End Function

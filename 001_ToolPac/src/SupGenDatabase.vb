@@ -188,7 +188,7 @@ Public Module SupGenDatabase
 				.StartInfo.RedirectStandardOutput = True
 				.StartInfo.CreateNoWindow = True
 				.StartInfo.Arguments = "/GetDataTable " & InQuotes(FilNam, """") & " " & InQuotes(TblNam, """") & " " & InQuotes(tmpXsd, """") & " " & InQuotes(tmpXml, """")
-				.StartInfo.FileName = My.Application.Info.DirectoryPath & "\dsdbsjet.exe"
+				.StartInfo.FileName = My.Application.Info.DirectoryPath & "/dsdbsjet.exe"
 				.Start()
 				.WaitForExit()
 			End With
@@ -214,7 +214,7 @@ Public Module SupGenDatabase
 			.StartInfo.RedirectStandardOutput = True
 			.StartInfo.CreateNoWindow = True
 			.StartInfo.Arguments = "/GetFields " & InQuotes(FilNam, """") & " " & InQuotes(TblNam, """")
-			.StartInfo.FileName = My.Application.Info.DirectoryPath & "\dsdbsjet.exe"
+			.StartInfo.FileName = My.Application.Info.DirectoryPath & "/dsdbsjet.exe"
 			.Start()
 			.WaitForExit()
 		End With
@@ -237,7 +237,7 @@ Public Module SupGenDatabase
 			.StartInfo.RedirectStandardOutput = True
 			.StartInfo.CreateNoWindow = True
 			.StartInfo.Arguments = "/GetTables " & InQuotes(FilNam, """")
-			.StartInfo.FileName = My.Application.Info.DirectoryPath & "\dsdbsjet.exe"
+			.StartInfo.FileName = My.Application.Info.DirectoryPath & "/dsdbsjet.exe"
 			.Start()
 			.WaitForExit()
 		End With
@@ -317,7 +317,7 @@ Public Module SupGenDatabase
 				.StartInfo.CreateNoWindow = True
 				.StartInfo.Arguments = "/PutDataTable " & InQuotes(tmpXsd, """") & " " & InQuotes(tmpXml, """") & " " & InQuotes(FilNam, """") & " " & InQuotes(TblNam, """")
 				.StartInfo.WorkingDirectory = My.Application.Info.DirectoryPath
-				.StartInfo.FileName = My.Application.Info.DirectoryPath & "\dsdbsjet.exe"
+				.StartInfo.FileName = My.Application.Info.DirectoryPath & "/dsdbsjet.exe"
 				.Start()
 				.WaitForExit()
 			End With
@@ -349,7 +349,7 @@ Public Module SupGenDatabase
 				.StartInfo.RedirectStandardOutput = True
 				.StartInfo.CreateNoWindow = True
 				.StartInfo.Arguments = "/GetAllData " & InQuotes(FilNam, """") & " " & InQuotes(TblNam, """") & " " & InQuotes(tmpDat, """")
-				.StartInfo.FileName = My.Application.Info.DirectoryPath & "\dsdbsjet.exe"
+				.StartInfo.FileName = My.Application.Info.DirectoryPath & "/dsdbsjet.exe"
 				.Start()
 				.WaitForExit()
 			End With

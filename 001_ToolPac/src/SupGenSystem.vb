@@ -100,7 +100,7 @@ Public Module SupGenSystem
             If PriUri.Scheme.Equals(SecUri.Scheme) Then
                 Dim RelUri = PriUri.MakeRelativeUri(SecUri)
                 ' Unescaping turns %20 and similar back into the actual characters.
-                Rtn = System.Uri.UnescapeDataString(RelUri.ToString()).Replace("/", "\")
+                Rtn = System.Uri.UnescapeDataString(RelUri.ToString()).Replace("/", IO.Path.DirectorySeparatorChar)
             End If
         End If
         Return Rtn
@@ -112,7 +112,7 @@ Public Module SupGenSystem
     Public Function GetRelativeRev(ByVal BasNam As String, ByVal RelNam As String) As String
         Dim Rtn As String = ""
         Dim BasPth As String = System.IO.Path.GetDirectoryName(BasNam)
-        BasPth = BasPth & IIf(BasPth.EndsWith("\"), "", "\")
+        BasPth = BasPth & IIf(BasPth.EndsWith(IO.Path.DirectorySeparatorChar), "", "/")
         Try
             Rtn = System.IO.Path.GetFullPath(BasPth & RelNam)
         Catch ex As Exception
@@ -121,15 +121,15 @@ Public Module SupGenSystem
         Return Rtn
     End Function
     ''' <summary>
-    ''' A leading "." is always relative. Without a colon, only UNC names (\\) are treated as
-    ''' absolute.
+    ''' A leading "." is always relative. Without a colon, only UNC names (\\) and rooted names (/)
+    ''' are treated as absolute.
     ''' </summary>
     Public Function IsRelativeName(ByVal ChkNam As String) As Boolean
         Dim Ret As Boolean = False
         If ChkNam.StartsWith(".") Then
             Ret = True
         ElseIf ChkNam.Contains(":") = False Then
-            If ChkNam.StartsWith("\\") = False Then
+            If ChkNam.StartsWith("\\") = False AndAlso ChkNam.StartsWith("/") = False Then
                 Ret = True
             End If
         ElseIf System.IO.Path.GetDirectoryName(ChkNam) = "" Then

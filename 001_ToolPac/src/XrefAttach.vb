@@ -19,7 +19,7 @@ Public Class XrefAttach
             ProgressInit(ActEdt, "Processing: ", PrcGrd.RowCount)
             For AI = 0 To PrcGrd.RowCount - 1
                 ' The path is folder (column 1) plus file (column 0).
-                Dim SorDwg As String = PrcGrd.Item(CInt(1), AI).Value & "\" & PrcGrd.Item(CInt(0), AI).Value
+                Dim SorDwg As String = PrcGrd.Item(CInt(1), AI).Value & "/" & PrcGrd.Item(CInt(0), AI).Value
                 Try
                     ' The drawing is read without a document and without a default drawing. It
                     ' stays off-screen and is never opened in the editor.
@@ -145,7 +145,7 @@ Public Class XrefAttach
                                 Next AttIdx
                             End Using
                             Trans.Commit()
-                            Dim SorBak = System.IO.Path.GetDirectoryName(SorDwg) & "\" & System.IO.Path.GetFileNameWithoutExtension(SorDwg) & ".bak"
+                            Dim SorBak = System.IO.Path.GetDirectoryName(SorDwg) & "/" & System.IO.Path.GetFileNameWithoutExtension(SorDwg) & ".bak"
                             ' File.Copy without overwrite throws if the .bak exists, and
                             ' File.Delete does nothing when the file is missing. Each run
                             ' therefore replaces the backup with the drawing as it was on disk
@@ -155,7 +155,7 @@ Public Class XrefAttach
                             ' Keeps the drawing's existing preview image instead of regenerating
                             ' it.
                             SorDtb.RetainOriginalThumbnailBitmap = True
-                            Dim SorTmp As String = System.IO.Path.GetDirectoryName(SorDwg) & "\" & System.IO.Path.GetFileNameWithoutExtension(SorDwg) & ".tmp"
+                            Dim SorTmp As String = System.IO.Path.GetDirectoryName(SorDwg) & "/" & System.IO.Path.GetFileNameWithoutExtension(SorDwg) & ".tmp"
                             ' The save goes to a .tmp file first. The original drawing is replaced
                             ' only after a complete save, and a failed save leaves it untouched
                             ' beside its backup.

@@ -85,14 +85,14 @@ Public Module XrefCmdUtils
                     If ModFlg Then
                         MyTrx.Commit()
                         'CONSIDER BACKUP
-                        BakFil = Path.GetDirectoryName(DweName) & "\" & Path.GetFileNameWithoutExtension(DweName) & ".bak"
+                        BakFil = Path.GetDirectoryName(DweName) & "/" & Path.GetFileNameWithoutExtension(DweName) & ".bak"
                         ' File.Copy will not overwrite, so any earlier .bak is deleted first. The
                         ' copy is taken from the file on disk before the new save.
                         Call File.Delete(BakFil)
                         Call File.Copy(DweName, BakFil)
                         'SAVE AND REPLACE
                         MyDbs.RetainOriginalThumbnailBitmap = True
-                        TmpFil = Path.GetDirectoryName(DweName) & "\" & Path.GetFileNameWithoutExtension(DweName) & ".tmp"
+                        TmpFil = Path.GetDirectoryName(DweName) & "/" & Path.GetFileNameWithoutExtension(DweName) & ".tmp"
                         ' The drawing is saved to a .tmp file beside it. The original is deleted
                         ' only after SaveAs returns, so a failed save leaves the drawing in place.
                         MyDbs.SaveAs(TmpFil, DwgVersion.Newest)

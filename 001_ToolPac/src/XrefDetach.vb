@@ -40,7 +40,7 @@ Public Class XrefDetach
                 '-------------------------------------------------------------------
 
                 ProFlg = False
-				CurFil = (PrcGrd(1, PrcRow).Value & "\") & PrcGrd(0, PrcRow).Value
+				CurFil = (PrcGrd(1, PrcRow).Value & "/") & PrcGrd(0, PrcRow).Value
                 Try
 
                     ' An empty database with no default contents and no document attached, so
@@ -74,7 +74,7 @@ Public Class XrefDetach
                                                 End If
 
                                                 For DetRow = 0 To (DetGrd.RowCount - 1)
-                                                    BlkNam = (DetGrd(1, DetRow).Value & "\") & DetGrd(0, DetRow).Value
+                                                    BlkNam = (DetGrd(1, DetRow).Value & IO.Path.DirectorySeparatorChar) & DetGrd(0, DetRow).Value
                                                     ' The comparison ignores case. Two spellings of the
                                                     ' same path that differ only in case count as a
                                                     ' match.
@@ -138,14 +138,14 @@ Public Class XrefDetach
                                 Trans.Commit()
 
                                 ' Save As, copy tmp to Original, Keep #
-                                BakNam = Path.GetDirectoryName(CurFil) + "\" + Path.GetFileNameWithoutExtension(CurFil) + ".bak"
+                                BakNam = Path.GetDirectoryName(CurFil) + "/" + Path.GetFileNameWithoutExtension(CurFil) + ".bak"
                                 ' Any earlier .bak is replaced. File.Delete does not throw when
                                 ' the file is absent.
                                 File.Delete(BakNam)
                                 File.Copy(CurFil, BakNam)
 
                                 WrkDbs.RetainOriginalThumbnailBitmap = True
-                                NewNam = Path.GetDirectoryName(CurFil) + "\" + Path.GetFileNameWithoutExtension(CurFil) + ".tmp"
+                                NewNam = Path.GetDirectoryName(CurFil) + "/" + Path.GetFileNameWithoutExtension(CurFil) + ".tmp"
                                 ' The drawing is saved to .tmp first and the original is deleted
                                 ' only afterwards. If SaveAs fails, the original and its .bak stay
                                 ' as they were.

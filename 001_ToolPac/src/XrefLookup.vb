@@ -129,7 +129,7 @@ Public Class XrefLookup
                                             ' Column 1 holds the folder and column 0 the file
                                             ' name. For example "C:\Dwgs" and "A.dwg" give
                                             ' "C:\Dwgs\A.dwg", with LupFnm "A".
-                                            Dim SrcLup As String = FndGrd(1, Ndx).Value & "\" & FndGrd(0, Ndx).Value
+                                            Dim SrcLup As String = FndGrd(1, Ndx).Value & IO.Path.DirectorySeparatorChar & FndGrd(0, Ndx).Value
                                             Dim LupFnm As String = IO.Path.GetFileNameWithoutExtension(SrcLup)
                                             Dim TgtPth As String = Dwg.PathName
                                             'Attempt a rev substitution if needed

@@ -747,16 +747,16 @@ Partial Public Class ObjGroupDia
             If My.Application.Info.DirectoryPath.Contains(".bundle") Then
                 Dim Pth As String = _
                     My.Application.Info.DirectoryPath
-                ' Keeps the path up to and including the last backslash. For example,
+                ' Keeps the path up to and including the last separator. For example,
                 ' "...\Name.bundle\Contents" becomes "...\Name.bundle\", and the help file is
                 ' looked for in its Help folder.
                 Dim Bak As String = Pth.Substring(0, _
-                    InStrRev(Pth, "\"))
+                    InStrRev(Pth, IO.Path.DirectorySeparatorChar))
                 Dim pdf As String = _
-                    Bak & "Help\" & fnm & ".htm"
+                    Bak & "Help/" & fnm & ".htm"
                 Process.Start(pdf)
             Else
-                Process.Start(My.Application.Info.DirectoryPath & "\" & fnm & ".htm")
+                Process.Start(My.Application.Info.DirectoryPath & "/" & fnm & ".htm")
             End If
         Else
             SupExtEditor.ShowHelp(SupExtEditor.ActEdt, ObjKey)

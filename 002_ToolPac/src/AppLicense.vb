@@ -6,7 +6,7 @@ Public Module AppLicense
   Private SysChk As Boolean = False
   Private ChkRes As Boolean = False
   Private SysVal As Integer = 0
-  Private LicFil As String = My.Application.Info.DirectoryPath & "\" & My.Application.Info.ProductName.ToLower & ".lic"
+  Private LicFil As String = My.Application.Info.DirectoryPath & "/" & My.Application.Info.ProductName.ToLower & ".lic"
   Public Function SysLicSetCode(ByVal PrcCod As String) As Boolean
     Dim RetVal As Boolean = False
 #If Not ZcadPrj Then
