@@ -147,6 +147,7 @@ Public Class ObjectTests3
     Public Sub GenQuiKeyWritesTheAliasFileAndLoadsIt()
         Dim folder = Path.GetDirectoryName(GetType(QuickKeys).Assembly.Location)
         Dim names = {"quiksrc.dat", "quikusr.dat", "quikrun.lsp"}.Select(Function(n) Path.Combine(folder, n)).ToArray()
+        Dim shipped = File.ReadAllLines(names(0))
         File.WriteAllLines(names(0), {"2", "ZZ", "ObjDelDup", "duplicates", "QQ", "foo 1", "lisp"})
         Try
             Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"})
@@ -165,6 +166,7 @@ Public Class ObjectTests3
             For Each n In names
                 File.Delete(n)
             Next
+            File.WriteAllLines(names(0), shipped)
         End Try
     End Sub
 
