@@ -6,7 +6,6 @@ cd "$(dirname "$0")/.."
 dotnet build ToolPac.sln -v q -nologo 2>&1 | grep -E "error|Warn|Elapsed" | sort -u
 [ "${PIPESTATUS[0]}" -eq 0 ] || { echo "build failed"; echo "0 passed, 1 failed"; exit 1; }
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 2>/dev/null | head -1)
-export MONO_IOMAP=all
 xvfb-run -a mono "$runner/xunit.console.exe" tests/bin/Debug/ToolPac.Tests.dll -noshadow -xml tests/bin/results.xml "$@"
 rc=$?
 python3 - <<'PY'
