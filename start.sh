@@ -6,4 +6,4 @@ export MONO_BROWSER_ENGINE=webkit  # Mono's WebBrowser takes the engine stand-in
 mkdir -p "$HOME/Desktop"
 # The plug-in's folder goes on PATH: commands start the helper programs beside ToolPac.dll by name (imagvect.exe).
 # A window manager (jwm) runs in the Xvfb session beside the host: dialogs get title bars and are activated.
-PATH="$here/001_ToolPac/src/bin/Debug:$PATH" MONO_IOMAP=all exec xvfb-run -a bash -c 'jwm >/dev/null 2>&1 & exec "$@"' jwm mono "$here/stubs/BricsCAD/bin/Debug/BricsCAD.exe" "$here/001_ToolPac/src/bin/Debug/ToolPac.dll" "$@"
+PATH="$here/001_ToolPac/src/bin/Debug:$PATH" exec xvfb-run -a bash -c 'jwm >/dev/null 2>&1 & exec "$@"' jwm mono "$here/stubs/BricsCAD/bin/Debug/BricsCAD.exe" "$here/001_ToolPac/src/bin/Debug/ToolPac.dll" "$@"
