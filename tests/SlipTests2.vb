@@ -9,9 +9,19 @@ Imports ToolPac
 ''' calls it behind the licence gate.
 Public Class SlipTests2
 
-    ''' What the mouse does to a control: raises its mouse event (name "MouseDown", "CellDoubleClick"...) with those arguments.
-    Private Shared Sub Mouse(target As Control, name As String, args As EventArgs)
-        target.GetType().GetMethod("On" & name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(target, {args})
+    ''' Presses and releases of the left button at p (c's client coordinates) as the display hands them on: the pointer moves
+    ''' there, and each press's window messages go to the topmost visible control at that point. A press is &H201, or &H203
+    ''' for the second press of a double-click.
+    Private Shared Sub Press(c As Control, p As Point, ParamArray downs As Integer())
+        Cursor.Position = c.PointToScreen(p)
+        For Each downMsg In downs
+            Dim target = If(c.Controls.Cast(Of Control)().FirstOrDefault(Function(k) k.Visible AndAlso k.Bounds.Contains(p)), c)
+            Dim q = target.PointToClient(Cursor.Position)
+            For Each msg In {downMsg, &H202}
+                Dim m = Message.Create(target.Handle, msg, New IntPtr(If(msg = &H202, 0, 1)), New IntPtr(q.Y << 16 Or q.X))
+                target.WindowTarget.OnMessage(m)
+            Next
+        Next
     End Sub
 
     ''' Answers the dialogs that job opens while the form f stays open; closes any other window.
@@ -36,7 +46,7 @@ Public Class SlipTests2
                 Assert.Equal("24bit", Ctl(Of ToolStripStatusLabel)(f, "StaBpp").Text)
                 Ctl(Of ToolStripButton)(f, "ModPnt").PerformClick()
                 Dim pic = Ctl(Of PictureBox)(f, "PicBox")
-                Mouse(pic, "MouseDown", New MouseEventArgs(MouseButtons.Left, 1, 2, 3, 0))
+                Press(pic, New Point(2, 3), &H201)
                 Assert.Equal(Color.Black.ToArgb(), DirectCast(pic.Image, Bitmap).GetPixel(2, 3).ToArgb())
                 f.Close()
             End Using
@@ -87,14 +97,16 @@ Public Class SlipTests2
             Dim plan = Path.Combine(s.Folder, "plan.dwg")
             Assert.Equal(plan, Cad.Application.DocumentManager.MdiActiveDocument.Name)
             Cad.Application.DocumentManager.MdiActiveDocument.CloseAndDiscard()
-            Using pal As New Bricscad.Windows.PaletteSet("DwgHisDia", Guid.NewGuid()), his As New DwgHistory()
+            Using pal As New Bricscad.Windows.PaletteSet("DwgHisDia", Guid.NewGuid()) With {.Size = New Size(320, 600)}, his As New DwgHistory()
                 pal.Add("DwgHistory", his)
                 pal.Visible = True
                 Cad.Application.DocumentManager.Open(plan, False).CloseAndDiscard()
                 Dim grid = Ctl(Of DataGridView)(his, "PrcGrd")
                 Dim row = grid.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells("File").Value) = "plan.dwg" AndAlso CStr(r.Cells("Path").Value) = s.Folder)
                 grid.CurrentCell = row.Cells("File")
-                DialogAnswers.RunAnswering(Sub() Mouse(grid, "CellDoubleClick", New DataGridViewCellEventArgs(row.Cells("File").ColumnIndex, row.Index)),
+                Dim at = grid.GetCellDisplayRectangle(grid.CurrentCell.ColumnIndex, row.Index, False).Location + New Size(5, 5)
+                ' A double-click on the selected row: its first press must leave the cell to the grid (no editing box over it).
+                DialogAnswers.RunAnswering(Sub() Press(grid, at, &H201, &H203),
                                            Sub(w) If w IsNot his.FindForm() Then seen.Add(w.Text) : w.Close())
                 pal.Close()
             End Using

@@ -111,6 +111,7 @@ Partial Class DwgHistory
         Me.PrcGrd.Location = New System.Drawing.Point(3, 100)
         Me.PrcGrd.MultiSelect = False
         Me.PrcGrd.Name = "PrcGrd"
+        Me.PrcGrd.ReadOnly = True
         Me.PrcGrd.RowHeadersVisible = False
         Me.PrcGrd.RowTemplate.Height = 20
         Me.PrcGrd.Size = New System.Drawing.Size(204, 331)
