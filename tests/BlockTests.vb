@@ -21,23 +21,6 @@ Public Class BlockTests
         "DBText|61||Layer=0|TextString=far away|Position=50,50,0|Height=1",
         "Line|62||Layer=0|StartPoint=0,5,0|EndPoint=10,5,0"}
 
-    Private Shared Function Obj(Of T As DBObject)(db As Database, handle As Long) As T
-        Using tr = db.TransactionManager.StartTransaction()
-            Return DirectCast(tr.GetObject(db.GetObjectId(False, New Handle(handle), 0), OpenMode.ForRead, True), T)
-        End Using
-    End Function
-
-    Private Shared Function ModelSpace(db As Database) As List(Of Entity)
-        Dim ents As New List(Of Entity)
-        Using tr = db.TransactionManager.StartTransaction()
-            Dim ms = DirectCast(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForRead), BlockTableRecord)
-            For Each id As ObjectId In ms
-                ents.Add(DirectCast(tr.GetObject(id, OpenMode.ForRead), Entity))
-            Next
-        End Using
-        Return ents
-    End Function
-
     ''' Runs a command while a timer answers the pick list (GenSelectCls) with the given items and OK.
     Private Shared Sub RunPicking(command As Action, ParamArray items As String())
         Using t As New Timer() With {.Interval = 200}

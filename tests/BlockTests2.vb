@@ -27,21 +27,8 @@ Public Class BlockTests2
         "BlockReference|56||Layer=0|BlockTableRecord=42|Position=20,5,0|ScaleX=1|ScaleY=1|ScaleZ=1",
         "Line|62||Layer=0|StartPoint=0,5,0|EndPoint=10,5,0"}
 
-    Private Shared Function Obj(Of T As DBObject)(db As Database, handle As Long) As T
-        Using tr = db.TransactionManager.StartTransaction()
-            Return DirectCast(tr.GetObject(db.GetObjectId(False, New Handle(handle), 0), OpenMode.ForRead, True), T)
-        End Using
-    End Function
-
     Private Shared Function Id(db As Database, handle As Long) As ObjectId
         Return db.GetObjectId(False, New Handle(handle), 0)
-    End Function
-
-    Private Shared Function ModelSpace(db As Database) As List(Of Entity)
-        Using tr = db.TransactionManager.StartTransaction()
-            Dim ms = DirectCast(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForRead), BlockTableRecord)
-            Return ms.Cast(Of ObjectId)().Select(Function(i) DirectCast(tr.GetObject(i, OpenMode.ForRead), Entity)).ToList()
-        End Using
     End Function
 
     Private Shared Function Block(db As Database, name As String) As List(Of Entity)

@@ -253,7 +253,7 @@ Public Class DwgTests
                 Find(Of Windows.Forms.TextBox)(f, "PrpTxt").Text = "[Title]-[Revision]"
                 Find(Of Windows.Forms.TextBox)(f, "FolNam").Text = target
                 Find(Of Windows.Forms.DataGridView)(f, "PrcLst").Rows.Add(job, "", "", "")
-                ' The report then opens in the system browser; a machine without one refuses that last step only.
+                ' The report then goes to the desktop's opener (xdg-open); a machine without one refuses that last step only.
                 Dim ex = Xunit.Record.Exception(Sub() Find(Of Windows.Forms.Button)(f, "Accept").PerformClick())
                 Assert.True(ex Is Nothing OrElse TypeOf ex Is ComponentModel.Win32Exception, ex?.ToString())
             End Using

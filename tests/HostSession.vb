@@ -142,3 +142,19 @@ Public Module DialogAnswers
         Next
     End Function
 End Module
+
+''' Objects of a test's drawing: one by its handle, and the entities of model space.
+Public Module DrawingObjects
+    Public Function Obj(Of T As DBObject)(db As Database, handle As Long) As T
+        Using tr = db.TransactionManager.StartTransaction()
+            Return DirectCast(tr.GetObject(db.GetObjectId(False, New Handle(handle), 0), OpenMode.ForRead, True), T)
+        End Using
+    End Function
+
+    Public Function ModelSpace(db As Database) As List(Of Entity)
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim ms = DirectCast(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForRead), BlockTableRecord)
+            Return ms.Cast(Of ObjectId)().Select(Function(i) DirectCast(tr.GetObject(i, OpenMode.ForRead), Entity)).ToList()
+        End Using
+    End Function
+End Module

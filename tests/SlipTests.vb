@@ -7,20 +7,6 @@ Imports ToolPac
 ''' licence gate, on the input that showed the fault.
 Public Class SlipTests
 
-    Private Shared Function Obj(Of T As DBObject)(db As Database, handle As Long) As T
-        Using tr = db.TransactionManager.StartTransaction()
-            Return DirectCast(tr.GetObject(db.GetObjectId(False, New Handle(handle), 0), OpenMode.ForRead, True), T)
-        End Using
-    End Function
-
-    ''' The entities of model space that are not erased.
-    Private Shared Function ModelSpace(db As Database) As List(Of Entity)
-        Using tr = db.TransactionManager.StartTransaction()
-            Dim ms = DirectCast(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForRead), BlockTableRecord)
-            Return ms.Cast(Of ObjectId)().Select(Function(i) DirectCast(tr.GetObject(i, OpenMode.ForRead), Entity)).ToList()
-        End Using
-    End Function
-
     ''' A body of a Friend module, called by name as AppCommands calls it.
     Private Shared Sub Run(moduleName As String, method As String)
         GetType(AppCommands).Assembly.GetType("ToolPac." & moduleName).GetMethod(method).Invoke(Nothing, Nothing)
