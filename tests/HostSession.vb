@@ -84,6 +84,8 @@ Public Module DialogAnswers
                                    For Each f In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
                                        If f.Handle = Bricscad.ApplicationServices.Application.MainWindow.Handle Then Continue For
                                        If DialogFormType.IsInstanceOfType(f) Then
+                                           ' A dialog that was answered and is still closing takes no further answer.
+                                           If f.DialogResult <> DialogResult.None Then Continue For
                                            Dim dialog = DialogFormType.GetField("owner", Hidden).GetValue(f)
                                            Dim answer = If(nextAnswer < answers.Length, answers(nextAnswer), Nothing)
                                            nextAnswer += 1

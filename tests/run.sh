@@ -7,6 +7,7 @@ dotnet build ToolPac.sln -v q -nologo 2>&1 | grep -E "error|Warn|Elapsed" | sort
 [ "${PIPESTATUS[0]}" -eq 0 ] || { echo "build failed"; echo "0 passed, 1 failed"; exit 1; }
 runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 2>/dev/null | head -1)
 export MONO_BROWSER_ENGINE=webkit  # the engine stand-in in tests/bin/Debug (stubs/MonoWebKit)
+mkdir -p "$HOME/Desktop"  # Mono's file dialogs fall back to the user's Desktop folder, as a desktop session has it
 export BROWSER=true  # a report handed to the desktop's opener (xdg-open) starts no browser during the tests
 xvfb-run -a bash -c 'jwm >/dev/null 2>&1 & exec "$@"' jwm mono "$runner/xunit.console.exe" tests/bin/Debug/ToolPac.Tests.dll -noshadow -xml tests/bin/results.xml "$@" </dev/null
 rc=$?
