@@ -9,7 +9,7 @@ Imports ToolPac
 Public Class HostRuntimeTests
 
     ''' DO2's body, run transparently from a prompt as the host runs the command.
-    <Teigha.Runtime.CommandMethod("B_DO2")>
+    <Teigha.Runtime.CommandMethod("DO2Body")>
     Public Shared Sub BehindTheGateDO2()
         InqCmdUtils.PntStaOffset()
     End Sub
@@ -79,10 +79,10 @@ Public Class HostRuntimeTests
         End Using
     End Sub
 
-    ' DO2, typed as 'B_DO2 while a point is asked
+    ' DO2, typed as 'DO2Body while a point is asked
     <Fact>
     Public Sub ATransparentCommandAnswersThePromptInProgress()
-        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0"}, "'B_DO2", "20", "4", "2")
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0"}, "'DO2Body", "20", "4", "2")
             HostProgram.LoadPlugin(GetType(HostRuntimeTests).Assembly.Location)
             Dim r = s.Document.Editor.GetPoint(New PromptPointOptions(vbLf & "Specify point: "))
             Assert.Equal(PromptStatus.OK, r.Status)
