@@ -7,11 +7,6 @@ Imports ToolPac
 ''' and the mesh converter's binary STL, run behind the licence gate as AppCommands calls them.
 Public Class GeometryTests
 
-    ''' Runs a command body of a module that the plug-in keeps Friend.
-    Private Shared Sub Run(moduleName As String, method As String)
-        GetType(AppCommands).Assembly.GetType("ToolPac." & moduleName).GetMethod(method).Invoke(Nothing, Nothing)
-    End Sub
-
     ''' The polylines of model space that are not erased, other than those of the given handles.
     Private Shared Function Outlines(s As HostSession, ParamArray skip As Long()) As List(Of Polyline)
         Using tr = s.Database.TransactionManager.StartTransaction()

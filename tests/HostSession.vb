@@ -145,8 +145,13 @@ Public Module DialogAnswers
     End Function
 End Module
 
-''' Objects of a test's drawing: one by its handle, and the entities of model space.
+''' A command body run as AppCommands runs it, and the objects of a test's drawing: one by its handle, and the entities of model space.
 Public Module DrawingObjects
+    ''' Runs a command body of a module that the plug-in keeps Friend, as AppCommands calls it.
+    Public Sub Run(moduleName As String, method As String)
+        GetType(ToolPac.AppCommands).Assembly.GetType("ToolPac." & moduleName).GetMethod(method).Invoke(Nothing, Nothing)
+    End Sub
+
     Public Function Obj(Of T As DBObject)(db As Database, handle As Long) As T
         Using tr = db.TransactionManager.StartTransaction()
             Return DirectCast(tr.GetObject(db.GetObjectId(False, New Handle(handle), 0), OpenMode.ForRead, True), T)

@@ -6,11 +6,6 @@ Imports ToolPac
 ''' Layer, layout, polyline and mesh commands whose dialogs, palettes and files the other test classes leave out.
 Public Class LayerSurfaceTests
 
-    ''' Runs a command body of a module that the plug-in keeps Friend.
-    Private Shared Sub Run(moduleName As String, method As String)
-        GetType(AppCommands).Assembly.GetType("ToolPac." & moduleName).GetMethod(method).Invoke(Nothing, Nothing)
-    End Sub
-
     ''' A dialog's control (its designer fields are Friend).
 
     ''' Answers a pick list (GenSelectCls) with the given item and OK.

@@ -39,11 +39,6 @@ Public Class PolySurfaceTests
         Return l
     End Function
 
-    ''' Runs a command body of a module that the plug-in keeps Friend.
-    Private Shared Sub Run(moduleName As String, method As String)
-        GetType(AppCommands).Assembly.GetType("ToolPac." & moduleName).GetMethod(method).Invoke(Nothing, Nothing)
-    End Sub
-
     <Fact>
     Public Sub PlnClsChkClosesPolylinesEndingOnTheirStart()
         Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10;0,0.001|Bulges=0;0;0;0"}, "60", "0.01")

@@ -7,11 +7,6 @@ Imports ToolPac
 ''' licence gate, on the input that showed the fault.
 Public Class SlipTests
 
-    ''' A body of a Friend module, called by name as AppCommands calls it.
-    Private Shared Sub Run(moduleName As String, method As String)
-        GetType(AppCommands).Assembly.GetType("ToolPac." & moduleName).GetMethod(method).Invoke(Nothing, Nothing)
-    End Sub
-
     Private Shared Sub Click(f As Form, name As String)
         Ctl(Of Button)(f, name).PerformClick()
     End Sub
