@@ -163,7 +163,13 @@ Public Class CtlDataReport
 
     Private Sub TbrBro_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TbrBro.Click
         ' Opens the file from the last Generate with the default handler for .htm files.
-        Process.Start(HtmFil)
+        ' Mono 6.8 finds the desktop's opener (xdg-open) for a document but never starts it, so on Unix
+        ' what Mono can't start goes to xdg-open by name.
+        Try
+            Process.Start(HtmFil)
+        Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+            Process.Start("xdg-open", """" & HtmFil & """")
+        End Try
     End Sub
 
     Private Sub TbrCpy_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TbrCpy.Click

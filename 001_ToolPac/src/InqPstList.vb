@@ -60,7 +60,12 @@ Public Class InqPstList
     End Sub
 
     Private Sub FolOpn_Click(sender As Object, e As EventArgs) Handles FolOpn.Click
-        Process.Start("explorer.exe", StyPth)
+        ' explorer.exe is a Windows program: on Unix the folder goes to the desktop's opener, xdg-open.
+        Try
+            Process.Start("explorer.exe", StyPth)
+        Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+            Process.Start("xdg-open", """" & StyPth & """")
+        End Try
     End Sub
 
     Private Sub MainForm_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown

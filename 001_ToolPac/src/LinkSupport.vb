@@ -325,7 +325,13 @@ Public Module LinkSupport
                     End If
                     If IsSourceFormat(FilNam) Then
                         ' Opens the file with the program Windows associates with its extension.
-                        System.Diagnostics.Process.Start(FilNam)
+                        ' Mono 6.8 finds the desktop's opener (xdg-open) for a document but never starts it,
+                        ' so on Unix what Mono can't start goes to xdg-open by name.
+                        Try
+                            System.Diagnostics.Process.Start(FilNam)
+                        Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+                            System.Diagnostics.Process.Start("xdg-open", """" & FilNam & """")
+                        End Try
                     Else
                         EchoString(ActEdt, "DS> Linked Source Is Not A Supported File Type !!!", True)
                     End If

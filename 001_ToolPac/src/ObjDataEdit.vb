@@ -468,7 +468,14 @@ Public Class ObjDataEdit
 
     'Settings
     Private Sub SndEml_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SndEml.Click
-        Process.Start("mailto:support@vendor.example?subject=ToolPac%20Data%20Connection%20Fields%20Needed")
+        Dim MaiLnk As String = "mailto:support@vendor.example?subject=ToolPac%20Data%20Connection%20Fields%20Needed"
+        ' Mono 6.8 finds the desktop's opener (xdg-open) for a link but never starts it, so on Unix what Mono
+        ' can't start goes to xdg-open by name.
+        Try
+            Process.Start(MaiLnk)
+        Catch ex As System.ComponentModel.Win32Exception When Environment.OSVersion.Platform = PlatformID.Unix
+            Process.Start("xdg-open", """" & MaiLnk & """")
+        End Try
     End Sub
 
     'Subs
