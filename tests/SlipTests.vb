@@ -193,11 +193,19 @@ Public Class SlipTests
     Public Sub ImpGraFilInsertsTheBlockMadeFromAnSvgFile()
         Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"}, "100,50")
             Dim svg = Path.Combine(s.Folder, "plan.svg")
-            File.WriteAllText(svg, "<svg xmlns=""http://www.w3.org/2000/svg""><circle cx=""50"" cy=""50"" r=""5"" /></svg>")
+            File.WriteAllText(svg, "<svg xmlns=""http://www.w3.org/2000/svg""><circle cx=""50"" cy=""50"" r=""5"" />" &
+                              "<rect x=""2"" y=""3"" width=""4"" height=""5"" stroke=""red"" /><polygon points=""1,1 5,1 5,4"" stroke=""blue"" />" &
+                              "<polyline points=""0,2 3,5 7,2"" stroke=""#00FF00"" /></svg>")
             RunAnswering(Sub() Run("ImpCmdUtils", "VectorBlock"), svg)
             Dim ref = ModelSpace(s.Database).OfType(Of BlockReference)().Single()
             Assert.Equal("plan", ref.Name)
             Assert.Equal(New Point3d(100, 50, 0), ref.Position)
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim shapes = DirectCast(tr.GetObject(ref.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+                    Select(Function(o) tr.GetObject(o, OpenMode.ForRead)).OfType(Of Polyline)().
+                    Select(Function(p) $"{p.Color} {p.Closed} " & String.Join(" ", Enumerable.Range(0, p.NumberOfVertices).Select(Function(i) p.GetPoint2dAt(i))))
+                Assert.Equal({"255,0,0 True (2,-3) (6,-3) (6,-8) (2,-8)", "0,0,255 True (1,-1) (5,-1) (5,-4)", "0,255,0 False (0,-2) (3,-5) (7,-2)"}, shapes)
+            End Using
         End Using
     End Sub
 

@@ -1892,11 +1892,13 @@ Module ImpCmdUtils
                         'Polyline
                     ElseIf FenNod.ToUpper.StartsWith("POLY") Then
 
+                        Dim DsPly As New DsPolylineX
+
+                        DsPly.Closed = FenNod.ToUpper.StartsWith("POLYGON")
+
                         ' Skips "polygon " or "polyline". Both are 8 characters, and Trim removes
                         ' the space left after "polyline".
                         FenNod = FenNod.Substring(8).Trim
-
-                        Dim DsPly As New DsPolylineX
 
                         Dim NodLst() As String = SvgParse(FenNod)
 
@@ -1943,11 +1945,7 @@ Module ImpCmdUtils
 
                         Next
 
-                        If FenNod.ToUpper.StartsWith("POLYGON") Then
-
-                            DsPly.Closed = True
-
-                        End If
+                        PolyAddX(ActDbs, Tr, BlkSpc, DsPly)
 
 #End Region
 
@@ -1996,7 +1994,7 @@ Module ImpCmdUtils
 
                                     Case "Y"
 
-                                        RecPtX.X = CDbl(ItxLst(1))
+                                        RecPtX.Y = CDbl(ItxLst(1))
 
                                     Case "WIDTH"
 
@@ -2032,6 +2030,8 @@ Module ImpCmdUtils
                         DsPly.VtxPts(3).Y = 0 - RecPtX.Y - RecHgt
 
                         DsPly.Closed = True
+
+                        PolyAddX(ActDbs, Tr, BlkSpc, DsPly)
 
 #End Region
 
