@@ -59,21 +59,20 @@ Public Class VectorizeTests
     End Sub
 
     <Fact>
-    Public Sub ImgVecMulWritesADrawingOfEachImagesDarkRuns()
+    Public Sub ImgVecMulWritesADrawingOfEachImagesDarkRunsWithTheDefaultStyle()
         Using s As New HostSession({}), f As New ImgVecMul()
-            Dim file = Picture(Path.Combine(s.Folder, "bar.png"))
-            Dim tvs = Path.Combine(s.Folder, "style.tvs")
-            IO.File.WriteAllLines(tvs, {"Vectorize", "1.0", "1", "1.0", "False", "False", "1", "False", "1", "False", "0", "1"})
+            Dim files = {Picture(Path.Combine(s.Folder, "one.png")), Picture(Path.Combine(s.Folder, "two.png"))}
             f.Show()
-            DialogAnswers.RunAnswering(Sub() Ctl(f, "PrcAdd").PerformClick(), file)
-            DialogAnswers.RunAnswering(Sub() Ctl(f, "TvsSel").PerformClick(), tvs)
-            WithTracerOnPath(Sub() Ctl(f, "Accept").PerformClick())
-            Using db As New Database(False, True)
-                db.ReadDwgFile(Path.Combine(s.Folder, "bar.dwg"), FileShare.Read, False, "")
-                Using tr = db.TransactionManager.StartTransaction()
-                    Assert.Equal({"2,3;8,3", "2,2;8,2"}, Plines(tr, DirectCast(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForRead), BlockTableRecord)))
+            DialogAnswers.RunAnswering(Sub() Ctl(f, "PrcAdd").PerformClick(), String.Join("|", files))
+            DialogAnswers.RunAnswering(Sub() WithTracerOnPath(Sub() Ctl(f, "Accept").PerformClick()), Sub(w) If w IsNot f Then w.Close())
+            For Each file In files
+                Using db As New Database(False, True)
+                    db.ReadDwgFile(Path.ChangeExtension(file, "dwg"), FileShare.Read, False, "")
+                    Using tr = db.TransactionManager.StartTransaction()
+                        Assert.Equal({"2,3;8,3", "2,2;8,2"}, Plines(tr, DirectCast(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForRead), BlockTableRecord)))
+                    End Using
                 End Using
-            End Using
+            Next
         End Using
     End Sub
 
