@@ -195,16 +195,21 @@ Public Class SlipTests
             Dim svg = Path.Combine(s.Folder, "plan.svg")
             File.WriteAllText(svg, "<svg xmlns=""http://www.w3.org/2000/svg""><circle cx=""50"" cy=""50"" r=""5"" />" &
                               "<rect x=""2"" y=""3"" width=""4"" height=""5"" stroke=""red"" /><polygon points=""1,1 5,1 5,4"" stroke=""blue"" />" &
-                              "<polyline points=""0,2 3,5 7,2"" stroke=""#00FF00"" /></svg>")
+                              "<polyline points=""0,2 3,5 7,2"" stroke=""#00FF00"" /><path stroke=""red"" d=""M1,1 L2,2 M3,3 L4,4"" />" &
+                              "<path fill=""blue"" d=""M5,5 L6,5 L6,6 Z"" /><text x=""1"" y=""2"" font-size=""10"">Hi</text></svg>")
             RunAnswering(Sub() Run("ImpCmdUtils", "VectorBlock"), svg)
             Dim ref = ModelSpace(s.Database).OfType(Of BlockReference)().Single()
             Assert.Equal("plan", ref.Name)
             Assert.Equal(New Point3d(100, 50, 0), ref.Position)
             Using tr = s.Database.TransactionManager.StartTransaction()
                 Dim shapes = DirectCast(tr.GetObject(ref.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
-                    Select(Function(o) tr.GetObject(o, OpenMode.ForRead)).OfType(Of Polyline)().
-                    Select(Function(p) $"{p.Color} {p.Closed} " & String.Join(" ", Enumerable.Range(0, p.NumberOfVertices).Select(Function(i) p.GetPoint2dAt(i))))
-                Assert.Equal({"255,0,0 True (2,-3) (6,-3) (6,-8) (2,-8)", "0,0,255 True (1,-1) (5,-1) (5,-4)", "0,255,0 False (0,-2) (3,-5) (7,-2)"}, shapes)
+                    Select(Function(o) tr.GetObject(o, OpenMode.ForRead)).ToList()
+                Assert.Equal({"255,0,0 True (2,-3) (6,-3) (6,-8) (2,-8)", "0,0,255 True (1,-1) (5,-1) (5,-4)", "0,255,0 False (0,-2) (3,-5) (7,-2)",
+                              "255,0,0 False (1,-1) (2,-2)", "255,0,0 False (3,-3) (4,-4)", "BYLAYER True (5,-5) (6,-5) (6,-6)"},
+                             shapes.OfType(Of Polyline)().Select(Function(p) $"{p.Color} {p.Closed} " & String.Join(" ", Enumerable.Range(0, p.NumberOfVertices).Select(Function(i) p.GetPoint2dAt(i)))))
+                Dim text = shapes.OfType(Of MText)().Single()
+                Assert.Equal("\fArial;Hi", text.Contents)
+                Assert.Equal(New Point3d(1, -2, 0), text.Location)
             End Using
         End Using
     End Sub

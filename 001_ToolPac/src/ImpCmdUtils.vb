@@ -1716,6 +1716,8 @@ Module ImpCmdUtils
 
                                                     DsPlm.Width = SvgPct
 
+                                                    PolyAddX(ActDbs, Tr, BlkSpc, DsPlm)
+
                                                     PntLst.Clear()
 
                                                 End If
@@ -1861,6 +1863,8 @@ Module ImpCmdUtils
                                 HchGnd.HpName = "SOLID"
                                 HchGnd.HpScale = 1
 
+                                DbDrawObjects(ActDbs, Tr, BlkSpc, New List(Of Object)({HchGnd}))
+
                             Else
 
                                 Dim DsPly As New DsPolylineX
@@ -1876,6 +1880,8 @@ Module ImpCmdUtils
                                 DsPly.Linetype = "Continuous"
 
                                 DsPly.Width = SvgPct
+
+                                PolyAddX(ActDbs, Tr, BlkSpc, DsPly)
 
                             End If
 
@@ -2128,6 +2134,8 @@ Module ImpCmdUtils
                         DsMtx.Prefix = "\f" & DsTxt & ";"
 
                         DsMtx.Height = DsPct * 0.69
+
+                        MtextAddX(ActDbs, Tr, BlkSpc, DsMtx)
 
 #End Region
 
