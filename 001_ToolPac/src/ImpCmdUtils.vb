@@ -1716,6 +1716,8 @@ Module ImpCmdUtils
 
                                                     DsPlm.Width = SvgPct
 
+                                                    PolyAddX(ActDbs, Tr, BlkSpc, DsPlm)
+
                                                     PntLst.Clear()
 
                                                 End If
@@ -1861,6 +1863,8 @@ Module ImpCmdUtils
                                 HchGnd.HpName = "SOLID"
                                 HchGnd.HpScale = 1
 
+                                DbDrawObjects(ActDbs, Tr, BlkSpc, New List(Of Object)({HchGnd}))
+
                             Else
 
                                 Dim DsPly As New DsPolylineX
@@ -1877,6 +1881,8 @@ Module ImpCmdUtils
 
                                 DsPly.Width = SvgPct
 
+                                PolyAddX(ActDbs, Tr, BlkSpc, DsPly)
+
                             End If
 
                         End If
@@ -1892,11 +1898,13 @@ Module ImpCmdUtils
                         'Polyline
                     ElseIf FenNod.ToUpper.StartsWith("POLY") Then
 
+                        Dim DsPly As New DsPolylineX
+
+                        DsPly.Closed = FenNod.ToUpper.StartsWith("POLYGON")
+
                         ' Skips "polygon " or "polyline". Both are 8 characters, and Trim removes
                         ' the space left after "polyline".
                         FenNod = FenNod.Substring(8).Trim
-
-                        Dim DsPly As New DsPolylineX
 
                         Dim NodLst() As String = SvgParse(FenNod)
 
@@ -1943,11 +1951,7 @@ Module ImpCmdUtils
 
                         Next
 
-                        If FenNod.ToUpper.StartsWith("POLYGON") Then
-
-                            DsPly.Closed = True
-
-                        End If
+                        PolyAddX(ActDbs, Tr, BlkSpc, DsPly)
 
 #End Region
 
@@ -1996,7 +2000,7 @@ Module ImpCmdUtils
 
                                     Case "Y"
 
-                                        RecPtX.X = CDbl(ItxLst(1))
+                                        RecPtX.Y = CDbl(ItxLst(1))
 
                                     Case "WIDTH"
 
@@ -2032,6 +2036,8 @@ Module ImpCmdUtils
                         DsPly.VtxPts(3).Y = 0 - RecPtX.Y - RecHgt
 
                         DsPly.Closed = True
+
+                        PolyAddX(ActDbs, Tr, BlkSpc, DsPly)
 
 #End Region
 
@@ -2128,6 +2134,8 @@ Module ImpCmdUtils
                         DsMtx.Prefix = "\f" & DsTxt & ";"
 
                         DsMtx.Height = DsPct * 0.69
+
+                        MtextAddX(ActDbs, Tr, BlkSpc, DsMtx)
 
 #End Region
 
