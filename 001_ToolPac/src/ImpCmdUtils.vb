@@ -1863,8 +1863,6 @@ Module ImpCmdUtils
                                 HchGnd.HpName = "SOLID"
                                 HchGnd.HpScale = 1
 
-                                DbDrawObjects(ActDbs, Tr, BlkSpc, New List(Of Object)({HchGnd}))
-
                             Else
 
                                 Dim DsPly As New DsPolylineX
