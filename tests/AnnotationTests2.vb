@@ -230,7 +230,7 @@ Public Class AnnotationTests2
     <Fact>
     Public Sub DimStyRepTabulatesTheVariablesOfEachStyle()
         Using s As New HostSession({"BlockTableRecord|60|1|Name=_ArchTick",
-                                    "DimStyleTableRecord|61|9|Name=Arch|Dimscale=48|Dimblk=60|Dimclrd=1"})
+                                    "DimStyleTableRecord|61|9|Name=Arch|Dimscale=48|Dimblk=60|Dimclrd=1|Dimtad=1|Dimse1=True"})
             Dim report = Path.GetTempPath() & "tempfile.htm", html = ""
             File.Delete(report)
             DialogAnswers.RunAnswering(Sub() Bricscad.ApplicationServices.Application.ShowModalDialog(New DimReport()),
@@ -246,6 +246,9 @@ Public Class AnnotationTests2
             Assert.Contains("DIMBLK _ArchTick", rows)
             Assert.Contains("DIMCLRD red BYBLOCK", rows)
             Assert.Contains("DIMSCALE 48 1", rows)
+            Assert.Contains("DIMTAD 1 0", rows)
+            Assert.Contains("DIMSE1 True False", rows)
+            Assert.DoesNotContain("########", html)
         End Using
     End Sub
 

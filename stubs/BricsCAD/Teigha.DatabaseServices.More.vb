@@ -312,6 +312,512 @@ Namespace Teigha.DatabaseServices
                 Return m_Dimtfillclr
             End Get
         End Property
+        ' the other dimension variables, with the host's defaults (Dimjogang in radians)
+        Friend m_Dimadec As Integer
+        Friend m_Dimalt As Boolean
+        Friend m_Dimaltd As Integer = 2
+        Friend m_Dimaltf As Double = 25.4
+        Friend m_Dimaltrnd As Double
+        Friend m_Dimalttd As Integer = 2
+        Friend m_Dimalttz As Integer
+        Friend m_Dimaltu As Integer = 2
+        Friend m_Dimaltz As Integer
+        Friend m_Dimapost As String = ""
+        Friend m_Dimarcsym As Integer
+        Friend m_Dimatfit As Integer = 3
+        Friend m_Dimaunit As Integer
+        Friend m_Dimazin As Integer
+        Friend m_Dimcen As Double = 0.09
+        Friend m_Dimdle As Double
+        Friend m_Dimdli As Double = 0.38
+        Friend m_Dimdsep As Char = "."c
+        Friend m_Dimexe As Double = 0.18
+        Friend m_Dimexo As Double = 0.0625
+        Friend m_Dimfrac As Integer
+        Friend m_Dimfxlen As Double = 1.0
+        Friend m_DimfxlenOn As Boolean
+        Friend m_Dimgap As Double = 0.09
+        Friend m_Dimjogang As Double = Math.PI / 4
+        Friend m_Dimjust As Integer
+        Friend m_Dimlfac As Double = 1.0
+        Friend m_Dimlim As Boolean
+        Friend m_Dimlunit As Integer = 2
+        Friend m_Dimlwd As LineWeight = LineWeight.ByBlock
+        Friend m_Dimlwe As LineWeight = LineWeight.ByBlock
+        Friend m_Dimpost As String = ""
+        Friend m_Dimrnd As Double
+        Friend m_Dimsah As Boolean
+        Friend m_Dimsoxd As Boolean
+        Friend m_Dimtdec As Integer = 4
+        Friend m_Dimtfac As Double = 1.0
+        Friend m_Dimtix As Boolean
+        Friend m_Dimtm As Double
+        Friend m_Dimtmove As Integer
+        Friend m_Dimtofl As Boolean
+        Friend m_Dimtol As Boolean
+        Friend m_Dimtolj As Integer = 1
+        Friend m_Dimtp As Double
+        Friend m_Dimtsz As Double
+        Friend m_Dimtvp As Double
+        Friend m_Dimtzin As Integer
+        Friend m_Dimupt As Boolean
+        Friend m_Dimzin As Integer
+        Public Property Dimadec As Integer
+            Get
+                Return m_Dimadec
+            End Get
+            Set(value As Integer)
+                m_Dimadec = value
+            End Set
+        End Property
+        Public Property Dimalt As Boolean
+            Get
+                Return m_Dimalt
+            End Get
+            Set(value As Boolean)
+                m_Dimalt = value
+            End Set
+        End Property
+        Public Property Dimaltd As Integer
+            Get
+                Return m_Dimaltd
+            End Get
+            Set(value As Integer)
+                m_Dimaltd = value
+            End Set
+        End Property
+        Public Property Dimaltf As Double
+            Get
+                Return m_Dimaltf
+            End Get
+            Set(value As Double)
+                m_Dimaltf = value
+            End Set
+        End Property
+        Public Property Dimaltrnd As Double
+            Get
+                Return m_Dimaltrnd
+            End Get
+            Set(value As Double)
+                m_Dimaltrnd = value
+            End Set
+        End Property
+        Public Property Dimalttd As Integer
+            Get
+                Return m_Dimalttd
+            End Get
+            Set(value As Integer)
+                m_Dimalttd = value
+            End Set
+        End Property
+        Public Property Dimalttz As Integer
+            Get
+                Return m_Dimalttz
+            End Get
+            Set(value As Integer)
+                m_Dimalttz = value
+            End Set
+        End Property
+        Public Property Dimaltu As Integer
+            Get
+                Return m_Dimaltu
+            End Get
+            Set(value As Integer)
+                m_Dimaltu = value
+            End Set
+        End Property
+        Public Property Dimaltz As Integer
+            Get
+                Return m_Dimaltz
+            End Get
+            Set(value As Integer)
+                m_Dimaltz = value
+            End Set
+        End Property
+        Public Property Dimapost As String
+            Get
+                Return m_Dimapost
+            End Get
+            Set(value As String)
+                m_Dimapost = value
+            End Set
+        End Property
+        Public Property Dimarcsym As Integer
+            Get
+                Return m_Dimarcsym
+            End Get
+            Set(value As Integer)
+                m_Dimarcsym = value
+            End Set
+        End Property
+        Public Property Dimatfit As Integer
+            Get
+                Return m_Dimatfit
+            End Get
+            Set(value As Integer)
+                m_Dimatfit = value
+            End Set
+        End Property
+        Public Property Dimaunit As Integer
+            Get
+                Return m_Dimaunit
+            End Get
+            Set(value As Integer)
+                m_Dimaunit = value
+            End Set
+        End Property
+        Public Property Dimazin As Integer
+            Get
+                Return m_Dimazin
+            End Get
+            Set(value As Integer)
+                m_Dimazin = value
+            End Set
+        End Property
+        Public Property Dimcen As Double
+            Get
+                Return m_Dimcen
+            End Get
+            Set(value As Double)
+                m_Dimcen = value
+            End Set
+        End Property
+        Public Property Dimdle As Double
+            Get
+                Return m_Dimdle
+            End Get
+            Set(value As Double)
+                m_Dimdle = value
+            End Set
+        End Property
+        Public Property Dimdli As Double
+            Get
+                Return m_Dimdli
+            End Get
+            Set(value As Double)
+                m_Dimdli = value
+            End Set
+        End Property
+        Public Property Dimdsep As Char
+            Get
+                Return m_Dimdsep
+            End Get
+            Set(value As Char)
+                m_Dimdsep = value
+            End Set
+        End Property
+        Public Property Dimexe As Double
+            Get
+                Return m_Dimexe
+            End Get
+            Set(value As Double)
+                m_Dimexe = value
+            End Set
+        End Property
+        Public Property Dimexo As Double
+            Get
+                Return m_Dimexo
+            End Get
+            Set(value As Double)
+                m_Dimexo = value
+            End Set
+        End Property
+        Public Property Dimfrac As Integer
+            Get
+                Return m_Dimfrac
+            End Get
+            Set(value As Integer)
+                m_Dimfrac = value
+            End Set
+        End Property
+        Public Property Dimfxlen As Double
+            Get
+                Return m_Dimfxlen
+            End Get
+            Set(value As Double)
+                m_Dimfxlen = value
+            End Set
+        End Property
+        Public Property DimfxlenOn As Boolean
+            Get
+                Return m_DimfxlenOn
+            End Get
+            Set(value As Boolean)
+                m_DimfxlenOn = value
+            End Set
+        End Property
+        Public Property Dimgap As Double
+            Get
+                Return m_Dimgap
+            End Get
+            Set(value As Double)
+                m_Dimgap = value
+            End Set
+        End Property
+        Public Property Dimjogang As Double
+            Get
+                Return m_Dimjogang
+            End Get
+            Set(value As Double)
+                m_Dimjogang = value
+            End Set
+        End Property
+        Public Property Dimjust As Integer
+            Get
+                Return m_Dimjust
+            End Get
+            Set(value As Integer)
+                m_Dimjust = value
+            End Set
+        End Property
+        Public Property Dimlfac As Double
+            Get
+                Return m_Dimlfac
+            End Get
+            Set(value As Double)
+                m_Dimlfac = value
+            End Set
+        End Property
+        Public Property Dimlim As Boolean
+            Get
+                Return m_Dimlim
+            End Get
+            Set(value As Boolean)
+                m_Dimlim = value
+            End Set
+        End Property
+        Public Property Dimlunit As Integer
+            Get
+                Return m_Dimlunit
+            End Get
+            Set(value As Integer)
+                m_Dimlunit = value
+            End Set
+        End Property
+        Public Property Dimlwd As LineWeight
+            Get
+                Return m_Dimlwd
+            End Get
+            Set(value As LineWeight)
+                m_Dimlwd = value
+            End Set
+        End Property
+        Public Property Dimlwe As LineWeight
+            Get
+                Return m_Dimlwe
+            End Get
+            Set(value As LineWeight)
+                m_Dimlwe = value
+            End Set
+        End Property
+        Public Property Dimpost As String
+            Get
+                Return m_Dimpost
+            End Get
+            Set(value As String)
+                m_Dimpost = value
+            End Set
+        End Property
+        Public Property Dimrnd As Double
+            Get
+                Return m_Dimrnd
+            End Get
+            Set(value As Double)
+                m_Dimrnd = value
+            End Set
+        End Property
+        Public Property Dimsah As Boolean
+            Get
+                Return m_Dimsah
+            End Get
+            Set(value As Boolean)
+                m_Dimsah = value
+            End Set
+        End Property
+        Public Property Dimsd1 As Boolean
+            Get
+                Return m_Dimsd1
+            End Get
+            Set(value As Boolean)
+                m_Dimsd1 = value
+            End Set
+        End Property
+        Public Property Dimsd2 As Boolean
+            Get
+                Return m_Dimsd2
+            End Get
+            Set(value As Boolean)
+                m_Dimsd2 = value
+            End Set
+        End Property
+        Public Property Dimse1 As Boolean
+            Get
+                Return m_Dimse1
+            End Get
+            Set(value As Boolean)
+                m_Dimse1 = value
+            End Set
+        End Property
+        Public Property Dimse2 As Boolean
+            Get
+                Return m_Dimse2
+            End Get
+            Set(value As Boolean)
+                m_Dimse2 = value
+            End Set
+        End Property
+        Public Property Dimsoxd As Boolean
+            Get
+                Return m_Dimsoxd
+            End Get
+            Set(value As Boolean)
+                m_Dimsoxd = value
+            End Set
+        End Property
+        Public Property Dimtad As Integer
+            Get
+                Return m_Dimtad
+            End Get
+            Set(value As Integer)
+                m_Dimtad = value
+            End Set
+        End Property
+        Public Property Dimtdec As Integer
+            Get
+                Return m_Dimtdec
+            End Get
+            Set(value As Integer)
+                m_Dimtdec = value
+            End Set
+        End Property
+        Public Property Dimtfac As Double
+            Get
+                Return m_Dimtfac
+            End Get
+            Set(value As Double)
+                m_Dimtfac = value
+            End Set
+        End Property
+        Public Property Dimtfill As Integer
+            Get
+                Return m_Dimtfill
+            End Get
+            Set(value As Integer)
+                m_Dimtfill = value
+            End Set
+        End Property
+        Public Property Dimtih As Boolean
+            Get
+                Return m_Dimtih
+            End Get
+            Set(value As Boolean)
+                m_Dimtih = value
+            End Set
+        End Property
+        Public Property Dimtix As Boolean
+            Get
+                Return m_Dimtix
+            End Get
+            Set(value As Boolean)
+                m_Dimtix = value
+            End Set
+        End Property
+        Public Property Dimtm As Double
+            Get
+                Return m_Dimtm
+            End Get
+            Set(value As Double)
+                m_Dimtm = value
+            End Set
+        End Property
+        Public Property Dimtmove As Integer
+            Get
+                Return m_Dimtmove
+            End Get
+            Set(value As Integer)
+                m_Dimtmove = value
+            End Set
+        End Property
+        Public Property Dimtofl As Boolean
+            Get
+                Return m_Dimtofl
+            End Get
+            Set(value As Boolean)
+                m_Dimtofl = value
+            End Set
+        End Property
+        Public Property Dimtoh As Boolean
+            Get
+                Return m_Dimtoh
+            End Get
+            Set(value As Boolean)
+                m_Dimtoh = value
+            End Set
+        End Property
+        Public Property Dimtol As Boolean
+            Get
+                Return m_Dimtol
+            End Get
+            Set(value As Boolean)
+                m_Dimtol = value
+            End Set
+        End Property
+        Public Property Dimtolj As Integer
+            Get
+                Return m_Dimtolj
+            End Get
+            Set(value As Integer)
+                m_Dimtolj = value
+            End Set
+        End Property
+        Public Property Dimtp As Double
+            Get
+                Return m_Dimtp
+            End Get
+            Set(value As Double)
+                m_Dimtp = value
+            End Set
+        End Property
+        Public Property Dimtsz As Double
+            Get
+                Return m_Dimtsz
+            End Get
+            Set(value As Double)
+                m_Dimtsz = value
+            End Set
+        End Property
+        Public Property Dimtvp As Double
+            Get
+                Return m_Dimtvp
+            End Get
+            Set(value As Double)
+                m_Dimtvp = value
+            End Set
+        End Property
+        Public Property Dimtzin As Integer
+            Get
+                Return m_Dimtzin
+            End Get
+            Set(value As Integer)
+                m_Dimtzin = value
+            End Set
+        End Property
+        Public Property Dimupt As Boolean
+            Get
+                Return m_Dimupt
+            End Get
+            Set(value As Boolean)
+                m_Dimupt = value
+            End Set
+        End Property
+        Public Property Dimzin As Integer
+            Get
+                Return m_Dimzin
+            End Get
+            Set(value As Integer)
+                m_Dimzin = value
+            End Set
+        End Property
     End Class
 
     ' ---------------------------------------------------------------- groups and draw order
