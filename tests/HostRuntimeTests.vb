@@ -112,14 +112,25 @@ Public Class HostRuntimeTests
 
     ' GenVarEdt (its own dialog, behind the gate)
     <Fact>
-    Public Sub GenVarEdtListsTheVariablesOfTheHostsVersion()
+    Public Sub GenVarEdtChangesAVariableAndPrintsTheWholeList()
         Using s As New HostSession({})
+            Dim report = Path.GetTempPath() & "default.htm", saved = Path.Combine(s.Folder, "saved.dwg")
             Using f As New VariableEdit()
                 f.Show()
-                Dim names = Ctl(Of System.Windows.Forms.ListBox)(f, "VarLst").Items.Cast(Of String)().ToList()
-                Assert.Contains("OSMODE", names)
-                Assert.Contains("LIMMIN", names)
+                Dim list = Ctl(Of System.Windows.Forms.ListBox)(f, "VarLst")
+                list.SelectedItem = "TEXTSIZE"
+                Assert.Equal("0.2", Ctl(Of System.Windows.Forms.TextBox)(f, "VarVal").Text)
+                Ctl(Of System.Windows.Forms.TextBox)(f, "VarVal").Text = "0.35"
+                Ctl(Of System.Windows.Forms.Button)(f, "VarChg").PerformClick()
+                File.Delete(report)
+                Ctl(Of System.Windows.Forms.Button)(f, "VarPrt").PerformClick()
+                ' A row for each listed variable and the heading; one that the stand-in doesn't hold has an empty value.
+                Dim html = File.ReadAllText(report)
+                Assert.Equal(list.Items.Count + 1, Text.RegularExpressions.Regex.Matches(html, "<tr>").Count)
+                Assert.Matches(">ANGBASE</td>\s*<td[^>]*></td>", html)
             End Using
+            s.Database.SaveAs(saved, Teigha.DatabaseServices.DwgVersion.Current)
+            Assert.Contains("|TEXTSIZE=0.35|", File.ReadAllText(saved))
         End Using
     End Sub
 

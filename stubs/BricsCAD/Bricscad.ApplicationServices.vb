@@ -104,7 +104,8 @@ Namespace Bricscad.ApplicationServices
             End Select
             If db IsNot Nothing AndAlso db.Vars.ContainsKey(name) Then Return db.Vars(name)
             If mVars.ContainsKey(name) Then Return mVars(name)
-            Throw New Teigha.Runtime.Exception(Teigha.Runtime.ErrorStatus.InvalidInput, "eInvalidInput: unknown system variable " & name)
+            ' A variable that the stand-in doesn't hold has no value (until it is set).
+            Return Nothing
         End Function
 
         Public Shared Sub SetSystemVariable(name As String, value As Object)
