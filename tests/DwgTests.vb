@@ -692,13 +692,16 @@ Public Class DwgTests
 
     ' DisFltRel
     <Fact>
-    Public Sub RelativePadTypesTheDistanceAtTheChosenAngle()
-        Using s As New HostSession(TwoLines)
+    Public Sub RelativePadAnswersThePointPromptAtTheDistanceAndAngleFromTheLastPoint()
+        Using s As New HostSession(TwoLines, "10,0")
+            s.Document.Editor.GetPoint("First point: ")
             Using f = InPalette(New DisFltRelative())
                 Find(Of Windows.Forms.TextBox)(f, "RelDis").Text = "25"
                 Find(Of Windows.Forms.Button)(f, "BUR").PerformClick()
             End Using
-            Assert.Equal("@25<45", HostInput.ReadLine())
+            Dim p = s.Document.Editor.GetPoint("Next point: ").Value
+            Assert.Equal(10 + 25 * Math.Sqrt(0.5), p.X, 9)
+            Assert.Equal(25 * Math.Sqrt(0.5), p.Y, 9)
         End Using
     End Sub
 

@@ -66,7 +66,7 @@ Namespace Bricscad.EditorInput
                         If options.AllowNone Then Return New PromptPointResult(PromptStatus.None, "", Point3d.Origin)
                     Case Answer.Text
                         Dim p As Point3d
-                        If Answers.TryPoint(text, p) Then
+                        If Answers.TryPoint(text, LastPoint, p) Then
                             LastPoint = p
                             RaisePointMonitor(p)
                             Return New PromptPointResult(PromptStatus.OK, "", p)

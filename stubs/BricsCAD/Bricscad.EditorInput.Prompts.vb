@@ -1,7 +1,7 @@
 ' Stand-in for the host's command-line API (Bricscad.EditorInput): prompt options and results, keywords, selection
 ' sets and filters. Each prompt prints its message and reads its answer from the next line of standard input
-' (HostInput.ReadLine): a point "x,y[,z]", an entity "handle[@x,y]", a selection "h1 h2 ..." or "ALL", a keyword
-' or text as typed; an empty line is Enter, "*CANCEL*" or the end of input is Esc.
+' (HostInput.ReadLine): a point "x,y[,z]" (relative "@dx,dy[,dz]", polar "[@]dist<angle"), an entity "handle[@x,y]",
+' a selection "h1 h2 ..." or "ALL", a keyword or text as typed; an empty line is Enter, "*CANCEL*" or the end of input is Esc.
 Imports System.Globalization
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
@@ -675,6 +675,24 @@ Namespace Bricscad.EditorInput
                 If Not TryNumber(parts(i), v(i)) Then Return False
             Next
             p = New Point3d(v(0), v(1), v(2))
+            Return True
+        End Function
+
+        ''' A point prompt's answer: "x,y[,z]", "@dx,dy[,dz]" from the last point, "dist<angle" from the origin or
+        ''' "@dist<angle" from the last point (angle in degrees, counterclockwise from the X axis).
+        Friend Function TryPoint(text As String, lastPoint As Point3d, ByRef p As Point3d) As Boolean
+            text = text.Trim()
+            Dim from = If(text.StartsWith("@"), lastPoint, Point3d.Origin)
+            If text.StartsWith("@") Then text = text.Substring(1)
+            Dim polar = text.Split("<"c)
+            Dim dist, angle As Double
+            If polar.Length = 2 AndAlso TryNumber(polar(0), dist) AndAlso TryNumber(polar(1), angle) Then
+                angle *= Math.PI / 180
+                p = from + New Vector3d(dist * Math.Cos(angle), dist * Math.Sin(angle), 0)
+                Return True
+            End If
+            If Not TryPoint(text, p) Then Return False
+            p = from + p.GetAsVector()
             Return True
         End Function
 
