@@ -60,8 +60,8 @@ Public Class DialogLayoutTests
         Dim history = Path.Combine(Path.GetDirectoryName(GetType(DwgHistory).Assembly.Location), "Data", "dwghist.xml")
         Dim kept = If(File.Exists(history), File.ReadAllText(history), Nothing)
         File.WriteAllText(history, "<DocumentElement>" & String.Concat(Enumerable.Range(1, 3).Select(Function(i) $"<DwgHistory><File>plan{i}.dwg</File><Path>/tmp</Path><Opened>2024-01-0{i}T10:00:00</Opened><Closed>2024-01-0{i}T11:00:00</Closed><Total>01:00</Total><GUID /></DwgHistory>")) & "</DocumentElement>")
+        Dim seen As New List(Of String)
         Using s As New HostSession({})
-            Dim seen As New List(Of String)
             seen.AddRange(Opened(Sub() GenInputMod.InputWindow("New Name:", "Rename", "")))
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New PolyDirection())))
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New DrawTextOutline())))
@@ -74,8 +74,8 @@ Public Class DialogLayoutTests
                 System.Windows.Forms.Application.DoEvents()
                 seen.AddRange(OutOfReach(palette))
             End Using
-            Assert.True(seen.Count = 0, String.Join(vbLf, seen))
         End Using
         If kept Is Nothing Then File.Delete(history) Else File.WriteAllText(history, kept)
+        Assert.True(seen.Count = 0, String.Join(vbLf, seen))
     End Sub
 End Class
