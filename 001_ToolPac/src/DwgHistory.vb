@@ -67,6 +67,8 @@ Public Class DwgHistory
             End If
         Next
         PrcGrd.ResumeLayout()
+        ' Mono's grid shares out its Fill width again only on a layout (.NET does when a column is hidden or shown).
+        PrcGrd.PerformLayout()
     End Sub
     Private Sub GridColExpand()
         PrcGrd.SuspendLayout()
@@ -74,6 +76,7 @@ Public Class DwgHistory
             PrcGrd.Columns(HisCol.ColumnName).Visible = True
         Next
         PrcGrd.ResumeLayout()
+        PrcGrd.PerformLayout()
     End Sub
     Private Sub MainForm_HandleDestroyed(sender As Object, e As System.EventArgs) Handles Me.HandleDestroyed
         SupExtRegistry.RegPutValue("ToolPac", "DwgHistory", "TbrPre", TbrPre.Checked)
