@@ -119,7 +119,6 @@ Partial Class AttOrder
         '
         'BlkFrm
         '
-        Me.BlkFrm.AutoSize = True
         Me.BlkFrm.Controls.Add(Me.BlkLyo)
         Me.BlkFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.BlkFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -321,8 +320,6 @@ Partial Class AttOrder
         Me.OptFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.OptFrm.AutoSize = True
-        Me.OptFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OptFrm.Controls.Add(Me.OptLyo)
         Me.OptFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.OptFrm.Location = New System.Drawing.Point(3, 312)

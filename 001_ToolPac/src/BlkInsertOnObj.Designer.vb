@@ -123,8 +123,6 @@ Partial Class BlkInsertOnObj
         '
         'ObjFrm
         '
-        Me.ObjFrm.AutoSize = True
-        Me.ObjFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.ObjFrm.Controls.Add(Me.ObjLyo)
         Me.ObjFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ObjFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -196,8 +194,6 @@ Partial Class BlkInsertOnObj
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
-        Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.FlatStyle = System.Windows.Forms.FlatStyle.System

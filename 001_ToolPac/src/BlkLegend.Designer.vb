@@ -76,8 +76,6 @@ Partial Class BlkLegend
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
-        Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -257,8 +255,6 @@ Partial Class BlkLegend
         '
         'FldFrm
         '
-        Me.FldFrm.AutoSize = True
-        Me.FldFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FldFrm.Controls.Add(Me.FldLyo)
         Me.FldFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FldFrm.FlatStyle = System.Windows.Forms.FlatStyle.System

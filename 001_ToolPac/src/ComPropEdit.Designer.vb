@@ -121,8 +121,6 @@ Partial Class ComPropEdit
         '
         'PrpFrm
         '
-        Me.PrpFrm.AutoSize = True
-        Me.PrpFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrpFrm.BackColor = System.Drawing.SystemColors.Control
         Me.PrpFrm.Controls.Add(Me.PrpLyo)
         Me.PrpFrm.Dock = System.Windows.Forms.DockStyle.Fill
@@ -487,8 +485,6 @@ Partial Class ComPropEdit
         '
         'OptFrm
         '
-        Me.OptFrm.AutoSize = True
-        Me.OptFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OptFrm.BackColor = System.Drawing.SystemColors.Control
         Me.OptFrm.Controls.Add(Me.OptLyo)
         Me.OptFrm.Dock = System.Windows.Forms.DockStyle.Fill

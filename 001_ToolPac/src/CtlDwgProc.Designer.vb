@@ -43,7 +43,6 @@ Partial Class CtlDwgProc
         '
         'ProFrm
         '
-        Me.ProFrm.AutoSize = True
         Me.ProFrm.Controls.Add(Me.ProLyo)
         Me.ProFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ProFrm.Location = New System.Drawing.Point(0, 0)

@@ -3220,8 +3220,6 @@ Partial Class DwgProcess
         Me.CmdFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.CmdFrm.AutoSize = True
-        Me.CmdFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.CmdFrm.Controls.Add(Me.CmdLyo)
         Me.CmdFrm.Location = New System.Drawing.Point(3, 3)
         Me.CmdFrm.Name = "CmdFrm"
@@ -3476,7 +3474,6 @@ Partial Class DwgProcess
         '
         'PrcFrm
         '
-        Me.PrcFrm.AutoSize = True
         Me.PrcFrm.Controls.Add(Me.TabCon)
         Me.PrcFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrcFrm.Location = New System.Drawing.Point(3, 177)
@@ -3489,7 +3486,6 @@ Partial Class DwgProcess
         '
         'DwgLst
         '
-        Me.DwgLst.AutoSize = True
         Me.FrmLyo.SetColumnSpan(Me.DwgLst, 2)
         Me.DwgLst.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DwgLst.Location = New System.Drawing.Point(3, 3)

@@ -129,8 +129,6 @@ Partial Class DwgRename
         Me.SrcFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.SrcFrm.AutoSize = True
-        Me.SrcFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.SrcFrm.Controls.Add(Me.SrcLyo)
         Me.SrcFrm.Location = New System.Drawing.Point(3, 203)
         Me.SrcFrm.Name = "SrcFrm"
@@ -261,8 +259,6 @@ Partial Class DwgRename
         Me.TarFrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.TarFrm.AutoSize = True
-        Me.TarFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.TarFrm.Controls.Add(Me.TarLyo)
         Me.TarFrm.Location = New System.Drawing.Point(3, 324)
         Me.TarFrm.Name = "TarFrm"
@@ -345,8 +341,6 @@ Partial Class DwgRename
         Me.DwgLst.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.DwgLst.AutoSize = True
-        Me.DwgLst.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.DwgLst.Location = New System.Drawing.Point(3, 3)
         Me.DwgLst.Name = "DwgLst"
         Me.DwgLst.Size = New System.Drawing.Size(457, 194)
