@@ -458,6 +458,8 @@ Partial Class AttOrder
         '
         'AttOrder
         '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(288, 441)
         Me.Controls.Add(Me.FrmLyo)
         Me.MaximizeBox = False

@@ -3490,7 +3490,7 @@ Partial Class DwgProcess
         Me.DwgLst.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DwgLst.Location = New System.Drawing.Point(3, 3)
         Me.DwgLst.Name = "DwgLst"
-        Me.DwgLst.Size = New System.Drawing.Size(772, 168)
+        Me.DwgLst.Size = New System.Drawing.Size(772, 174)
         Me.DwgLst.TabIndex = 23
         '
         'RedPos
