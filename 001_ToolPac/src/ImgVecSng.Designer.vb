@@ -100,20 +100,20 @@ Partial Class ImgVecSng
         'TopLyo
         '
         Me.TopLyo.ColumnCount = 9
-        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 65.0!))
+        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
-        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 27.0!))
+        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
-        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 41.0!))
+        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
-        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 55.0!))
+        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
-        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 70.0!))
-        Me.TopLyo.Controls.Add(Me.InsVer, 0, 1)
-        Me.TopLyo.Controls.Add(Me.Label7, 0, 1)
-        Me.TopLyo.Controls.Add(Me.InsScl, 0, 1)
-        Me.TopLyo.Controls.Add(Me.Label4, 0, 1)
-        Me.TopLyo.Controls.Add(Me.InsHor, 0, 1)
+        Me.TopLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
+        Me.TopLyo.Controls.Add(Me.InsVer, 3, 1)
+        Me.TopLyo.Controls.Add(Me.Label7, 2, 1)
+        Me.TopLyo.Controls.Add(Me.InsScl, 5, 1)
+        Me.TopLyo.Controls.Add(Me.Label4, 4, 1)
+        Me.TopLyo.Controls.Add(Me.InsHor, 1, 1)
         Me.TopLyo.Controls.Add(Me.Label2, 0, 1)
         Me.TopLyo.Controls.Add(Me.FilTxt, 1, 0)
         Me.TopLyo.Controls.Add(Me.Label1, 0, 0)
@@ -339,7 +339,7 @@ Partial Class ImgVecSng
         'BotLyo
         '
         Me.BotLyo.ColumnCount = 2
-        Me.BotLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 163.0!))
+        Me.BotLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.AutoSize))
         Me.BotLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.BotLyo.Controls.Add(Me.StyLyo, 0, 0)
         Me.BotLyo.Controls.Add(Me.PreGrp, 1, 0)
