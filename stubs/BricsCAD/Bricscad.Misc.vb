@@ -52,9 +52,14 @@ Namespace Bricscad.Windows
 
         Public Overloads Function Add(name As String, control As Control) As Palette
             Dim page As New TabPage(name)
+            mTabs.TabPages.Add(page)
+            ' Docked, a host palette is as tall as the drawing window: this window grows until its page holds the control
+            ' at the size that the control was designed at, and the control is laid out at that size before it loads.
+            Dim room = mTabs.DisplayRectangle.Size
+            ClientSize += New Size(Math.Max(0, control.Width - room.Width), Math.Max(0, control.Height - room.Height))
+            page.Bounds = mTabs.DisplayRectangle
             control.Dock = DockStyle.Fill
             page.Controls.Add(control)
-            mTabs.TabPages.Add(page)
             Return New Palette(name, Me)
         End Function
 
