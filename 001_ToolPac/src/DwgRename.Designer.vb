@@ -330,7 +330,6 @@ Partial Class DwgRename
         'FolNam
         '
         Me.FolNam.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.TarLyo.SetColumnSpan(Me.FolNam, 2)
         Me.FolNam.Location = New System.Drawing.Point(23, 49)
         Me.FolNam.Name = "FolNam"
         Me.FolNam.Size = New System.Drawing.Size(398, 20)
@@ -348,6 +347,8 @@ Partial Class DwgRename
         '
         'DwgRename
         '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(463, 457)
         Me.Controls.Add(Me.FrmLyo)
         Me.MaximizeBox = False
