@@ -54,7 +54,9 @@ Namespace Bricscad.Windows
             Dim page As New TabPage(name)
             mTabs.TabPages.Add(page)
             ' Docked, a host palette is as tall as the drawing window: this window grows until its page holds the control
-            ' at the size that the control was designed at, and the control is laid out at that size before it loads.
+            ' at the size that the control was designed at, and the control is laid out at that size before it loads. Mono's
+            ' tab control leaves its row of tabs out of its display rectangle until it has a window: it gets one first.
+            If Not mTabs.IsHandleCreated Then mTabs.Handle.ToInt64()
             Dim room = mTabs.DisplayRectangle.Size
             ClientSize += New Size(Math.Max(0, control.Width - room.Width), Math.Max(0, control.Height - room.Height))
             page.Bounds = mTabs.DisplayRectangle
