@@ -1,0 +1,44 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Application = Bricscad.ApplicationServices.Application
+Imports ToolPac
+
+''' Issue 24, the block, drawing, image and link dialogs and the floating palettes.
+Partial Public Class DialogLayoutTests
+
+    ''' Builds a palette as its command does, shows it, and checks it as it opens (after prepare, the user's first click).
+    Private Shared Function PaletteOpened(name As String, page As String, control As Control, minimum As Size, Optional prepare As Action(Of Control) = Nothing) As List(Of String)
+        Using palette As New Bricscad.Windows.PaletteSet(name, Guid.NewGuid())
+            palette.Add(page, control)
+            palette.MinimumSize = minimum
+            palette.Visible = True
+            System.Windows.Forms.Application.DoEvents()
+            If prepare IsNot Nothing Then prepare(control)
+            Return OutOfReach(palette)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub EachBlockDrawingImageAndPaletteDialogOpensWithItsControlsInReach()
+        ' LnkObjPrp asks for a linked object (31) before its dialog opens.
+        Using s As New HostSession({"MText|31||Layer=0|Contents=old|Location=0,0,0|TextHeight=2.5|XData=1001:s:DSTP_LINKED;1000:s:1.0;" &
+                                    "1000:s:DOC;1000:s:note.txt;1000:s:;1000:s:;1000:s:2000-01-01 00:00:00Z;1000:s:N"}, "31")
+            Dim seen As New List(Of String)
+            seen.AddRange(Opened(Sub() AppCommands.LnkObjPrp()))
+            seen.AddRange(Opened(Sub() Application.ShowModalDialog(New BlkInsertOnObj)))
+            seen.AddRange(Opened(Sub() Application.ShowModalDialog(New AttOrder)))
+            seen.AddRange(Opened(Sub() Application.ShowModalDialog(New BlkLegend())))
+            seen.AddRange(Opened(Sub() Application.ShowModalDialog(New ImgVecSng)))
+            seen.AddRange(Opened(Sub()
+                                     AppSupport.FrmOpt = "Tables"
+                                     Application.ShowModalDialog(New DwgProcess)
+                                 End Sub))
+            seen.AddRange(Opened(Sub() Application.ShowModalDialog(New DwgRename())))
+            seen.AddRange(PaletteOpened("DisFltKey", "Keyboard", New DisFltKeyboard, New Size(415, 105)))
+            seen.AddRange(PaletteOpened("DisFltOsn", "Osnaps", New DisFltOsnaps, New Size(155, 430)))
+            seen.AddRange(PaletteOpened("ObjDatMgr", "ObjDatMgr", New ObjDataEdit, New Size(275, 75)))
+            seen.AddRange(PaletteOpened("ObjDatMgr", "ObjDatMgr", New ObjDataEdit, New Size(275, 75), Sub(c) Ctl(Of TabControl)(c, "TabCon").SelectedTab = Ctl(Of TabPage)(c, "TabSet")))
+            Assert.True(seen.Count = 0, String.Join(vbLf, seen))
+        End Using
+    End Sub
+End Class
