@@ -49,7 +49,6 @@ Partial Class AnnEncrypt
         '
         'ClsFrm
         '
-        Me.ClsFrm.AutoSize = True
         Me.ClsFrm.Controls.Add(Me.OptLyo)
         Me.ClsFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ClsFrm.FlatStyle = System.Windows.Forms.FlatStyle.System

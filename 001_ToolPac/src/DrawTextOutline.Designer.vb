@@ -152,8 +152,6 @@
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
-        Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -347,8 +345,6 @@
         '
         'FntFrm
         '
-        Me.FntFrm.AutoSize = True
-        Me.FntFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FntFrm.Controls.Add(Me.FntLyo)
         Me.FntFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.FntFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -483,8 +479,6 @@
         '
         'OutFrm
         '
-        Me.OutFrm.AutoSize = True
-        Me.OutFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OutFrm.Controls.Add(Me.OutLyo)
         Me.OutFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OutFrm.FlatStyle = System.Windows.Forms.FlatStyle.System

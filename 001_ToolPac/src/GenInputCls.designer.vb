@@ -110,8 +110,6 @@ Partial Class GenInputCls
         'GenInputCls
         '
         Me.AcceptButton = Me.Accept
-        Me.AutoSize = True
-        Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.CancelButton = Me.Cancel
         Me.ClientSize = New System.Drawing.Size(463, 145)
         Me.Controls.Add(Me.FrmLyo)

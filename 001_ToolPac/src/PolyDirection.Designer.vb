@@ -51,7 +51,6 @@ Partial Class PolyDirection
         '
         'ClsFrm
         '
-        Me.ClsFrm.AutoSize = True
         Me.ClsFrm.Controls.Add(Me.OptLyo)
         Me.ClsFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ClsFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -179,7 +178,6 @@ Partial Class PolyDirection
         '
         'OpnFrm
         '
-        Me.OpnFrm.AutoSize = True
         Me.OpnFrm.Controls.Add(Me.OpnLyo)
         Me.OpnFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OpnFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
