@@ -220,7 +220,7 @@ Partial Class AppSettings
     'Radio buttons in one group box exclude each other, as the code reading them expects.
     Private Shared Function Grp(text As String, ParamArray ctls As Control()) As GroupBox
         Dim box As New GroupBox() With {.Text = text, .AutoSize = True}
-        Dim pan As New FlowLayoutPanel() With {.AutoSize = True, .FlowDirection = FlowDirection.TopDown, .Dock = DockStyle.Fill}
+        Dim pan As New FlowLayoutPanel() With {.AutoSize = True, .FlowDirection = FlowDirection.TopDown, .Location = box.DisplayRectangle.Location}
         pan.Controls.AddRange(ctls)
         box.Controls.Add(pan)
         Return box
