@@ -173,6 +173,7 @@ Partial Class PolyEditElev
         Me.TbrVal.AutoSize = False
         Me.TbrVal.Name = "TbrVal"
         Me.TbrVal.Size = New System.Drawing.Size(51, 23)
+        Me.TbrVal.TextBox.MinimumSize = New System.Drawing.Size(51, 0)
         Me.TbrVal.TextBoxTextAlign = System.Windows.Forms.HorizontalAlignment.Right
         '
         'TbrPrc
