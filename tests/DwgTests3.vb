@@ -294,7 +294,7 @@ Public Class DwgTests3
         End Using
     End Sub
 
-    ' DwgFndRep
+    ' DwgFndRep: the dialog holds only its own Replace tab, and the job runs through it
     <Fact>
     Public Sub FindReplaceMovesTheLinesFoundOnALayerToTheNewLayer()
         Using s As New HostSession({"LayerTableRecord|30|2|Name=Old", "Line|20||Layer=Old|StartPoint=0,0,0|EndPoint=10,0,0", "Line|21||Layer=0|StartPoint=0,0,0|EndPoint=0,5,0"})
@@ -306,6 +306,7 @@ Public Class DwgTests3
                 Dim pages = Ctl(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()
                 Try
                     f.Show()
+                    Assert.Equal({"Replace"}, Ctl(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().Select(Function(p) p.Text).ToArray())
                     Ctl(Of CheckBox)(f, "DwgBak").Checked = False
                     DialogAnswers.RunAnswering(Sub() Ctl(Of Button)(f, "ReplaceLoad").PerformClick(), Sub(x) Return, rules)
                     Assert.Equal({"ObjLine"}, Ctl(Of ListBox)(f, "ReplacePrcLst").Items.Cast(Of String)().ToArray())

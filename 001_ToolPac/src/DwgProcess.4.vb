@@ -84,7 +84,13 @@ Partial Public Class DwgProcess
 
         If SupExtStrings.IsValid(AppSupport.FrmOpt) Then
 
-            For Each tp As TabPage In TabCon.TabPages
+            ' Looks the tab up by Name, so each tab page's Name must be "_" followed by its
+            ' caption for this to find it. Selected before the others go: when the selected tab is
+            ' removed, Mono leaves the next one selected but hidden.
+            TabCon.SelectedTab = TabCon.TabPages("_" & AppSupport.FrmOpt)
+
+            ' Iterates a copy: Mono's TabPages enumerates the live pages, so a removal skips the next.
+            For Each tp As TabPage In TabCon.TabPages.Cast(Of TabPage).ToList()
 
                 ' Single-task mode: only the tab whose caption equals FrmOpt is kept.
                 If tp.Text <> AppSupport.FrmOpt Then TabCon.TabPages.Remove(tp)
@@ -102,10 +108,6 @@ Partial Public Class DwgProcess
                     DwgVer.Enabled = False
 
             End Select
-
-            ' Looks the tab up by Name, so each tab page's Name must be "_" followed by its
-            ' caption for this to find it.
-            TabCon.SelectedTab = TabCon.TabPages("_" & AppSupport.FrmOpt)
 
             Me.Text += AppSupport.FrmOpt
 
