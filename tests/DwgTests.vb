@@ -424,14 +424,14 @@ Public Class DwgTests
 
     ' DisFltNum
     <Fact>
-    Public Sub NumberPadTypesItsKeysOnTheCommandLine()
+    Public Sub NumberPadTypesItsKeysOnTheCommandLineAndItsEnterSubmitsThem()
         Using s As New HostSession(TwoLines)
             Using f = InPalette(New DisFltNumPad())
-                Find(Of Windows.Forms.Button)(f, "N1").PerformClick()
-                Find(Of Windows.Forms.Button)(f, "NA").PerformClick()
+                For Each key In {"N1", "NA", "NE"}
+                    Find(Of Windows.Forms.Button)(f, key).PerformClick()
+                Next
             End Using
-            Assert.Equal("1", HostInput.ReadLine())
-            Assert.Equal("*", HostInput.ReadLine())
+            Assert.Equal("1*", HostInput.ReadLine())
         End Using
     End Sub
 
@@ -558,18 +558,18 @@ Public Class DwgTests
         End Using
     End Sub
 
-    ' DisFltKey
+    ' DisFltKey: keys typed on the command line (Shift changes them, Bs takes one back) until Ent answers the prompt;
+    ' what the user types after the clicked keys ends the same line.
     <Fact>
-    Public Sub KeyboardTypesItsKeysAndShiftChangesThem()
-        Using s As New HostSession(TwoLines)
+    Public Sub KeyboardTypesItsKeysOnTheCommandLineUntilEnterAnswersThePrompt()
+        Using s As New HostSession(TwoLines, "ne")
             Using f = InPalette(New DisFltKeyboard())
-                Dim k1 = Find(Of Windows.Forms.Button)(f, "K1")
-                k1.PerformClick()
-                Find(Of Windows.Forms.Button)(f, "KShift").PerformClick()
-                k1.PerformClick()
+                For Each key In {"K1", "KShift", "K1", "K2", "KBSP", "KENT", "KL", "KI"}
+                    Find(Of Windows.Forms.Button)(f, key).PerformClick()
+                Next
             End Using
-            Assert.Equal("1", HostInput.ReadLine())
-            Assert.Equal("!", HostInput.ReadLine())
+            Assert.Equal("1!", s.Document.Editor.GetString("Name: ").StringResult)
+            Assert.Equal("LIne", s.Document.Editor.GetString("Command name: ").StringResult)
         End Using
     End Sub
 

@@ -21,7 +21,10 @@ Public Class HostRuntimeTests
             pal.Add("NumPad", pad)
             pal.Visible = True
             Console.SetIn(New TypedLater(2000))
-            pal.BeginInvoke(Sub() Ctl(Of System.Windows.Forms.Button)(pad, "N1").PerformClick())
+            pal.BeginInvoke(Sub()
+                                Ctl(Of System.Windows.Forms.Button)(pad, "N1").PerformClick()
+                                Ctl(Of System.Windows.Forms.Button)(pad, "NE").PerformClick()
+                            End Sub)
             Assert.Equal("1", HostInput.ReadLine())
         End Using
     End Sub

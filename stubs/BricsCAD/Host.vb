@@ -9,10 +9,25 @@ Imports Teigha.Runtime
 ''' What the command line reads: lines queued by SendStringToExecute first, then standard input.
 Public Module HostInput
     Private ReadOnly Pending As New Queue(Of String)
+    ''' Text sent to the command line without a line end yet: it waits there, as typed, for CR or LF.
+    Private Typed As String = ""
 
+    ''' Types the text on the command line: CR or LF submits what is typed as a line, a backspace takes the last
+    ''' character off, Esc clears it and goes as a line of its own.
     Friend Sub Queue(text As String)
-        For Each part In text.Replace(vbCr, vbLf).Split(ChrW(10))
-            If part.Trim() <> "" Then Pending.Enqueue(part.Trim())
+        For Each c In text
+            Select Case c
+                Case ChrW(13), ChrW(10)
+                    If Typed.Trim() <> "" Then Pending.Enqueue(Typed.Trim())
+                    Typed = ""
+                Case ChrW(8)
+                    If Typed <> "" Then Typed = Typed.Remove(Typed.Length - 1)
+                Case ChrW(27)
+                    Typed = ""
+                    Pending.Enqueue(c)
+                Case Else
+                    Typed &= c
+            End Select
         Next
     End Sub
 
@@ -33,6 +48,9 @@ Public Module HostInput
                 Dim line = Reading.Result
                 Reading = Nothing
                 If line IsNot Nothing AndAlso Console.IsInputRedirected Then Console.WriteLine(line)
+                ' A line typed after text that waits on the command line ends that text; the end of input clears it.
+                If line IsNot Nothing Then line = Typed & line
+                Typed = ""
                 If line Is Nothing OrElse Not line.TrimStart().StartsWith("'") Then Return line
                 HostProgram.RunCommand(line.Trim())
             Else
