@@ -41,19 +41,26 @@ Public Class VectorizeTests
             Select(Function(p) String.Join(";", Enumerable.Range(0, p.NumberOfVertices).Select(Function(i) $"{p.GetPoint2dAt(i).X},{p.GetPoint2dAt(i).Y}"))).ToList()
     End Function
 
+    ' Run twice in one drawing: each run's block gets a fresh anonymous name.
     <Fact>
-    Public Sub ImgVecSngInsertsABlockOfTheImagesDarkRuns()
-        Using s As New HostSession({}), f As New ImgVecSng()
+    Public Sub ImgVecSngInsertsABlockOfTheImagesDarkRunsEachTimeItRuns()
+        Using s As New HostSession({})
             Dim file = Picture(Path.Combine(s.Folder, "bar.png"))
-            f.Show()
-            DialogAnswers.RunAnswering(Sub() Ctl(f, "FilLod").PerformClick(), file)
-            Ctl(f, "InsHor").Text = "5" : Ctl(f, "InsVer").Text = "6" : Ctl(f, "InsScl").Text = "2" : Ctl(f, "InsRot").Text = "0"
-            WithTracerOnPath(Sub() Ctl(f, "Accept").PerformClick())
+            For Each x In {"5", "15"}
+                Using f As New ImgVecSng()
+                    f.Show()
+                    DialogAnswers.RunAnswering(Sub() Ctl(f, "FilLod").PerformClick(), file)
+                    Ctl(f, "InsHor").Text = x : Ctl(f, "InsVer").Text = "6" : Ctl(f, "InsScl").Text = "2" : Ctl(f, "InsRot").Text = "0"
+                    WithTracerOnPath(Sub() Ctl(f, "Accept").PerformClick())
+                End Using
+            Next
             Using tr = s.Database.TransactionManager.StartTransaction()
                 Dim ms = DirectCast(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(s.Database), OpenMode.ForRead), BlockTableRecord)
-                Dim ref = ms.Cast(Of ObjectId)().Select(Function(o) tr.GetObject(o, OpenMode.ForRead)).OfType(Of BlockReference)().Single()
-                Assert.Equal("(5,6,0) 2", $"{ref.Position} {ref.ScaleFactors.X}")
-                Assert.Equal({"2,3;8,3", "2,2;8,2"}, Plines(tr, DirectCast(tr.GetObject(ref.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)))
+                Dim refs = ms.Cast(Of ObjectId)().Select(Function(o) tr.GetObject(o, OpenMode.ForRead)).OfType(Of BlockReference)().ToList()
+                Assert.Equal({"*U1 (5,6,0) 2", "*U2 (15,6,0) 2"}, refs.Select(Function(r) $"{r.Name} {r.Position} {r.ScaleFactors.X}"))
+                For Each ref In refs
+                    Assert.Equal({"2,3;8,3", "2,2;8,2"}, Plines(tr, DirectCast(tr.GetObject(ref.BlockTableRecord, OpenMode.ForRead), BlockTableRecord)))
+                Next
             End Using
         End Using
     End Sub

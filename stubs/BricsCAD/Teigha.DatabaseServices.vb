@@ -936,6 +936,10 @@ Namespace Teigha.DatabaseServices
         End Property
         Public Function Add(record As SymbolTableRecord) As ObjectId
             If String.IsNullOrEmpty(record.m_Name) Then Throw New Teigha.Runtime.Exception(ErrorStatus.InvalidInput, "eInvalidInput")
+            ' A block named "*U" gets the next free anonymous name "*U<n>", as the host gives it.
+            If TypeOf Me Is BlockTable AndAlso String.Equals(record.m_Name, "*U", StringComparison.OrdinalIgnoreCase) Then
+                record.m_Name = "*U" & Enumerable.Range(1, m_Records.Count + 1).First(Function(n) Not Has("*U" & n))
+            End If
             If Has(record.m_Name) Then Throw New Teigha.Runtime.Exception(ErrorStatus.DuplicateRecordName, "eDuplicateRecordName")
             Return Db.AddObject(record, ObjectId)
         End Function
