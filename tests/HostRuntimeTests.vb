@@ -29,6 +29,19 @@ Public Class HostRuntimeTests
         End Using
     End Sub
 
+    ' DisFltDwg: the strip fills its tabs as it first paints, while the command line waits
+    <Fact>
+    Public Sub TheDrawingStripShowsTheOpenDrawingsTabAsItsPaletteOpens()
+        Using s As New HostSession({}), pal As New Bricscad.Windows.PaletteSet("DisFltDwg", Guid.NewGuid()), strip As New DisFltDwgStrip()
+            pal.Add("DwgStr", strip)
+            pal.MinimumSize = New Drawing.Size(200, 25)
+            pal.Visible = True
+            Console.SetIn(New TypedLater(1000))
+            HostInput.ReadLine()
+            Assert.Contains("test", Ctl(Of System.Windows.Forms.TabControl)(strip, "TabStr").TabPages.Cast(Of System.Windows.Forms.TabPage)().Select(Function(t) t.Text))
+        End Using
+    End Sub
+
     ' PlnEdtElv: Apply with an empty value throws in the dialog's click handler (CDbl of "").
     <Fact>
     Public Sub AnErrorInADialogsHandlerIsReportedAndTheDialogAndSessionGoOn()

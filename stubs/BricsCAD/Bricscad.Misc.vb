@@ -53,17 +53,22 @@ Namespace Bricscad.Windows
         Public Overloads Function Add(name As String, control As Control) As Palette
             Dim page As New TabPage(name)
             mTabs.TabPages.Add(page)
-            ' Docked, a host palette is as tall as the drawing window: this window grows until its page holds the control
-            ' at the size that the control was designed at, and the control is laid out at that size before it loads. Mono's
-            ' tab control leaves its row of tabs out of its display rectangle until it has a window: it gets one first.
-            If Not mTabs.IsHandleCreated Then mTabs.Handle.ToInt64()
-            Dim room = mTabs.DisplayRectangle.Size
-            ClientSize += New Size(Math.Max(0, control.Width - room.Width), Math.Max(0, control.Height - room.Height))
-            page.Bounds = mTabs.DisplayRectangle
-            control.Dock = DockStyle.Fill
             page.Controls.Add(control)
             Return New Palette(name, Me)
         End Function
+
+        ''' The host lays a palette out (docks it) as it shows it. Docked, a host palette is as tall as the drawing window:
+        ''' this window grows until each page holds its control at the size that the control was designed at (and loaded
+        ''' at), and the control fills its page. Grown once shown, it has Mono paint a control that its children cover, as
+        ''' Windows paints every control of a window that shows (DisFltDwg's strip fills its tabs as it paints).
+        Protected Overrides Sub OnShown(e As EventArgs)
+            For Each page As TabPage In mTabs.TabPages
+                Dim control = page.Controls(0), room = mTabs.DisplayRectangle.Size
+                ClientSize += New Size(Math.Max(0, control.Width - room.Width), Math.Max(0, control.Height - room.Height))
+                control.Dock = DockStyle.Fill
+            Next
+            MyBase.OnShown(e)
+        End Sub
 
         Public ReadOnly Property Count As Integer
             Get
