@@ -85,8 +85,6 @@ Partial Class ImgEditorScale
         '
         'OrgFrm
         '
-        Me.OrgFrm.AutoSize = True
-        Me.OrgFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OrgFrm.Controls.Add(Me.OrgLyo)
         Me.OrgFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.OrgFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -100,8 +98,6 @@ Partial Class ImgEditorScale
         '
         'OrgLyo
         '
-        Me.OrgLyo.AutoSize = True
-        Me.OrgLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OrgLyo.ColumnCount = 3
         Me.OrgLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.OrgLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -240,8 +236,6 @@ Partial Class ImgEditorScale
         '
         'AbsFrm
         '
-        Me.AbsFrm.AutoSize = True
-        Me.AbsFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.AbsFrm.Controls.Add(Me.AbsLyo)
         Me.AbsFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.AbsFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -255,8 +249,6 @@ Partial Class ImgEditorScale
         '
         'AbsLyo
         '
-        Me.AbsLyo.AutoSize = True
-        Me.AbsLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.AbsLyo.ColumnCount = 3
         Me.AbsLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.AbsLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -324,8 +316,6 @@ Partial Class ImgEditorScale
         '
         'RelFrm
         '
-        Me.RelFrm.AutoSize = True
-        Me.RelFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.RelFrm.Controls.Add(Me.RelLyo)
         Me.RelFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.RelFrm.Location = New System.Drawing.Point(19, 188)
@@ -338,8 +328,6 @@ Partial Class ImgEditorScale
         '
         'RelLyo
         '
-        Me.RelLyo.AutoSize = True
-        Me.RelLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.RelLyo.ColumnCount = 3
         Me.RelLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.RelLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))

@@ -45,8 +45,6 @@ Partial Class LyoMgrNew
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
-        Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -235,8 +233,6 @@ Partial Class LyoMgrNew
         '
         'FrmLyo
         '
-        Me.FrmLyo.AutoSize = True
-        Me.FrmLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FrmLyo.ColumnCount = 1
         Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.FrmLyo.Controls.Add(Me.BtnLyo, 0, 1)
@@ -253,8 +249,10 @@ Partial Class LyoMgrNew
         'LyoMgrNew
         '
         Me.AcceptButton = Me.Accept
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.Cancel
-        Me.ClientSize = New System.Drawing.Size(644, 135)
+        Me.ClientSize = New System.Drawing.Size(644, 172)
         Me.Controls.Add(Me.FrmLyo)
         Me.MaximizeBox = False
         Me.MinimizeBox = False

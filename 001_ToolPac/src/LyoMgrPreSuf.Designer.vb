@@ -78,8 +78,6 @@ Partial Class LyoMgrPreSuf
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
-        Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -92,8 +90,6 @@ Partial Class LyoMgrPreSuf
         '
         'PrmLyo
         '
-        Me.PrmLyo.AutoSize = True
-        Me.PrmLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmLyo.ColumnCount = 2
         Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -180,7 +176,7 @@ Partial Class LyoMgrPreSuf
         '
         'LyoMgrPreSuf
         '
-        Me.ClientSize = New System.Drawing.Size(217, 88)
+        Me.ClientSize = New System.Drawing.Size(217, 114)
         Me.Controls.Add(Me.FrmLyo)
         Me.MaximizeBox = False
         Me.MinimizeBox = False

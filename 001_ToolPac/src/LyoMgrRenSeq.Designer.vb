@@ -133,8 +133,6 @@ Partial Class LyoMgrRenSeq
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
-        Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.Dock = System.Windows.Forms.DockStyle.Fill
         Me.PrmFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -148,8 +146,6 @@ Partial Class LyoMgrRenSeq
         '
         'PrmLyo
         '
-        Me.PrmLyo.AutoSize = True
-        Me.PrmLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmLyo.ColumnCount = 2
         Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -263,8 +259,6 @@ Partial Class LyoMgrRenSeq
         '
         'FrmLyo
         '
-        Me.FrmLyo.AutoSize = True
-        Me.FrmLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.FrmLyo.ColumnCount = 1
         Me.FrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
         Me.FrmLyo.Controls.Add(Me.BtnLyo, 0, 1)
@@ -298,10 +292,8 @@ Partial Class LyoMgrRenSeq
         'LyoMgrRenSeq
         '
         Me.AcceptButton = Me.Accept
-        Me.AutoSize = True
-        Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.CancelButton = Me.Cancel
-        Me.ClientSize = New System.Drawing.Size(252, 76)
+        Me.ClientSize = New System.Drawing.Size(252, 222)
         Me.Controls.Add(Me.FrmLyo)
         Me.MaximizeBox = False
         Me.MinimizeBox = False
