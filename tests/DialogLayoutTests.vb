@@ -46,8 +46,10 @@ Public Class DialogLayoutTests
     Public Shared Function Opened(body As Action, Optional prepare As Action(Of Form) = Nothing) As List(Of String)
         Dim found As List(Of String) = Nothing
         Dim shown As Form = Nothing
+        ' The window whose menu opens the dialog (a palette, the image editor) was open before.
+        Dim before = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
         DialogAnswers.RunAnswering(body, Sub(f)
-                                             If found IsNot Nothing OrElse Not f.Visible Then Return
+                                             If found IsNot Nothing OrElse Not f.Visible OrElse before.Contains(f) Then Return
                                              If prepare IsNot Nothing Then prepare(f)
                                              found = OutOfReach(f)
                                              shown = f
@@ -73,6 +75,26 @@ Public Class DialogLayoutTests
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New PolyEditElev())))
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New AppSettings()), Sub(f) Ctl(Of TabControl)(f, "TabCon").SelectedTab = Ctl(Of TabPage)(f, "PagLayer")))
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New AnnEncrypt())))
+            ' ImgPikEdt, an image opened, then the picture's Scale ...
+            Dim picture = Path.Combine(s.Folder, "scale.png")
+            Using bmp As New Bitmap(40, 20)
+                bmp.Save(picture, Imaging.ImageFormat.Png)
+            End Using
+            Using editor As New ImgEditor()
+                editor.Show()
+                DialogAnswers.RunAnswering(Sub() Ctl(Of ToolStripButton)(editor, "ImgOpn").PerformClick(), Sub(f) Return, picture)
+                seen.AddRange(Opened(Sub() Ctl(Of ToolStripMenuItem)(editor, "MnuScl").PerformClick()))
+            End Using
+            ' LyoMgrDia's Create > New ..., and with the layouts ticked Edit > Prefix/Suffix ... and Rename > Sequential ...
+            Using palette As New Bricscad.Windows.PaletteSet("LyoMgrDia", Guid.NewGuid()) With {.MinimumSize = New Size(175, 280)}, manager As New LyoManager()
+                palette.Add("LyoMgrDia", manager)
+                palette.Visible = True
+                System.Windows.Forms.Application.DoEvents()
+                seen.AddRange(Opened(Sub() Ctl(Of ToolStripItem)(manager, "CreNew").PerformClick()))
+                Ctl(Of ToolStripItem)(manager, "LstSel").PerformClick()
+                seen.AddRange(Opened(Sub() Ctl(Of ToolStripItem)(manager, "EdtPre").PerformClick()))
+                seen.AddRange(Opened(Sub() Ctl(Of ToolStripItem)(manager, "EdtSeq").PerformClick()))
+            End Using
             Using palette As New Bricscad.Windows.PaletteSet("DwgHisDia", Guid.NewGuid()) With {.MinimumSize = New Size(180, 200)}
                 palette.Add("DwgHistory", New DwgHistory())
                 palette.Visible = True
