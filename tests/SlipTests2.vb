@@ -230,4 +230,45 @@ Public Class SlipTests2
             Assert.Contains("Path=" & dwl, File.ReadAllLines(Path.Combine(s.Folder, "Trash", "info", "test.dwl.trashinfo")))
         End Using
     End Sub
+
+    ' LyoMgrDia, Create > New: Number to Create layouts, numbered from the Starting Number
+    <Fact>
+    Public Sub LyoMgrDiaNewMakesTheCountOfLayoutsFromTheStartingNumber()
+        Using s As New HostSession({})
+            Using pal As New Bricscad.Windows.PaletteSet("LyoMgrDia", Guid.NewGuid()), mgr As New LyoManager()
+                pal.Add("LyoMgrDia", mgr)
+                pal.Visible = True
+                DialogAnswers.RunAnswering(Sub() Ctl(Of ToolStripItem)(mgr, "CreNew").PerformClick(),
+                                           Sub(w)
+                                               If Not TypeOf w Is LyoMgrNew Then Return
+                                               Ctl(Of TextBox)(w, "BasNam").Text = "Sheet"
+                                               Ctl(Of ComboBox)(w, "MakCnt").Text = "2"
+                                               Ctl(Of TextBox)(w, "BegNum").Text = "5"
+                                               Ctl(Of Button)(w, "Accept").PerformClick()
+                                           End Sub)
+                pal.Close()
+            End Using
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim d As DBDictionary = tr.GetObject(s.Database.LayoutDictionaryId, OpenMode.ForRead)
+                Assert.Equal({"SHEET (5)", "SHEET (6)"}, d.Cast(Of DBDictionaryEntry)().Select(Function(e) e.Key.ToUpper()).Where(Function(k) k.StartsWith("SHEET")))
+            End Using
+        End Using
+    End Sub
+
+    ' ImpGraFil: a circle, an ellipse and a line keep their stroke colours
+    <Fact>
+    Public Sub ImpGraFilGivesCirclesEllipsesAndLinesTheirStrokeColours()
+        Using s As New HostSession({}, "0,0")
+            Dim svg = Path.Combine(s.Folder, "shapes.svg")
+            File.WriteAllText(svg, "<svg><circle cx=""5"" cy=""5"" r=""2"" stroke=""red"" /><ellipse cx=""9"" cy=""5"" rx=""3"" ry=""1"" stroke=""blue"" />" &
+                              "<line x1=""0"" y1=""0"" x2=""4"" y2=""0"" stroke=""green"" /></svg>")
+            DialogAnswers.RunAnswering(Sub() Run("ImpCmdUtils", "VectorBlock"), svg)
+            Dim ref = ModelSpace(s.Database).OfType(Of BlockReference)().Single()
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim shapes = DirectCast(tr.GetObject(ref.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+                    Select(Function(o) DirectCast(tr.GetObject(o, OpenMode.ForRead), Entity))
+                Assert.Equal({"Circle 255,0,0", "Ellipse 0,0,255", "Polyline 0,128,0"}, shapes.Select(Function(e) $"{e.GetType().Name} {e.Color}"))
+            End Using
+        End Using
+    End Sub
 End Class

@@ -1242,7 +1242,7 @@ Module ImpCmdUtils
 
                         Dim DsCrl As Circle = AddCircle(BlkSpc, CirPnt, RDus)
 
-                        DsCrl.ColorIndex = DsClr
+                        DsCrl.Color = Value2Color(DsClr)
 
                         ' The fill is a closed two-vertex polyline with bulge 1 on both segments,
                         ' forming two half circles from x−r to x+r and back. Its width of 1.6 × r
@@ -1266,7 +1266,7 @@ Module ImpCmdUtils
 
                             LwpFIl.Closed = True
 
-                            LwpFIl.ColorIndex = DsClr
+                            LwpFIl.Color = Value2Color(DsClr)
 
                             LwpFIl.ConstantWidth = RDus * 1.6
 
@@ -1363,7 +1363,7 @@ Module ImpCmdUtils
 
                         Dim EllIds As Ellipse = AddEllipse(BlkSpc, EllCnt, EllMjr, RadRto)
 
-                        EllIds.ColorIndex = DsClr
+                        EllIds.Color = Value2Color(DsClr)
 
 
 #End Region
@@ -1437,7 +1437,7 @@ Module ImpCmdUtils
 
                         LwpFil.Closed = True
 
-                        LwpFil.ColorIndex = DsClr
+                        LwpFil.Color = Value2Color(DsClr)
 
                         ' SvgFlw is never reset, so a later line without stroke-width reuses the
                         ' last width.

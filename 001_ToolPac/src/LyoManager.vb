@@ -94,11 +94,11 @@ Public Class LyoManager
                         ' An empty base name creates nothing, but the transaction is still
                         ' committed.
                         If SupExtStrings.IsValid(CmdFrm.BasNam.Text) Then
-                            ' The range is inclusive at both ends, so MakCnt + 1 names are tried,
-                            ' each numbered i + 1. BegNum 1 and MakCnt 2 give "(2)", "(3)" and
-                            ' "(4)". Names already in the drawing are skipped without notice.
-                            For i = SupExtStrings.ToInteger(CmdFrm.BegNum.Text) To SupExtStrings.ToInteger(CmdFrm.BegNum.Text) + SupExtStrings.ToInteger(CmdFrm.MakCnt.Text)
-                                Dim LyoNam As String = CmdFrm.BasNam.Text & " (" & (i + 1).ToString & ")"
+                            ' MakCnt names are tried, numbered from BegNum. BegNum 1 and MakCnt 2
+                            ' give "(1)" and "(2)". Names already in the drawing are skipped without
+                            ' notice.
+                            For i = SupExtStrings.ToInteger(CmdFrm.BegNum.Text) To SupExtStrings.ToInteger(CmdFrm.BegNum.Text) + SupExtStrings.ToInteger(CmdFrm.MakCnt.Text) - 1
+                                Dim LyoNam As String = CmdFrm.BasNam.Text & " (" & i.ToString & ")"
                                 If Not SupExtEditor.LayoutList(SupExtEditor.ActEdt()).Contains(LyoNam) Then
                                     'Create New Layout
                                     Using LyoMng As LayoutManager = LayoutManager.Current ' 2015 Support
