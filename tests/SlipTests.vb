@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' The slips of issue 18 (wrong results), each through its command as AppCommands calls it behind the
+''' The slips of issues 18 and 29 (wrong results), each through its command as AppCommands calls it behind the
 ''' licence gate, on the input that showed the fault.
 Public Class SlipTests
 
@@ -220,6 +220,46 @@ Public Class SlipTests
             Dim svg = Path.Combine(s.Folder, "out.svg")
             RunAnswering(AddressOf MiscCmdUtils.SvgExport, svg)
             Assert.Contains("viewBox='0 0 20.000 12.000'", File.ReadAllText(svg))
+        End Using
+    End Sub
+
+    ' ---- issue 29
+
+    ''' A press and release of the left button on the middle of c, as the display hands them on.
+    Private Shared Sub ClickOn(c As Control)
+        For Each msg In {&H201, &H202}
+            c.WindowTarget.OnMessage(Message.Create(c.Handle, msg, New IntPtr(If(msg = &H201, 1, 0)), New IntPtr(c.Height \ 2 << 16 Or c.Width \ 2)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub DisFltOsnButtonSwitchesSnappingOffAndBackOn()
+        Using s As New HostSession({}), palette As New Bricscad.Windows.PaletteSet("DisFltOsn", Guid.NewGuid())
+            Bricscad.ApplicationServices.Application.SetSystemVariable("OSMODE", 37)
+            Dim osn As New DisFltOsnaps
+            palette.Add("Osnaps", osn)
+            palette.Visible = True
+            Dim tog = Ctl(Of Control)(osn, "OsnTog")
+            For Each want In {37 + 16384, 37}
+                ClickOn(tog)
+                Assert.Equal(want, CInt(Bricscad.ApplicationServices.Application.GetSystemVariable("OSMODE")))
+                Assert.Equal(If(want = 37, "ON", "OFF"), tog.Text)
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlkLegGenPutsTheSymbolsInAtTheBlockScale()
+        Using s As New HostSession(Door.Append("BlockReference|50||Layer=0|BlockTableRecord=40|Position=5,5,0|ScaleX=1|ScaleY=1|ScaleZ=1").ToArray(), "0,0"),
+              f As New BlkLegend()
+            f.Show()
+            Ctl(Of CheckBox)(f, "FldSym").Checked = True
+            Ctl(Of TextBox)(f, "BlkScl").Text = "1.5"
+            Click(f, "Accept")
+            Dim tbl = ModelSpace(s.Database).OfType(Of Table)().Single()
+            Dim symbols = From r In Enumerable.Range(0, tbl.Rows.Count), c In Enumerable.Range(0, tbl.Columns.Count)
+                          Where Not tbl.Cells(r, c).BlockTableRecordId.IsNull Select tbl.GetBlockScale(r, c)
+            Assert.Equal({1.5}, symbols.ToArray())
         End Using
     End Sub
 End Class

@@ -126,7 +126,7 @@ Public Class BlkLegend
                 ' This runs even when the selection fails, so the table can be sent with headers
                 ' only.
                 TblDtv.Tag = "Block Legend"
-                SendToTable(TblDtv)
+                SendToTable(TblDtv, BlkScl.Text.ToDouble)
             End Using
             Me.Close()
         Else

@@ -44,7 +44,7 @@ Partial Class DisFltOsnaps
 		Me.MemSto2 = New System.Windows.Forms.Button()
 		Me.MemRec1 = New System.Windows.Forms.Button()
 		Me.MemRec2 = New System.Windows.Forms.Button()
-		Me.OsnTog = New System.Windows.Forms.RadioButton()
+		Me.OsnTog = New System.Windows.Forms.CheckBox()
 		Me.ObjFrm.SuspendLayout()
 		Me.MemFrm.SuspendLayout()
 		Me.SuspendLayout()
@@ -355,7 +355,7 @@ Partial Class DisFltOsnaps
 	Public WithEvents MemSto2 As System.Windows.Forms.Button
 	Public WithEvents MemRec1 As System.Windows.Forms.Button
 	Public WithEvents MemRec2 As System.Windows.Forms.Button
-	Friend WithEvents OsnTog As Windows.Forms.RadioButton
+	Friend WithEvents OsnTog As Windows.Forms.CheckBox
 	Public WithEvents SelAll As Windows.Forms.Button
 	Public WithEvents ClrAll As Windows.Forms.Button
 End Class

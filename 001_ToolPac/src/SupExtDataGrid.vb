@@ -1438,10 +1438,11 @@ Public Module SupExtDataGrid
 
 	'	Description:	Sends the grid array to a table entity
 	'	Arguments:		WrkGrd		processing grid
+	'				BlkScl		scale of the block cells (0 fits each block to its cell)
 	'	Outputs:		Project files
 	'	Returns:		ObjectId of the new table
 	<Extension()> _
-	Public Function SendToTable(WrkGrd As DataGridView) As ObjectId
+	Public Function SendToTable(WrkGrd As DataGridView, Optional BlkScl As Double = 0) As ObjectId
 		SendToTable = ObjectId.Null
 		If WrkGrd.ActualRows > 0 Then
 			WrkGrd.Tag = IIf(WrkGrd.Tag Is Nothing, "", WrkGrd.Tag)
@@ -1520,7 +1521,7 @@ Public Module SupExtDataGrid
 									'
 									If CelTxt.StartsWith("<<") And CelTxt.EndsWith(">>") And CelTxt <> "<<>>" Then
 										BlkNam = CelTxt.Substring(2, CelTxt.Length - 4)
-										SetBlock(TrdTab, HeaSiz + RowInd, ColInd, BlkNam, 0)
+										SetBlock(TrdTab, HeaSiz + RowInd, ColInd, BlkNam, BlkScl)
 									Else
 										TrdTab.Cells(HeaSiz + RowInd, ColInd).TextString = CelTxt
 										TrdTab.Cells(HeaSiz + RowInd, ColInd).Alignment = Data2Acad(WrkGrd.Columns(ColInd).DefaultCellStyle.Alignment)
