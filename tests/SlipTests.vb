@@ -256,10 +256,13 @@ Public Class SlipTests
             Ctl(Of CheckBox)(f, "FldSym").Checked = True
             Ctl(Of TextBox)(f, "BlkScl").Text = "1.5"
             Click(f, "Accept")
-            Dim tbl = ModelSpace(s.Database).OfType(Of Table)().Single()
-            Dim symbols = From r In Enumerable.Range(0, tbl.Rows.Count), c In Enumerable.Range(0, tbl.Columns.Count)
-                          Where Not tbl.Cells(r, c).BlockTableRecordId.IsNull Select tbl.GetBlockScale(r, c)
-            Assert.Equal({1.5}, symbols.ToArray())
+            ' The saved table lists each cell's block and block scale.
+            Dim saved = Path.Combine(s.Folder, "legend.dwg")
+            s.Database.SaveAs(saved, DwgVersion.Current)
+            Dim table = File.ReadAllLines(saved).Single(Function(l) l.StartsWith("Table|")).Split("|"c)
+            Dim blocks = table.Single(Function(p) p.StartsWith("CellBlocks=")).Substring(11).Split(";"c)
+            Dim scales = table.Single(Function(p) p.StartsWith("CellBlockScales=")).Substring(16).Split(";"c)
+            Assert.Equal({"1.5"}, Enumerable.Range(0, blocks.Length).Where(Function(i) blocks(i) <> "0").Select(Function(i) scales(i)).Distinct().ToArray())
         End Using
     End Sub
 End Class

@@ -4034,9 +4034,6 @@ Namespace Teigha.DatabaseServices
             FixLists()
             m_CellBlockScales(row * m_NumColumns + column) = scale
         End Sub
-        Public Function GetBlockScale(row As Integer, column As Integer) As Double
-            Return m_CellBlockScales(row * m_NumColumns + column)
-        End Function
         Public Sub SetAlignment(row As Integer, column As Integer, alignment As CellAlignment)
             Cells(row, column).Alignment = alignment
         End Sub
