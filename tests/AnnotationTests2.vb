@@ -89,6 +89,26 @@ Public Class AnnotationTests2
     End Sub
 
     <Fact>
+    Public Sub AnnKeyNotSavesTheKeynotesTypedIntoTheNewRowOfANewList()
+        Using s As New HostSession({}), host As New Form(), keys As New AnnKeyNotes()
+            host.Controls.Add(keys)
+            host.Show()
+            Member(Of ToolStripButton)(keys, "DatNew").PerformClick()
+            Dim grid = Ctl(Of DataGridView)(keys, "DatGrd")
+            TypeInto(grid, 0, 0, "A1")
+            TypeInto(grid, 1, 0, "Wall paint")
+            TypeInto(grid, 0, 1, "A2")
+            TypeInto(grid, 1, 1, "Door frame")
+            grid.CurrentCell = grid(0, 0)
+            Dim file = Path.Combine(s.Folder, "new.kds.xml")
+            DialogAnswers.RunAnswering(Sub() Member(Of ToolStripButton)(keys, "DatSav").PerformClick(), file)
+            Dim saved As New System.Data.DataSet()
+            saved.ReadXml(file)
+            Assert.Equal({"A1 Wall paint", "A2 Door frame"}, saved.Tables("KEYNOTES").Rows.Cast(Of System.Data.DataRow)().Select(Function(r) r("CODE").ToString() & " " & r("DESCRIPTION").ToString()))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnnFldAddLabelsEachSelectedObjectWithAFieldOfItsLength()
         Using s As New HostSession({"Line|48||Layer=0|StartPoint=0,0,0|EndPoint=3,4,0"}, "48"), f As New FldLabelObj()
             f.Show()

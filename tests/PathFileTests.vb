@@ -69,7 +69,7 @@ Public Class PathFileTests
             pal.Visible = True
             Assert.Equal(Path.Combine(DataFolder, "default.kds.xml"), Ctl(Of ToolStripStatusLabel)(keys, "StaLab").Text)
             Dim grid = Ctl(Of DataGridView)(keys, "DatGrd")
-            Assert.Equal(4, DirectCast(grid.DataSource, System.Data.DataTable).Rows.Count)
+            Assert.Equal(4, grid.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow))
             Assert.Equal("Existing construction to remain.", CStr(grid("DESCRIPTION", 0).Value))
             pal.Close()
         End Using

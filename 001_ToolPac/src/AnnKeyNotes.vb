@@ -365,7 +365,7 @@ Partial Public Class AnnKeyNotes
         DatGrd.SuspendLayout()
         ' The new empty table replaces the loaded one. LstFil is unchanged, so Save still proposes
         ' the previous file.
-        DatGrd.DataSource = WrkTbl
+        GrdFill()
         DatGrd.Columns("CODE").AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
         DatGrd.Columns("DESCRIPTION").AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
         DatGrd.Columns("DESCRIPTION").DefaultCellStyle.WrapMode = DataGridViewTriState.True
@@ -397,6 +397,7 @@ Partial Public Class AnnKeyNotes
             SavFil.FileName = LstFil
             If SavFil.ShowDialog = Windows.Forms.DialogResult.OK Then
                 LstFil = SavFil.FileName
+                TblFill()
                 ' WriteXml needs a table name. A table from DatNew has none until saved here.
                 WrkTbl.TableName = "KEYNOTES"
                 WrkTbl.WriteXml(LstFil)
@@ -497,6 +498,7 @@ Partial Public Class AnnKeyNotes
             Dim KeyDic As New SortedDictionary(Of String, String)
             Dim KeyDes As String
             Dim KeyCod As String
+            TblFill()
             For Each KeyNew As DataRow In WrkTbl.Rows
                 KeyCod = CStr(KeyNew("CODE"))
                 KeyDes = ""
@@ -724,11 +726,30 @@ Partial Public Class AnnKeyNotes
         BlkRef_Click(Nothing, Nothing)
     End Sub
 
+    Private Sub GrdFill()
+        ' The grid holds WrkTbl's rows unbound, in columns named as the table's, and TblFill reads
+        ' them back. Bound to the table, Mono's grid loses the rows typed into its new row.
+        DatGrd.Columns.Clear()
+        For Each KeyCol As DataColumn In WrkTbl.Columns
+            DatGrd.Columns.Add(KeyCol.ColumnName, KeyCol.ColumnName)
+        Next KeyCol
+        For Each KeyRow As DataRow In WrkTbl.Rows
+            DatGrd.Rows.Add(KeyRow.ItemArray)
+        Next KeyRow
+    End Sub
+
+    Private Sub TblFill()
+        WrkTbl.Rows.Clear()
+        For Each KeyRow As DataGridViewRow In DatGrd.Rows
+            If Not KeyRow.IsNewRow Then WrkTbl.Rows.Add(KeyRow.Cells.Cast(Of DataGridViewCell).Select(Function(KeyCel) KeyCel.Value).ToArray)
+        Next KeyRow
+    End Sub
+
     Private Sub FileLoad(ByVal LodFil As String)
         ' A missing file only echoes a message. The grid keeps the previous table and LstFil is
         ' unchanged.
         If File.Exists(LodFil) Then
-            ' While LodAct is set, RowEnter and DatGrp's change handler return at once. Rebinding
+            ' While LodAct is set, RowEnter and DatGrp's change handler return at once. Refilling
             ' the grid and resetting DatGrp to "*" would otherwise refilter and overwrite PlcTxt
             ' mid-load.
             LodAct = True
@@ -749,7 +770,7 @@ Partial Public Class AnnKeyNotes
                 WrkTbl.ReadXml(XmlRdr)
             End Using
             DatGrd.SuspendLayout()
-            DatGrd.DataSource = WrkTbl
+            GrdFill()
             DatGrd.Columns("CODE").AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
             DatGrd.Columns("DESCRIPTION").AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill
             DatGrd.Columns("DESCRIPTION").DefaultCellStyle.WrapMode = DataGridViewTriState.True
