@@ -18,6 +18,17 @@ Partial Public Class DialogLayoutTests
         End Using
     End Function
 
+    ''' Adds to seen each two controls, side by side in one container, of which one covers the other.
+    Private Shared Sub AddCovered(container As Control, form As String, seen As List(Of String))
+        Dim shown = container.Controls.Cast(Of Control)().Where(Function(c) c.Visible).ToList()
+        For i = 0 To shown.Count - 1
+            For j = i + 1 To shown.Count - 1
+                If shown(i).Bounds.IntersectsWith(shown(j).Bounds) Then seen.Add(form & shown(i).Name & " covers " & shown(j).Name)
+            Next
+            AddCovered(shown(i), form, seen)
+        Next
+    End Sub
+
     <Fact>
     Public Sub EachBlockDrawingImageAndPaletteDialogOpensWithItsControlsInReach()
         ' LnkObjPrp asks for a linked object (31) before its dialog opens.
@@ -34,6 +45,9 @@ Partial Public Class DialogLayoutTests
                                      Application.ShowModalDialog(New DwgProcess)
                                  End Sub))
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New DwgRename())))
+            seen.AddRange(Opened(Sub() Application.ShowModalDialog(New DwgImpView()), Sub(f) AddCovered(f, f.Name & ": ", seen)))
+            seen.AddRange(Opened(Sub() Application.ShowModalDialog(New DwgPushObjs()), Sub(f) AddCovered(f, f.Name & ": ", seen)))
+            seen.AddRange(Opened(Sub() Application.ShowModalDialog(New BlkInsertIncr), Sub(f) AddCovered(f, f.Name & ": ", seen)))
             seen.AddRange(PaletteOpened("DisFltKey", "Keyboard", New DisFltKeyboard, New Size(415, 105)))
             seen.AddRange(PaletteOpened("DisFltOsn", "Osnaps", New DisFltOsnaps, New Size(155, 430)))
             seen.AddRange(PaletteOpened("ObjDatMgr", "ObjDatMgr", New ObjDataEdit, New Size(275, 75)))
