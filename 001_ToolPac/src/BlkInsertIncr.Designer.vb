@@ -209,8 +209,6 @@ Partial Class BlkInsertIncr
         '
         'PrmFrm
         '
-        Me.PrmFrm.AutoSize = True
-        Me.PrmFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrmFrm.Controls.Add(Me.PrmLyo)
         Me.PrmFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.PrmFrm.Location = New System.Drawing.Point(221, 229)
@@ -222,7 +220,6 @@ Partial Class BlkInsertIncr
         '
         'PrmLyo
         '
-        Me.PrmLyo.AutoSize = True
         Me.PrmLyo.ColumnCount = 4
         Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle())
         Me.PrmLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))

@@ -132,8 +132,6 @@ Partial Class DwgImpView
         '
         'DirFrm
         '
-        Me.DirFrm.AutoSize = True
-        Me.DirFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.DirFrm.BackColor = System.Drawing.SystemColors.Control
         Me.DirFrm.Controls.Add(Me.DirLyo)
         Me.DirFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -147,8 +145,6 @@ Partial Class DwgImpView
         '
         'DirLyo
         '
-        Me.DirLyo.AutoSize = True
-        Me.DirLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.DirLyo.ColumnCount = 2
         Me.DirLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 48.0!))
         Me.DirLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -180,8 +176,6 @@ Partial Class DwgImpView
         '
         'TarFrm
         '
-        Me.TarFrm.AutoSize = True
-        Me.TarFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.TarFrm.BackColor = System.Drawing.SystemColors.Control
         Me.TarFrm.Controls.Add(Me.TarLyo)
         Me.TarFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -195,8 +189,6 @@ Partial Class DwgImpView
         '
         'TarLyo
         '
-        Me.TarLyo.AutoSize = True
-        Me.TarLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.TarLyo.ColumnCount = 2
         Me.TarLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 48.0!))
         Me.TarLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -383,8 +375,6 @@ Partial Class DwgImpView
         '
         'Frame12
         '
-        Me.Frame12.AutoSize = True
-        Me.Frame12.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.Frame12.BackColor = System.Drawing.SystemColors.Control
         Me.Frame12.Controls.Add(Me.SizLyo)
         Me.Frame12.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -398,8 +388,6 @@ Partial Class DwgImpView
         '
         'SizLyo
         '
-        Me.SizLyo.AutoSize = True
-        Me.SizLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.SizLyo.ColumnCount = 2
         Me.SizLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 48.0!))
         Me.SizLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
@@ -473,8 +461,6 @@ Partial Class DwgImpView
         '
         'CenFrm
         '
-        Me.CenFrm.AutoSize = True
-        Me.CenFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.CenFrm.BackColor = System.Drawing.SystemColors.Control
         Me.CenFrm.Controls.Add(Me.CenLyo)
         Me.CenFrm.FlatStyle = System.Windows.Forms.FlatStyle.System
@@ -488,8 +474,6 @@ Partial Class DwgImpView
         '
         'CenLyo
         '
-        Me.CenLyo.AutoSize = True
-        Me.CenLyo.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.CenLyo.ColumnCount = 2
         Me.CenLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 48.0!))
         Me.CenLyo.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))

@@ -134,8 +134,6 @@ Partial Class DwgPushObjs
         '
         'OptFrm
         '
-        Me.OptFrm.AutoSize = True
-        Me.OptFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OptFrm.BackColor = System.Drawing.SystemColors.Control
         Me.OptFrm.Controls.Add(Me.OptPan)
         Me.OptFrm.Dock = System.Windows.Forms.DockStyle.Bottom
@@ -150,8 +148,6 @@ Partial Class DwgPushObjs
         '
         'OptPan
         '
-        Me.OptPan.AutoSize = True
-        Me.OptPan.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.OptPan.Controls.Add(Me.DwgBak)
         Me.OptPan.Controls.Add(Me.PreDat)
         Me.OptPan.Dock = System.Windows.Forms.DockStyle.Fill
@@ -185,8 +181,6 @@ Partial Class DwgPushObjs
         '
         'PrcFrm
         '
-        Me.PrcFrm.AutoSize = True
-        Me.PrcFrm.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.PrcFrm.BackColor = System.Drawing.SystemColors.Control
         Me.PrcFrm.Controls.Add(Me.PrcLyo)
         Me.PrcFrm.Dock = System.Windows.Forms.DockStyle.Bottom
