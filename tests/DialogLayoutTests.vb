@@ -45,17 +45,12 @@ Public Class DialogLayoutTests
     ''' closes it.
     Public Shared Function Opened(body As Action, Optional prepare As Action(Of Form) = Nothing) As List(Of String)
         Dim found As List(Of String) = Nothing
-        Dim shown As Form = Nothing
         DialogAnswers.RunAnswering(body, Sub(f)
                                              If found IsNot Nothing OrElse Not f.Visible Then Return
                                              If prepare IsNot Nothing Then prepare(f)
                                              found = OutOfReach(f)
-                                             shown = f
                                              f.Close()
                                          End Sub)
-        ' A dialog shown as New X is left to the finalizer, where Mono's tool strip control hosts lay out images that
-        ' are already gone and end the test run: it goes now.
-        If shown IsNot Nothing Then shown.Dispose()
         Return If(found, New List(Of String) From {"no dialog"})
     End Function
 

@@ -29,10 +29,17 @@ Partial Public Class DialogLayoutTests
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New AttOrder)))
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New BlkLegend())))
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New ImgVecSng)))
+            ' DwgExtTbl's Load takes the other task pages off its dialog, with handles still live, and a session ends with
+            ' them; Mono finalizes them at the test domain's unload, where a tool strip combo box lays out images already
+            ' gone: they go here, as the other DwgProcess tests dispose them.
+            Dim pages As List(Of TabPage) = Nothing
             seen.AddRange(Opened(Sub()
                                      AppSupport.FrmOpt = "Tables"
-                                     Application.ShowModalDialog(New DwgProcess)
+                                     Dim f As New DwgProcess
+                                     pages = Ctl(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()
+                                     Application.ShowModalDialog(f)
                                  End Sub))
+            pages.ForEach(Sub(p) p.Dispose())
             seen.AddRange(Opened(Sub() Application.ShowModalDialog(New DwgRename())))
             seen.AddRange(PaletteOpened("DisFltKey", "Keyboard", New DisFltKeyboard, New Size(415, 105)))
             seen.AddRange(PaletteOpened("DisFltOsn", "Osnaps", New DisFltOsnaps, New Size(155, 430)))
