@@ -45,19 +45,14 @@ Public Class DialogLayoutTests
     ''' closes it.
     Public Shared Function Opened(body As Action, Optional prepare As Action(Of Form) = Nothing) As List(Of String)
         Dim found As List(Of String) = Nothing
-        Dim shown As Form = Nothing
         ' The window whose menu opens the dialog (a palette, the image editor) was open before.
         Dim before = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().ToList()
         DialogAnswers.RunAnswering(body, Sub(f)
                                              If found IsNot Nothing OrElse Not f.Visible OrElse before.Contains(f) Then Return
                                              If prepare IsNot Nothing Then prepare(f)
                                              found = OutOfReach(f)
-                                             shown = f
                                              f.Close()
                                          End Sub)
-        ' A dialog shown as New X is left to the finalizer, where Mono's tool strip control hosts lay out images that
-        ' are already gone and end the test run: it goes now.
-        If shown IsNot Nothing Then shown.Dispose()
         Return If(found, New List(Of String) From {"no dialog"})
     End Function
 
