@@ -252,8 +252,10 @@ Public Class SlipTests
     Public Sub BlkLegGenPutsTheSymbolsInAtTheBlockScale()
         Using s As New HostSession(Door.Append("BlockReference|50||Layer=0|BlockTableRecord=40|Position=5,5,0|ScaleX=1|ScaleY=1|ScaleZ=1").ToArray(), "0,0"),
               f As New BlkLegend()
+            SupExtRegistry.RegPutValue("ToolPac", "BlkLegGen", "BlkScl", "0.00")
             f.Show()
             Ctl(Of CheckBox)(f, "FldSym").Checked = True
+            Ctl(Of CheckBox)(f, "FldCnt").Checked = True
             Ctl(Of TextBox)(f, "BlkScl").Text = "1.5"
             Click(f, "Accept")
             ' The saved table lists each cell's block and block scale.
@@ -263,6 +265,11 @@ Public Class SlipTests
             Dim blocks = table.Single(Function(p) p.StartsWith("CellBlocks=")).Substring(11).Split(";"c)
             Dim scales = table.Single(Function(p) p.StartsWith("CellBlockScales=")).Substring(16).Split(";"c)
             Assert.Equal({"1.5"}, Enumerable.Range(0, blocks.Length).Where(Function(i) blocks(i) <> "0").Select(Function(i) scales(i)).Distinct().ToArray())
+            ' OK keeps the choices, as Cancel does: the dialog opens again with them.
+            Using g As New BlkLegend()
+                g.Show()
+                Assert.Equal({"1.5", "True"}, {Ctl(Of TextBox)(g, "BlkScl").Text, Ctl(Of CheckBox)(g, "FldCnt").Checked.ToString()})
+            End Using
         End Using
     End Sub
 End Class

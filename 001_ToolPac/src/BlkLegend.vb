@@ -128,6 +128,7 @@ Public Class BlkLegend
                 TblDtv.Tag = "Block Legend"
                 SendToTable(TblDtv, BlkScl.Text.ToDouble)
             End Using
+            Enabled = True ' FormHide disabled the form, and Mono ignores Close on a disabled form: FormClosing, which saves the settings, would not run.
             Me.Close()
         Else
             MsgBox("No Blocks Selected", vbExclamation, Text)
