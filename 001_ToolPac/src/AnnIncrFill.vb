@@ -74,6 +74,9 @@ Public Class AnnIncrFill
                 UseForce = True
             End If
         End While
+        ' FormHide disabled the form, and Mono ignores Close on a disabled form, so FormClosing,
+        ' which saves the settings, would not run.
+        Enabled = True
         Me.Close()
 
     End Sub
