@@ -720,4 +720,32 @@ Public Class DwgTests
             End Using
         End Using
     End Sub
+
+    ' DwgHisDia: the host's exit closes the drawings, then the palette, which writes its log
+    <Fact>
+    Public Sub HistoryPaletteLogsTheDrawingsThatTheHostsExitCloses()
+        ' The host exits in a domain of its own, as HostProgram.Main runs it: the other tests keep their main window.
+        Dim host = AppDomain.CreateDomain("BricsCAD", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        host.DoCallBack(AddressOf OpenHistoryAndPlanThenExit)
+        Dim plan = CStr(host.GetData("plan"))
+        AppDomain.Unload(host)
+        Dim log = Path.Combine(Path.GetDirectoryName(GetType(DwgHistory).Assembly.Location), "Data", "dwghist.xml")
+        Dim row = Xml.Linq.XElement.Load(log).Elements("DwgHistory").Single(Function(r) r.Element("Path").Value = Path.GetDirectoryName(plan))
+        Assert.Equal("plan.dwg", row.Element("File").Value)
+        Assert.True(CDate(row.Element("Closed").Value) >= CDate(row.Element("Opened").Value))
+    End Sub
+
+    Private Shared Sub OpenHistoryAndPlanThenExit()
+        Using s As New HostSession(TwoLines)
+            Dim DwgHis = New Bricscad.Windows.PaletteSet("DwgHisDia", New Guid("A64DDD72-8920-4487-BBE1-73A9DFAD1BA4"))
+            DwgHis.MinimumSize = New Drawing.Size(180, 200)
+            DwgHis.Add("DwgHistory", New DwgHistory)
+            DwgHis.Visible = True
+            Dim plan = Path.Combine(s.Folder, "plan.dwg")
+            File.WriteAllLines(plan, TwoLines)
+            Application.DocumentManager.Open(plan, False)
+            AppDomain.CurrentDomain.SetData("plan", plan)
+            HostProgram.Quit()
+        End Using
+    End Sub
 End Class

@@ -90,9 +90,22 @@ Public Module HostProgram
         OpenDrawing(If(args.Length > 1, args(1), Nothing))
         LoadPlugin(args(0))
         RunCommandLine()
-        Unload()
+        Quit()
         Return 0
     End Function
+
+    ''' The host's exit: it closes each open drawing without saving, then its main window and the palettes over it (Mono's
+    ''' Form leaves the windows that it owns open as it closes; .NET closes them with it), then unloads the plug-in.
+    Public Sub Quit()
+        For Each doc As Document In Application.DocumentManager
+            Application.DocumentManager.Close(doc)
+        Next
+        For Each palette In Application.MainWindow.HostForm.OwnedForms
+            palette.Close()
+        Next
+        Application.MainWindow.HostForm.Dispose()
+        Unload()
+    End Sub
 
     ''' Opens the drawing (or a new one) as the current document.
     Public Function OpenDrawing(path As String) As Document
