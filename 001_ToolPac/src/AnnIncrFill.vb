@@ -74,9 +74,7 @@ Public Class AnnIncrFill
                 UseForce = True
             End If
         End While
-        ' FormHide disabled the form, and Mono ignores Close on a disabled form, so FormClosing,
-        ' which saves the settings, would not run.
-        Enabled = True
+        Enabled = True ' FormHide disabled the form, and Mono ignores Close on a disabled form: FormClosing, which saves the settings, would not run.
         Me.Close()
 
     End Sub
