@@ -29,6 +29,23 @@ Public Class HostRuntimeTests
         End Using
     End Sub
 
+    ' AnnKeyNot: keys typed into the palette's grid while the command line waits; Tab moves on, Enter commits the row
+    <Fact>
+    Public Sub KeysTypedIntoAPaletteActAsInADialogWhileTheCommandLineWaits()
+        Using s As New HostSession({}), pal As New Bricscad.Windows.PaletteSet("AnnKeyNot", Guid.NewGuid()), keys As New AnnKeyNotes()
+            pal.Add("AnnKeyNot", keys)
+            pal.Visible = True
+            Ctl(Of System.Windows.Forms.ToolStripButton)(keys, "DatNew").PerformClick()
+            Dim grid = Ctl(Of System.Windows.Forms.DataGridView)(keys, "DatGrd")
+            Dim p = grid.PointToScreen(grid.GetCellDisplayRectangle(0, 0, False).Location + New Drawing.Size(5, 5))
+            Process.Start("sh", $"-c ""xdotool mousemove --sync {p.X} {p.Y} click 1 sleep 0.5 type A1; sleep 0.3; xdotool key Tab; sleep 0.3; xdotool type 'Wall paint'; xdotool key Return""")
+            Console.SetIn(New TypedLater(3000))
+            HostInput.ReadLine()
+            Assert.False(grid.Rows(0).IsNewRow)
+            Assert.Equal({"A1", "Wall paint"}, {CStr(grid(0, 0).Value), CStr(grid(1, 0).Value)})
+        End Using
+    End Sub
+
     ' DisFltDwg: the strip fills its tabs as it first paints, while the command line waits
     <Fact>
     Public Sub TheDrawingStripShowsTheOpenDrawingsTabAsItsPaletteOpens()

@@ -54,10 +54,28 @@ Public Module HostInput
                 If line Is Nothing OrElse Not line.TrimStart().StartsWith("'") Then Return line
                 HostProgram.RunCommand(line.Trim())
             Else
+                System.Windows.Forms.Application.AddMessageFilter(PaletteKeys)
                 System.Windows.Forms.Application.DoEvents()
+                System.Windows.Forms.Application.RemoveMessageFilter(PaletteKeys)
             End If
         Loop
     End Function
+
+    Private ReadOnly PaletteKeys As New KeyPreTranslator()
+
+    ''' The host's message loop pre-translates a palette's keys, so Tab, Enter and Esc act there as in a dialog. Mono's
+    ''' DoEvents dispatches key messages without pre-processing them (only the loops of Application.Run and ShowDialog
+    ''' do), so while the command line pumps, this filter hands each key to the control's PreProcessControlMessage.
+    ''' A dialog's own loop, run from a palette's click, pre-processes its keys itself.
+    Private Class KeyPreTranslator
+        Implements System.Windows.Forms.IMessageFilter
+        Public Function PreFilterMessage(ByRef m As System.Windows.Forms.Message) As Boolean Implements System.Windows.Forms.IMessageFilter.PreFilterMessage
+            ' WM_KEYDOWN, WM_CHAR, WM_SYSKEYDOWN, WM_SYSCHAR
+            If System.Windows.Forms.Application.MessageLoop OrElse Not {&H100, &H102, &H104, &H106}.Contains(m.Msg) Then Return False
+            Dim c = System.Windows.Forms.Control.FromHandle(m.HWnd)
+            Return c IsNot Nothing AndAlso c.PreProcessControlMessage(m) = System.Windows.Forms.PreProcessControlState.MessageProcessed
+        End Function
+    End Class
 End Module
 
 Public Module HostProgram
