@@ -52,6 +52,21 @@ Public Class AnnotationTests2
     End Sub
 
     <Fact>
+    Public Sub AnnEdtMulClosesUnseenWhenTheSelectionIsCancelled()
+        Using s As New HostSession({"DBText|30||Layer=0|TextString=first|Position=0,0,0|Height=2.5"}, "*CANCEL*")
+            Dim left As New List(Of String)
+            ' A dialog still open is recorded, then closed, so the test ends either way.
+            DialogAnswers.RunAnswering(Sub() Bricscad.ApplicationServices.Application.ShowModalDialog(New AnnEditMulti()),
+                                       Sub(f)
+                                           left.Add(f.Name)
+                                           f.Enabled = True
+                                           f.Close()
+                                       End Sub)
+            Assert.Empty(left)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnnGenNotPlacesTheNoteAsMTextTurnedAndSizedByThePicks()
         Using s As New HostSession({"Line|40||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"}, "1,2", "1,12"), f As New AnnGenNotes()
             f.Show()

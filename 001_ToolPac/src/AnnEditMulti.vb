@@ -1,4 +1,4 @@
-Imports Teigha.Runtime
+﻿Imports Teigha.Runtime
 Imports Teigha.DatabaseServices
 Imports Bricscad.EditorInput
 
@@ -266,6 +266,8 @@ Public Class AnnEditMulti
             Opacity = 0
 
             DoEvents()
+
+            Enabled = True ' Load disabled the form, and Mono ignores Close on a disabled form.
 
             Close()
 

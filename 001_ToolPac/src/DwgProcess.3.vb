@@ -398,7 +398,7 @@ Partial Public Class DwgProcess
                 ' drawing is never opened.
                 If File.Exists(DwgFil) = False Then
                     DwgNam = "Skipped, Drawing File Missing!"
-                ElseIf File.Exists(Replace(DwgFil.ToLower, "dwg", "dwl")) Then
+                ElseIf File.Exists(Replace(DwgFil, "dwg", "dwl", Compare:=CompareMethod.Text)) Then
                     DwgNam = "Skipped, Drawing Lock Found!"
                 ElseIf (File.GetAttributes(DwgFil) And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
                     DwgNam = "Skipped, Drawing is Read Only!"
