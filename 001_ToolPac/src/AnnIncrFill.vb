@@ -74,6 +74,7 @@ Public Class AnnIncrFill
                 UseForce = True
             End If
         End While
+        Enabled = True ' FormHide disabled the form, and Mono ignores Close on a disabled form: FormClosing, which saves the settings, would not run.
         Me.Close()
 
     End Sub
