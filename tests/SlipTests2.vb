@@ -109,6 +109,8 @@ Public Class SlipTests2
                 DialogAnswers.RunAnswering(Sub() Press(grid, at, &H201, &H203),
                                            Sub(w) If w IsNot his.FindForm() Then seen.Add(w.Text) : w.Close())
                 pal.Close()
+                pal.Visible = True ' the command again, after the palette's close button
+                Assert.True(his.Visible)
             End Using
             Assert.Equal(plan, Cad.Application.DocumentManager.MdiActiveDocument.Name)
             Assert.Equal({"Select Drawing Backup File: " & bak}, seen)

@@ -70,6 +70,13 @@ Namespace Bricscad.Windows
             MyBase.OnShown(e)
         End Sub
 
+        ''' The host's close button hides a palette: the plug-in shows it again by setting Visible.
+        Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
+            e.Cancel = e.CloseReason = CloseReason.UserClosing
+            If e.Cancel Then Hide()
+            MyBase.OnFormClosing(e)
+        End Sub
+
         Public ReadOnly Property Count As Integer
             Get
                 Return mTabs.TabPages.Count

@@ -101,7 +101,7 @@ Public Module HostProgram
             Application.DocumentManager.Close(doc)
         Next
         For Each palette In Application.MainWindow.HostForm.OwnedForms
-            palette.Close()
+            palette.Dispose()
         Next
         Application.MainWindow.HostForm.Dispose()
         Unload()
