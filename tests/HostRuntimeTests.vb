@@ -38,8 +38,8 @@ Public Class HostRuntimeTests
             Ctl(Of System.Windows.Forms.ToolStripButton)(keys, "DatNew").PerformClick()
             Dim grid = Ctl(Of System.Windows.Forms.DataGridView)(keys, "DatGrd")
             Dim p = grid.PointToScreen(grid.GetCellDisplayRectangle(0, 0, False).Location + New Drawing.Size(5, 5))
-            Process.Start("sh", $"-c ""xdotool mousemove --sync {p.X} {p.Y} click 1 sleep 0.5 type A1; sleep 0.3; xdotool key Tab; sleep 0.3; xdotool type 'Wall paint'; xdotool key Return""")
-            Console.SetIn(New TypedLater(3000))
+            Dim typing = Process.Start(New ProcessStartInfo("sh", $"-c ""xdotool mousemove --sync {p.X} {p.Y} click 1 sleep 0.5 type A1; sleep 0.3; xdotool key Tab; sleep 0.3; xdotool type 'Wall paint'; xdotool key Return; sleep 0.5; echo""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Console.SetIn(typing.StandardOutput) ' the command line's answer comes as the typing ends
             HostInput.ReadLine()
             Assert.False(grid.Rows(0).IsNewRow)
             Assert.Equal({"A1", "Wall paint"}, {CStr(grid(0, 0).Value), CStr(grid(1, 0).Value)})
