@@ -741,6 +741,9 @@ Public Class DwgTests
             DwgHis.MinimumSize = New Drawing.Size(180, 200)
             DwgHis.Add("DwgHistory", New DwgHistory)
             DwgHis.Visible = True
+            Dim keys = New Bricscad.Windows.PaletteSet("AnnKeyNot", Guid.NewGuid()) ' a palette that follows the current drawing
+            keys.Add("AnnKeyNot", New AnnKeyNotes)
+            keys.Visible = True
             Dim plan = Path.Combine(s.Folder, "plan.dwg")
             File.WriteAllLines(plan, TwoLines)
             Application.DocumentManager.Open(plan, False)

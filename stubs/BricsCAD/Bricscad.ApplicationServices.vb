@@ -367,7 +367,8 @@ Namespace Bricscad.ApplicationServices
             RaiseEvent DocumentToBeDestroyed(Me, New DocumentCollectionEventArgs(doc))
             Docs.Remove(doc)
             RaiseEvent DocumentDestroyed(Me, New DocumentCollectionEventArgs(doc))
-            If mActive Is doc Then MdiActiveDocument = Docs.LastOrDefault()
+            ' With the last drawing closed, none becomes current: no document event goes out.
+            If mActive Is doc Then mActive = Nothing : If Docs.Count > 0 Then MdiActiveDocument = Docs.Last()
         End Sub
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Docs.ToList().GetEnumerator()
