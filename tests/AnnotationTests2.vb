@@ -120,6 +120,9 @@ Public Class AnnotationTests2
             Dim saved As New System.Data.DataSet()
             saved.ReadXml(file)
             Assert.Equal({"A1 Wall paint", "A2 Door frame"}, saved.Tables("KEYNOTES").Rows.Cast(Of System.Data.DataRow)().Select(Function(r) r("CODE").ToString() & " " & r("DESCRIPTION").ToString()))
+            grid.CurrentCell = grid(0, 2) ' New again, from the new row: another list is typed in its new row
+            Member(Of ToolStripButton)(keys, "DatNew").PerformClick()
+            Assert.True(grid.Rows.Cast(Of DataGridViewRow)().Single().IsNewRow)
         End Using
     End Sub
 

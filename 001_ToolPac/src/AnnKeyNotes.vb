@@ -335,7 +335,7 @@ Partial Public Class AnnKeyNotes
         ' DataGridView refuses to hide the new-row placeholder or the row at the current position.
         ' So both are removed before the Visible loop and restored after it.
         DatGrd.AllowUserToAddRows = False
-        DatGrd.CurrentCell = Nothing
+        DatGrd.CurrentCell = Nothing ' cleared from the current cell's row up, Mono's grid builds no new row
         Dim i As Integer
         Dim j As Integer
         If DatGrp.Text = "*" Then
@@ -729,6 +729,7 @@ Partial Public Class AnnKeyNotes
     Private Sub GrdFill()
         ' The grid holds WrkTbl's rows unbound, in columns named as the table's, and TblFill reads
         ' them back. Bound to the table, Mono's grid loses the rows typed into its new row.
+        DatGrd.CurrentCell = Nothing ' cleared from the current cell's row up, Mono's grid builds no new row
         DatGrd.Columns.Clear()
         For Each KeyCol As DataColumn In WrkTbl.Columns
             DatGrd.Columns.Add(KeyCol.ColumnName, KeyCol.ColumnName)
