@@ -335,7 +335,7 @@ Partial Public Class AnnKeyNotes
         ' DataGridView refuses to hide the new-row placeholder or the row at the current position.
         ' So both are removed before the Visible loop and restored after it.
         DatGrd.AllowUserToAddRows = False
-        DatGrd.CurrentCell = Nothing ' cleared from the current cell's row up, Mono's grid builds no new row
+        DatGrd.CurrentCell = Nothing
         Dim i As Integer
         Dim j As Integer
         If DatGrp.Text = "*" Then
