@@ -1,4 +1,4 @@
-﻿Imports Teigha.Runtime
+Imports Teigha.Runtime
 Imports Teigha.DatabaseServices
 Imports Bricscad.EditorInput
 
