@@ -14,4 +14,18 @@ Public Class StartupTests
             HostProgram.Unload()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub HostStartedOnAMissingDrawingSaysTheFileIsNotFound()
+        ' The host runs in a domain of its own, as HostProgram.Main runs it: its error crosses back to the caller.
+        Dim host = AppDomain.CreateDomain("BricsCAD", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Dim ex = Assert.Throws(Of Teigha.Runtime.Exception)(Sub() host.DoCallBack(AddressOf StartOnMissingDrawing))
+        AppDomain.Unload(host)
+        Assert.Contains("FileNotFound", ex.Message)
+        Assert.Equal(Teigha.Runtime.ErrorStatus.FileNotFound, ex.ErrorStatus)
+    End Sub
+
+    Private Shared Sub StartOnMissingDrawing()
+        HostProgram.Main({GetType(ToolPac.AppStartup).Assembly.Location, Path.Combine(Path.GetTempPath(), "nosuch.dwg")})
+    End Sub
 End Class
