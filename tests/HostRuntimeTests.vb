@@ -143,6 +143,31 @@ Public Class HostRuntimeTests
         End Using
     End Sub
 
+    ''' ObjDatMgr's body, as the host runs the command.
+    <Teigha.Runtime.CommandMethod("ObjDatMgrBody")>
+    Public Shared Sub BehindTheGateObjDatMgr()
+        Dim pal = New Bricscad.Windows.PaletteSet("ObjDatMgr", Guid.NewGuid())
+        pal.Add("ObjDatMgr", New ObjDataEdit())
+        pal.Visible = True
+    End Sub
+
+    ' ObjDatMgr: the source check boxes that its palette writes as the host's exit closes it
+    <Fact>
+    Public Sub SettingsThatAPaletteWritesAsTheHostEndsReachTheDisk()
+        Dim home = Path.Combine(Path.GetTempPath(), "toolpac-home-" & Guid.NewGuid().ToString("N"))
+        Dim info As New ProcessStartInfo("mono", $"""{GetType(HostProgram).Assembly.Location}"" ""{GetType(HostRuntimeTests).Assembly.Location}""") With {.UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True}
+        info.EnvironmentVariables("HOME") = home
+        Using host = Process.Start(info)
+            host.StandardInput.WriteLine("ObjDatMgrBody")
+            host.StandardInput.Close()
+            host.StandardOutput.ReadToEnd()
+            host.WaitForExit()
+            Assert.Equal(0, host.ExitCode)
+        End Using
+        Assert.Contains("""BlkAtt""", File.ReadAllText(Path.Combine(home, ".mono/registry/CurrentUser/software/alremex/toolpac/objdatmgr/values.xml")))
+        Directory.Delete(home, True)
+    End Sub
+
     ' GenVarEdt (its own dialog, behind the gate)
     <Fact>
     Public Sub GenVarEdtChangesAVariableAndPrintsTheWholeList()

@@ -91,7 +91,11 @@ Public Module HostProgram
             Dim domain = AppDomain.CreateDomain("BricsCAD", Nothing, AppDomain.CurrentDomain.SetupInformation)
             domain.SetData("args", args)
             domain.DoCallBack(AddressOf RunInDomain)
-            Return CInt(domain.GetData("rc"))
+            Dim rc = CInt(domain.GetData("rc"))
+            ' Mono writes the registry keys that a domain changed (the palettes' settings, as Quit closes them) when that
+            ' domain is unloaded, or seconds later; at the process's exit it writes only the default domain's.
+            AppDomain.Unload(domain)
+            Return rc
         End If
         Return Run(args)
     End Function
