@@ -257,6 +257,37 @@ Public Class SlipTests2
         End Using
     End Sub
 
+    ' LyoMgrDia: layouts renamed by keys typed into the grid while the command line waits, committed by Enter, by Tab
+    ' and by a click on another row
+    <Fact>
+    Public Sub LyoMgrDiaRenamesTheLayoutsTypedIntoItsGrid()
+        Using s As New HostSession({})
+            LayoutManager.Current.CreateLayout("SheetB")
+            LayoutManager.Current.CreateLayout("SheetC")
+            Using pal As New Bricscad.Windows.PaletteSet("LyoMgrDia", Guid.NewGuid()), mgr As New LyoManager()
+                pal.Add("LyoMgrDia", mgr)
+                pal.Visible = True
+                System.Windows.Forms.Application.DoEvents()
+                Dim grd = Ctl(Of DataGridView)(mgr, "PrcGrd")
+                Dim at = Function(row As Integer)
+                             Dim p = grd.PointToScreen(grd.GetCellDisplayRectangle(2, row, False).Location + New Size(5, 5))
+                             Return $"xdotool mousemove --sync {p.X} {p.Y} click 1 sleep 0.5"
+                         End Function
+                Dim typing = Process.Start(New ProcessStartInfo("sh", $"-c ""{at(1)} type 'Plan A'; xdotool key Return; sleep 0.5; {at(2)} type 'Plan C'; " &
+                    $"xdotool key Tab; sleep 0.5; {at(0)} type 'Plan 1'; {at(1)}; echo""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                Console.SetIn(typing.StandardOutput) ' the command line's answer comes as the typing ends
+                HostInput.ReadLine()
+                Assert.Equal({"Plan 1", "Plan A", "Plan C"}, grd.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(2).Value)))
+                pal.Close()
+            End Using
+            Assert.DoesNotContain("; error", s.Output)
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim d As DBDictionary = tr.GetObject(s.Database.LayoutDictionaryId, OpenMode.ForRead)
+                Assert.Equal({"Model", "Plan 1", "Plan A", "Plan C"}, d.Cast(Of DBDictionaryEntry)().Select(Function(e) e.Key).OrderBy(Function(k) k))
+            End Using
+        End Using
+    End Sub
+
     ' ImpGraFil: a circle, an ellipse and a line keep their stroke colours
     <Fact>
     Public Sub ImpGraFilGivesCirclesEllipsesAndLinesTheirStrokeColours()

@@ -619,8 +619,13 @@ Public Class LyoManager
 
         If e.ColumnIndex = 2 Then
             Dim NewNam As Object = PrcGrd(2, e.RowIndex).Value
-            RenProcess(OldNam, CType(NewNam, String))
-            SupExtEditor.ActEdt.Regen()
+            Dim RenNam As String = OldNam
+            ' The rename waits until the grid has ended its edit: its LayoutRenamed event rebuilds the grid, and
+            ' Mono's EndEdit reads the removed current cell after this event.
+            BeginInvoke(Sub()
+                            RenProcess(RenNam, CType(NewNam, String))
+                            SupExtEditor.ActEdt.Regen()
+                        End Sub)
         End If
 
     End Sub

@@ -73,7 +73,13 @@ Public Module HostInput
             ' WM_KEYDOWN, WM_CHAR, WM_SYSKEYDOWN, WM_SYSCHAR
             If System.Windows.Forms.Application.MessageLoop OrElse Not {&H100, &H102, &H104, &H106}.Contains(m.Msg) Then Return False
             Dim c = System.Windows.Forms.Control.FromHandle(m.HWnd)
-            Return c IsNot Nothing AndAlso c.PreProcessControlMessage(m) = System.Windows.Forms.PreProcessControlState.MessageProcessed
+            ' An error in the key's handler goes where a click's goes (Application.ThreadException), not out of DoEvents.
+            Try
+                Return c IsNot Nothing AndAlso c.PreProcessControlMessage(m) = System.Windows.Forms.PreProcessControlState.MessageProcessed
+            Catch ex As System.Exception
+                System.Windows.Forms.Application.OnThreadException(ex)
+                Return True
+            End Try
         End Function
     End Class
 End Module
