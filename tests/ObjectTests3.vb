@@ -174,18 +174,26 @@ Public Class ObjectTests3
     Public Sub ObjDatMgrExportsTextToATableAndWritesItsEditBack()
         Using s As New HostSession({"DBText|40||Layer=0|TextString=old|Position=0,0,0|Height=1",
                                     "Line|41||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"}, "40 41", "40")
-            Using f As New Form(), c As New ObjDataEdit()
-                f.Controls.Add(c)
-                f.Show()
+            Using pal As New Bricscad.Windows.PaletteSet("ObjDatMgr", Guid.NewGuid()), c As New ObjDataEdit()
+                pal.Add("ObjDatMgr", c)
+                pal.Visible = True
                 Ctl(Of ToolStripButton)(c, "DatNew").PerformClick()
                 Ctl(Of ToolStripButton)(c, "DatExp").PerformClick()
                 Dim sheets = Ctl(Of ComboBox)(c, "ShtSel")
                 Assert.Equal({"DBText", "Line"}, sheets.Items.Cast(Of String)())
                 sheets.SelectedIndex = 0
-                Dim table = DirectCast(Ctl(Of DataGridView)(c, "ShtGrd").DataSource, System.Data.DataTable)
+                Dim grid = Ctl(Of DataGridView)(c, "ShtGrd")
+                Dim table = DirectCast(grid.DataSource, System.Data.DataTable)
                 Assert.Equal("40", table.Rows(0)("HANDLE"))
                 Assert.Equal("old", table.Rows(0)("TEXT"))
-                table.Rows(0)("TEXT") = "new"
+                ' the user types into the sheet's last row and ends with Enter
+                Ctl(Of TabControl)(c, "TabCon").SelectedTab = Ctl(Of TabPage)(c, "TabTot")
+                Dim p = grid.PointToScreen(grid.GetCellDisplayRectangle(1, 0, False).Location + New Drawing.Size(5, 5))
+                Dim typing = Process.Start(New ProcessStartInfo("sh", $"-c ""xdotool mousemove --sync {p.X} {p.Y} click 1 sleep 0.5 type new; xdotool key Return; sleep 0.5; echo""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                Console.SetIn(typing.StandardOutput)
+                Sent() ' the host pumps until the typing ends
+                Assert.Equal(1, table.Rows.Count)
+                Console.SetIn(New StringReader("40"))
                 Ctl(Of ToolStripButton)(c, "DatImp").PerformClick()
             End Using
             Assert.Equal("new", DirectCast(Obj(s, &H40), DBText).TextString)

@@ -267,6 +267,7 @@ Partial Class ObjDataEdit
         '
         'ShtGrd
         '
+        Me.ShtGrd.AllowUserToAddRows = False ' rows are the drawing's objects, keyed by HANDLE; Mono's new row also drops the last row's edit
         Me.ShtGrd.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
