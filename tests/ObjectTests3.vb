@@ -201,6 +201,28 @@ Public Class ObjectTests3
         End Using
     End Sub
 
+    ' ObjDatMgr's "Save Drawing Connection Data" once a file is current
+    <Fact>
+    Public Sub ObjDatMgrSaveWritesTheCurrentFileAgain()
+        Using s As New HostSession({"DBText|40||Layer=0|TextString=old|Position=0,0,0|Height=1"}, "40")
+            Dim file = Path.Combine(s.Folder, "data.xlsx")
+            Using f As New Form(), c As New ObjDataEdit()
+                f.Controls.Add(c)
+                f.Show()
+                Ctl(Of ToolStripButton)(c, "DatNew").PerformClick()
+                Ctl(Of ToolStripButton)(c, "DatExp").PerformClick()
+                RunAnswering(Sub() Ctl(Of ToolStripButton)(c, "DatSav").PerformClick(), file)
+                Ctl(Of ComboBox)(c, "ShtSel").SelectedIndex = 0
+                DirectCast(Ctl(Of DataGridView)(c, "ShtGrd").DataSource, System.Data.DataTable).Rows(0)("TEXT") = "new"
+                Ctl(Of ToolStripButton)(c, "DatSav").PerformClick()
+            End Using
+            Using book As New ClosedXML.Excel.XLWorkbook(file)
+                Assert.Equal("new", book.Worksheet("DBText").Cell(2, 2).GetString())
+            End Using
+            Sent()
+        End Using
+    End Sub
+
     <Fact>
     Public Sub GenPdfManWritesTheTextOfEachChosenPage()
         Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"})

@@ -52,7 +52,7 @@ Public Class ObjDataEdit
     End Sub
     Private Sub DatSav_Click(sender As Object, e As EventArgs) Handles DatSav.Click
         If SupExtStrings.IsValid(CurFil) = True Then
-            'Do Nothing
+            CheckSaveData(CurFil)
         Else
             Using SavFil As New SaveFileDialog
                 SavFil.Filter = "OpenXML Spreadsheets (*.xlsx)|*.xlsx"
