@@ -83,17 +83,12 @@ Namespace Teigha.Runtime
         UserBreak = 3
     End Enum
 
-    <Serializable> ' crosses back, with its status, from the host's application domain (HostProgram.Main)
+    <Serializable> ' crosses back, with its message, from the host's application domain (HostProgram.Main)
     Public Class Exception
         Inherits System.Exception
         Public ReadOnly Property ErrorStatus As ErrorStatus
         Protected Sub New(info As System.Runtime.Serialization.SerializationInfo, context As System.Runtime.Serialization.StreamingContext)
             MyBase.New(info, context)
-            ErrorStatus = CType(info.GetInt32("ErrorStatus"), ErrorStatus)
-        End Sub
-        Public Overrides Sub GetObjectData(info As System.Runtime.Serialization.SerializationInfo, context As System.Runtime.Serialization.StreamingContext)
-            MyBase.GetObjectData(info, context)
-            info.AddValue("ErrorStatus", CInt(ErrorStatus))
         End Sub
         Public Sub New(status As ErrorStatus)
             MyBase.New(status.ToString())
