@@ -12,6 +12,7 @@ Public Class AcdDwgDetails
         Dim NewBmp As New Bitmap(Bmp.Width, Bmp.Height)
         Dim gr As Graphics = Graphics.FromImage(NewBmp)
         gr.DrawImage(Bmp, 0, 0)
+        gr.Dispose()
         Bmp.Dispose()
         PreImg.Image = NewBmp
       Else
@@ -26,11 +27,11 @@ Public Class AcdDwgDetails
       FilSiz.Text = Format(FileLen(DwgFil) / 1024, "###,###,###") & "KB"
       '----Date & Time
       Dim FilAtt As Short
-      ' Date and time come from the current culture's default format; only the first two
-      ' space-separated parts are shown.
+      ' Date and time come from the current culture's default format; the time is all the
+      ' text after the first space.
       Dim FilDT As String() = FileDateTime(DwgFil).ToString().Split(" "c)
       FilDat.Text = FilDT(0)
-      FilTim.Text = FilDT(1)
+      FilTim.Text = String.Join(" ", FilDT, 1, FilDT.Length - 1)
 
       '>>>>Summary Tab:
       Dim DwgStr As SupExtEditor.DsProps = Nothing
