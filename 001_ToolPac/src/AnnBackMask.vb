@@ -33,6 +33,12 @@ Public Class AnnBackMask
             Exit Sub
         End If
 
+        If BakMsk.Checked AndAlso Not IsNumeric(OfsFac.Text) Then
+            ' With a factor that is not a number the dialog stays open.
+            MsgBox("Offset Factor is not a Number !", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Me.Text)
+            Exit Sub
+        End If
+
         ' Liste der Namen:
 
         Dim AttTag As String
@@ -107,9 +113,8 @@ Public Class AnnBackMask
                                             ' resolved only at run time.
                                             ActTxt.BackgroundFill = True
                                             ActTxt.BackgroundFillColor = ValClr
-                                            ' Text that is not a number throws here, before
-                                            ' Commit. The Using block then disposes the
-                                            ' transaction uncommitted, so nothing is saved.
+                                            ' The factor text was checked as a number before
+                                            ' the transaction started.
                                             ActTxt.BackgroundScaleFactor = CDbl(OfsFac.Text)
                                             ActTxt.UseBackgroundColor = UseBak.Checked
 
@@ -505,10 +510,10 @@ Public Class AnnBackMask
         ' deaktiviert Kontrollen
 
         If Not IsInit Then
-            BakCol.Enabled = Not UseBak.Checked
-            BakSwt.Enabled = Not UseBak.Checked
-            BakSel.Enabled = Not UseBak.Checked
-            BakSwt.BackColor = CType(IIf(Not UseBak.Checked, BakSwt.Tag, BackColor), System.Drawing.Color)
+            BakCol.Enabled = BakMsk.Checked AndAlso Not UseBak.Checked
+            BakSwt.Enabled = BakMsk.Checked AndAlso Not UseBak.Checked
+            BakSel.Enabled = BakMsk.Checked AndAlso Not UseBak.Checked
+            BakSwt.BackColor = CType(IIf(BakMsk.Checked AndAlso Not UseBak.Checked, BakSwt.Tag, BackColor), System.Drawing.Color)
         End If
 
     End Sub
