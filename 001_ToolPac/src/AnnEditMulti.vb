@@ -80,6 +80,8 @@ Public Class AnnEditMulti
 
                                 acData.Contents = Val
 
+                                CallByName(acBlkTableRec, "MText", CallType.Let, acData)
+
                             End Using
 
                         End If
@@ -240,7 +242,7 @@ Public Class AnnEditMulti
 
                                 PrcGrd.Rows.Add("", acData.Contents)
 
-                                PrcGrd(0, PrcGrd.RowCount - 1).Tag = acData.ObjectId.Handle.Value
+                                PrcGrd(0, PrcGrd.RowCount - 1).Tag = acBlkTableRec.ObjectId.Handle.Value
 
                             End Using
 
