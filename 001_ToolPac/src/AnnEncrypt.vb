@@ -53,7 +53,7 @@ Public Class AnnEncrypt
                         ' therefore do both across a mixed selection.
                         If HasXD Then
                             'load array
-                            Using AcResBuf As ResultBuffer = AcEnt.XData
+                            Using AcResBuf As ResultBuffer = AcEnt.GetXDataForApplication(AppNam)
                                 ' Lc is the write offset into BteArr. pvInd is the position of the
                                 ' value inside the xdata list.
                                 Dim Lc As Long = 0 : Dim pvInd As Integer = 0 : Dim BteArr As Byte() = Nothing
