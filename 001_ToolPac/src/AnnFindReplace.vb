@@ -39,8 +39,8 @@ Public Class AnnFindReplace
                 ' RowCount includes the grid's blank new-row line at the bottom, so the loop stops
                 ' at RowCount - 2. For example, 3 entered rows give RowCount 4 and indices 0 to 2.
                 For IdxInt = 0 To MulGrd.RowCount - 2
-                    LclFndRep.PatStr = MulGrd.Item(0, IdxInt).Value
-                    LclFndRep.RepStr = MulGrd.Item(1, IdxInt).Value
+                    LclFndRep.PatStr = System.Convert.ToString(MulGrd.Item(0, IdxInt).Value)
+                    LclFndRep.RepStr = System.Convert.ToString(MulGrd.Item(1, IdxInt).Value)
                     FndRepLst.Add(LclFndRep)
                 Next
             End If
@@ -164,9 +164,9 @@ Public Class AnnFindReplace
                 ' every change is dropped.
                 DbTrn.Commit()
             End Using
-            ' The grid is saved after the edit whenever it has at least one entered row, whichever
-            ' tab was used.
-            If MulGrd.RowCount > 1 Then
+            ' The grid is saved after the edit, even when it has no entered rows, whichever tab
+            ' was used.
+            If MulGrd.RowCount > 0 Then
                 Dim FilNam As String : FilNam = My.Application.Info.DirectoryPath & "/Data/MtxReplace.dat"
                 ' The file is overwritten each time. It is written in the same Encoding.Default
                 ' that MainForm_Load reads it with, one row per line, with find and replace
@@ -272,7 +272,7 @@ Public Class AnnFindReplace
 
     Private Sub TesRep_Click(sender As Object, e As EventArgs) Handles TesRep.Click
         Try
-            TesRes.Text = System.Text.RegularExpressions.Regex.Replace(TesSrc.Text, SngPat.Text, SngRep.Text, (RegexOptions.IgnoreCase))
+            TesRes.Text = System.Text.RegularExpressions.Regex.Replace(TesSrc.Text, SngPat.Text, SngRep.Text, If(IgnCas.Checked, RegexOptions.IgnoreCase, RegexOptions.None))
         Catch ex As Exception
             TesRes.Text = "*** Error Parsing Replace ***"
         End Try
