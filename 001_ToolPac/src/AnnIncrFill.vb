@@ -41,7 +41,7 @@ Public Class AnnIncrFill
             If IsNumeric(ActTex) Then
                 ' Numeric values are reformatted on each pick. Start 7, decimals 2 and prefix "A-"
                 ' give "A-7.00".
-                ActText = PreTxt.Text & Val(ActTex).ToString(DecFmt) & SufTxt.Text
+                ActText = PreTxt.Text & CDbl(ActTex).ToString(DecFmt) & SufTxt.Text
             Else
                 ActText = PreTxt.Text & ActTex & SufTxt.Text
             End If
