@@ -180,7 +180,7 @@ Public Class AnnNumWords
         If Len(WrkCopy) > 9 Then Return "Error - Number too large"
         ' IsNumeric also admits forms such as exponents, so every remaining character must be a
         ' digit.
-        If Not WhleNmb Like StrDup(Len(WhleNmb), "#") Or (Not WrkCopy Like StrDup(Len(WrkCopy), "#") And Len(WrkCopy) > 0) Then
+        If Not WhleNmb Like StrDup(Len(WhleNmb), "#") Or (Not WrkCopy Like StrDup(Len(WrkCopy), "#") And Len(WrkCopy) > 0) Or Not FrcNmb Like StrDup(Len(FrcNmb), "#") Then
             Return "Error - Number improperly formed"
         End If
         ' Starts with the highest group and works down being sure to properly space the words
@@ -205,7 +205,7 @@ Public Class AnnNumWords
             NumWords = NumWords & HundredsTensUnits(Trillions) & "Billion "
         End If
         ' Makes sure words reads right if only a value as low as 999.
-        Ones = WhleNmb
+        Ones = Val(WhleNmb)
         ' Zero is written only when there is no billions part at all.
         If Ones = 0 And WrkCopy = "" Then NumWords = "Zero "
         If Ones > 999999 Then
