@@ -47,6 +47,10 @@ Public Class AnnStyleMerge
                         Dim Sty As TextStyleTableRecord = Trn.GetObject(Stys(Str), OpenMode.ForRead)
                         SrcLyr.Add(Sty.ObjectId)
                     Next
+                    If Not Stys.Has(TarLst.Text) Then
+                        MsgBox("Select a Target Style", vbExclamation + vbOKOnly, Me.Text)
+                        Exit Sub
+                    End If
                     Dim Dim0 As TextStyleTableRecord = Trn.GetObject(Stys(TarLst.Text), OpenMode.ForRead)
                     TarLyr = Dim0.ObjectId
                 End Using
