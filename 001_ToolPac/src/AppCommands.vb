@@ -107,7 +107,7 @@ Public Class AppCommands
         Dim args As Array = ArgBuf.AsArray()
         Dim VarTit As String : Dim VarAtt As TypedValue = args.GetValue(0)
         VarTit = VarAtt.Value.ToString : Dim VarPat As String = ""
-        Dim VarExt As String = ""
+        Dim VarExt As String = "*"
         If args.Length = 2 Then
             Dim VarAtt02 As TypedValue = args.GetValue(1)
             VarExt = VarAtt02.Value.ToString
@@ -578,7 +578,7 @@ Public Class AppCommands
                     Dim VarTil As Integer = CInt(Application.GetSystemVariable("TILEMODE"))
                     Dim VarSca As String = IIf(VarTil = 1, "1.0", "0.1")
                     Dim DrgPat As String = My.Application.Info.DirectoryPath & "/Data/" & AppSupport.DiaRes & ".dwg"
-                    Dim VarCmd As String = "_-Insert" & vbCr & DrgPat & vbCr & "_S" & vbCr & VarSca & vbCr
+                    Dim VarCmd As String = "_-Insert" & vbCr & """" & DrgPat & """" & vbCr & "_S" & vbCr & VarSca & vbCr
                     AppActivate(SupExtEditor.Caption(SupExtEditor.ActEdt))
                     Application.DocumentManager.MdiActiveDocument.SendStringToExecute(VarCmd, False, True, True)
                 End If
@@ -655,7 +655,7 @@ Public Class AppCommands
     Public Shared Sub BlkStpIns()
         If AppLicense.SysLicValidate(0) = True Then
             Dim DocPat As String = My.Application.Info.DirectoryPath & "/Data/InfoBlok.dwg"
-            Dim CadCmd As String = "_-Insert" & vbCr & DocPat & vbCr & "_S 1.0" & vbCr
+            Dim CadCmd As String = "_-Insert" & vbCr & """" & DocPat & """" & vbCr & "_S 1.0" & vbCr
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(CadCmd, False, True, True)
         End If
     End Sub
