@@ -12,9 +12,10 @@ Public Class AppIdRename
 
     Private Sub Accept_Click(sender As Object, e As EventArgs) Handles Accept.Click
         If SupExtStrings.IsValid(NewNam.Text) Then
-            ' The list omits "ACAD", so only the listed names count as duplicates. An unedited new
-            ' name equals the selected old name and is refused too.
-            If OldNam.Items.Contains(NewNam.Text) Then
+            ' The list omits "ACAD", so it is checked on its own; names match regardless of case. An
+            ' unedited new name equals the selected old name and is refused too.
+            Dim dup As Boolean = OldNam.Items.Cast(Of String)().Any(Function(s) s <> OldNam.Text AndAlso String.Equals(s, NewNam.Text, StringComparison.OrdinalIgnoreCase))
+            If dup OrElse NewNam.Text = OldNam.Text OrElse String.Equals(NewNam.Text, "ACAD", StringComparison.OrdinalIgnoreCase) Then
                 MsgBox("Duplicate Name Specified", MsgBoxStyle.Exclamation, Me.Text)
             Else
                 With Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
