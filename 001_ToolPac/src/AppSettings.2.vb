@@ -119,9 +119,9 @@ Partial Public Class AppSettings
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaZomExt", CType(ReaZomExt.Checked, Object))
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaSavDwg", CType(ReaSavDwg.Checked, Object))
         ' Only counts from 5 to 500, both included, are stored. Out-of-range input keeps the
-        ' previous registry value, and the dialog still closes. Text that is not a number makes
-        ' CSng throw, so nothing after this point runs.
-        If CSng(ReaSavCnt.Text) < 5 Or CSng(ReaSavCnt.Text) > 500 Then
+        ' previous registry value, and the dialog still closes. Text that is not a number is
+        ' treated the same way as an out-of-range count.
+        If Not IsNumeric(ReaSavCnt.Text) OrElse CDbl(ReaSavCnt.Text) < 5 OrElse CDbl(ReaSavCnt.Text) > 500 Then
             MsgBox("Invalid Command Count, Entry Ignored!")
         Else
             SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaSavCnt", ReaSavCnt.Text)
