@@ -146,6 +146,7 @@ Partial Public Class AppSettings
     '--------------------
 
     '-Paste selected tag into edit box-
+    If String.IsNullOrEmpty(HovFld.Text) Then Exit Sub
     Clipboard.SetText(HovFld.Text)
     ' Paste inserts at the caret, replacing any selected text, rather than appending to the end.
     HovEdt.Paste()
