@@ -82,6 +82,7 @@ Public Class AppStartup
             regKey.SetValue("LOADER", ToolAss, Microsoft.Win32.RegistryValueKind.String)
             regKey.SetValue("LOADCTRLS", 2, Microsoft.Win32.RegistryValueKind.DWord)
             regKey.SetValue("MANAGED", 1, Microsoft.Win32.RegistryValueKind.DWord)
+            regKey.Close()
             Dim AuoMsg As String = vbCr & "*** ToolPac Registered for Autoloading ***" & vbCrLf     'VBCRLF IS IMPORTANT
             Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AuoMsg)
 
@@ -95,6 +96,7 @@ Public Class AppStartup
                 Dim AuoMsg As String = vbCr & "*** ToolPac Autoloading Registration Updated ***" & vbCrLf     'VBCRLF IS IMPORTANT
                 Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(AuoMsg)
             End If
+            regKey.Close()
 
         End If
 
@@ -218,7 +220,11 @@ Public Class AppStartup
             TotRea += 1
         End If
 
-        If TotRea > 0 Then
+        'INITIALIZE SETTING VARIABLES
+        DwgLsp = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "DwgLsp", True)        'LOAD LISP SUPPORT DRAWING DWG FILE
+        LodVar = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "LodVar", False)       'LOAD ALREMEX SYSTEM VARIABLES
+
+        If TotRea > 0 Or DwgLsp Or LodVar Then
             'ADD APPLICATION EVENTS HANDLERS, PER DatabaseOpen
             DocCol = Application.DocumentManager
             AddHandler DocCol.DocumentToBeDestroyed, New DocumentCollectionEventHandler(AddressOf DocDestroyed)
@@ -228,16 +234,13 @@ Public Class AppStartup
             Dim PrcDoc As Document
             For Each PrcDoc In DocCol
                 DocAddEvents(PrcDoc)
+                If SavDwg Then SavCol(PrcDoc.Database.FingerprintGuid) = 0
             Next
             'ACTIVATE DOCUMENT
             DocActivated(Nothing, Nothing)
         End If
 
         '*** END SETTINGS READ AND PARSE ***
-
-        'INITIALIZE SETTING VARIABLES
-        DwgLsp = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "DwgLsp", True)        'LOAD LISP SUPPORT DRAWING DWG FILE
-        LodVar = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "LodVar", False)       'LOAD ALREMEX SYSTEM VARIABLES
 
         'ADVANCED EDITOR INITIALIZING MESSAGE
         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> AlreMex ToolPac " &
@@ -352,8 +355,11 @@ Public Class AppStartup
     Private Sub DocAddEvents(ByVal PrcDoc As Document)
         AddHandler PrcDoc.CommandWillStart, New CommandEventHandler(AddressOf AppCommandStarted)
         AddHandler PrcDoc.CommandEnded, New CommandEventHandler(AddressOf AppCommandEnded)
+        AddHandler PrcDoc.CommandCancelled, New CommandEventHandler(AddressOf AppCommandEnded)
+        AddHandler PrcDoc.CommandFailed, New CommandEventHandler(AddressOf AppCommandEnded)
         AddHandler PrcDoc.LispWillStart, New LispWillStartEventHandler(AddressOf AppLspStarted)
         AddHandler PrcDoc.LispEnded, New EventHandler(AddressOf AppLspEnded)
+        AddHandler PrcDoc.LispCancelled, New EventHandler(AddressOf AppLspEnded)
         AddHandler PrcDoc.Database.BeginSave, New Teigha.DatabaseServices.DatabaseIOEventHandler(AddressOf DocBeginSave)
         AddHandler PrcDoc.Database.ObjectAppended, New Teigha.DatabaseServices.ObjectEventHandler(AddressOf ObjAppended)
         AddHandler PrcDoc.Editor.PointMonitor, New Bricscad.EditorInput.PointMonitorEventHandler(AddressOf HovCallBack)
@@ -562,8 +568,8 @@ Public Class AppStartup
                                     HovStr = HovStr.Replace("<EndX>", CType(HovArc, Curve).EndPoint.X.ToString(HovCon))
                                     HovStr = HovStr.Replace("<EndY>", CType(HovArc, Curve).EndPoint.Y.ToString(HovCon))
                                     HovStr = HovStr.Replace("<EndZ>", CType(HovArc, Curve).EndPoint.Z.ToString(HovCon))
-                                    HovStr = HovStr.Replace("<StartAngle>", SupGenFormat.FmtDmsAng(HovArc.StartAngle, 0))   'TOTAL ANGLE FLOATING POINT
-                                    HovStr = HovStr.Replace("<EndAngle>", SupGenFormat.FmtDmsAng(HovArc.EndAngle, 0))       'TOTAL ANGLE FLOATING POINT
+                                    HovStr = HovStr.Replace("<StartAngle>", SupGenFormat.FmtDmsAng(SupGenConvert.Rad2Deg(HovArc.StartAngle), 0))   'TOTAL ANGLE FLOATING POINT
+                                    HovStr = HovStr.Replace("<EndAngle>", SupGenFormat.FmtDmsAng(SupGenConvert.Rad2Deg(HovArc.EndAngle), 0))       'TOTAL ANGLE FLOATING POINT
                                     HovStr = HovStr.Replace("<Radius>", HovArc.Radius.ToString(HovCon))
                                     HovStr = HovStr.Replace("<Diameter>", Format(HovArc.Radius * 2, HovCon))
                                     HovStr = HovStr.Replace("<TotalAngle>", SupGenFormat.FmtDmsAng(SupGenConvert.Rad2Deg(HovArc.TotalAngle), 0))
@@ -656,7 +662,7 @@ Public Class AppStartup
                                     HovStr = HovStr.Replace("<Area>", CType(HovPl2, Curve).Area.ToString(HovCon))
                                     HovStr = HovStr.Replace("<Closed>", HovPl2.Closed.ToString)
                                     HovStr = HovStr.Replace("<Elevation>", HovPl2.Elevation.ToString(HovCon))
-                                    HovStr = HovStr.Replace("<Length2D>", Format(CType(HovPl2, Curve).GetDistanceAtParameter(CType(HovPl2, Curve).EndParam).ToString, "0.000"))
+                                    HovStr = HovStr.Replace("<Length2D>", Format(CType(HovPl2, Curve).GetDistanceAtParameter(CType(HovPl2, Curve).EndParam), "0.000"))
                                     HovStr = HovStr.Replace("<IsPlanar>", CType(HovPl2, Entity).IsPlanar.ToString)
                                     HovStr = HovStr.Replace("<Thickness>", HovPl2.Thickness.ToString(HovCon))
 
@@ -665,7 +671,7 @@ Public Class AppStartup
                                     HovStr = HovStr.Replace("<Area>", CType(HovPl3, Curve).Area.ToString(HovCon))
                                     HovStr = HovStr.Replace("<Closed>", HovPl3.Closed.ToString)
                                     HovStr = HovStr.Replace("<IsPlanar>", CType(HovPl3, Entity).IsPlanar.ToString)
-                                    HovStr = HovStr.Replace("<Length2D>", Format(CType(HovPl3, Curve).GetDistanceAtParameter(CType(HovPl3, Curve).EndParam).ToString, "0.000"))
+                                    HovStr = HovStr.Replace("<Length2D>", Format(CType(HovPl3, Curve).GetDistanceAtParameter(CType(HovPl3, Curve).EndParam), "0.000"))
                                     HovStr = HovStr.Replace("<MinElv>", CType(HovPl3, Entity).GeometricExtents.MinPoint.Z.ToString(HovCon))
                                     HovStr = HovStr.Replace("<MaxElv>", CType(HovPl3, Entity).GeometricExtents.MaxPoint.Z.ToString(HovCon))
 
