@@ -49,7 +49,7 @@ Public Module AppSupport
 	Public HovIns As String = SupExtRegistry.RegGetValue(AppKey, "Hover", "InsStr", "T: <ObjType>" & vbCrLf & "N: <Name>" & vbCrLf & "L: <Layer>" & vbCrLf & "R: <Rotation>" & vbCrLf & "-----------------------------" & vbCrLf & "<AttrColl>")
 	Public HovLin As String = SupExtRegistry.RegGetValue(AppKey, "Hover", "LinStr", "T: <ObjType>" & vbCrLf & "B: <StartX>,<StartY>" & vbCrLf & "E: <EndX>,<EndY>" & vbCrLf & "A: <Angle>" & vbCrLf & "L: <Length2D>")
 	Public HovLwp As String = SupExtRegistry.RegGetValue(AppKey, "Hover", "LwpStr", "T: <ObjType>" & vbCrLf & "V: <NumVertices>" & vbCrLf & "A: <Area>" & vbCrLf & "L: <Length2D>")
-	Public HovMln As String = SupExtRegistry.RegGetValue(AppKey, "Hover", "MtxStr", "T: <ObjType>" & vbCrLf & "V: <NumVertices>")
+	Public HovMln As String = SupExtRegistry.RegGetValue(AppKey, "Hover", "MlnStr", "T: <ObjType>" & vbCrLf & "V: <NumVertices>")
 	Public HovMtx As String = SupExtRegistry.RegGetValue(AppKey, "Hover", "MtxStr", "T: <ObjType>" & vbCrLf & "T: <Text>")
 	Public HovPl2 As String = SupExtRegistry.RegGetValue(AppKey, "Hover", "Pl2Str", "T: <ObjType>" & vbCrLf & "A: <Area>" & vbCrLf & "L: <Length2D>")
 	Public HovPl3 As String = SupExtRegistry.RegGetValue(AppKey, "Hover", "Pl3Str", "T: <ObjType>" & vbCrLf & "A: <Area>" & vbCrLf & "B: <MinElv>" & vbCrLf & "T: <MaxElv>")
