@@ -242,8 +242,9 @@ Public Module AttCmdUtils
 
 			Using Trn As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 
-				' The cast throws if the picked nested entity is not an attribute.
-				Dim AtrRenObj As AttributeReference = CType(AtrNstRes.ObjectId.GetObject(OpenMode.ForWrite), AttributeReference)
+				' A picked nested entity that is not an attribute ends the command with no changes.
+				Dim AtrRenObj As AttributeReference = TryCast(AtrNstRes.ObjectId.GetObject(OpenMode.ForWrite), AttributeReference)
+				If AtrRenObj Is Nothing Then Return
 				Dim AtrTxtOut As New DBText
 				AtrTxtOut.SetPropertiesFrom(AtrRenObj)
 				' AttributeReference derives from DBText, so these text properties can be read
