@@ -62,6 +62,9 @@ Public Class AttEvaluation
 
         ' Detaches from the document manager so it no longer calls into a disposed panel.
         RemoveHandler Bricscad.ApplicationServices.Application.DocumentManager.DocumentCreated, AddressOf Me.DocCreated
+        For Each Doc As Document In Bricscad.ApplicationServices.Application.DocumentManager
+            RemoveHandler Doc.ImpliedSelectionChanged, AddressOf Me.SelChanged
+        Next
 
     End Sub
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
@@ -72,12 +75,11 @@ Public Class AttEvaluation
         TogMin.Checked = SupExtRegistry.RegGetValue("ToolPac", ObjKey, "TogMin", True)
         TogSum.Checked = SupExtRegistry.RegGetValue("ToolPac", ObjKey, "TogSum", True)
         TogByb.Checked = SupExtRegistry.RegGetValue("ToolPac", ObjKey, "TogByb", True)
+        NumDec.Text = 2
         ' Falls back to the combo's current text when nothing is stored.
         NumDec.Text = SupExtRegistry.RegGetValue("ToolPac", ObjKey, "NumDec", NumDec.Text)
 
         AddHandler Bricscad.ApplicationServices.Application.DocumentManager.DocumentCreated, AddressOf Me.DocCreated
-
-        NumDec.Text = 2
 
         AddDocEvents()
         ' Fills the grid from whatever is already selected when the panel opens.
@@ -181,6 +183,7 @@ Public Class AttEvaluation
         Dim PsrRes As PromptSelectionResult = Edt.SelectImplied()
         ' With no implied selection the grid is emptied and nothing is read.
         If PsrRes.Value Is Nothing Then
+            WrkLst.Clear()
             Me.PrcGrd.Rows.Clear()
             Exit Sub
         End If
@@ -273,6 +276,7 @@ Public Class AttEvaluation
     Private Sub TogByb_CheckStateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TogByb.CheckStateChanged
         If Not Me.PrcGrd.Columns.Contains("_Block") Then Exit Sub
         Me.PrcGrd.Columns("_Block").Visible = Me.TogByb.Checked
+        DisplayData()
     End Sub
 #End Region
 
