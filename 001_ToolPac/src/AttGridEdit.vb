@@ -149,7 +149,7 @@ Public Class AttGridEdit
         Me.StaLab.Text = "Total of (" & TotCel & ") Cells Pasted"
     End Sub
 
-    Private Sub DefSrt_Click(sender As System.Object, e As System.EventArgs) Handles DefSrt.Click
+    Private Sub DefSrt_Click(sender As System.Object, e As System.EventArgs) Handles DefSrt.SelectedIndexChanged
         ' Changing sort order rebuilds the grid. The handler ignores sender and e.
         BlkNam_SelectedIndexChanged(Nothing, Nothing)
     End Sub
@@ -181,7 +181,7 @@ Public Class AttGridEdit
     '''<summary>Turn Cell Edit Back RED</summary>
     Private Sub PrcGrd_CellEndEdit(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PrcGrd.CellEndEdit
         Me.PrcGrd.Item(e.ColumnIndex, e.RowIndex).Style.ForeColor = Drawing.Color.Red
-        Me.StaLab.Text = "Cell R:" & CStr(e.RowIndex - 1) & " C:" & CStr(e.ColumnIndex - 1) & " Marked as Edited!"
+        Me.StaLab.Text = "Cell R:" & CStr(e.RowIndex) & " C:" & CStr(e.ColumnIndex) & " Marked as Edited!"
     End Sub
 
     '''<summary>Perform Update with Single Click</summary>
@@ -210,6 +210,7 @@ Public Class AttGridEdit
             Dim BlkLst As List(Of String) = New List(Of String)
             '--- Build DropDown List
             Using ATrx As Transaction = ActDbs.TransactionManager.StartTransaction
+                OidCol.Clear()
                 For Each ToyId As ObjectId In EdtRes.Value.GetObjectIds
                     Dim TgtBrf As BlockReference = ToyId.GetObject(OpenMode.ForRead)
                     ' Inserts without attributes are left out of both the block list and OidCol.
