@@ -108,8 +108,9 @@ Public Class AttOrder
             Next
             Tx.Commit()
         End Using
-        ' Moves made on the previous block no longer apply.
+        ' Moves and inserts picked for the previous block no longer apply.
         WasChg = False
+        OidLst.Clear()
     End Sub
 
     Private Sub BlkPik_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BlkPik.Click
