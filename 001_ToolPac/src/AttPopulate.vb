@@ -47,12 +47,12 @@ Public Class AttPopulate
                             ' Data starts at row 1 after the header. Only the first matching row
                             ' is applied, because of the Exit For below.
                             For RowIdx = 1 To RowMax                            'for each data row
-                                If XlAry(RowIdx, ColPtr) = Pfxi.ToUpper Then    'if key is equal
+                                If String.Equals(XlAry(RowIdx, ColPtr), Pfxi, StringComparison.OrdinalIgnoreCase) Then    'if key is equal
                                     For ColIdx As Short = CShort(0) To CShort(ColMax)   'add table data to att set
                                         ' Only columns whose header names an attribute already on
                                         ' the insert are written; other columns are ignored.
-                                        If Attrs.ContainsKey(XlAry(0, ColIdx)) Then
-                                            Attrs(XlAry(0, ColIdx)) = XlAry(RowIdx, ColIdx)
+                                        If Attrs.ContainsKey(XlAry(0, ColIdx).ToUpper) Then
+                                            Attrs(XlAry(0, ColIdx).ToUpper) = XlAry(RowIdx, ColIdx)
                                         End If
                                     Next
                                     Dim NewIns As New DsInsertX                     'create new instance
@@ -146,6 +146,8 @@ Public Class AttPopulate
                 Par(2) = 1                                                          'yes
             Else                                                                    'otherwise show error
                 MsgBox("With filtering enabled, block name cannot be blank. ", vbOKOnly + vbExclamation, Text)
+                Me.Show()                                                           'show main screen again
+                Exit Sub
             End If
         Else                                                                        'else if not filtering blocks
             ReDim Flt(1)                                                            'allocate filter arrays
