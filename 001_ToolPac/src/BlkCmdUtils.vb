@@ -151,6 +151,7 @@ Public Module BlkCmdUtils
                         End If
                         ' The commit comes before ATTSYNC so the command works on the updated
                         ' definition.
+                        Dim btrName As String = btr.Name
                         oTrx.Commit()
                         SupExtEditor.ActEdt.Regen()
                         ' Command echo is turned off while the scripted command runs, then set to
@@ -162,7 +163,7 @@ Public Module BlkCmdUtils
                             ' definition only.
                             rBuf.Add(New TypedValue(CInt(LispDataType.Text), "_ATTSYNC"))
                             rBuf.Add(New TypedValue(CInt(LispDataType.Text), "_N"))
-                            rBuf.Add(New TypedValue(CInt(LispDataType.Text), CType(btr, SymbolTableRecord).Name))
+                            rBuf.Add(New TypedValue(CInt(LispDataType.Text), btrName))
                             SupExtEditor.RunCommand(rBuf)
                         End Using
                         Bricscad.ApplicationServices.Application.SetSystemVariable("CMDECHO", 1)
@@ -286,9 +287,9 @@ Public Module BlkCmdUtils
                                         For Each oId As ObjectId In btr1
                                             oRelIds.Add(oId)
                                         Next
-                                        ' AssumeOwnershipOf transfers the entities into the new
-                                        ' record rather than copying them.
-                                        nbtr.AssumeOwnershipOf(oRelIds)
+                                        ' DeepCloneObjects copies the entities into the new
+                                        ' record, leaving the source definition intact.
+                                        editDb.DeepCloneObjects(oRelIds, nbtr.ObjectId, idMap, False)
                                     End Using
                                 End Using
                             End Using
@@ -434,8 +435,9 @@ Public Module BlkCmdUtils
                             End If
                         Next
 
-                        ' Inserts lacking the tag or holding an empty value keep their layer.
-                        If SupExtStrings.IsValid(strVal) Then
+                        ' Inserts lacking the tag or holding an empty value or one that is not a
+                        ' valid layer name keep their layer.
+                        If SupExtStrings.IsValid(strVal) AndAlso SupExtEditor.ValidName(SupExtEditor.ActEdt, strVal) Then
 
                             Dim ObjId As ObjectId = ObjectId.Null
                             '' Use layer table.
