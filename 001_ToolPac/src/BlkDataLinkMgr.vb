@@ -158,16 +158,14 @@ Partial Public Class BlkDataLinkMgr : Inherits Form
                                         PrtStr = ""
                                         PrtTmp &= IIf(SupExtStrings.IsValid(PrtTmp), ", ", "")
                                         If Attributes.ContainsKey(Txt.ToUpper) Then
-                                            ' Numeric values go straight into the SQL text.
-                                            ' Everything else becomes a "?" placeholder. OLE DB
+                                            ' Every value, numeric or not, becomes a "?"
+                                            ' placeholder. OLE DB
                                             ' binds placeholders by order, so the "@p" names only
                                             ' need to be distinct.
-                                            If IsNumeric(Attributes(Txt.ToUpper)) Then
-                                                PrtTmp &= Attributes(Txt.ToUpper)
-                                            Else
-                                                PrtTmp &= "?"
-                                                cmd.Parameters.AddWithValue("@p" & cmd.Parameters.Count, Attributes(Txt.ToUpper))
-                                            End If
+                                            PrtTmp &= "?"
+                                            cmd.Parameters.AddWithValue("@p" & cmd.Parameters.Count, Attributes(Txt.ToUpper))
+                                        Else
+                                            PrtTmp &= "NULL"
                                         End If
                                     Next
                                     InsStr &= PrtTmp & ")"
@@ -280,7 +278,7 @@ Partial Public Class BlkDataLinkMgr : Inherits Form
             DrwNam = System.IO.Path.GetFileNameWithoutExtension(DlgBox.FileName)
             For Ind = 0 To PrcGrd.RowCount - 2
                 ' Link names are compared without regard to case.
-                If CStr(PrcGrd.Item(0, Ind).Value).ToUpper = DrwNam.ToUpper Then Found = True : Exit For
+                If System.Convert.ToString(PrcGrd.Item(0, Ind).Value).ToUpper = DrwNam.ToUpper Then Found = True : Exit For
             Next
 
             ' If the file's base name is already used as a link name, a DateTimeKey value is used
