@@ -45,7 +45,7 @@ Public Module BlkDataLinkSup
                                                             ' Only columns whose upper-cased name matches an
                                                             ' attribute tag are copied. Only the first matching
                                                             ' row is used.
-                                                            TblDic.Item(col.ColumnName.ToUpper) = row(0)(col)
+                                                            TblDic.Item(col.ColumnName.ToUpper) = If(IsDBNull(row(0)(col)), "", CStr(row(0)(col)))
                                                         End If
                                                     Next
                                                     ZalvaVio.GenOther.InsertUpdateX(insid, Nothing, TblDic, True)
@@ -82,6 +82,10 @@ Public Module BlkDataLinkSup
                             ' and closes it itself.
                             ActCon.Open()
                             ConCmd.Connection = ActCon
+                            Dim SchTbl As New DataTable
+                            Using SchAdp As New OleDb.OleDbDataAdapter("SELECT * FROM " & QuoteName(TblNam), ActCon)
+                                SchAdp.FillSchema(SchTbl, SchemaType.Source)
+                            End Using
                             '=== get linked blocks
                             Dim tpcods() As Short = {0, 2}
                             Dim FltVals() As String = {"INSERT", BkNam}
@@ -102,6 +106,7 @@ Public Module BlkDataLinkSup
                                                 ' The key attribute is never written back, because
                                                 ' it identifies the row in the WHERE clause.
                                                 If Fld.ToUpper = KeyNam.ToUpper Then Continue For
+                                                If Not SchTbl.Columns.Contains(Fld) Then Continue For
                                                 Dim mstr As String = ""
                                                 mstr += "update " & QuoteName(TblNam) & " "
                                                 ' OLE DB binds ? placeholders by position, so the
@@ -111,15 +116,15 @@ Public Module BlkDataLinkSup
                                                 mstr += " where " & QuoteName(KeyNam.ToUpper) & " = ?"
                                                 ConCmd.CommandText = mstr
                                                 ConCmd.Parameters.Clear()
-                                                ' Numeric-looking text is sent as Double and
-                                                ' anything else as text. A Nothing value is sent as
-                                                ' an empty string.
-                                                If IsNumeric(Vlu) Then
+                                                ' Numeric-looking text is sent as Double unless the
+                                                ' column is text, and anything else as text. A
+                                                ' Nothing value is sent as an empty string.
+                                                If IsNumeric(Vlu) AndAlso SchTbl.Columns(Fld).DataType IsNot GetType(String) Then
                                                     ConCmd.Parameters.AddWithValue("?", CDbl(Vlu))
                                                 Else
                                                     ConCmd.Parameters.AddWithValue("?", If(Vlu, ""))
                                                 End If
-                                                If IsNumeric(TblDic.Item(KeyNam.ToUpper)) Then
+                                                If IsNumeric(TblDic.Item(KeyNam.ToUpper)) AndAlso Not (SchTbl.Columns.Contains(KeyNam) AndAlso SchTbl.Columns(KeyNam).DataType Is GetType(String)) Then
                                                     ConCmd.Parameters.AddWithValue("?", CDbl(TblDic.Item(KeyNam.ToUpper)))
                                                 Else
                                                     ConCmd.Parameters.AddWithValue("?", If(TblDic.Item(KeyNam.ToUpper), ""))
