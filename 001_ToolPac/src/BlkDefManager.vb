@@ -41,7 +41,7 @@ Public Class BlkDefManager
         RegPutValue("ToolPac", ObjKey, "ClnLtp", ClnLtp.Text)
         RegPutValue("ToolPac", ObjKey, "ClnWgt", ClnWgt.Text)
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -76,14 +76,15 @@ Public Class BlkDefManager
         Dim BlkRec As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(e.RowIndex).Tag, Teigha.DatabaseServices.OpenMode.ForWrite) 'Block Table Reference
 
         Select Case ComCel.Name
-            ' The new name is applied only when the block table has no record by that name, since
-            ' two blocks cannot share a name.
+            ' The new name is applied only when the block table has no other record by that name,
+            ' since two blocks cannot share a name.
             Case "BlkNam" 'require Has (rename block) to > String
                 Dim Tmpst As String = PrcGrd(e.ColumnIndex, e.RowIndex).Value 'get current grid whatever
-                If Not SymTab.Has(Tmpst) Then
+                If Not SymTab.Has(Tmpst) OrElse SymTab(Tmpst) = BlkRec.ObjectId Then
                     BlkRec.Name = Tmpst 'holy schnits that was easy
                 Else
                     MsgBox("Error Renaming Block", vbExclamation, Me.Text)
+                    PrcGrd(e.ColumnIndex, e.RowIndex).Value = BlkRec.Name
                 End If
             Case "BlkOrg" 'set block origin
                 Dim Tmpby As String = PrcGrd(e.ColumnIndex, e.RowIndex).Value
@@ -176,8 +177,9 @@ Public Class BlkDefManager
                         PrcGrd("BlkNam", IndRow).Value = BlkRec.Name 'Name of Block record
                         PrcGrd("BlkOrg", IndRow).Value = BlkRec.Origin.ToString.Replace("(", "").Replace(")", "") 'Origin of Block record
                         ' Units is used directly as an index into BlkUni.Items, which has 21
-                        ' entries, so values 0 to 20 are the ones that can be shown.
-                        PrcGrd("BlkUni", IndRow).Value = BlkUni.Items(BlkRec.Units) 'Units of Block record
+                        ' entries, so values 0 to 20 are the ones that can be shown; a higher
+                        ' value leaves the cell empty.
+                        PrcGrd("BlkUni", IndRow).Value = If(CInt(BlkRec.Units) < BlkUni.Items.Count, BlkUni.Items(BlkRec.Units), Nothing) 'Units of Block record
                         PrcGrd("BlkExp", IndRow).Value = BlkRec.Explodable 'Explodable of Block record
                         PrcGrd("BlkScl", IndRow).Value = IIf(BlkRec.BlockScaling = Teigha.DatabaseServices.BlockScaling.Uniform, True, False) 'Uniform scaling of Block record
                         PrcGrd("BlkDes", IndRow).Value = BlkRec.Comments 'Description of Block record
@@ -331,6 +333,7 @@ Public Class BlkDefManager
                         ' Each line is read as name,description. Only the first two fields are
                         ' used, so a description containing a comma keeps just its first part.
                         Dim CurRow() As String = CurLin.Split(","c)
+                        If CurRow.Length < 2 Then Continue Do
                         Dim CurNam As String = CurRow(0)
                         Dim CurDes As String = CurRow(1)
                         If PrcGrd.Rows.Count > 0 Then
