@@ -87,6 +87,7 @@ Public Class BlkDetach
                             ' Saving to a temporary file first means the drawing is only deleted
                             ' after SaveAs has succeeded.
                             Dim TmpFil As String = IO.Path.GetDirectoryName(PrcNam) & "/" & IO.Path.GetFileNameWithoutExtension(PrcNam) & ".tmp"
+                            DwgDb.CloseInput(True)
                             DwgDb.SaveAs(TmpFil, DwgVersion.Current)
                             IO.File.Delete(PrcNam)
                             IO.File.Move(TmpFil, PrcNam)

@@ -2167,6 +2167,7 @@ Partial Public Class DwgProcess
                             ' means the original is deleted only after SaveAs has succeeded. The
                             ' version text picks the format: "2013" writes AC1027, and any
                             ' unlisted text writes AC1032.
+                            DwgDb.CloseInput(True)
                             Select Case DwgVer.Text
                                 Case "2000" : DwgDb.SaveAs(DwgTmp, DwgVersion.AC1015)
                                 Case "2004" : DwgDb.SaveAs(DwgTmp, DwgVersion.AC1800)

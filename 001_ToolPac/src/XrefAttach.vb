@@ -159,6 +159,7 @@ Public Class XrefAttach
                             ' The save goes to a .tmp file first. The original drawing is replaced
                             ' only after a complete save, and a failed save leaves it untouched
                             ' beside its backup.
+                            SorDtb.CloseInput(True)
                             SorDtb.SaveAs(SorTmp, DwgVersion.Current)
                             ' File.Move throws if the target exists, so the original is deleted
                             ' first.

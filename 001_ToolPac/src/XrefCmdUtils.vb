@@ -95,6 +95,7 @@ Public Module XrefCmdUtils
                         TmpFil = Path.GetDirectoryName(DweName) & "/" & Path.GetFileNameWithoutExtension(DweName) & ".tmp"
                         ' The drawing is saved to a .tmp file beside it. The original is deleted
                         ' only after SaveAs returns, so a failed save leaves the drawing in place.
+                        MyDbs.CloseInput(True)
                         MyDbs.SaveAs(TmpFil, DwgVersion.Newest)
                         Call File.Delete(DweName)
                         Call File.Move(TmpFil, DweName)

@@ -149,6 +149,7 @@ Public Class XrefDetach
                                 ' The drawing is saved to .tmp first and the original is deleted
                                 ' only afterwards. If SaveAs fails, the original and its .bak stay
                                 ' as they were.
+                                WrkDbs.CloseInput(True)
                                 WrkDbs.SaveAs(NewNam, DwgVersion.Current)
                                 File.Delete(CurFil)
                                 File.Move(NewNam, CurFil)
