@@ -118,7 +118,7 @@ Public Class BlkLegend
                             If TblDtv.Columns.Contains("FldSym") Then TblDtv.Item("FldSym", BlkRow).Value = "<<" & BlkSym & ">>"
                             If TblDtv.Columns.Contains("FldNam") Then TblDtv.Item("FldNam", BlkRow).Value = BlkDsc
                             If TblDtv.Columns.Contains("FldCnt") Then TblDtv.Item("FldCnt", BlkRow).Value = KVP.Value
-                            If TblDtv.Columns.Contains("FldDes") AndAlso BlkDes.ContainsKey(BlkSym) Then TblDtv.Item("FldDes", BlkRow).Value = BlkDes(BlkSym)
+                            If TblDtv.Columns.Contains("FldDes") AndAlso BlkDes.ContainsKey(KVP.Key) Then TblDtv.Item("FldDes", BlkRow).Value = BlkDes(KVP.Key)
                         Next
                         Trans.Commit()
                     End Using
