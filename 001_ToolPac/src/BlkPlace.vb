@@ -25,7 +25,7 @@ Public Class BlkPlace
                 Dim RowCount As Integer = UBound(TblDat)
                 Dim ColCount As Integer = UBound(TblDat, 2)
                 Dim NamVal As String ' Name
-                ProgressInit(ActEdt, "Processing: ", TblDat.Length)
+                ProgressInit(ActEdt, "Processing: ", RowCount)
                 ' All rows are inserted in one transaction that is committed after the loop. An
                 ' exception on any row ends the Using block before Commit, so no row from this run
                 ' is committed.
@@ -227,7 +227,7 @@ Public Class BlkPlace
             ' selection raises TblLst_SelectedIndexChanged, which refills the parameter boxes.
             If TblLst.Items.Contains("Sheet1") Then
                 TblLst.Text = "Sheet1"
-            Else
+            ElseIf TblLst.Items.Count > 0 Then
                 TblLst.SelectedIndex = 0
             End If
         Else
@@ -253,7 +253,7 @@ Public Class BlkPlace
             ' Get Layers & Blocks
             Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                 BlkNam.Items.AddRange(BlockList(ActDbs, False, False).ToArray())
-                BlkNam.SelectedIndex = 0
+                If BlkNam.Items.Count > 0 Then BlkNam.SelectedIndex = 0
                 BlkLay.Items.AddRange(LayerList(ActDbs, False).ToArray())
                 BlkLay.SelectedIndex = 0
                 ' Colour defaults to BYLAYER unless a field containing COLOR is found below.
