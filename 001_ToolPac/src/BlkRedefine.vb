@@ -23,8 +23,8 @@ Public Class BlkRedefine
                 ' Stops one short of RowCount because the grid's last row is the blank row for
                 ' adding new entries.
                 For Mbr = 0 To PrcGrd.RowCount - 2
-                    BlkNme = PrcGrd.Item(0, Mbr).Value.ToString.Trim
-                    DwgPath = PrcGrd.Item(1, Mbr).Value.ToString.Trim
+                    BlkNme = System.Convert.ToString(PrcGrd.Item(0, Mbr).Value).Trim
+                    DwgPath = System.Convert.ToString(PrcGrd.Item(1, Mbr).Value).Trim
                     If IO.File.Exists(DwgPath) Then
                         If Not BlockLoad(ActDbs, DwgPath, BlkNme) Then
                             EchoString(ActEdt, "DS> Error Processing [" & BlkNme & "] !!!", True)
@@ -129,7 +129,7 @@ Public Class BlkRedefine
         Using DwgFil = New OpenFileDialog
             DwgFil.Filter = "CAD Drawing Files (*.dwg)|*.dwg"
             DwgFil.Title = "Select Drawing File"
-            If DwgFil.ShowDialog = DialogResult.OK Then
+            If DwgFil.ShowDialog = DialogResult.OK AndAlso PrcGrd.CurrentCell IsNot Nothing Then
                 ' The path always goes into the Drawing column of the current row, whichever
                 ' column is selected.
                 PrcGrd.Item(1, PrcGrd.CurrentCell.RowIndex).Value = DwgFil.FileName
@@ -155,8 +155,8 @@ Public Class BlkRedefine
                 Do While CadFil.Peek >= 0
                     Dim CadRcd As String = CadFil.ReadLine()
                     ' Each line is "block,drawing" in the system default encoding, as written by
-                    ' Save; only the first two fields are used.
-                    Dim LinArr As New List(Of String)(CadRcd.Split(","c))
+                    ' Save; the first comma ends the block name and the rest is the drawing path.
+                    Dim LinArr As New List(Of String)(CadRcd.Split(New Char() {","c}, 2))
                     PrcGrd.Rows.Add(LinArr(0), LinArr(1))
                 Loop
                 CadFil.Close()
@@ -192,9 +192,11 @@ Public Class BlkRedefine
             If FilPth.ShowDialog() = DialogResult.OK Then
                 Using CadFil As New StreamWriter(FilPth.FileName, False, System.Text.Encoding.Default)
                     For Mbr = 0 To PrcGrd.RowCount - 1
-                        ' Writes one "block,drawing" line per grid row, in the format Open reads
-                        ' back.
-                        CadFil.WriteLine(PrcGrd.Item(0, Mbr).Value & "," & PrcGrd.Item(1, Mbr).Value)
+                        ' Writes one "block,drawing" line per grid row except the blank new-entry
+                        ' row, in the format Open reads back.
+                        If Not PrcGrd.Rows(Mbr).IsNewRow Then
+                            CadFil.WriteLine(PrcGrd.Item(0, Mbr).Value & "," & PrcGrd.Item(1, Mbr).Value)
+                        End If
                     Next
                     CadFil.Close()
                 End Using
