@@ -10,8 +10,10 @@ Public Class BlkReview
         If IsInit Then Exit Sub
         Using bm As Bitmap = GenOther.BlockImageX(BlkLst.Text, PicBox.Width, PicBox.Height, BufFac.Text)
             ' The clone keeps the preview alive after the Using block disposes bm.
+            Dim OldBmp As Bitmap = DisBmp
             DisBmp = bm.Clone
             PicBox.Image = DisBmp
+            If OldBmp IsNot Nothing Then OldBmp.Dispose()
             SupGenSystem.DoEvents()                 'needed here to shiw new block image
         End Using
     End Sub
@@ -39,7 +41,7 @@ Public Class BlkReview
 
         IsInit = True
         Dim q As Single = 0.1                                       'set up buffer options
-        Do Until q > 3.0
+        Do Until Math.Round(q, 1) > 3.0
             ' Items hold one decimal, such as "0.8", so the saved zoom text matches an item.
             BufFac.Items.Add(Format(q, "0.0"))
             q += 0.1
@@ -94,8 +96,8 @@ Public Class BlkReview
         If Sf.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
         SupGenSystem.DoEvents()
         Dim fn As String = Sf.FileName
-        ' The extension is the last three characters, e.g. "Door.png" gives "png".
-        DisBmp.Save(fn, SupExtImage.FormatByExt(fn.Substring(fn.Length - 3)))
+        ' The extension is the text after the last dot, e.g. "Door.png" gives "png".
+        DisBmp.Save(fn, SupExtImage.FormatByExt(IO.Path.GetExtension(fn).TrimStart("."c)))
 
     End Sub
 

@@ -209,11 +209,11 @@ Public Module SupExtImage
                 FormatByExt = Imaging.ImageFormat.Emf
             Case "GIF", ".GIF"
                 FormatByExt = Imaging.ImageFormat.Gif
-            Case "JPG", ".JPG"
+            Case "JPG", ".JPG", "JPEG", ".JPEG"
                 FormatByExt = Imaging.ImageFormat.Jpeg
             Case "PNG", ".PNG"
                 FormatByExt = Imaging.ImageFormat.Png
-            Case "TIF", ".TIF"
+            Case "TIF", ".TIF", "TIFF", ".TIFF"
                 FormatByExt = Imaging.ImageFormat.Tiff
             Case "WMF", ".WMF"
                 FormatByExt = Imaging.ImageFormat.Wmf
