@@ -31,7 +31,7 @@ Namespace CgmDriver
                 Case 8 : rawInt = s.ReadByte() : result = rawInt And Int((2 ^ 7) - 1)
                 Case 16 : rawInt = ReadWord(s) : result = rawInt And Int((2 ^ 15) - 1)
                 Case 24 : rawInt = ReadWord(s) << 8 Or s.ReadByte() : result = rawInt And Int((2 ^ 23) - 1)
-                Case 32 : rawInt = (ReadWord(s) << 16) Or ReadWord(s) : result = rawInt And Int((2 ^ 31) - 1)
+                Case 32 : rawInt = (CLng(ReadWord(s)) << 16) Or ReadWord(s) : result = rawInt And Int((2 ^ 31) - 1)
                 Case Else
                     rawInt = 0 : result = 0
             End Select
@@ -53,7 +53,7 @@ Namespace CgmDriver
 
         ''' <summary>
         ''' Whole part is read signed and fraction unsigned, each at half the precision; the
-        ''' fraction is divided by 2^16 for every precision.
+        ''' fraction is divided by 2 to the power of half the precision.
         ''' </summary>
         Public Shared Function ReadFX(s As IO.Stream, precision As Integer) As Double
             Dim res As Integer, frac As Integer
@@ -65,7 +65,7 @@ Namespace CgmDriver
                     res = 0 : frac = 0
             End Select
             Dim WholePart = SupExtInteger.ToDouble(res)
-            Dim FractionalPart = frac / (2 ^ 16)
+            Dim FractionalPart = frac / (2 ^ (precision \ 2))
             Return WholePart + FractionalPart
         End Function
 
@@ -88,7 +88,7 @@ Namespace CgmDriver
                     tmp = ReadWord(s)
                     sign = tmp >> 15
                     exponent = (tmp >> 4) And 2047
-                    mantissa = ((tmp) And 15) << 16 Or ReadWord(s) << 0 Or ReadWord(s) << 16 Or ReadWord(s)
+                    mantissa = (CLng(tmp And 15) << 48) Or (CLng(ReadWord(s)) << 32) Or (CLng(ReadWord(s)) << 16) Or ReadWord(s)
 
                 Case Else
                     exponent = 0 : mantissa = 0 : sign = 0
@@ -103,9 +103,9 @@ Namespace CgmDriver
             End If
             If exponent = 0 Then
                 If mantissa = 0 Then Return 0
-                Return (mantissa / (10 ^ (mantissa.ToString().Length))) * 2 ^ If(precision = 32, -126, -1022)
+                Return If(sign = 0, 1, -1) * (mantissa / 2 ^ If(precision = 32, 23, 52)) * 2 ^ If(precision = 32, -126, -1022)
             End If
-            Return (mantissa / (10 ^ (mantissa.ToString().Length)) + 1) * 2 ^ If(precision = 32, -127, -1023)
+            Return If(sign = 0, 1, -1) * (mantissa / 2 ^ If(precision = 32, 23, 52) + 1) * 2 ^ (exponent - If(precision = 32, 127, 1023))
         End Function
 
         ''' <summary>
