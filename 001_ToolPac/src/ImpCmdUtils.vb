@@ -170,7 +170,7 @@ Module ImpCmdUtils
 
                 Dim Cls As New ToolPac.CgmDriver.Command
 
-                Cls.LoadRecord(Fls)
+                If Not Cls.LoadRecord(Fls) Then Exit Do
 
                 ' The element handlers below read the parameters from the position set at 151, so
                 ' the text read into Ctx must come first.

@@ -13,7 +13,7 @@ Namespace CgmDriver
         End Sub
 
         Sub New(ByVal s As IO.Stream)
-            LoadRecord(s)
+            If Not LoadRecord(s) Then Throw New IO.InvalidDataException("Command record could not be read.")
         End Sub
 
         Public Property ElementClass() As Integer
@@ -65,11 +65,20 @@ Namespace CgmDriver
 
                 ' Parameter lists are padded to an even byte count, so an odd length consumes one
                 ' extra byte.
-                If ParaListLen Mod 2 = 1 Then ParaListLen += 1
+                Do
+                    If ParaListLen Mod 2 = 1 Then ParaListLen += 1
 
-                For i As Integer = 0 To ParaListLen - 1
-                    m_parameters.WriteByte(s.ReadByte)
-                Next i
+                    For i As Integer = 0 To ParaListLen - 1
+                        m_parameters.WriteByte(s.ReadByte)
+                    Next i
+
+                    ' A set continuation flag means another partition follows, preceded by its own
+                    ' flag and length word.
+                    If Not MoreFlag Then Exit Do
+                    ParaListLen = BinaryUtil.ReadWord(s)
+                    MoreFlag = (ParaListLen >> 15 = 1)
+                    ParaListLen = ParaListLen And Int((2 ^ 15) - 1)
+                Loop
 
                 ' Rewound so callers read parameters from the start.
                 m_parameters.Seek(0, IO.SeekOrigin.Begin)
