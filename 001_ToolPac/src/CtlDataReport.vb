@@ -59,11 +59,11 @@ Public Class CtlDataReport
             UseStr.Append(HdrBeg & ColStr & HdrEnd)
         Next
         UseStr.Append("</tr>")
-        For RowIdx As Short = 0 To WrkDat.Rows.Count - 1
+        For RowIdx As Integer = 0 To WrkDat.Rows.Count - 1
             UseStr.Append("<tr>")
             For ColIdx = 0 To WrkDat.Columns.Count - 1
-                ' DBNull gives an empty cell. Only Double, Integer and String columns get a cell;
-                ' a column of any other type adds nothing to that row.
+                ' DBNull gives an empty cell. Double and Integer columns are right-aligned;
+                ' a column of any other type prints its value as plain text.
                 If IsDBNull(WrkDat.Rows(RowIdx)(ColIdx)) Then
                     UseStr.Append("<td>&nbsp;</td>")
                 ElseIf WrkDat.Columns(ColIdx).DataType Is GetType(Double) Then
@@ -74,6 +74,8 @@ Public Class CtlDataReport
                     UseStr.Append(ColBeg.Replace("<td>", "<td align='right'>") + WrkDat.Rows(RowIdx)(ColIdx).ToString + ColEnd)
                 ElseIf WrkDat.Columns(ColIdx).DataType Is GetType(String) Then
                     UseStr.Append(ColBeg & WrkDat.Rows(RowIdx)(ColIdx) & ColEnd)
+                Else
+                    UseStr.Append(ColBeg & WrkDat.Rows(RowIdx)(ColIdx).ToString & ColEnd)
                 End If
             Next
             UseStr.Append("</tr>")
