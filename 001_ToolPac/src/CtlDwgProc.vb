@@ -44,7 +44,7 @@ Public Class CtlDwgProc
                     Cursor = Cursors.WaitCursor
                     ' Lets the wait cursor show before the recursive scan blocks the UI thread.
                     DoEvents()
-                    FilAry = Directory.GetFiles(FolBrw.SelectedPath, "*.dwg", SearchOption.AllDirectories)
+                    FilAry = SupGenSystem.GetFiles(FolBrw.SelectedPath, "*.dwg", SearchOption.AllDirectories)
                     Cursor = Cursors.Default
                     DoEvents()
                 End If

@@ -441,7 +441,7 @@ Public Module DwgCmdUtils
                     SupGenSystem.DoEvents()
                     ' In GetFiles, "?" matches zero or one character, so both .dwl and .dwl2 lock
                     ' files are found.
-                    Dim DwlAry() As String = Directory.GetFiles(FolDia.SelectedPath, "*.dwl?", SchOpt)
+                    Dim DwlAry() As String = SupGenSystem.GetFiles(FolDia.SelectedPath, "*.dwl?", SchOpt)
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Searching Designated Folders ... Done.", True)
                     SupGenSystem.DoEvents()
                     For Each CurFil As String In DwlAry

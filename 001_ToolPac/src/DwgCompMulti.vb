@@ -120,8 +120,8 @@ Public Class DwgCompMulti
 
         ' The same search option is used for both folders so relative paths line up between them.
         CmpSch = IIf(SrcNes.Checked = True, System.IO.SearchOption.AllDirectories, System.IO.SearchOption.TopDirectoryOnly)
-        CmbFulLst.AddRange(System.IO.Directory.GetFiles(CmpFol.Text, "*.dwg", CmpSch))
-        OrgFulLst.AddRange(System.IO.Directory.GetFiles(OrgFol.Text, "*.dwg", CmpSch))
+        CmbFulLst.AddRange(SupGenSystem.GetFiles(CmpFol.Text, "*.dwg", CmpSch))
+        OrgFulLst.AddRange(SupGenSystem.GetFiles(OrgFol.Text, "*.dwg", CmpSch))
         ' Only the original list is sorted, so extra files appear in the order GetFiles returns
         ' them.
         OrgFulLst.Sort()

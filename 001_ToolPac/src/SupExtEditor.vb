@@ -1074,7 +1074,7 @@ Public Module SupExtEditor
         If BegFol.IsValid Then           'Verify the path exists
             If Directory.Exists(BegFol) Then
                 'Find all the file with the dwg name in any directory
-                Dim Files As String() = Directory.GetFiles(BegFol, BasNam & ".dwg", SearchOption.AllDirectories)
+                Dim Files As String() = SupGenSystem.GetFiles(BegFol, BasNam & ".dwg", SearchOption.AllDirectories)
                 If Files.Length > 0 Then DwgFil = Files(0)
             End If
         Else

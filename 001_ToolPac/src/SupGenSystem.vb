@@ -34,6 +34,22 @@ Public Module SupGenSystem
         End If
     End Sub
     ''' <summary>
+    ''' Like Directory.GetFiles, but a folder that can't be read is skipped, so the search goes on.
+    ''' </summary>
+    Public Function GetFiles(ByVal SrcFol As String, ByVal FilPat As String, ByVal SchOpt As SearchOption) As String()
+        Dim FilLst As New List(Of String)
+        Try
+            FilLst.AddRange(Directory.GetFiles(SrcFol, FilPat))
+            If SchOpt = SearchOption.AllDirectories Then
+                For Each SubFol As String In Directory.GetDirectories(SrcFol)
+                    FilLst.AddRange(GetFiles(SubFol, FilPat, SchOpt))
+                Next
+            End If
+        Catch ex As UnauthorizedAccessException
+        End Try
+        Return FilLst.ToArray
+    End Function
+    ''' <summary>
     ''' Tries an exclusive read/write open. Any failure, including denied access or a read-only
     ''' file, counts as in use. A missing file returns False.
     ''' </summary>

@@ -101,7 +101,7 @@ Public Class XrefLookup
         ' IIf returns Object, which is converted back to SearchOption here.
         Opt = IIf(SrcNes.Checked, IO.SearchOption.AllDirectories, IO.SearchOption.TopDirectoryOnly)
 
-        Dim SrcFls As New List(Of String)(Directory.GetFiles(SrcFol.Text, "*.dwg", Opt))
+        Dim SrcFls As New List(Of String)(SupGenSystem.GetFiles(SrcFol.Text, "*.dwg", Opt))
         ' The files are sorted so they are processed, and results listed, in path order.
         SrcFls.Sort()
 
