@@ -89,10 +89,16 @@ Public Module DisCmdUtils
                 Using OCTrn As Transaction = ActDbs().TransactionManager.StartTransaction
 
                     Dim EcsExt As New Extents3d
+                    Dim HasExt As Boolean = False
 
                     For Each EntIdn As ObjectId In IdsLst
                         Dim DbsEnt As Entity = CType(OCTrn.GetObject(EntIdn, OpenMode.ForRead), Entity)
-                        EcsExt.AddExtents(DbsEnt.GeometricExtents)
+                        If HasExt Then
+                            EcsExt.AddExtents(DbsEnt.GeometricExtents)
+                        Else
+                            EcsExt = DbsEnt.GeometricExtents
+                            HasExt = True
+                        End If
                     Next
 
                     ZoomWindow(ActEdt(), EcsExt.MinPoint, EcsExt.MaxPoint, 0.05F)
