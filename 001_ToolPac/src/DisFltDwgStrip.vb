@@ -34,6 +34,20 @@ Public Class DisFltDwgStrip
         AddHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.LispCancelled, AddressOf LspEnded
         AddHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.LispEnded, AddressOf LspEnded
     End Sub
+    Private Sub HookDoc(ByVal Doc As Bricscad.ApplicationServices.Document)
+        AddHandler Doc.CommandWillStart, AddressOf AppCommandStarted
+        AddHandler Doc.CommandEnded, AddressOf AppCommandEnded
+        AddHandler Doc.LispWillStart, AddressOf LspStarted
+        AddHandler Doc.LispCancelled, AddressOf LspEnded
+        AddHandler Doc.LispEnded, AddressOf LspEnded
+    End Sub
+    Private Sub UnhookDoc(ByVal Doc As Bricscad.ApplicationServices.Document)
+        RemoveHandler Doc.CommandWillStart, AddressOf AppCommandStarted
+        RemoveHandler Doc.CommandEnded, AddressOf AppCommandEnded
+        RemoveHandler Doc.LispWillStart, AddressOf LspStarted
+        RemoveHandler Doc.LispCancelled, AddressOf LspEnded
+        RemoveHandler Doc.LispEnded, AddressOf LspEnded
+    End Sub
     ''' <summary>
     ''' Alignment is left unchanged here; the next paint picks the side.
     ''' </summary>
@@ -111,14 +125,17 @@ Public Class DisFltDwgStrip
         ' The tooltip keeps the full path; a click compares it with the active document name.
         TabStr.TabPages.Add(DwgNme, DwgNme, IniImg)
         TabStr.TabPages(DwgNme).ToolTipText = DwgPth
-        ' Hooks command and Lisp events of whichever document is active at this moment.
-        AddDocEvents()
+        ' Hooks command and Lisp events of the new document.
+        HookDoc(e.Document)
     End Sub
     Private Sub MainForm_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         ' Without removal, the document manager would keep calling a disposed control.
         RemoveHandler Bricscad.ApplicationServices.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
         RemoveHandler Bricscad.ApplicationServices.Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
         RemoveHandler Bricscad.ApplicationServices.Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+        For Each CurDwg As Bricscad.ApplicationServices.Document In Bricscad.ApplicationServices.Application.DocumentManager
+            UnhookDoc(CurDwg)
+        Next
     End Sub
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         AddHandler Bricscad.ApplicationServices.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
