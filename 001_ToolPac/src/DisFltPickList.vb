@@ -12,6 +12,13 @@ Public Class DisFltPickList
         RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
         RemoveHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
         RemoveHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+        RemoveHandler Application.SystemVariableChanged, AddressOf SysVarChanged
+        For Each Dc As Document In Application.DocumentManager
+            RemoveHandler Dc.CommandEnded, AddressOf AppCommandEnded
+            RemoveHandler Dc.LispWillStart, AddressOf LspStarted
+            RemoveHandler Dc.LispCancelled, AddressOf LspEnded
+            RemoveHandler Dc.LispEnded, AddressOf LspEnded
+        Next
     End Sub
 
     Private Sub FloatingPickList_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -21,6 +28,7 @@ Public Class DisFltPickList
         AddHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
 
         AddHandler Application.SystemVariableChanged, AddressOf SysVarChanged
+        AddDocEvents()
 
         OptPop.Items.Add("Layer States")
         OptPop.Items.Add("Layer Freeze")
@@ -135,6 +143,8 @@ Public Class DisFltPickList
     End Sub
     Private Sub LstBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LstBox.SelectedIndexChanged
 
+        ' Clearing the list for a refill leaves no name to apply.
+        If LstBox.Text = "" Then Exit Sub
         Select Case OptPop.Text
             Case "Layer States"
                 Using LayStaMan As LayerStateManager = Application.DocumentManager.MdiActiveDocument.Database.LayerStateManager
@@ -144,7 +154,8 @@ Public Class DisFltPickList
                     End Using
                 End Using
             Case "Layout List"
-                Using ThisLayoutManager As LayoutManager = LayoutManager.Current
+                Using Doc As Bricscad.ApplicationServices.DocumentLock = Application.DocumentManager.MdiActiveDocument.LockDocument
+                    Dim ThisLayoutManager As LayoutManager = LayoutManager.Current
                     ThisLayoutManager.CurrentLayout = LstBox.Text
                 End Using
             Case "Named Views"
@@ -195,15 +206,19 @@ Public Class DisFltPickList
             NewState = CBool(e.NewValue)
             LyrName = ChkBox.Items(e.Index)
             Dim AcDb As Database = Application.DocumentManager.MdiActiveDocument.Database()
-            Using AcTrans As Transaction = AcDb.TransactionManager.StartTransaction()
-                Using AcLayTab As LayerTable = AcDb.LayerTableId.GetObject(OpenMode.ForRead)
-                    ' The panel is modeless, so writing to the database needs a document lock.
-                    Using Doc As Bricscad.ApplicationServices.DocumentLock = Application.DocumentManager.MdiActiveDocument.LockDocument
+            ' The panel is modeless, so writing to the database needs a document lock.
+            Using Doc As Bricscad.ApplicationServices.DocumentLock = Application.DocumentManager.MdiActiveDocument.LockDocument
+                Using AcTrans As Transaction = AcDb.TransactionManager.StartTransaction()
+                    Using AcLayTab As LayerTable = AcDb.LayerTableId.GetObject(OpenMode.ForRead)
                         Using LyTabRec As LayerTableRecord = AcTrans.GetObject(AcLayTab.Item(LyrName), OpenMode.ForWrite)
                             Select Case OptPop.Text
                                 Case "Layer Freeze"
                                     If NewState = False Then
-                                        LyTabRec.IsFrozen = True
+                                        If LyTabRec.ObjectId = AcDb.Clayer Then
+                                            e.NewValue = e.CurrentValue
+                                        Else
+                                            LyTabRec.IsFrozen = True
+                                        End If
                                     Else
                                         LyTabRec.IsFrozen = False
                                     End If
@@ -216,9 +231,9 @@ Public Class DisFltPickList
 
                         End Using
                     End Using
+                    ' Without Commit the transaction is aborted when disposed, and the change is lost.
+                    AcTrans.Commit()
                 End Using
-                ' Without Commit the transaction is aborted when disposed, and the change is lost.
-                AcTrans.Commit()
             End Using
         End If
     End Sub
@@ -233,9 +248,11 @@ Public Class DisFltPickList
 
     Private Sub DocCreated(ByVal sender As Object, ByVal e As Bricscad.ApplicationServices.DocumentCollectionEventArgs)
         ListFill()
-        ' Per-document events are attached to whichever document is active when DocumentCreated
-        ' fires.
-        AddDocEvents()
+        ' Per-document events are attached to the document that was created.
+        AddHandler e.Document.CommandEnded, AddressOf AppCommandEnded
+        AddHandler e.Document.LispWillStart, AddressOf LspStarted
+        AddHandler e.Document.LispCancelled, AddressOf LspEnded
+        AddHandler e.Document.LispEnded, AddressOf LspEnded
     End Sub
     Private Sub AddDocEvents()
         AddHandler Application.DocumentManager.MdiActiveDocument().CommandEnded, AddressOf AppCommandEnded
