@@ -5,7 +5,7 @@ Public Class DisFormatScreen
     Dim ObjKey As String = "DisFmtScr"
     ''' <summary>
     ''' DYNMODE and NAVVCUBEDISPLAY are set to 3 when checked while the others use 1; ChkCur treats
-    ''' any nonzero value as checked, so reloading current state round-trips.
+    ''' any nonzero value (any positive value for DYNMODE) as checked, so reloading current state round-trips.
     ''' </summary>
     Private Sub Accept_Click(sender As Object, e As EventArgs) Handles Accept.Click
         'Accept the changes
@@ -52,7 +52,7 @@ Public Class DisFormatScreen
     Private Sub ChkCur_Click(sender As Object, e As EventArgs) Handles ChkCur.Click
         'Set the checked boxes to the current values
 
-        DynMod.Checked = IIf(CadApp.GetSystemVariable("DYNMODE") = 0, False, True)
+        DynMod.Checked = IIf(CadApp.GetSystemVariable("DYNMODE") <= 0, False, True)
         UcsIco.Checked = IIf(CadApp.GetSystemVariable("UCSICON") = 0, False, True)
         MnuBar.Checked = IIf(CadApp.GetSystemVariable("MENUBAR") = 0, False, True)
         RibBar.Checked = IIf(CadApp.GetSystemVariable("RIBBONSTATE") = 0, False, True)
