@@ -110,9 +110,9 @@ Public Class DisOrderByLayer
                                         ValStr &= xRecTvc(Itm).Value
                                     Next
 
-                                    ' Names here must not already be in WrkDic. Add throws on a
-                                    ' duplicate, unlike the 302 case above, which overwrites.
-                                    WrkDic.Add(NamStr, ValStr)
+                                    ' Like the 302 case above, a name already in WrkDic is
+                                    ' overwritten.
+                                    WrkDic(NamStr) = ValStr
 
                                 End If
                             End If
@@ -197,7 +197,7 @@ Public Class DisOrderByLayer
                 ' checked, followed by the other known layers unchecked.
                 For Each ObjIdr In BloRec
 
-                    Dim Objrec As Teigha.DatabaseServices.Entity = Trans.GetObject(ObjIdr, Teigha.DatabaseServices.OpenMode.ForWrite)
+                    Dim Objrec As Teigha.DatabaseServices.Entity = Trans.GetObject(ObjIdr, Teigha.DatabaseServices.OpenMode.ForRead)
 
                     Dim LayNam = Objrec.Layer
 
@@ -487,6 +487,8 @@ Public Class DisOrderByLayer
     ''' </summary>
     Private Sub OrdLst_SelectedIndexChanged(sender As Object, e As EventArgs) Handles OrdLst.SelectedIndexChanged
 
+        If OrdLst.SelectedIndex < 0 Then Exit Sub
+
         LayLst.Items.Clear()
 
         Dim StrAry() As String
@@ -565,7 +567,7 @@ Public Class DisOrderByLayer
 
         ' Only checked layers are stored, in their displayed order, so the order of unchecked
         ' layers is not kept. The change stays in WrkDic and the drawing is not written here.
-        WrkDic(OrdLst.Text) = PutStr
+        If OrdLst.SelectedIndex > -1 Then WrkDic(OrdLst.Text) = PutStr
 
     End Sub
 
