@@ -800,6 +800,8 @@ InsXYZ.Z.ToString(MyFmt))
                             Dim AcDimOrd As OrdinateDimension = AcDim
                             ' For an ordinate dimension the labelled point is its origin.
                             DimPnt = AcDimOrd.Origin
+                        Else
+                            Continue For
                         End If
                     ElseIf TypeOf AcEnt Is Leader Then
                         Dim AcLea As Leader = AcEnt
@@ -1140,7 +1142,9 @@ InsXYZ.Z.ToString(MyFmt))
                                 AcPmtAngOptions.BasePoint = CurPnt
                                 AcPmtAngOptions.UseBasePoint = True
                                 Dim AcPmtAngleRes As PromptDoubleResult = SupExtEditor.ActEdt.GetAngle(AcPmtAngOptions)
-                                CurAzi = SupGenMath.Math2Azimuth(AcPmtAngleRes.Value)
+                                If AcPmtAngleRes.Status = PromptStatus.OK Then
+                                    CurAzi = SupGenMath.Math2Azimuth(AcPmtAngleRes.Value)
+                                End If
                             Case "CLOSE"
                                 AcEnDone = True
                                 TypInt = 1
