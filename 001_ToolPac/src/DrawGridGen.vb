@@ -18,10 +18,14 @@ Public Class DrawGridGen
 
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
 
-        ' Only empty coordinate fields are caught here.
+        ' Only empty coordinate fields and zero intervals are caught here.
         If LowEas.Text.Length = 0 Or HghEas.Text.Length = 0 Or LowNor.Text.Length = 0 Or HghNor.Text.Length = 0 Then
             ' Clearing DialogResult keeps the dialog open so the window can be filled in.
             MsgBox("No Grid Window Designated", MsgBoxStyle.Exclamation, Me.Text) : Me.DialogResult = DialogResult.None
+            Exit Sub
+        End If
+        If CDbl(HorInt.Text) = 0 Or CDbl(VerInt.Text) = 0 Then
+            MsgBox("Grid Interval Cannot Be Zero", MsgBoxStyle.Exclamation, Me.Text) : Me.DialogResult = DialogResult.None
             Exit Sub
         End If
 
@@ -153,6 +157,7 @@ Public Class DrawGridGen
         Dim LLpnt As New PointXYZ
         Dim UrPnt As New PointXYZ
         Dim dblVar As Short : dblVar = CShort(Bricscad.ApplicationServices.Application.GetSystemVariable("SNAPMODE"))
+        Dim varUnit As Object = Bricscad.ApplicationServices.Application.GetSystemVariable("SNAPUNIT")
 
         ' Snap is forced on with the axis intervals so picked corners land on grid spacing.
         Bricscad.ApplicationServices.Application.SetSystemVariable("SNAPMODE", CShort(1))
@@ -167,8 +172,9 @@ Public Class DrawGridGen
             End If
         End If
 
-        ' The earlier snap mode is restored whether or not a corner was picked.
+        ' The earlier snap mode and spacing are restored whether or not a corner was picked.
         Bricscad.ApplicationServices.Application.SetSystemVariable("SNAPMODE", dblVar)
+        Bricscad.ApplicationServices.Application.SetSystemVariable("SNAPUNIT", varUnit)
 
         SupExtEditor.FormShow(ActEdt(), Me, False)
 
