@@ -15,6 +15,11 @@ Public Class DrawTextOutline
     Dim UseSty As Drawing.FontStyle = Nothing
 
     ' 
+    ' Font preview corrente
+    '
+    Dim PrvFnt As Drawing.Font = Nothing
+
+    ' 
     ' Chiusura form
     ' 
     Private Sub Cancel_Click(sender As Object, e As EventArgs) Handles Cancel.Click
@@ -132,7 +137,10 @@ Public Class DrawTextOutline
 
 
         ' The preview always uses 14 points, independent of FntSiz and FntRes.
-        PreLbl.Font = New Drawing.Font(FntNam.Text, 14, UseSty)
+        Dim OldFnt As Drawing.Font = PrvFnt
+        PrvFnt = New Drawing.Font(FntNam.Text, 14, UseSty)
+        PreLbl.Font = PrvFnt
+        If OldFnt IsNot Nothing Then OldFnt.Dispose()
         PreLbl.Text = FntTxt.Text
 
     End Sub
@@ -297,43 +305,35 @@ Public Class DrawTextOutline
 
                         ' Analizza flag isola
 
-                        ' Raccolta OID isole
-                        Dim LstIso As New List(Of ObjectId)
-                        ' A contour counts as an island when its first point lies inside any other
-                        ' contour. Nesting depth is not counted, so a contour inside two others is
-                        ' still a hole, and one listed twice is harmless because only Contains is
-                        ' used below.
+                        ' Raccolta profondita' contorni
+                        Dim LstDep As New Dictionary(Of ObjectId, Integer)
+                        ' A contour's depth is the number of other contours that hold its first
+                        ' point. Odd depths are holes, and a contour inside two others is filled
+                        ' again.
                         For Each MidPly As KeyValuePair(Of ObjectId, List(Of PointXYZ)) In OutLst
                             Dim CurPly As List(Of PointXYZ) = OutLst(MidPly.Key)
+                            Dim DepCnt As Integer = 0
                             For Each OthPly As KeyValuePair(Of ObjectId, List(Of PointXYZ)) In OutLst
                                 If Not (OthPly.Key = MidPly.Key) Then
                                     If GenMath.PntInPolyX(CurPly(0), OthPly.Value, False) Then
-                                        LstIso.Add(MidPly.Key)
+                                        DepCnt += 1
                                     End If
                                 End If
                             Next OthPly
+                            LstDep.Add(MidPly.Key, DepCnt)
                         Next MidPly
 
-                        ' Separa elementi boundary da isolotti
-                        Dim LstBnd As New ObjectIdCollection
-                        Dim LstHle As New ObjectIdCollection
-                        For Each MidCs As ObjectId In LstOID
-                            If Not LstIso.Contains(MidCs) Then
-                                LstBnd.Add(MidCs)
-                            Else
-                                LstHle.Add(MidCs)
+                        ' Crea region: the outer contours, then each depth in turn cut (odd) or
+                        ' united (even), so an island inside a hole is not cut away with it.
+                        Dim MidRgn As Region = SupExtBlockRec.AddRegion(SupExtEditor.ActSpc, LstDep.Keys.Where(Function(x) LstDep(x) = 0).ToList)
+                        For DepLvl As Integer = 1 To LstDep.Values.Max
+                            Dim LstLvl As List(Of ObjectId) = LstDep.Keys.Where(Function(x) LstDep(x) = DepLvl).ToList
+                            If LstLvl.Count > 0 Then
+                                Dim LvlRgn As Region = SupExtBlockRec.AddRegion(SupExtEditor.ActSpc, LstLvl)
+                                MidRgn.BooleanOperation(If(DepLvl Mod 2 = 1, BooleanOperationType.BoolSubtract, BooleanOperationType.BoolUnite), LvlRgn)
+                                LvlRgn.Erase()
                             End If
-                        Next MidCs
-
-                        ' Crea region
-                        Dim MidRgn As Region = Nothing
-                        ' Comparing Count with Nothing is the same as comparing it with 0, so a
-                        ' region without holes is built from boundaries alone.
-                        If LstHle.Count = Nothing Then
-                            MidRgn = SupExtBlockRec.AddRegion(SupExtEditor.ActSpc, SupExtObjectId.ToList(LstBnd))
-                        Else
-                            MidRgn = SupExtBlockRec.AddRegion(SupExtEditor.ActSpc, SupExtObjectId.ToList(LstBnd), SupExtObjectId.ToList(LstHle))
-                        End If
+                        Next DepLvl
 
                         ' Cancella contorni
                         For Each MidEnt As ObjectId In LstOID
