@@ -111,7 +111,7 @@ Public Class DsCurve 'the one with a RF (subtle)
             ' ends.
             Radius = (DistanceX(CenPnt, BegPnt, False) + DistanceX(CenPnt, EndPnt, False)) / 2
             SolveGeneral()  'to determine the initial properties
-            If ClkWis = True Then BulFac = -BulFac 'if clockwise reverse the bulge value from solvegeneral
+            If ClkWis = True Then BulFac = -BulFac : ArcCot = -ArcCot 'if clockwise reverse the bulge and cotangent values from solvegeneral
             SolvePoints()
         End If
     End Sub
@@ -189,7 +189,7 @@ Public Class DsCurve 'the one with a RF (subtle)
         Radius = ArcObj.Radius
         IntAng = Deg2Rad(Angle3P(XYZ2P3D(CenPnt), XYZ2P3D(BegPnt), XYZ2P3D(EndPnt), ClkWis))
         SolveGeneral()  'to determine the initial properties
-        If ClkWis = True Then BulFac = -BulFac 'if clockwise reverse the bulge value from solvegeneral
+        If ClkWis = True Then BulFac = -BulFac : ArcCot = -ArcCot 'if clockwise reverse the bulge and cotangent values from solvegeneral
         SolvePoints()
     End Sub
 
@@ -231,7 +231,7 @@ Public Class DsCurve 'the one with a RF (subtle)
         Dim PntLst As New List(Of PointXYZ)
         If PtsSol = True Then
             Dim CrvDel, CurDir As Double
-            CrvDel = (Radius * 2) * ArcCosine((Radius - DesMio) / Radius)
+            CrvDel = Rad2Deg(2 * ArcCosine((Radius - DesMio) / Radius))
             If ClkWis = True Then
                 ' Azimuths are unwrapped by 360 so the loop runs one way; this changes the
                 ' public EndAzi field.
@@ -293,7 +293,9 @@ Public Class DsCurve 'the one with a RF (subtle)
         End If
         ' Past 180 degrees the arc midpoint is on the far side of the centre, so the direction
         ' flips.
-        If IntAng <= Math.PI Then
+        If Math.Abs(IntAng - Math.PI) <= 10 ^ -8 Then
+            CrvDir = ChdAzi + If(BulFac > 0, 90, 270)
+        ElseIf IntAng <= Math.PI Then
             CrvDir = AzimuthX(CenPnt, ChdMid)
         Else
             CrvDir = AzimuthX(ChdMid, CenPnt)
