@@ -583,9 +583,9 @@ Public Class DsPolylineClass
             If PntEqualX(_VtxPts(EndPt), _VtxPts(0), False, 0.00000001) Then
                 'we have been closed!!
                 _Closed = True
-                NumSegs -= 1
+                EndPt -= 1
             End If
-            ResizeX(NumSegs + 2)
+            ResizeX(CInt(EndPt) + 1)
         End If
         _Color = -256
         _Linetype = "Continuous"
