@@ -266,7 +266,7 @@ Public Module DwgCmdUtils
                                         Case "2007"
                                             .ActiveDocument.SaveAs(ConDno, 36)
                                         Case "2010"
-                                            .ActiveDocument.SaveAs(ConDno, 72)
+                                            .ActiveDocument.SaveAs(ConDno, 48)
                                         Case "2013"
                                             .ActiveDocument.SaveAs(ConDno, 60)
                                         Case "2018"
@@ -287,7 +287,7 @@ Public Module DwgCmdUtils
                                         Case "2007"
                                             .ActiveDocument.SaveAs(ConDno, 37)
                                         Case "2010"
-                                            .ActiveDocument.SaveAs(ConDno, 73)
+                                            .ActiveDocument.SaveAs(ConDno, 49)
                                         Case "2013"
                                             .ActiveDocument.SaveAs(ConDno, 61)
                                         Case "2018"
