@@ -8,7 +8,8 @@ Partial Public Class DwgEditor
 
     Private Sub FilOpn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles FilOpn.Click
 
-        With New OpenFileDialog
+        Using dlg As New OpenFileDialog
+        With dlg
             .Filter = "AutoCAD Drawing Files (*.dwg)|*.dwg"
             .Title = "Open Files"
             .Multiselect = True 'discrete multiple drawing names only
@@ -51,6 +52,7 @@ Partial Public Class DwgEditor
 
                         ' The database is built empty, with no document, and filled by
                         ' ReadDwgFile. Using disposes it after each drawing.
+                        Try
                         Using dwgdb As Database = New Database(False, False)
                             ' FileShare.ReadWrite lets other processes keep the file open while it
                             ' is read.
@@ -151,7 +153,7 @@ Partial Public Class DwgEditor
                                                                     If .AttributeCollection.Count > 0 Then
                                                                         Dim sAtr As String = ""
                                                                         For Each atrib As ObjectId In .AttributeCollection
-                                                                            With CType(atrib.GetObject(OpenMode.ForWrite), AttributeReference)
+                                                                            With CType(atrib.GetObject(OpenMode.ForRead), AttributeReference)
                                                                                 sAtr &= IIf(SupExtStrings.IsValid(sAtr), vbCrLf, "")
                                                                                 ' Attributes are listed one "Tag=Value" per line.
                                                                                 sAtr &= .Tag & "=" & .TextString
@@ -283,6 +285,9 @@ Partial Public Class DwgEditor
                                 End Using
                             End Using
                         End Using
+                        Catch ex As Exception
+                            Call SupExtEditor.EchoString(SupExtEditor.ActEdt, "File: [" & sDwgName & "] Load Failed! " & ex.Message, True)
+                        End Try
 
                     Else
                         ' A skipped file is reported with its path and reason and adds no row to
@@ -300,6 +305,7 @@ Partial Public Class DwgEditor
             End If
 
         End With
+        End Using
 
     End Sub
 
