@@ -57,7 +57,7 @@ Partial Public Class DwgEditor
 
         Using Db As New Database(False, False)
 
-          ' The file is opened with shared access, so its lock does not block the later delete and
+          ' The file is opened with shared access; its input is closed before the later delete and
           ' replace.
           Db.ReadDwgFile(Fi, FileShare.ReadWrite, False, Nothing)
 
@@ -101,9 +101,10 @@ Partial Public Class DwgEditor
                   ' and the Trim calls remove the LF left at the start of each later entry.
                   Dim CusMem As String() = PrpGrd.Item(9, Rw).Value.Split(vbCrLf)
                   For Mem = 0 To CusMem.Length - 1
-                    ' Each entry must hold an "="; the key is the text before the first one, so
+                    ' An entry without an "=" is skipped; the key is the text before the first one, so
                     ' "Rev = A=1" gives key "Rev" and value "A=1".
                     Dim EquPos As Integer = CusMem(Mem).IndexOf("=")
+                    If EquPos < 0 Then Continue For
                     Dim CusKey As String = CusMem(Mem).Substring(0, EquPos).Trim
                     Dim CusVal As String = CusMem(Mem).Substring(EquPos + 1).Trim
                     ' Repeated keys are merged with a space, so "A=1" and "A=2" store "1 2".
@@ -359,6 +360,7 @@ Partial Public Class DwgEditor
               Dim TmpDwg As String = GetDirectoryName(Fi) & "/" & GetFileNameWithoutExtension(Fi) & ".tmp"
               Db.SaveAs(TmpDwg, DwgVersion.AC1032)
 
+              Db.CloseInput(True)
               File.Delete(Fi)
               File.Move(TmpDwg, Fi)
 
