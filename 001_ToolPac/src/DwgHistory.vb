@@ -16,7 +16,7 @@ Public Class DwgHistory
     Private WrkDic As New Dictionary(Of String, Date)
     Private Sub DocCreated(sender As Object, e As DocumentCollectionEventArgs)
         If Not e.Document Is Nothing Then
-            WrkDic.Add(e.Document.Database.FingerprintGuid, Now)
+            If Not WrkDic.ContainsKey(e.Document.Database.FingerprintGuid) Then WrkDic.Add(e.Document.Database.FingerprintGuid, Now)
         End If
     End Sub
     Private Sub DocDestroyed(sender As Object, e As DocumentCollectionEventArgs)
@@ -125,6 +125,7 @@ Public Class DwgHistory
         AddHandler DocCol.DocumentCreated, AddressOf DocCreated
     End Sub
     Private Sub PrcGrd_CellDoubleClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PrcGrd.CellDoubleClick
+        If PrcGrd.CurrentCell Is Nothing Then Exit Sub
         Dim DwgPth As String = PrcGrd("Path", PrcGrd.CurrentCell.RowIndex).Value
         Dim DwgFil As String = PrcGrd("File", PrcGrd.CurrentCell.RowIndex).Value
         Dim DwgReq As String = DwgPth & IO.Path.DirectorySeparatorChar & DwgFil
@@ -154,9 +155,9 @@ Public Class DwgHistory
         SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Filtering: ", PrcGrd.RowCount)
         For Idx As Integer = 0 To PrcGrd.RowCount - 1 Step 1
             DwgDat = PrcGrd("Opened", Idx).Value
-            ' Rows are only hidden, never removed. The pickers keep a time of day, so the
-            ' comparison includes it.
-            If DwgDat >= BegDat.Value AndAlso DwgDat <= EndDat.Value Then
+            ' Rows are only hidden, never removed. The pickers keep a time of day, so only the
+            ' date parts are compared.
+            If DwgDat.Date >= BegDat.Value.Date AndAlso DwgDat.Date <= EndDat.Value.Date Then
                 PrcGrd.Rows(Idx).Visible = True
             Else
                 PrcGrd.Rows(Idx).Visible = False
@@ -202,7 +203,9 @@ Public Class DwgHistory
             Dim DwgFil As String
             Dim DwgReq As String
             Dim PrvGrf As Graphics
+            Dim OldImg As IDisposable = PreImg.Image
             PreImg.Image = Nothing
+            If OldImg IsNot Nothing Then OldImg.Dispose()
             DwgPth = PrcGrd("Path", PrcGrd.CurrentCell.RowIndex).Value
             DwgFil = PrcGrd("File", PrcGrd.CurrentCell.RowIndex).Value
             DwgReq = DwgPth & "/" & DwgFil
@@ -216,6 +219,7 @@ Public Class DwgHistory
                     Dim diskBmp As Object = New Bitmap(BmpImg.Width, BmpImg.Height)
                     PrvGrf = Graphics.FromImage(diskBmp)
                     PrvGrf.DrawImage(BmpImg, 0, 0)
+                    PrvGrf.Dispose()
                     BmpImg.Dispose()
                     PreImg.Image = diskBmp
                 End If
@@ -262,6 +266,7 @@ Public Class DwgHistory
             Dim DwgInf As New AcdDwgDetails
             DwgInf.SetDrawing(DwgPth & "/" & DwgFil)
             DwgInf.ShowDialog()
+            DwgInf.Dispose()
         End If
     End Sub
     Private Sub TbrExl_Click(sender As Object, e As System.EventArgs) Handles TbrExl.Click
