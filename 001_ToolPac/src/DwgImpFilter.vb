@@ -45,7 +45,9 @@ Public Class DwgImpFilter
                                     If Not Filters.Contains(LayerFilter) Then
                                         Filters.Add(LayerFilter)
                                     End If
+                                    FilterNames.Add(FltNam.ToUpper)
                                 Catch ex As Exception
+                                    MsgBox("Cannot add filter [" & FltNam & "]: " & ex.Message)
                                 End Try
                             End Using
                         ElseIf PrcGrd.Item(2, I).Value.ToString.ToUpper = "GROUP" Then
@@ -80,7 +82,9 @@ Public Class DwgImpFilter
                                     If Not Filters.Contains(LayerGroup) Then
                                         Filters.Add(LayerGroup)
                                     End If
+                                    FilterNames.Add(FltNam.ToUpper)
                                 Catch ex As Exception
+                                    MsgBox("Cannot add group [" & FltNam & "]: " & ex.Message)
                                 End Try
                             End Using
                         End If
