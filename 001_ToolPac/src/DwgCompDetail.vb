@@ -801,7 +801,7 @@ Partial Public Class DwgCompDetail
                                                     ' symbol record with the same name, such as a layer
                                                     ' or linetype, takes the source drawing's
                                                     ' definition.
-                                                    ActDwg.WblockCloneObjects(EdtObj, BlkTrc_Id, ObjMap, DuplicateRecordCloning.Replace, False)
+                                                    NewOjb.Database.WblockCloneObjects(EdtObj, BlkTrc_Id, ObjMap, DuplicateRecordCloning.Replace, False)
                                                     ' The mapping pairs the source id with the clone's
                                                     ' id. Only the clone is recoloured; the old and new
                                                     ' files are left as read.

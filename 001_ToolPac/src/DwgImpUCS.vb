@@ -32,7 +32,7 @@ Public Class DwgImpUCS
             Dim idb As Database = Application.DocumentManager.MdiActiveDocument.Database
             ' Copies the chosen records from the side database into the open drawing's UCS table.
             ' Replace overwrites any UCS there with the same name.
-            idb.WblockCloneObjects(idsCopy, idb.UcsTableId, IdMap, DuplicateRecordCloning.Replace, False)
+            DatBas.WblockCloneObjects(idsCopy, idb.UcsTableId, IdMap, DuplicateRecordCloning.Replace, False)
             trx.Commit()
         End Using
         Me.Close()
@@ -61,6 +61,9 @@ Public Class DwgImpUCS
                 PrcFil.Text = FD.FileName
                 ' An empty database not bound to a document; ReadDwgFile fills it from the chosen
                 ' file. ReadWrite sharing lets the file stay open elsewhere.
+                If DatBas IsNot Nothing Then
+                    DatBas.Dispose()
+                End If
                 DatBas = New Database(False, False)
                 DatBas.ReadDwgFile(FD.FileName, FileShare.ReadWrite, False, Nothing)
 

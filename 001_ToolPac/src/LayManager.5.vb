@@ -71,7 +71,7 @@ Partial Public Class LayManager
                     ' Replace lets named records such as layers or linetypes in the new drawing be
                     ' overwritten by the source versions. An empty collection still produces a
                     ' saved drawing.
-                    .WblockCloneObjects(KvpLay.Value, SymbolUtilityServices.GetBlockModelSpaceId(Datx), New IdMapping,
+                    DatBas.WblockCloneObjects(KvpLay.Value, SymbolUtilityServices.GetBlockModelSpaceId(Datx), New IdMapping,
                         DuplicateRecordCloning.Replace, False)
                     Call DbZoomExtents(Datx)
                     If File.Exists(Pthfn) Then
