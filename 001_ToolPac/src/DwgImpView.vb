@@ -16,7 +16,7 @@ Imports _
 
 ''' <summary>
 ''' Lets the user pick views from another drawing and copy them into the active drawing. DatBas
-''' holds the source drawing from file selection until the form closes.
+''' holds the source drawing from file selection until another file is picked or the form closes.
 ''' </summary>
 Public Class DwgImpView
     Dim ObjKey As String = "DwgImpVue"
@@ -52,13 +52,14 @@ Public Class DwgImpView
 
                         Dim FrmLay As Layout = TxBas.GetObject(VueRcd.Layout, OpenMode.ForRead)
 
+                        Using TxCur As Transaction = CurDb.TransactionManager.StartTransaction
                         Using CurBlkTbl As BlockTable = CurDb.BlockTableId.GetObject(OpenMode.ForRead)
 
                             For Each BlkId As ObjectId In CurBlkTbl
-                                Dim BlkRcd As BlockTableRecord = TxBas.GetObject(BlkId, OpenMode.ForRead)
+                                Dim BlkRcd As BlockTableRecord = TxCur.GetObject(BlkId, OpenMode.ForRead)
 
                                 If BlkRcd.IsLayout Then
-                                    Dim TarLay As Layout = TxBas.GetObject(BlkRcd.LayoutId, OpenMode.ForRead)
+                                    Dim TarLay As Layout = TxCur.GetObject(BlkRcd.LayoutId, OpenMode.ForRead)
 
                                     ' Layout names are compared ignoring case here.
                                     If TarLay.LayoutName.ToUpper = FrmLay.LayoutName.ToUpper Then
@@ -73,6 +74,8 @@ Public Class DwgImpView
                             Next
 
                         End Using
+                        TxCur.Commit()
+                        End Using
 
                     End If
 
@@ -84,7 +87,7 @@ Public Class DwgImpView
             Next
 
             ' Replace overwrites views in the active drawing that have the same name.
-            CurDb.WblockCloneObjects(VueIds, CurDb.ViewTableId, IdxMap, DuplicateRecordCloning.Replace, False)
+            DatBas.WblockCloneObjects(VueIds, CurDb.ViewTableId, IdxMap, DuplicateRecordCloning.Replace, False)
             TxBas.Commit()
 
         End Using
@@ -134,6 +137,9 @@ Public Class DwgImpView
 
                 End Using
 
+                If DatBas IsNot Nothing Then
+                    DatBas.Dispose()
+                End If
                 DatBas = New Database(False, False)
                 ' ReadWrite sharing allows reading a drawing that is already open elsewhere.
                 DatBas.ReadDwgFile(ODlg.FileName, IO.FileShare.ReadWrite, False, Nothing)
