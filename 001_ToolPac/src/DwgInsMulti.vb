@@ -27,9 +27,10 @@ Public Class DwgInsMulti
         ' transaction starts.
         PntIns.X = CType(InsHor.Text, Double)
         PntIns.Y = CType(InsVer.Text, Double)
-        ProgressInit(ActEdt, "Processing: ", PrcGrd.RowCount)
         ' The Z scale is the mean of X and Y, e.g. X 2.0 and Y 4.0 give Z 3.0.
         Dim SclAxy As Double = (CType(SclHor.Text, Double) + CType(SclVer.Text, Double)) * 0.500
+        Dim InsRot As Double = CType(RotAng.Text, Double) * Math.PI / 180.0
+        ProgressInit(ActEdt, "Processing: ", PrcGrd.RowCount)
         Dim Dbs As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
         Using Tsc As Transaction = Dbs.TransactionManager.StartTransaction
             Dim DbDic As DBDictionary = Tsc.GetObject(Dbs.NamedObjectsDictionaryId, OpenMode.ForWrite)
@@ -50,8 +51,14 @@ Public Class DwgInsMulti
                 Dim LogNam As String = Path.ChangeExtension(FlPt2, ".log")
                 Dim BlkId As ObjectId = ObjectId.Null
                 ' The copied layout is named after the file name without extension. Two files with
-                ' the same base name therefore map to the same layout name.
+                ' the same base name get a numbered suffix on the later layout name.
                 If SsNam = "Paper" Then
+                    Dim LoBas As String = LoNam
+                    Dim LoIdx As Integer = 1
+                    Do While LoMgr.LayoutExists(LoNam)
+                        LoNam = LoBas & "-" & CStr(LoIdx)
+                        LoIdx += 1
+                    Loop
                     LoMgr.CopyLayout(SrcLyo.Text, LoNam)
                     Dim LyoId As ObjectId = LoMgr.GetLayoutId(LoNam)
                     Dim LayOut As Layout = Tsc.GetObject(LyoId, OpenMode.ForRead)
@@ -90,6 +97,7 @@ Public Class DwgInsMulti
                             Using BlkRef As New BlockReference(New Point3d(PntIns.X, PntIns.Y, 0.000), BBkId)
                                 BlkRef.SetDatabaseDefaults(Dbs)
                                 BlkRef.ScaleFactors = New Scale3d(CType(SclHor.Text, Double), CType(SclVer.Text, Double), SclAxy)
+                                BlkRef.Rotation = InsRot
                                 BlkTbr.AppendEntity(BlkRef)
                                 Tsc.AddNewlyCreatedDBObject(BlkRef, True)
                                 BlrId = BlkRef.ObjectId
@@ -103,11 +111,14 @@ Public Class DwgInsMulti
                                 BlkRef.ExplodeToOwnerSpace()
                                 BlkRef.Erase()
                                 Dim BlkTbx As BlockTableRecord = Tsc.GetObject(BBkId, OpenMode.ForWrite)
+                                Do While BlkTbl.Has("ERASED-" & CStr(InsGrp))
+                                    InsGrp += 1
+                                Loop
                                 BlkTbx.Name = "ERASED-" & CStr(InsGrp)
                                 Dim EntIds As New ObjectIdCollection
-                                EntIds.Add(BlkRef.ObjectId)
+                                EntIds.Add(BBkId)
                                 Dbs.Purge(EntIds)
-                                If EntIds.Count = 1 Then BlkRef.Erase()
+                                If EntIds.Count = 1 Then BlkTbx.Erase()
                                 InsGrp += 1
                             End If
                         End Using
