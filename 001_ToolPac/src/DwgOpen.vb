@@ -87,7 +87,7 @@ Public Class DwgOpen
                     Case "List"
                         LstVue.Items.Clear()
                         For Each FilInf In DirInf.GetFiles("*.*")
-                            If Suplst.Contains("*" & FilInf.Extension) Then
+                            If Suplst.Contains("*" & FilInf.Extension.ToLower) Then
                                 If FilInf.Extension.ToUpper = ".DWG" Then
                                     If VerIco.Checked Then
                                         ' The key is "AC" plus a two-digit version, e.g. 18 gives
@@ -112,7 +112,7 @@ Public Class DwgOpen
                         DwgFnd = 0
                         FilLst = DirInf.GetFiles("*.*")
                         For Each FilInf In FilLst
-                            If Suplst.Contains("*" & FilInf.Extension) Then
+                            If Suplst.Contains("*" & FilInf.Extension.ToLower) Then
                                 DwgFnd += 1
                             End If
                         Next
@@ -143,7 +143,7 @@ Public Class DwgOpen
                             FrmSiz = PrvScl.Text
                             GetPrp = DoPropCheck()
                             For Each FilInf In FilLst
-                                If Suplst.Contains("*" & FilInf.Extension) Then
+                                If Suplst.Contains("*" & FilInf.Extension.ToLower) Then
                                     If PrvTog.Checked Then
                                         If Path.GetExtension(FilInf.FullName.ToUpper) <> ".DXF" Then
                                             PrvImg = DwgThumbImage(FilInf.FullName)
@@ -248,8 +248,11 @@ Public Class DwgOpen
 
                         NewIco = Graphics.FromImage(TmpBmp)
                         NewIco.DrawImage(TmpImg, 0, 0)
+                        NewIco.Dispose()
                         TmpImg.Dispose()
+                        Dim OldImg As Image = PreImg.Image
                         PreImg.Image = TmpBmp
+                        If OldImg IsNot Nothing Then OldImg.Dispose()
                         PreImg.Visible = True
                         NopLbl.Visible = False
                     Else
@@ -262,11 +265,11 @@ Public Class DwgOpen
                 Dim FchStr As String, SplGer() As String
                 Dim FilSum As FileInfo, FilAtr As FileAttributes
                 ' Assumes the date-time string puts the date first, then a space, then the time.
-                ' FilTim gets only the text between the first and second space.
+                ' FilTim gets all the text after the first space.
                 FchStr = FileDateTime(FilPth).ToString
                 SplGer = FchStr.Split(" "c)
                 FilDat.Text = SplGer(0)
-                FilTim.Text = SplGer(1)
+                FilTim.Text = String.Join(" ", SplGer, 1, SplGer.Length - 1)
                 CusLst.Rows.Clear()
                 Dim DwgPrp As New DsProps
                 If DwgPropDirect(FilPth, DwgPrp) Then
