@@ -336,6 +336,8 @@ Partial Public Class DwgProcess
 
     Private Sub ReplaceClear_Click(sender As Object, e As EventArgs) Handles ReplaceClear.Click
         ReplaceData.Clear()
+        ReplaceEdit = False
+        ReplaceListUpdate()
         RepObjTyp.Text = "*"
         ReplaceFndGrd.Rows.Clear()
         ReplaceRepGrd.Rows.Clear()
@@ -343,7 +345,7 @@ Partial Public Class DwgProcess
     End Sub
 
     Private Sub ReplaceDelete_Click(sender As Object, e As EventArgs) Handles ReplaceDelete.Click
-        If ReplacePrcLst.Items.Count > 0 Then
+        If ReplacePrcLst.Items.Count > 0 AndAlso ReplacePrcLst.SelectedIndex >= 0 Then
             ' The list index is used directly as the ReplaceData index, so the two must stay in
             ' the same order. An item must be selected.
             ReplaceData.RemoveAt(ReplacePrcLst.SelectedIndex)
