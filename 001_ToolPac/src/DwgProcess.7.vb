@@ -43,6 +43,7 @@ Partial Public Class DwgProcess
         For Each FndNam As String In FndSrc
 
             IsFnd = False
+            FndVal = Nothing
             PrcTyp = FndNam.Split(CType("»", Char))
 
             ' BlockName is not read from the object; the entry starts out as matched.
@@ -115,7 +116,7 @@ Partial Public Class DwgProcess
                 ' is used as it stands.
                 If RepTyp(1) = "RB" Then        'Replace Beginning
                     RepFnd = PrcRul.FndDat.SplitLast("»")
-                    If FndVal.ToString.ToUpper.StartsWith(RepFnd.ToUpper) Then
+                    If FndVal IsNot Nothing AndAlso FndVal.ToString.ToUpper.StartsWith(RepFnd.ToUpper) Then
                         RepTyp(2) &= FndVal.ToString.Substring(RepFnd.Length)
                     End If
                 Else
@@ -123,7 +124,7 @@ Partial Public Class DwgProcess
                     ' find "A-", current "A-100" and replace "X" give "A-X".
                     If RepTyp(1) = "RE" Then    'Replace End
                         RepFnd = PrcRul.FndDat.SplitLast("»")
-                        If FndVal.ToString.ToUpper.StartsWith(RepFnd.ToUpper) Then
+                        If FndVal IsNot Nothing AndAlso FndVal.ToString.ToUpper.StartsWith(RepFnd.ToUpper) Then
                             RepTyp(2) = FndVal.ToString.Substring(0, RepFnd.Length) & RepTyp(2)
                         End If
                     Else
@@ -157,14 +158,17 @@ Partial Public Class DwgProcess
                 ' ones.
                 If RepTyp(0) = "Hyperlink" Then
                     Using HypCol As HyperLinkCollection = PrcObj.Hyperlinks()
-                        Dim CurHyp As HyperLink = HypCol(0)
+                        Dim CurHyp As HyperLink = Nothing
+                        If HypCol.Count > 0 Then CurHyp = HypCol(0)
                         Do While HypCol.Count > 0
                             HypCol.RemoveAt(0)
                         Loop
                         Using TmpHyp As New HyperLink
                             TmpHyp.Name = RepTyp(2)
-                            TmpHyp.Description = CurHyp.Description
-                            TmpHyp.SubLocation = CurHyp.SubLocation
+                            If CurHyp IsNot Nothing Then
+                                TmpHyp.Description = CurHyp.Description
+                                TmpHyp.SubLocation = CurHyp.SubLocation
+                            End If
                             HypCol.Add(TmpHyp)
                         End Using
                     End Using
@@ -428,6 +432,7 @@ Partial Public Class DwgProcess
     Private Sub ReplacePrcLst_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReplacePrcLst.SelectedIndexChanged
 
         If ReplaceEdit = False Then
+            If ReplacePrcLst.SelectedIndex < 0 Then Exit Sub
             ReplaceTemp = ReplaceData(ReplacePrcLst.SelectedIndex)
             ' This must come before filling the grids. Changing the type reloads the combo items,
             ' and each cell value has to be one of its column's items.
@@ -494,6 +499,7 @@ Partial Public Class DwgProcess
     Private Sub ReplaceSort_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReplaceSort.Click
         ' Uses RepRec's default comparison, and the list is rebuilt so positions follow the new
         ' order.
+        If ReplaceEdit = True AndAlso ReplacePrcLst.SelectedIndex >= 0 Then ReplacePrcLst_SelectedIndexChanged(Nothing, Nothing)
         ReplaceData.Sort()
         ReplaceListUpdate()
     End Sub
