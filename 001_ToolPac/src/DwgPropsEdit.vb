@@ -64,7 +64,9 @@ Public Class DwgPropsEdit
         If IsInit = False Then
 
             FieldsReset()
+            IsInit = True
             ValuesClear()
+            IsInit = False
 
             Dim DwgNam As String = DirTre.Path & "/" & FilLst.Text
 
@@ -117,9 +119,10 @@ Public Class DwgPropsEdit
 
                             ' The bitmap is cloned so it outlives the database, which is disposed
                             ' at the end of the Using block.
-                            FilImg.Image = DBs.ThumbnailBitmap.Clone
+                            FilImg.Image = If(DBs.ThumbnailBitmap Is Nothing, Nothing, DBs.ThumbnailBitmap.Clone)
                             Dim SumBld As DatabaseSummaryInfoBuilder = New DatabaseSummaryInfoBuilder(DBs.SummaryInfo)
 
+                            IsInit = True
                             SumTit.Text = SumBld.Title
                             SumSub.Text = SumBld.Subject
                             SumAut.Text = SumBld.Author
@@ -138,6 +141,7 @@ Public Class DwgPropsEdit
                                 CusGrd.Rows.Add(Itm.Key, Itm.Value)
 
                             Next Itm
+                            IsInit = False
 
                             Trax.Commit()
 
@@ -247,9 +251,17 @@ Public Class DwgPropsEdit
                                     Handles SumTit.TextChanged,
                                             SumSub.TextChanged,
                                             SumAut.TextChanged,
-                                            SumKey.TextChanged
+                                            SumKey.TextChanged,
+                                            SumCom.TextChanged,
+                                            SumHyp.TextChanged,
+                                            SumLas.TextChanged,
+                                            SumRev.TextChanged,
+                                            CusGrd.CellValueChanged,
+                                            CusGrd.UserDeletedRow
 
-        sender.ForeColor = Color.Red
+        If IsInit = True Then Exit Sub
+
+        If sender IsNot CusGrd Then sender.ForeColor = Color.Red
 
         ' Browsing is locked once an edit is made, so a file can't be left with unsaved changes.
         ' Save or undo unlocks it.
@@ -333,6 +345,7 @@ Public Class DwgPropsEdit
 
                 ' Writing to a temp file first means the original is replaced only after the save
                 ' has succeeded. The output is always AC1032 format, whatever version was read.
+                DBs.CloseInput(True)
                 DBs.SaveAs(TmpNam, DwgVersion.AC1032)
 
                 ' Delete comes before Move because File.Move will not overwrite an existing
@@ -356,6 +369,8 @@ Public Class DwgPropsEdit
         FilLst.Enabled = True
 
         WasChg = False
+
+        FilLst_SelectedIndexChanged(Nothing, Nothing)
 
     End Sub
 
