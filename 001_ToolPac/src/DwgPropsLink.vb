@@ -41,7 +41,7 @@ Public Class DwgPropsLink
                     End If
                     If strMsg.Length = 0 Then
                         Dim bolDwgMod As Boolean = False
-                        Dim bdbSrc As New Database(False, True)
+                        Using bdbSrc As New Database(False, True)
                         ' Read before the file is opened or replaced, so PreDat can put back the
                         ' original time.
                         Dim datDwg As DateTime = Directory.GetLastWriteTime(strDwg)
@@ -65,6 +65,7 @@ Public Class DwgPropsLink
                                 ' only after a complete copy exists.
                                 Dim strTmp As String = Path.GetDirectoryName(strDwg) + "/" +
                                   Path.GetFileNameWithoutExtension(strDwg) + ".tmp"
+                                bdbSrc.CloseInput(True)
                                 bdbSrc.SaveAs(strTmp, DwgVersion.Newest)
                                 File.Delete(strDwg)
                                 File.Move(strTmp, strDwg)
@@ -75,6 +76,7 @@ Public Class DwgPropsLink
                                 End If
                                 strMsg = "Processed, Drawing File Updated!"
                             End If
+                        End Using
                         End Using
                     End If
                     ' Rows that pass every check but are not modified get an empty status.
