@@ -13,7 +13,13 @@ Public Class DwgPurgeBak
             ' Unset or False values are skipped.
             If FilGrd("_Purge", I).Value = True Then
                 Dwg = FilGrd("_Folder", I).Value & "/" & FilGrd("_Name", I).Value
-                File.Delete(Dwg)
+                Try
+                    File.Delete(Dwg)
+                Catch ex As IOException
+                    ' A file in use is left in place and the loop goes on.
+                Catch ex As UnauthorizedAccessException
+                    ' A read-only file is left in place and the loop goes on.
+                End Try
             End If ' PURGE
             ProgressBump(ActEdt())
         Next ' I
@@ -62,7 +68,7 @@ Public Class DwgPurgeBak
     Private Sub RooSel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RooSel.Click
 
         Dim Res As DialogResult
-        Dim Dlg As New FolderBrowserDialog
+        Using Dlg As New FolderBrowserDialog
 
         With Dlg
             .Description = "Select Root Folder"
@@ -72,6 +78,7 @@ Public Class DwgPurgeBak
                 RooTxt.Text = .SelectedPath
             End If
         End With
+        End Using
 
     End Sub
 
@@ -91,13 +98,15 @@ Public Class DwgPurgeBak
         ' 
         BakFls = New List(Of String)
         DwgFls = New List(Of String)
-        BakFls.AddRange(Directory.GetFiles(RooTxt.Text, "*.bak", SearchOption.AllDirectories))
-        DwgFls.AddRange(Directory.GetFiles(RooTxt.Text, "*.dwg", SearchOption.AllDirectories))
+        BakFls.AddRange(SupGenSystem.GetFiles(RooTxt.Text, "*.bak", SearchOption.AllDirectories))
+        DwgFls.AddRange(SupGenSystem.GetFiles(RooTxt.Text, "*.dwg", SearchOption.AllDirectories))
         DwgFls.Sort()
         '
         ' Update Grid.
         '
         FilGrd.SuspendLayout()
+        SrcFol.Enabled = False
+        Accept.Enabled = False
         ProgressInit(ActEdt, "Scanning: ", DwgFls.Count)
         For I = 0 To DwgFls.Count - 1
             Dwd = DwgFls.Item(I)
@@ -153,6 +162,8 @@ Public Class DwgPurgeBak
             DoEvents()
         Next ' I
         ProgressStop(ActEdt)
+        SrcFol.Enabled = True
+        Accept.Enabled = True
         FilGrd.ResumeLayout()
         FilGrd.AutoResizeColumns()
         Me.Cursor = Cursors.Default
