@@ -67,7 +67,7 @@ Public Class DwgPushObjs
                     ' The date is read before anything writes to the file, so Preserve File Date
                     ' can restore it after the move.
                     Dim DwgDat As Date = Directory.GetLastWriteTime(DwgPth)
-                    Dim DstDwg As New Database(False, True)
+                    Using DstDwg As New Database(False, True)
                     ' The drawing is opened as a side database with no document, so it is never
                     ' shown in the editor. Every change below is made in memory, and the file on
                     ' disk stays untouched until the save further down.
@@ -96,7 +96,7 @@ Public Class DwgPushObjs
                                 End If
                             Next
                             ' A group with nothing checked still passes an empty collection.
-                            DstDwg.WblockCloneObjects(ObjIdCol, GrpKvp.Value, New IdMapping, DuplicateRecordCloning.Replace, False)
+                            Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.WblockCloneObjects(ObjIdCol, GrpKvp.Value, New IdMapping, DuplicateRecordCloning.Replace, False)
                         Next
 
                         Dim SrcDwg As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
@@ -145,7 +145,7 @@ Public Class DwgPushObjs
                                     ' pass. MangleName makes a clashing record pulled in by the
                                     ' layout's entities get a new name instead of overwriting
                                     ' them.
-                                    DstDwg.WblockCloneObjects(ObjIdCol, DstLyt.BlockTableRecordId, New IdMapping, DuplicateRecordCloning.MangleName, False)
+                                    SrcDwg.WblockCloneObjects(ObjIdCol, DstLyt.BlockTableRecordId, New IdMapping, DuplicateRecordCloning.MangleName, False)
 
                                     DstLytMgr.CurrentLayout = CurLyt
                                 End Using
@@ -175,6 +175,7 @@ Public Class DwgPushObjs
                         ' The drawing is saved to a .tmp file first. The original is only deleted
                         ' and replaced after SaveAs has returned.
                         Dim tmpFil As String = Path.GetDirectoryName(DwgPth) & "/" & Path.GetFileNameWithoutExtension(DwgPth) & ".tmp"
+                        DstDwg.CloseInput(True)
                         DstDwg.SaveAs(tmpFil, DwgVersion.Current)
 
                         File.Delete(DwgPth)
@@ -182,6 +183,7 @@ Public Class DwgPushObjs
 
                         If PreDat.Checked Then Directory.SetLastWriteTime(DwgPth, DwgDat)
                         Status = "Processed, Drawing File Updated!"
+                    End Using
                     End Using
                 End If
                 ' Column 3 gets a status for every row, whether it was skipped or processed.
@@ -400,6 +402,7 @@ Public Class DwgPushObjs
             Marshal.StructureToPtr(tvi, mem, False) 'Marshal the new values to the pointer
 
             SendMessage(ObjTre.Handle, TVM_SETITEM, IntPtr.Zero, mem) 'Send the struct off to the treeview with windows interop
+            Marshal.FreeHGlobal(mem)
         Next
 
     End Function
