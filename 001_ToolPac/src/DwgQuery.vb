@@ -59,6 +59,9 @@ Public Class DwgQuery
                                         Dim DbObj As DBPoint = CType(ObjEnt, DBPoint)
                                         PtLl = GenTypeDef.P3D2XYZ(DbObj.Position)
                                         PtUr = GenTypeDef.P3D2XYZ(DbObj.Position)
+                                    Else
+                                        ' No extents to judge by, so any boundary or elevation filter excludes it.
+                                        Sel = Not (BndAct OrElse SupExtStrings.IsValid(ElvMin.Text) OrElse SupExtStrings.IsValid(ElvMax.Text))
                                     End If
                                 End Try
                                 If Sel AndAlso ObjRes.Checked Then
