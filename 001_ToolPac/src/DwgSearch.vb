@@ -67,7 +67,7 @@ Public Class DwgSearch
     End Sub
 
     ''' <summary>
-    ''' Collects *.dwg files from the chosen folder, or from its subfolders when Subfolders is
+    ''' Collects *.dwg files from the chosen folder, and also from its subfolders when Subfolders is
     ''' ticked, and adds them through Add2Grid.
     ''' </summary>
     Private Sub AddFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddFol.Click
@@ -96,10 +96,11 @@ Public Class DwgSearch
                 SupGeneral.DoEvents()
                 'add folders with standard access to attribute list
                 SrcDir = New IO.DirectoryInfo(ProDir)
+                ProLst = Directory.GetFiles(ProDir, "*.dwg", SearchOption.TopDirectoryOnly)
                 ' An immediate subfolder is taken only when its attributes equal one of these sets
                 ' exactly. Directory alone is 16; Directory Or Hidden is 18, which is not listed,
-                ' so such a folder is skipped. Folders below an accepted one are taken whole by
-                ' AllDirectories.
+                ' so such a folder is skipped. Folders below an accepted one are all taken, except
+                ' those that cannot be read.
                 Dim AllowAtr As New List(Of Integer)(New Integer() {FileAttributes.Directory,
                                              FileAttributes.Directory Or FileAttributes.ReadOnly,
                                              FileAttributes.Directory Or FileAttributes.Archive,
@@ -109,7 +110,7 @@ Public Class DwgSearch
 
                 For Each SubDir In SrcDir.GetDirectories
                     If AllowAtr.Contains(SubDir.Attributes) Then
-                        Dwgs = Directory.GetFiles(SubDir.FullName, "*.dwg", SearchOption.AllDirectories)
+                        Dwgs = SupGenSystem.GetFiles(SubDir.FullName, "*.dwg", SearchOption.AllDirectories)
                         NewLst = New List(Of String)
                         If Not ProLst Is Nothing Then NewLst.AddRange(ProLst)
                         NewLst.AddRange(Dwgs)
@@ -121,7 +122,7 @@ Public Class DwgSearch
                 Cursor = Cursors.Default
                 SupGeneral.DoEvents()
             End If
-            ' ProLst stays Nothing when no subfolder is accepted.
+            ' ProLst holds the files gathered above.
             If ProLst IsNot Nothing Then
                 For Each FilNam In ProLst
                     Add2Grid(FilNam)
@@ -206,12 +207,13 @@ Public Class DwgSearch
                 Res = ""
                 ' PrcAct is tested before each row and again before opening the drawing, so a Stop
                 ' click takes effect at those points.
-                If Not PrcAct Then Return
+                If Not PrcAct Then Exit For
                 ' Selecting and scrolling to the row, then calling DoEvents, repaints the grid and
                 ' lets a Stop click reach StartStop_Click.
                 PrcGrd.Rows(RowNdx).Selected = True
                 PrcGrd.FirstDisplayedScrollingRowIndex = RowNdx
                 SupGeneral.DoEvents()
+                If Not PrcAct OrElse RowNdx >= PrcGrd.Rows.Count Then Exit For
                 DwgFil = PrcGrd.Rows(RowNdx).Cells(0).Value
                 'file checks
                 If Not System.IO.File.Exists(DwgFil) Then
@@ -227,10 +229,11 @@ Public Class DwgSearch
                 If System.IO.File.Exists(DwgFil) Then DwgSiz = FileLen(DwgFil)
                 EstSiz = DwgSiz
                 If Res.Length = 0 Then
-                    If Not PrcAct Then Return
+                    If Not PrcAct Then Exit For
                     TopFrm.Text = "Processing (" & DwgFil & ")"
                     ' Each drawing is read into a separate database with no document. It is
                     ' disposed at the end of the Using block before the next row.
+                    Try
                     Using TmpDat As New Database(False, False)
                         TmpDat.ReadDwgFile(DwgFil, System.IO.FileShare.ReadWrite, False, Nothing)
                         Using TmpTrx As Transaction = TmpDat.TransactionManager.StartTransaction
@@ -323,10 +326,9 @@ Public Class DwgSearch
                                             Case "MLeader"
                                                 If SrcMle.Checked Then
                                                     Dim TmpLdr As MLeader = TmpEnt
-                                                    ' For block content, only the first attribute
-                                                    ' definition is checked, because of the Exit For
-                                                    ' below. Its value is read from this leader through
-                                                    ' GetBlockAttribute.
+                                                    ' For block content, each attribute definition is
+                                                    ' checked until a hit. Its value is read from this
+                                                    ' leader through GetBlockAttribute.
                                                     If TmpLdr.ContentType = ContentType.BlockContent Then
                                                         Dim TmpAttId As ObjectId = TmpLdr.BlockContentId
                                                         Dim TmpLdrBtr As BlockTableRecord = TmpAttId.GetObject(OpenMode.ForRead)
@@ -339,7 +341,7 @@ Public Class DwgSearch
                                                                     Using TmpAtRf
                                                                         SearchCheckWord(TmpAtRf.TextString)
                                                                     End Using
-                                                                    Exit For
+                                                                    If SearchFound Then Exit For
                                                                 End If
                                                             Next
                                                         End If
@@ -379,7 +381,7 @@ Public Class DwgSearch
                             Next
                             ' The Stop check is repeated here because the entity scan can take
                             ' long on large drawings.
-                            If Not PrcAct Then Return
+                            If Not PrcAct Then Exit For
                             'look at application names
                             If SearchFound = False AndAlso SrcApp.Checked Then
                                 Using TmpTbl As RegAppTable = TmpDat.RegAppTableId.GetObject(OpenMode.ForRead, False, True)
@@ -546,6 +548,9 @@ Public Class DwgSearch
                             End If
                         End Using
                     End Using
+                    Catch DwgErr As System.Exception
+                        Res = "Skipped, Drawing Could Not Be Read!"
+                    End Try
                 End If
                 PrcGrd.Rows(RowNdx).Cells(1).Value = Res
                 SupEditor.ProgressBump(SupEditor.ActEdt)
@@ -570,6 +575,7 @@ Public Class DwgSearch
     ''' </summary>
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
+        PrcAct = False
         SupRegistry.RegPutValue("ToolPac", ObjKey, "SrcTxt", SrcTxt.Checked)
         SupRegistry.RegPutValue("ToolPac", ObjKey, "SrcMtx", SrcMtx.Checked)
         SupRegistry.RegPutValue("ToolPac", ObjKey, "SrcAtt", SrcAtt.Checked)
@@ -784,7 +790,7 @@ Public Class DwgSearch
                 Else
                     ' Plain mode is a substring test: the term "PUMP" hits "SUMPPUMPS".
                     If Not HolOnl.Checked Then
-                        If InStr(ChkStr, CurWrd) Then SearchWords(Indx).Fnd = True
+                        If InStr(ChkStr, CurWrd) > 0 AndAlso (Len(CurWrd) > 0 OrElse SrcAll.Checked) Then SearchWords(Indx).Fnd = True
                     Else
                         ' Whole Words Only compares the entire checked string: the term "PUMP"
                         ' matches the text "PUMP" but not "PUMP 1".
