@@ -1058,8 +1058,8 @@ Public Module DwgVariables
 
             ' Versions are compared as numbers, so "17.10" reads as 17.1. That value is above
             ' 17.00 and below 17.20, and "17.1" would mean the same as "17.10".
-            CurVal.MinVer = CSng(spl(0))
-            CurVal.MaxVer = CSng(spl(1))
+            CurVal.MinVer = Single.Parse(spl(0), System.Globalization.CultureInfo.InvariantCulture)
+            CurVal.MaxVer = Single.Parse(spl(1), System.Globalization.CultureInfo.InvariantCulture)
             ' Any scope other than "E" counts as stored in the drawing, and any scope other than
             ' "D" counts as held by the application. So "B" sets both flags, and so would an
             ' unrecognised letter.
