@@ -68,7 +68,8 @@ Public Module FacCmdUtils
             ' so only closed non-degenerate loops reach region creation.
             If Pline.Area > 0 Then CrvCol.Add(Pline)
           Next
-          Dim rcol As DBObjectCollection = Region.CreateFromCurves(CrvCol)
+          Dim rcol As DBObjectCollection = If(CrvCol.Count > 0, Region.CreateFromCurves(CrvCol), New DBObjectCollection)
+          If rcol.Count > 0 Then
           ' All regions are united into the first one. Each merged region is disposed straight
           ' away because none of them is ever added to the drawing.
           Using rgn As Region = CType(rcol(0), Region)
@@ -82,6 +83,7 @@ Public Module FacCmdUtils
               actTrans.AddNewlyCreatedDBObject(ent, True)
             Next
           End Using
+          End If
           ' The temporary polylines were never appended, so they must be disposed here.
           For Each crv As DBObject In CrvCol : crv.Dispose() : Next
           SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Dissolving Faces, Forming Polylines ... " & Now().Subtract(strtTime).TotalSeconds.ToString("0.0000 Seconds"), True)
@@ -129,7 +131,7 @@ Public Module FacCmdUtils
               Dim flt() = {New tv(DB.DxfCode.Start, "3DFACE")} : Dim ss2 = SupExtEditor.ActEdt.SelectAll(New ai.SelectionFilter(flt))
               If ss2.Status = ai.PromptStatus.OK Then
                 For Each cid As ObjectId In ss2.Value.GetObjectIds
-                  Dim face As Face = actTrans.GetObject(cid, OpenMode.ForRead)
+                  Dim face As Face = actTrans.GetObject(cid, OpenMode.ForWrite)
                   For i As Int16 = 0 To 3 : face.MakeEdgeVisibleAt(i) : Next
                 Next
               End If
@@ -140,7 +142,7 @@ Public Module FacCmdUtils
               Dim flt() = {New tv(DB.DxfCode.Start, "3DFACE")} : Dim ss2 = SupExtEditor.ActEdt.SelectAll(New ai.SelectionFilter(flt))
               If ss2.Status = ai.PromptStatus.OK Then
                 For Each cid As ObjectId In ss2.Value.GetObjectIds
-                  Dim face As Face = actTrans.GetObject(cid, OpenMode.ForRead)
+                  Dim face As Face = actTrans.GetObject(cid, OpenMode.ForWrite)
                   For i As Int16 = 0 To 3 : face.MakeEdgeInvisibleAt(i) : Next
                 Next
               End If
@@ -240,7 +242,7 @@ Public Module FacCmdUtils
                 Dim ulst As List(Of Point3d) = SupExtFace.UniquePoints(face)
                 If ulst.Count = 3 Then
                   For Each ncid As ObjectId In slist
-                    If Not ncid.Equals(cid) AndAlso Not DespList.Contains(ncid) AndAlso Not KleepList.Contains(ncid) Then
+                    If Not ncid.Equals(cid) AndAlso Not KleepList.Contains(cid) AndAlso Not DespList.Contains(ncid) AndAlso Not KleepList.Contains(ncid) Then
                       Dim nfce As Face = ncid.GetObject(OpenMode.ForWrite)
                       Dim nulst As List(Of Point3d) = SupExtFace.UniquePoints(nfce)
                       If nulst.Count = 3 Then
