@@ -70,7 +70,7 @@ Module FldCmdUtils
                             sValue = sCode.Substring(i + bStart.Length, nTo - i - bStart.Length)
 
                             ObjId = Nothing
-                            ObjId = New ObjectId(New IntPtr(CInt(sValue)))
+                            ObjId = New ObjectId(New IntPtr(CLng(sValue)))
 
                             Dim item As Entity
                             item = CType(tr.GetObject(ObjId, OpenMode.ForRead, False, True), Entity)
@@ -162,6 +162,7 @@ Module FldCmdUtils
                             Dim dict As DBDictionary = t.GetObject(dictbase.GetAt("ACAD_FIELD"), OpenMode.ForRead)
                             oField = t.GetObject(dict.GetAt("TEXT"), OpenMode.ForWrite)
 
+                            Dim bVis As Boolean = oEnt.Visible
                             oEnt.Visible = False
                             oFld = oField.GetChildren()
 
@@ -173,7 +174,7 @@ Module FldCmdUtils
                             Next
 
                             oField.Evaluate()
-                            oEnt.Visible = True
+                            oEnt.Visible = bVis
 
                             ' Counts entities, not fields.
                             iCount += 1
