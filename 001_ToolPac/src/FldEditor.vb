@@ -144,6 +144,7 @@ Public Class FldEditor
     End Sub
 
     Private Sub TbrSav_Click(sender As Object, e As EventArgs) Handles TbrSav.Click
+        If Me.CurOid.IsNull Then Exit Sub
         Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim CurDb As Database = Doc.Database
         Using Tr As Transaction = CurDb.TransactionManager.StartTransaction()
