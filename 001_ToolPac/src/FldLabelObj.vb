@@ -119,10 +119,12 @@ Public Class FldLabelObj
                             ' This branch writes the Current Expression text, not the template, so
                             ' prefix text or extra lines in the template are not used here.
                             attribute.TextString = ExpTxt.Text.Replace("OBJECTID", ObjHnd2ID(SrvObj).ToString)
-                            Dim ExtDic As DBDictionary = wrkTransaction.GetObject(attribute.ExtensionDictionary, OpenMode.ForRead)
-                            Dim FldDic As DBDictionary = wrkTransaction.GetObject(ExtDic.GetAt("ACAD_FIELD"), OpenMode.ForRead)
-                            Dim Fldobj As Field = wrkTransaction.GetObject(FldDic.GetAt("TEXT"), OpenMode.ForWrite)
-                            Fldobj.Evaluate()
+                            If attribute.HasFields Then
+                                Dim ExtDic As DBDictionary = wrkTransaction.GetObject(attribute.ExtensionDictionary, OpenMode.ForRead)
+                                Dim FldDic As DBDictionary = wrkTransaction.GetObject(ExtDic.GetAt("ACAD_FIELD"), OpenMode.ForRead)
+                                Dim Fldobj As Field = wrkTransaction.GetObject(FldDic.GetAt("TEXT"), OpenMode.ForWrite)
+                                Fldobj.Evaluate()
+                            End If
                             DoEvents()
                         Else
                             Cont = True
@@ -149,19 +151,20 @@ Public Class FldLabelObj
             ' Only the first two operands are used, and the operators are tried in the order *, /,
             ' +, -. For example, "25.4/1000" becomes 0.0254 with 16 decimals.
             Dim CalVal As Double = FncLst(0) * FncLst(1)
-            CnvFac.Text = CalVal.ToString("n16")
+            CnvFac.Text = CalVal.ToString("F16")
         ElseIf CnvFac.Text.Contains("/") Then
             Dim FncLst As List(Of String) = CnvFac.Text.Split("/").ToList
             Dim CalVal As Double = FncLst(0) / FncLst(1)
-            CnvFac.Text = CalVal.ToString("n16")
+            CnvFac.Text = CalVal.ToString("F16")
         ElseIf CnvFac.Text.Contains("+") Then
             Dim FncLst As List(Of String) = CnvFac.Text.Split("+").ToList
             Dim CalVal As Double = CDbl(FncLst(0)) + CDbl(FncLst(1))
-            CnvFac.Text = CalVal.ToString("n8")
-        ElseIf CnvFac.Text.Contains("-") Then
-            Dim FncLst As List(Of String) = CnvFac.Text.Split("-").ToList
+            CnvFac.Text = CalVal.ToString("F8")
+        ElseIf CnvFac.Text.Length > 1 AndAlso CnvFac.Text.IndexOf("-", 1) > 0 Then
+            Dim SplPos As Integer = CnvFac.Text.IndexOf("-", 1)
+            Dim FncLst As New List(Of String)({CnvFac.Text.Substring(0, SplPos), CnvFac.Text.Substring(SplPos + 1)})
             Dim CalVal As Double = FncLst(0) - FncLst(1)
-            CnvFac.Text = CalVal.ToString("n8")
+            CnvFac.Text = CalVal.ToString("F8")
         End If
         ExpressionUpdate()
     End Sub
@@ -183,8 +186,12 @@ Public Class FldLabelObj
                         NewTxt &= "%lu5"
                     Case "Scientific"
                         NewTxt &= "%lu1"
+                    Case "Architectural"
+                        NewTxt &= "%lu4"
+                    Case "Engineering"
+                        NewTxt &= "%lu3"
                     Case Else
-                        NewTxt &= "%lu2"    ''Decimal,Architectural,Engineering
+                        NewTxt &= "%lu2"    ''Decimal
                 End Select
 
                 If FldDec.Text <> "Current" Then
