@@ -90,6 +90,7 @@ Public Module GenCurves
       End If
       Dim CrvInf As CrvInfo
       If NumPnt > 0 Then
+         CurveSetup(CrvInf)
          Dim Arc3P(2) As PointXYZ
          Arc3P(0) = Pt1
          Arc3P(1) = Pt2
@@ -102,7 +103,7 @@ Public Module GenCurves
          CrvInf.CenPnt.X = Res3PN.X
          CrvInf.CenPnt.Y = Res3PN.Y
          CrvInf.CenPnt.Z = 0.0
-         CrvInf.ChdAzi = AzimuthX(Pt1, Pt2)
+         CrvInf.ChdAzi = AzimuthX(Pt1, Pt3)
          CrvInf.ChdDis = DistanceX(Pt1, Pt3, False)
          ' The radius is the mean of the centre's distances to the two end points.
          CrvInf.Radius = (DistanceX(Res3PN, Pt1, False) + DistanceX(Res3PN, Pt3, False)) / 2
