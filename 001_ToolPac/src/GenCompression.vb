@@ -13,23 +13,23 @@ Public Module GenCompression
 
     Public Sub CompressGzip(SrcFil As String, TarZip As String)
         Dim ByftFil As Byte()
-        Dim InFilStr As FileStream = File.OpenRead(SrcFil)
-        Dim OutFilStr As FileStream = File.Create(TarZip)
-        ' The whole source file is read into one buffer, so its length must fit in an Integer for
-        ' CInt.
-        ByftFil = New Byte(CInt(InFilStr.Length) - 1) {}
+        Using InFilStr As FileStream = File.OpenRead(SrcFil), OutFilStr As FileStream = File.Create(TarZip)
+            ' The whole source file is read into one buffer, so its length must fit in an Integer for
+            ' CInt.
+            ByftFil = New Byte(CInt(InFilStr.Length) - 1) {}
 
-        InFilStr.Read(ByftFil, 0, ByftFil.Length)
+            InFilStr.Read(ByftFil, 0, ByftFil.Length)
 
-        ' Ending this Using block writes the gzip footer and also closes OutFilStr, because
-        ' leaveOpen is not passed.
-        Using GZpStr As New System.IO.Compression.GZipStream(OutFilStr, CompressionMode.Compress)
-            GZpStr.Write(ByftFil, 0, ByftFil.Length)
+            ' Ending this Using block writes the gzip footer and also closes OutFilStr, because
+            ' leaveOpen is not passed.
+            Using GZpStr As New System.IO.Compression.GZipStream(OutFilStr, CompressionMode.Compress)
+                GZpStr.Write(ByftFil, 0, ByftFil.Length)
 
+            End Using
+
+            InFilStr.Close()
+            OutFilStr.Close()
         End Using
-
-        InFilStr.Close()
-        OutFilStr.Close()
 
     End Sub
 
@@ -49,8 +49,8 @@ Public Module GenCompression
         Using InpFil As FileStream = New FileStream(SrcFil, FileMode.Open)
             Using OutFil As FileStream = New FileStream(TarFil, FileMode.Create)
                 ' This is only a chunk buffer; the loop reads until Read returns 0, so output
-                ' larger than five times the input still comes through whole.
-                Dim TmpBys() As Byte = New Byte(CInt(FileLen(SrcFil) * 5)) {}
+                ' of any size still comes through whole.
+                Dim TmpBys() As Byte = New Byte(81919) {}
                 Using DptStr As GZipStream = New GZipStream(InpFil, CompressionMode.Decompress, False)
                     Dim TmpRed As Integer = DptStr.Read(TmpBys, 0, TmpBys.Length)
                     Do While TmpRed > 0
@@ -79,6 +79,7 @@ Public Module GenCompression
                 ' every matching entry is written with overwrite on.
                 If Entry.FullName.ToUpper = EmbFil.ToUpper Then
                     ' TarFol is joined to EmbFil without a separator, so TarFol must end in one.
+                    If Path.GetDirectoryName(TarFol & EmbFil) <> "" Then Directory.CreateDirectory(Path.GetDirectoryName(TarFol & EmbFil))
                     Entry.ExtractToFile(TarFol & EmbFil, True)
                 End If
             Next Entry
