@@ -125,7 +125,7 @@ Public Class GenCurve
             Radius = (SupGenMath.Distance(CenPnt, BegPnt, False) + SupGenMath.Distance(CenPnt, EndPnt, False)) * 0.5
             SolveGeneral()
             ' Clockwise arcs take a negative bulge, following the CAD polyline bulge sign.
-            If ClkWis = True Then BulFac = 0 - BulFac
+            If ClkWis = True Then BulFac = 0 - BulFac : ArcCot = 0 - ArcCot
             SolvePoints()
         End If
     End Sub
@@ -196,7 +196,7 @@ Public Class GenCurve
     Public Function SolveAlong(DesMio As Double) As List(Of Point3d)
         Dim NewPnts As New List(Of Point3d)
         If PtsSol = True Then       'if the set of points has been solved for
-            Dim AziInc As Double = Radius * 2 * SupGenMath.ArcCosine((Radius - DesMio) / Radius)
+            Dim AziInc As Double = Rad2Deg(2 * SupGenMath.ArcCosine((Radius - DesMio) / Radius))
             If ClkWis = True Then
                 ' EndAzi is shifted by 360 in place so the loop runs in one direction. The begin
                 ' point is excluded, and the end point is included only if it falls on a step.
@@ -256,7 +256,9 @@ Public Class GenCurve
             CenPnt = PntPolar(ChdMid, SupGenMath.Azimuth(BegPnt, EndPnt) + 90, Radius - MidOrd, Double.MinValue)
         End If
         ' CrvDir points from the center toward the middle of the arc.
-        If IntAng <= PI Then
+        If SupGenDouble.FuzzEqual(IntAng, PI, 10 ^ -8) = True Then
+            CrvDir = ChdAzi + If(BulFac > 0, 90, 270)
+        ElseIf IntAng <= PI Then
             CrvDir = SupGenMath.Azimuth(CenPnt, ChdMid)
         Else
             CrvDir = SupGenMath.Azimuth(ChdMid, CenPnt)
