@@ -49,6 +49,7 @@ Public Module GenDrawObjs
         ' The previous one is restored after the transaction ends.
         Dim DbsOld As Database = HostApplicationServices.WorkingDatabase() ''original database
         HostApplicationServices.WorkingDatabase = DatBas
+        Try
 
         ''------------------------------------------------------------------------------------------------
         ''    draw object collection
@@ -264,8 +265,10 @@ Public Module GenDrawObjs
             DoEvents()
         End Using
 
+        Finally
         ''   set old database
         HostApplicationServices.WorkingDatabase = DbsOld
+        End Try
         ''------------------------------------------------------------------------------------------------
         ''    cleanup
         ''------------------------------------------------------------------------------------------------
@@ -690,7 +693,7 @@ Public Module GenDrawObjs
             HatPat.Elevation = WrkDat.Elevation
 
             ''       define data
-            WrkDat.HpName = WrkDat.HpName.Replace("DOTS", "DOTS1") ''change dots to 3 columns
+            If Not WrkDat.HpName.Contains("DOTS1") Then WrkDat.HpName = WrkDat.HpName.Replace("DOTS", "DOTS1") ''change dots to 3 columns
 
             ' WrkDat itself is changed here and at the DOTS replace above. The caller's object
             ' keeps the new name and scale; a scale of 10 becomes 0.3, for example.
@@ -762,13 +765,14 @@ Public Module GenDrawObjs
                             ObjDwg.Erase()
                         Next
                     End If
-                    ' This is set only after all steps succeed. After a caught Teigha exception
-                    ' the function returns ObjectId.Null, even though the hatch may already be
-                    ' appended. Other exception types are not caught here.
+                    ' This is set only after all steps succeed. A caught Teigha exception erases
+                    ' an already appended hatch, and the function returns ObjectId.Null. Other
+                    ' exception types are not caught here.
                     ObjRet = HatPat.ObjectId
                 End With
             Catch Ex As Teigha.Runtime.Exception
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, Ex.ToString, True)
+                If Not HatPat.ObjectId.IsNull Then HatPat.Erase()
             End Try
         End If
 
