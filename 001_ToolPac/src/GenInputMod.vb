@@ -29,6 +29,7 @@ Public Module GenInputMod
             OutStr = GenInput.TxtBox.Text
         End If
 
+        GenInput.Dispose()
         GenInput = Nothing
         Return OutStr
 
