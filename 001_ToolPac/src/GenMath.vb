@@ -232,7 +232,7 @@ Public Module GenMath
       Dim AryIdx As Long, RevOrd As Long = CType(IIf(ChkPts(LowIdx).X > ChkPts(HghIdx).X, 1, 0), Int64)
 
       'To enter loop once, or indicate not present
-      RetVal = LowIdx - 1
+      RetVal = -1
       Do
 
         'Pick index halfway

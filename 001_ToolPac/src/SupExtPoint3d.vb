@@ -1519,9 +1519,7 @@ Partial Public Module SupExtPoint3d
             'Assume that the array is in either ascending order or descending order
             'Assume that the array is only sorted on the X value
             SrtFlg = IIf(ChkPts(FstPos).X > ChkPts(LstPos).X, -1, 0)
-            ' If the loop ends without an X match, the result is the starting position minus one.
-            ' That is -1 only when the search starts at index 0.
-            RptPos = FstPos - 1
+            RptPos = -1
             'Search the array using the binary search algorithm
             Do
                 'Set the current search position half way between the start and stop point
