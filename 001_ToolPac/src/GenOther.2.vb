@@ -322,7 +322,7 @@ Partial Public Module GenOther
     Public Function LtypeAddTextX(ByVal TxtStr As String, Optional ByVal StyNam As String = "Standard") As Boolean
         Dim Result As Boolean = False
 
-        Using curDb As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim curDb As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using tr As Transaction = curDb.TransactionManager.StartTransaction()
                 Using acLinTbl As LinetypeTable = CType(curDb.LinetypeTableId.
                                        GetObject(OpenMode.ForWrite), LinetypeTable)
@@ -337,22 +337,22 @@ Partial Public Module GenOther
                     ' A negative dash length is a gap. Its size grows with the text, so a
                     ' 5-character string gives a gap of -0.925 after the 3.0 dash.
                     acLinTblRec.SetDashLengthAt(1, -0.185 * TxtStr.Length)
-                    ' Text, scale, style and offset are all set on dash index 0, so the text goes
-                    ' with the first segment. Keep these indexes in step if the dash layout
+                    ' Text, scale, style and offset are all set on dash index 1, so the text goes
+                    ' in the gap sized for it. Keep these indexes in step if the dash layout
                     ' changes.
-                    acLinTblRec.SetTextAt(0, TxtStr)
-                    acLinTblRec.SetShapeScaleAt(0, 0.125)
+                    acLinTblRec.SetTextAt(1, TxtStr)
+                    acLinTblRec.SetShapeScaleAt(1, 0.125)
                     Using acTextStyleTbl As TextStyleTable = DirectCast(curDb.TextStyleTableId.GetObject(OpenMode.ForRead),
                                              TextStyleTable)
                         ' StyNam must name an existing text style. The indexer throws otherwise,
                         ' and the linetype is neither added nor committed.
                         Using acTextStyleTblRec As TextStyleTableRecord = DirectCast(acTextStyleTbl(StyNam).GetObject(OpenMode.ForRead),
                                                  TextStyleTableRecord)
-                            acLinTblRec.SetShapeStyleAt(0, acTextStyleTblRec.ObjectId)
+                            acLinTblRec.SetShapeStyleAt(1, acTextStyleTblRec.ObjectId)
                             ' The -0.03125 Y offset is a quarter of the 0.125 shape scale, which
                             ' places the text just below the line's centre.
-                            acLinTblRec.SetShapeOffsetAt(0, New Vector2d(0.1, -0.03125))
-                            acLinTblRec.PatternLength = 0.625
+                            acLinTblRec.SetShapeOffsetAt(1, New Vector2d(0.1, -0.03125))
+                            acLinTblRec.PatternLength = 3.0 + 0.185 * TxtStr.Length
                             acLinTbl.Add(acLinTblRec)
                             tr.AddNewlyCreatedDBObject(acLinTblRec, True)
                         End Using
@@ -361,7 +361,6 @@ Partial Public Module GenOther
                 End Using
                 tr.Commit()
             End Using
-        End Using
 
         Return Result
     End Function
@@ -398,7 +397,7 @@ Partial Public Module GenOther
         Dim Xref As Boolean
         Dim LtpLst As New List(Of String)
 
-        Using DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction()
 
                 Dim LypTbl As LinetypeTable = CType(DatBas.LinetypeTableId.GetObject(OpenMode.ForRead), LinetypeTable)
@@ -421,7 +420,6 @@ Partial Public Module GenOther
                     End If
                 End Try
             End Using
-        End Using
 
         Return LtpLst
     End Function
@@ -431,7 +429,7 @@ Partial Public Module GenOther
     Public Function TableStyleListX(ByVal IncXrf As Boolean) As List(Of String)
         Dim StyLst As New List(Of String)
 
-        Using curDb As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim curDb As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using tr As Transaction = curDb.TransactionManager.StartTransaction()
                 Dim acTblStsDic As DBDictionary = DirectCast(
                     tr.GetObject(curDb.TableStyleDictionaryId, OpenMode.ForRead),
@@ -444,7 +442,6 @@ Partial Public Module GenOther
                     StyLst.Add(acTblSts.Name)
                 Next entry
             End Using
-        End Using
         Return StyLst
     End Function
 
@@ -452,7 +449,7 @@ Partial Public Module GenOther
         'Table style name must be unique !  
         Dim Result As Boolean
 
-        Using curDb As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim curDb As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using tr As Transaction = curDb.TransactionManager.StartTransaction()
                 Dim acTblStsDic As DBDictionary = DirectCast(
                     tr.GetObject(curDb.TableStyleDictionaryId, OpenMode.ForRead),
@@ -466,7 +463,6 @@ Partial Public Module GenOther
                     Result = Not (acTblSts.IsTitleSuppressed)
                 End If
             End Using
-        End Using
         Return Result
     End Function
 
@@ -474,7 +470,7 @@ Partial Public Module GenOther
         'Table style name must be unique !  
         Dim Result As String = "Standard"
 
-        Using curDb As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim curDb As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using tr As Transaction = curDb.TransactionManager.StartTransaction()
                 Dim acTblStsDic As DBDictionary = DirectCast(
                     tr.GetObject(curDb.TableStyleDictionaryId, OpenMode.ForRead),
@@ -492,7 +488,6 @@ Partial Public Module GenOther
                     End If
                 Next
             End Using
-        End Using
         Return Result
     End Function
 

@@ -21,7 +21,7 @@ Partial Public Module GenOther
         Dim OidVar As ObjectId
         Dim VueLst As New List(Of String)
 
-        Using CurDrw As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim CurDrw As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using CurTrn As Transaction = CurDrw.TransactionManager.StartTransaction
                 Using TblMgr As ViewTable = CurDrw.ViewTableId.GetObject(OpenMode.ForRead)
                     For Each OidVar In TblMgr
@@ -31,7 +31,6 @@ Partial Public Module GenOther
                     Next
                 End Using
             End Using
-        End Using
         ' The list follows view table order and is empty when the drawing has no named views.
         Return VueLst
 
@@ -55,7 +54,7 @@ Partial Public Module GenOther
         Dim LayObj As Layout
         Dim OidTbl As ObjectId
 
-        Using CurDrw As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim CurDrw As Database = Application.DocumentManager.MdiActiveDocument.Database
             CurTrn = CurDrw.TransactionManager.StartTransaction
 
             Using CurTrn
@@ -86,7 +85,6 @@ Partial Public Module GenOther
                 ' Termina transizione
                 CurTrn.Commit()
             End Using
-        End Using
 
     End Function
 
