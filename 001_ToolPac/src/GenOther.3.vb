@@ -88,7 +88,7 @@ Partial Public Module GenOther
             ' An attribute that already holds a field gets a new field whose child 0 is this
             ' insert's own insertion point. The "\_FldIdx 0" placeholder refers to that child, so
             ' the child is added at index 0 before the codes are written back.
-            Dim resVal0 = Insert.ObjectId().ToString()
+            Dim resVal0 = Insert.ObjectId().OldIdPtr.ToString()
             Dim attVal0 = New Field("%<\_FldIdx 0>%", True)
             AttObj.SetField("TEXT", attVal0)
             Dim attFld0 = attVal0.GetFieldCodeWithChildren()
