@@ -236,7 +236,7 @@ Partial Public Module GenOther
             ' The entity is opened for write so a Line can be flattened in place, but the
             ' transaction is never committed, so that change is rolled back when the Using block
             ' ends.
-            Dim ObjEnT As Teigha.DatabaseServices.Entity = TrnAct.GetObject(ObjOid, OpenMode.ForWrite)
+            Dim ObjEnT As Teigha.DatabaseServices.Entity = TrnAct.GetObject(ObjOid, OpenMode.ForWrite, False, True)
 
             ' With Use3D False only Line and Polyline3d are measured in plan. Every other curve
             ' type keeps its full 3D length.
@@ -259,6 +259,7 @@ Partial Public Module GenOther
                         Dim ObjV3d As Teigha.DatabaseServices.PolylineVertex3d = TrnAct.GetObject(ObjVid, OpenMode.ForRead)
                         ObjPly.AddVertexAt(ObjPly.NumberOfVertices, New Point2d(ObjV3d.Position.X, ObjV3d.Position.Y), 0, 0, 0)
                     Next
+                    ObjPly.Closed = ObjP3d.Closed
                     ObjP3d.Dispose()
                     ObjEnT = CType(ObjPly.Clone, Teigha.DatabaseServices.Entity)
 
@@ -318,7 +319,7 @@ Partial Public Module GenOther
         Using TrnAct As Teigha.DatabaseServices.Transaction = DatBas.TransactionManager.StartTransaction()
 
             Dim ObjOid As ObjectId = DatBas.GetObjectId(False, New Handle(ObjHnd), 0)
-            Dim ObjEnT As Teigha.DatabaseServices.Entity = TrnAct.GetObject(ObjOid, OpenMode.ForWrite)
+            Dim ObjEnT As Teigha.DatabaseServices.Entity = TrnAct.GetObject(ObjOid, OpenMode.ForWrite, False, True)
 
             Try
 
@@ -619,7 +620,7 @@ Partial Public Module GenOther
                         ResPts.Add(New Point3d(NbrPts.X, NbrPts.Y, NbrPts.Z))
                     Next
                 End If
-                If ObjSpl.Closed = True Then
+                If ObjSpl.Closed = True AndAlso ResPts.Count > 0 Then
                     ResPts.Add(ResPts(0))
                 End If
 
