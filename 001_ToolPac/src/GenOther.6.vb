@@ -337,6 +337,7 @@ Partial Public Module GenOther
                         DatBuf.Add(New TypedValue(CInt(AddTyp(ind)), AddDat(ind)))
                     Next
                     If ObjDic.Contains(RecNam) Then
+                        ObjRec.Dispose()
                         ObjRec = ThisTrans.GetObject(ObjDic.GetAt(RecNam), OpenMode.ForWrite)
                         ' The existing data is replaced completely, not merged.
                         ObjRec.Data = DatBuf
