@@ -53,7 +53,7 @@ Partial Public Module GenOther
                 Next
         End Select
         '
-        GetBlockRecordX = TrnAct.GetObject(BlkOid, OpnMod)
+        If Not BlkOid.IsNull Then GetBlockRecordX = TrnAct.GetObject(BlkOid, OpnMod)
         '
     End Function
     ''' <summary>
@@ -262,8 +262,8 @@ Partial Public Module GenOther
             '
             '   Currently set up to support Bricscad
             '
-            Dim GrfDev As Device = GrfMgr.CreateAutoCADOffScreenDevice
-            Dim GrfMod As Teigha.GraphicsSystem.Model = GrfMgr.CreateAutoCADModel
+            Using GrfDev As Device = GrfMgr.CreateAutoCADOffScreenDevice
+            Using GrfMod As Teigha.GraphicsSystem.Model = GrfMgr.CreateAutoCADModel
             '
             Using GrfVew As Teigha.GraphicsSystem.View = GrfMgr.CreateAutoCADView(BlkRcd)
                 ' The device is one pixel larger each way than the rectangle passed to
@@ -283,6 +283,8 @@ Partial Public Module GenOther
                 ' it.
                 GrfVew.EraseAll()
                 GrfDev.Erase(GrfVew)
+            End Using
+            End Using
             End Using
             '
             TrnAct.Commit()
@@ -379,8 +381,10 @@ Partial Public Module GenOther
                 ' Purge drops the id from BlkLst if anything still refers to the block. A count of
                 ' 1 afterwards means the block is free to erase.
                 DatBas.Purge(BlkLst)
-                If BlkLst.Count = 1 Then BlkRcd.Erase()
-                TrnAct.Commit()
+                If BlkLst.Count = 1 Then
+                    BlkRcd.Erase()
+                    TrnAct.Commit()
+                End If
             End Using
             '
             BlockPurgeX = True
