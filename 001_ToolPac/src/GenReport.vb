@@ -59,10 +59,11 @@ Partial Public Class GenReport
   Private Sub GenReport_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
     ' These keys must match the ones read in GenReport_Load.
-    RegPutValue(My.Application.Info.ProductName, "AppGenRep", "FrmTop", Me.Top)
-    RegPutValue(My.Application.Info.ProductName, "AppGenRep", "FrmLft", Me.Left)
-    RegPutValue(My.Application.Info.ProductName, "AppGenRep", "FrmHght", Me.Height)
-    RegPutValue(My.Application.Info.ProductName, "AppGenRep", "FrmWid", Me.Width)
+    Dim Bnd As System.Drawing.Rectangle = If(Me.WindowState = FormWindowState.Normal, Me.Bounds, Me.RestoreBounds)
+    RegPutValue(My.Application.Info.ProductName, "AppGenRep", "FrmTop", Bnd.Top)
+    RegPutValue(My.Application.Info.ProductName, "AppGenRep", "FrmLft", Bnd.Left)
+    RegPutValue(My.Application.Info.ProductName, "AppGenRep", "FrmHght", Bnd.Height)
+    RegPutValue(My.Application.Info.ProductName, "AppGenRep", "FrmWid", Bnd.Width)
 
   End Sub
 
