@@ -55,11 +55,28 @@ Public Class GenSelectCls
         Next
     End Sub
     Private Sub DesTxt_TextChanged(sender As Object, e As EventArgs) Handles DesTxt.TextChanged
-        ' TextChanged fires only when the text changes, so a value repeated from the previous item
-        ' adds no entry.
-        If IsInit Then TagLst.Add(DesTxt.Text)
+        ' TextChanged fires only when the text changes, so after each entry DesTxt holds a unique
+        ' placeholder, and a repeated or empty value still adds an entry.
+        If IsInit AndAlso Not Resetting Then
+            TagLst.Add(DesTxt.Text)
+            ResetDesTxt()
+        End If
     End Sub
 
     Private TagLst As New List(Of String)
+
+    Private Resetting As Boolean
+    Private ReadOnly Placeholder As String = Guid.NewGuid().ToString()
+
+    Public Sub New()
+        InitializeComponent()
+        ResetDesTxt()
+    End Sub
+
+    Private Sub ResetDesTxt()
+        Resetting = True
+        DesTxt.Text = Placeholder
+        Resetting = False
+    End Sub
 
 End Class

@@ -16,7 +16,7 @@ Public Module GenSelectMod
         '
         For Each Str As String In StrLst
             WinFrm.LstBox.Items.Add(Str)
-            ' The box starts empty, so "" raises no TextChanged and TagLst stays empty.
+            ' Each "" adds an empty description, so a TagLst index matches its item index.
             WinFrm.DesTxt.Text = ""
         Next
         If RetMul Then WinFrm.LstBox.SelectionMode = SelectionMode.MultiExtended Else WinFrm.LstBox.SelectionMode = SelectionMode.One
