@@ -30,8 +30,9 @@ Public Module GenSelectMod
                     RetStr &= IIf(SupExtStrings.IsValid(RetStr), "¦", "") : RetStr &= Str
                 Next
             End If
-            WinFrm = Nothing
         End If
+        WinFrm.Dispose()
+        WinFrm = Nothing
         ' Cancel returns "".
         Return RetStr
     End Function
@@ -59,8 +60,9 @@ Public Module GenSelectMod
                     RetStr &= IIf(SupExtStrings.IsValid(RetStr), "¦", "") : RetStr &= Str
                 Next
             End If
-            WinFrm = Nothing
         End If
+        WinFrm.Dispose()
+        WinFrm = Nothing
         Return RetStr
     End Function
 
