@@ -196,8 +196,8 @@ Public Module GenSvgFile
     ''' </summary>
     Private Function SvgParse(inVal As String) As String()
         Dim RecPnt As Short = 0, StrPos As Integer = 1, EndStr As Integer, StrStrt As Integer
-        ' Holds at most eight pieces, indexes 0 to 7; a ninth quoted value would index past the
-        ' end and throw.
+        ' Starts with room for eight pieces, indexes 0 to 7, and grows when more quoted values
+        ' are found.
         Dim StrVal(7) As String
         Dim Ctr As Integer, StrLoc As String
         ' Mid and Len are 1-based, so Ctr runs over character positions 1 to Len. A Nothing input
@@ -213,6 +213,7 @@ Public Module GenSvgFile
                 Else
                     EndStr = Ctr
                     RecPnt += 1
+                    If RecPnt > StrVal.Length Then ReDim Preserve StrVal(StrVal.Length * 2 - 1)
                     ' The length EndStr - StrPos + 1 keeps the closing quote in the piece; Trim
                     ' removes the spaces that separate one attribute from the next.
                     StrVal(RecPnt - 1) = Trim(Mid(inVal, StrPos, EndStr - StrPos + 1))

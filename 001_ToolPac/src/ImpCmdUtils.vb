@@ -2551,7 +2551,7 @@ Module ImpCmdUtils
         Dim SttQut As Integer
         Dim EndQut As Integer
 
-        ' There is room for 8 items, and a ninth quoted value is out of range. With no quotes,
+        ' There is room for 8 items at first, and a ninth quoted value grows it. With no quotes,
         ' Prst stays 0 and the ReDim at 2317 returns an empty array.
         Dim LvrKit(7) As String
 
@@ -2572,6 +2572,8 @@ Module ImpCmdUtils
                         EndQut = SvrPos
 
                         Prst += 1
+
+                        If Prst > LvrKit.Length Then ReDim Preserve LvrKit(LvrKit.Length * 2 - 1)
 
                         LvrKit(Prst - 1) = Trim(Mid(inVal, QnCnt, EndQut - QnCnt + 1))
 
