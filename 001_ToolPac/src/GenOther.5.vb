@@ -278,10 +278,7 @@ skip1:
                             MyDictData.Add("ColorDepth", MyRasterImageDef.ColorDepth.ToString)
                             MyDictData.Add("FileType", MyRasterImageDef.FileType)
                             MyDictData.Add("Pixels", MyRasterImageDef.Size.X.ToString & "x" & MyRasterImageDef.Size.Y.ToString)
-                            ' GetAngleTo gives an unsigned angle between 0 and pi. An image turned
-                            ' by the same amount in either direction therefore reports the same
-                            ' "Rotation".
-                            MyDictData.Add("Rotation", Rad2Deg(MyRasterImage.Orientation.Xaxis.GetAngleTo(New Vector3d(1, 0, 0))))
+                            MyDictData.Add("Rotation", Rad2Deg(New Vector3d(1, 0, 0).GetAngleTo(MyRasterImage.Orientation.Xaxis, Vector3d.ZAxis)))
                             MyDictData.Add("SourceFile", MyRasterImageDef.SourceFileName)
                             MyDictData.Add("Closed", False)
                         End Using

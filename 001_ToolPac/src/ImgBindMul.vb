@@ -92,6 +92,28 @@ Public Class ImgBindMul
 
                 For Each SelItm As String In DefLst.SelectedItems
 
+                    Dim ImgPat As String = ""
+                    Dim ImgId As ObjectId = ObjectId.Null
+                    Dim ImgDef As RasterImageDef = Nothing
+
+                    ' List entries are image dictionary keys, so the key leads back to the
+                    ' definition.
+                    For Each Enr As DictionaryEntry In ImgDic
+                        If Enr.Key.ToString = SelItm Then
+                            ImgDef = Trans.GetObject(Enr.Value, OpenMode.ForWrite)
+                            ImgPat = ImgDef.ActiveFileName
+                            ImgId = ImgDef.ObjectId
+                            Exit For
+                        End If
+                    Next
+
+                    EchoString(ActEdt, "DS> Processing [" & SelItm & "] ...", False)
+
+                    If Not System.IO.File.Exists(ImgPat) Then
+                        EchoString(ActEdt, "DS> Processing [" & SelItm & "] ... Skipped.", True)
+                        Continue For
+                    End If
+
                     Dim BlkTblRcd As BlockTableRecord = Nothing
 
                     ' An existing block of this name is emptied and refilled, so inserts that
@@ -113,23 +135,6 @@ Public Class ImgBindMul
                         Trans.AddNewlyCreatedDBObject(BlkTblRcd, True)
 
                     End If
-
-                    Dim ImgPat As String = ""
-                    Dim ImgId As ObjectId = ObjectId.Null
-                    Dim ImgDef As RasterImageDef = Nothing
-
-                    ' List entries are image dictionary keys, so the key leads back to the
-                    ' definition.
-                    For Each Enr As DictionaryEntry In ImgDic
-                        If Enr.Key.ToString = SelItm Then
-                            ImgDef = Trans.GetObject(Enr.Value, OpenMode.ForWrite)
-                            ImgPat = ImgDef.ActiveFileName
-                            ImgId = ImgDef.ObjectId
-                            Exit For
-                        End If
-                    Next
-
-                    EchoString(ActEdt, "DS> Processing [" & SelItm & "] ...", False)
 
                     Using SrcImg As New Drawing.Bitmap(ImgPat)
 
@@ -252,18 +257,18 @@ Public Class ImgBindMul
 
                         Next Row
 
-                        ' Every raster that uses this definition, in any layout block, is swapped
-                        ' for an insert of the new block.
+                        ' Every raster that uses this definition, in any layout or block
+                        ' definition, is swapped for an insert of the new block.
                         For Each btrId As ObjectId In BlkTbl
 
                             Dim btr As BlockTableRecord = Trans.GetObject(btrId, OpenMode.ForWrite)
 
-                            If btr.IsLayout Then
+                            If Not btr.IsFromExternalReference Then
 
 
-                                For Each objId As ObjectId In btr   ' The Layout Ms or PS databaase
+                                For Each objId As ObjectId In btr   ' The Layout Ms or PS, or a block definition
 
-                                    Dim DbObj As Entity = Trans.GetObject(objId, OpenMode.ForWrite)
+                                    Dim DbObj As Entity = Trans.GetObject(objId, OpenMode.ForRead)
                                     ' This compares the exact type name, so entities of types
                                     ' derived from RasterImage are skipped.
                                     Dim ObjNam As String = DbObj.GetType.Name
@@ -279,7 +284,7 @@ Public Class ImgBindMul
                                             Dim iLoc As Point3d = ImgEnt.Orientation.Origin
                                             Dim ScaX As Double = ImgEnt.Orientation.Xaxis.Length
                                             Dim ScaY As Double = ImgEnt.Orientation.Yaxis.Length
-                                            Dim Angl As Double = ImgEnt.Orientation.Xaxis.GetAngleTo(New Vector3d(1, 0, 0))
+                                            Dim Angl As Double = New Vector3d(1, 0, 0).GetAngleTo(ImgEnt.Orientation.Xaxis, Vector3d.ZAxis)
 
                                             ' This is drawing units per pixel. A raster 200 units
                                             ' wide from a 100-pixel bitmap gives 2.
@@ -302,6 +307,7 @@ Public Class ImgBindMul
 
                                             ' Erase the Raster Image
 
+                                            ImgEnt.UpgradeOpen()
                                             ImgEnt.Erase()
 
                                         End If
