@@ -98,7 +98,7 @@ Public Class ImgBindSng
                         ' Transparent pixels become white so the near-white test below skips them.
                         For intY As Integer = 0 To ImgWrk.Height - 1
                             For intX As Integer = 0 To ImgWrk.Width - 1
-                                If ImgWrk.GetPixel(intX, intY) = System.Drawing.Color.Transparent Then
+                                If ImgWrk.GetPixel(intX, intY).A = 0 Then
                                     ImgWrk.SetPixel(intX, intY, System.Drawing.Color.White)
                                 End If
                             Next
@@ -192,6 +192,7 @@ Public Class ImgBindSng
                                         PixSol.Color = Teigha.Colors.Color.FromRgb(PixClr.R, PixClr.G, PixClr.B)
                                         acInsBtr.AppendEntity(PixSol)
                                         acTrx.AddNewlyCreatedDBObject(PixSol, True)
+                                        ObjCnt += 1
 
                                     End If
 
@@ -203,6 +204,7 @@ Public Class ImgBindSng
                         Next
 
                         SupExtEditor.ProgressStop(SupExtEditor.ActEdt)
+                        ImgWrk.Dispose()
 
                         ' Set only when a block was built. A duplicate name leaves the dialog open
                         ' so the user can rename it.
@@ -364,9 +366,11 @@ Public Class ImgBindSng
         End If
 
         ' FileShare.ReadWrite lets the image open even while another process holds the file.
-        Dim FilStr As New FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-        WrkBmp = CType(System.Drawing.Bitmap.FromStream(FilStr), System.Drawing.Bitmap)
-        FilStr.Close()
+        Using FilStr As New FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            Using SrcImg As System.Drawing.Image = System.Drawing.Image.FromStream(FilStr)
+                WrkBmp = New System.Drawing.Bitmap(SrcImg)
+            End Using
+        End Using
 
         ' The block name defaults to the file name without its extension.
         BlkFld.Text = Path.GetFileNameWithoutExtension(FilNam)
@@ -386,6 +390,11 @@ Public Class ImgBindSng
 
             Me.Cursor = Cursors.WaitCursor
             SupGenSystem.DoEvents()
+
+            If PicBox.Image IsNot Nothing Then
+                PicBox.Image.Dispose()
+                PicBox.Image = Nothing
+            End If
 
             WrkBmp = CType(My.Computer.Clipboard.GetImage, System.Drawing.Bitmap)
             ' Clipboard images have no file name, so a CLIP name with a time key is used.
@@ -429,6 +438,7 @@ Public Class ImgBindSng
                 PicPan.AutoScroll = False
             Else
                 PicBox.SizeMode = PictureBoxSizeMode.AutoSize
+                PicBox.Dock = DockStyle.None
                 PicPan.AutoScroll = True
             End If
         Else
