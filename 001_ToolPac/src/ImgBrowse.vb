@@ -16,7 +16,8 @@ Public Class ImgBrowse
     ByVal sender As Object,
     ByVal e As DocumentCollectionEventArgs
     )
-        AddHandler Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor,
+        Dim doc As Document = If(e IsNot Nothing, e.Document, Application.DocumentManager.MdiActiveDocument)
+        AddHandler doc.Editor.PointMonitor,
                     New PointMonitorEventHandler(AddressOf HoverCallBack)
     End Sub
 
@@ -100,9 +101,11 @@ Public Class ImgBrowse
                             If IO.Path.GetExtension(strPath).ToUpper = ".GIF" Then
                                 PicBox.Image = New Bitmap(strPath)
                             Else
-                                Dim fs As New IO.FileStream(strPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                                PicBox.Image = Bitmap.FromStream(fs)
-                                fs.Close()
+                                Using fs As New IO.FileStream(strPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                                    Using img As Image = Bitmap.FromStream(fs)
+                                        PicBox.Image = New Bitmap(img)
+                                    End Using
+                                End Using
                             End If
                             FilLbl.Text = strPath
                         End If
@@ -115,7 +118,7 @@ Public Class ImgBrowse
 
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         AddHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
-        ' DocCreated ignores its arguments and always hooks the active document, so this direct
+        ' DocCreated hooks the active document when called without event arguments, so this direct
         ' call covers the drawing already open at load.
         DocCreated(Nothing, Nothing)
     End Sub
