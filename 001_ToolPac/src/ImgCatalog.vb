@@ -57,6 +57,7 @@ Public Class ImgCatalog
         Call RegPutValue("ToolPac", ObjKey, "ShoSiz", ShoSiz.Checked)
         Call RegPutValue("ToolPac", ObjKey, "ShoDat", ShoDat.Checked)
         Call RegPutValue("ToolPac", ObjKey, "ShoTim", ShoTim.Checked)
+        Call RegPutValue("ToolPac", ObjKey, "ShoDim", ShoDim.Checked)
         Call RegPutValue("ToolPac", ObjKey, "RetBmp", RetBmp.Checked)
 
         ' Thumbnails and the report file are temporary and are removed here unless Retain Bitmaps
@@ -89,6 +90,7 @@ Public Class ImgCatalog
         ShoSiz.Checked = RegGetValue("ToolPac", ObjKey, "ShoSiz", True)
         ShoDat.Checked = RegGetValue("ToolPac", ObjKey, "ShoDat", True)
         ShoTim.Checked = RegGetValue("ToolPac", ObjKey, "ShoTim", True)
+        ShoDim.Checked = RegGetValue("ToolPac", ObjKey, "ShoDim", True)
 
         RetBmp.Checked = RegGetValue("ToolPac", ObjKey, "RetBmp", False)
 
@@ -138,9 +140,22 @@ Public Class ImgCatalog
 
     Private Sub PrcGen_Click(sender As Object, e As EventArgs) Handles PrcGen.Click
 
+        PngDel()
         ImgDic.Clear()
         ReportBuild()
         ReportShow()
+
+    End Sub
+
+    Private Sub PngDel()
+
+        If Not RetBmp.Checked Then
+            For Each Ent As KeyValuePair(Of String, ImgInf) In ImgDic
+                If SupExtStrings.IsValid(Ent.Value.PngFil) Then
+                    File.Delete(Ent.Value.PngFil)
+                End If
+            Next
+        End If
 
     End Sub
 
@@ -162,10 +177,16 @@ Public Class ImgCatalog
         Dim ThmImg As Image
         Dim ThmBmp As Bitmap
 
+        PngDel()
         ImgDic.Clear()
 
         ProgressInit(ActEdt, "Generating: ", PrcLst.Items.Count)
         For Each FilPat As String In PrcLst.Items
+
+            If ImgDic.ContainsKey(FilPat) Then
+                ProgressBump(ActEdt)
+                Continue For
+            End If
 
             TmpImg = New ImgInf
 
@@ -181,22 +202,24 @@ Public Class ImgCatalog
                 ThmBmp = ThmImg.GetThumbnailImage(ImgWid, ImgHgt, Nothing, IntPtr.Zero)
                 TmpImg.PngFil = Path.GetTempPath & DateTimeKey(Nothing) & ".png"
                 ThmBmp.Save(TmpImg.PngFil, Imaging.ImageFormat.Png)
+                ThmBmp.Dispose()
             End If
 
             TmpImg.ShoNam = Path.GetFileName(FilPat)
             ' The size is shown in kilobytes, so 2,560,000 bytes shows as "2,500KB". A size that
             ' rounds to zero prints as just "KB".
             TmpImg.FilSiz = Format(FileLen(FilPat) / 1024, "###,###,###") & "KB"
-            ' This relies on the current culture putting a space between date and time. Any third
-            ' part, such as an AM/PM marker, is dropped.
+            ' This relies on the current culture putting a space between date and time. The time
+            ' is all the text after the first space.
             TmpDtm = FileDateTime(FilPat).ToString.Split(CChar(" "))
             TmpImg.FilDat = TmpDtm(0)
-            TmpImg.FilTim = TmpDtm(1)
+            TmpImg.FilTim = String.Join(" ", TmpDtm, 1, TmpDtm.Length - 1)
             TmpImg.WidHgt = ThmImg.Width.ToString & "x" & ThmImg.Height.ToString
 
             ' This matches on the PixelFormat name, so Format24bppRgb becomes "24bit". Any
             ' unlisted format becomes "?bit".
             ImgVer = ThmImg.PixelFormat.ToString
+            ThmImg.Dispose()
             If ImgVer.Contains("Format1bpp") Then
                 TmpImg.BitDep &= "1bit"
             ElseIf ImgVer.Contains("Format4bpp") Then
@@ -217,7 +240,7 @@ Public Class ImgCatalog
                 TmpImg.BitDep &= "?bit"
             End If
 
-            ' The list must not hold the same path twice, because Dictionary.Add throws on a
+            ' A path already in the dictionary was skipped above, because Dictionary.Add throws on a
             ' repeated key.
             ImgDic.Add(FilPat, TmpImg)
 
@@ -238,7 +261,7 @@ Public Class ImgCatalog
         Dim eHed As String = "&nbsp;" & eTxt & "</th>"
 
         Dim qImg As String = "<td align='center'>&nbsp;<img border='0' src='"
-        Dim eImg As String = "'&nbsp;</td>"
+        Dim eImg As String = "'>&nbsp;</td>"
 
         Dim sTrm As String = "<td align='right' valign='top'>" & sTxt & "&nbsp;"
 
