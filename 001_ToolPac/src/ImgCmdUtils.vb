@@ -494,10 +494,10 @@ Public Module ImgCmdUtils
                 ' Every block table record is scanned, including layouts and block
                 ' definitions, so images inside blocks are removed as well.
                 For Each BtrId As ObjectId In BtbTab
-                    Dim BtrDbs As BlockTableRecord = Trn.GetObject(BtrId, OpenMode.ForWrite)
+                    Dim BtrDbs As BlockTableRecord = Trn.GetObject(BtrId, OpenMode.ForRead)
 
                     For Each DbsId As ObjectId In BtrDbs
-                        Dim DbsObj As Entity = Trn.GetObject(DbsId, OpenMode.ForWrite)
+                        Dim DbsObj As Entity = Trn.GetObject(DbsId, OpenMode.ForRead)
 
                         If TypeOf DbsObj Is RasterImage Then
                             Dim RefImg As RasterImage = DbsObj
@@ -511,9 +511,11 @@ Public Module ImgCmdUtils
                             ' anything was chosen in the list. They are counted separately as
                             ' orphans.
                             If BtbIds.IsNull Then
+                                RefImg.UpgradeOpen()
                                 RefImg.Erase()
                                 RasCnt += 1
                             ElseIf UrfIds.Contains(RefImg.ImageDefId) Then
+                                RefImg.UpgradeOpen()
                                 RefImg.Erase()
                                 DefCnt += 1
                             End If
@@ -772,6 +774,7 @@ Public Module ImgCmdUtils
                             Dim a As Double = Trim(WldLst.Item(4))              '  a
                             Dim f As Double = Trim(WldLst.Item(5))              '  f
 
+                            Dim NewDef As RasterImageDef = Nothing
                             Try
                                 '---------------------------------------------------------------------------
                                 '    Create image dictionary
@@ -797,11 +800,12 @@ Public Module ImgCmdUtils
                                 Else
                                     ImgDef = New RasterImageDef()
                                     ImgDef.SourceFileName = ImgFil
-                                    RegId = ImgRct.SetAt(KeyNam, ImgDef)
-                                    ' The new definition is loaded before its Size is read for
-                                    ' the orientation vectors below.
+                                    ' The new definition is loaded before it is added and before
+                                    ' its Size is read for the orientation vectors below.
                                     ImgDef.Load()
+                                    RegId = ImgRct.SetAt(KeyNam, ImgDef)
                                     Trn.AddNewlyCreatedDBObject(ImgDef, True)
+                                    NewDef = ImgDef
                                 End If
 
                                 '---------------------------------------------------------------------------
@@ -883,6 +887,8 @@ Public Module ImgCmdUtils
                                     RegCnt += 1
                                 End Using
                             Catch ex As Exception
+                                If NewDef IsNot Nothing AndAlso NewDef.IsErased = False Then NewDef.Erase()
+                                SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> [" & IO.Path.GetFileNameWithoutExtension(ImgFil) & "] " & ex.Message, True)
                                 Continue For
                             End Try
                         Else
@@ -942,6 +948,7 @@ Public Module ImgCmdUtils
                     Dim Trn As Transaction = AdsDbs.TransactionManager.StartTransaction
                     Dim KeyNam As String = UCase(Path.GetFileNameWithoutExtension(ImgFil))
                     Dim RasRef As RasterImage = New RasterImage
+                    Dim ImgOk As Boolean = False
 
                     Try
                         '---------------------------------------------------------------------------
@@ -1039,14 +1046,19 @@ Public Module ImgCmdUtils
                         RasRef.AssociateRasterDef(ImgDef)
                         Trn.Commit()
                         RegCnt += 1
+                        ImgOk = True
+                    Catch ex As Exception
+                        SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> [" & IO.Path.GetFileNameWithoutExtension(ImgFil) & "] " & ex.Message, True)
                     Finally
                         Trn.Dispose()
                     End Try
 
                     ' Zoom extents is applied to the new database before saving, so the image
                     ' is in view when the drawing is opened.
-                    Call GenDrawObjs.DbZoomExtents(AdsDbs)
-                    Call AdsDbs.SaveAs(FilNam, DwgVersion.Current)
+                    If ImgOk Then
+                        Call GenDrawObjs.DbZoomExtents(AdsDbs)
+                        Call AdsDbs.SaveAs(FilNam, DwgVersion.Current)
+                    End If
                     AdsDbs.Dispose()
                 End If
             Next
