@@ -54,7 +54,7 @@ Public Class ImgExifEditor
 
           Dim txt As String = FldStr + " (" + PrpItm.Type.ToString("00") + ")"
           Dim dft As String = TbRow("DEFAULT").ToString()
-          Dim row As Integer = PrcGrd.Rows.Add(New Object() {txt, ""})
+          Dim row As Integer = PrcGrd.Rows.Add(New Object() {txt, dft})
 
           ' The field name is kept without the type suffix so that deleting the row can put it
           ' back in the list.
@@ -261,6 +261,7 @@ Public Class ImgExifEditor
       Dim DecDec As Double = Dms2DD(InpStr)
 
       PrcGrd(1, PrcGrd.CurrentCell.RowIndex).Value = DecDec.ToString
+      PrcGrd(1, PrcGrd.CurrentCell.RowIndex).Style.ForeColor = Color.Red
       PrcGrd.EndEdit()
 
     End If
@@ -322,6 +323,7 @@ Public Class ImgExifEditor
         ' copy does not carry the property items, so each one is set again.
         Using OrgImg As New Bitmap(CurFil)
 
+          If (WrkImg IsNot Nothing) Then WrkImg.Dispose()
           WrkImg = New Bitmap(OrgImg)
 
           For Each PrpItm As PropertyItem In OrgImg.PropertyItems()
@@ -333,7 +335,9 @@ Public Class ImgExifEditor
         End Using
 
         ' The preview gets its own copy so the picture box does not share WrkImg.
+        Dim OldPre As Image = SngPre.Image
         SngPre.Image = WrkImg.Clone
+        If (OldPre IsNot Nothing) Then OldPre.Dispose()
         Call DoEvents()
 
         SngNam.Text = Path.GetFileName(CurFil)
@@ -391,12 +395,12 @@ Public Class ImgExifEditor
             Case 3
 
               '** Type 3 - Short (Two Bytes)
-              Dim ShtVal As Short
+              Dim ShtVal As UShort
 
               ' Len counts bytes, so a Len of 4 gives two shorts, shown as "1,2".
               For ShtSub As Integer = 0 To CInt(PrpItm.Len - 1) Step 2
 
-                ShtVal = BitConverter.ToInt16(PrpItm.Value, ShtSub)
+                ShtVal = BitConverter.ToUInt16(PrpItm.Value, ShtSub)
 
                 '** Concatenating
                 PrpVal += IIf(SupExtStrings.IsValid(PrpVal), ",", "") + ShtVal.ToString
@@ -633,12 +637,14 @@ Public Class ImgExifEditor
                 Next
 
                 PrpItm.Value = NewVal
+                PrpItm.Len = PrpItm.Value.Length
                 WrkImg.SetPropertyItem(PrpItm)
 
               Case 2
 
                 '** ASCII String (NULL ENDED)
                 PrpItm.Value = System.Text.Encoding.ASCII.GetBytes(PrpVal & ControlChars.NullChar)
+                PrpItm.Len = PrpItm.Value.Length
                 WrkImg.SetPropertyItem(PrpItm)
 
               Case 3
@@ -659,6 +665,7 @@ Public Class ImgExifEditor
                 Next
 
                 PrpItm.Value = ByteArray
+                PrpItm.Len = PrpItm.Value.Length
                 WrkImg.SetPropertyItem(PrpItm)
 
               Case 4
@@ -677,6 +684,7 @@ Public Class ImgExifEditor
                 Next
 
                 PrpItm.Value = ByteArray
+                PrpItm.Len = PrpItm.Value.Length
                 WrkImg.SetPropertyItem(PrpItm)
 
               Case 5
@@ -763,6 +771,7 @@ Public Class ImgExifEditor
                 Next
 
                 PrpItm.Value = NewVal
+                PrpItm.Len = PrpItm.Value.Length
                 WrkImg.SetPropertyItem(PrpItm)
 
               Case 9
