@@ -4,6 +4,7 @@ Public Class ImgFax
     '
     Dim FaxFil As String
     Dim IsInit As Boolean
+    Dim ImgCap As String
     Dim ObjKey As String = "ImgFaxIns"
     '
     Private Sub FilLod_Click(sender As Object, e As EventArgs) Handles FilLod.Click
@@ -15,7 +16,8 @@ Public Class ImgFax
         If FilDzn.ShowDialog = DialogResult.OK Then
             PagLst.Items.Clear()
             FaxFil = FilDzn.FileName
-            ImgFrm.Text &= " [" & FaxFil & "]"
+            If ImgCap Is Nothing Then ImgCap = ImgFrm.Text
+            ImgFrm.Text = ImgCap & " [" & FaxFil & "]"
             Using Src As New Bitmap(FaxFil)
                 Dim FraDim As New FrameDimension(Src.FrameDimensionsList(0))
                 Dim FraTot As Integer = Src.GetFrameCount(FraDim)
