@@ -8,6 +8,7 @@ Public Class ImgJoin
             ofd.Title = "Select Image File"
             If ofd.ShowDialog = DialogResult.OK Then
                 ' This needs a current cell and overwrites whatever it held.
+                If PrcGrd.CurrentCell Is Nothing Then Exit Sub
                 PrcGrd.Item(PrcGrd.CurrentCell.ColumnIndex, PrcGrd.CurrentCell.RowIndex).Value = ofd.FileName
                 PrcGrd.EndEdit()
             End If
@@ -62,6 +63,7 @@ Public Class ImgJoin
         For w = 0 To PrcGrd.ColumnCount - 1
             owdt += colw(w)
         Next
+        If owdt = 0 OrElse ohgt = 0 Then Exit Sub
         TmpBmp = New Bitmap(owdt, ohgt)
         Using grf As Graphics = Graphics.FromImage(TmpBmp)
             grf.Clear(Color.White)
@@ -80,6 +82,9 @@ Public Class ImgJoin
             Next
             SupExtEditor.ProgressStop(SupExtEditor.ActEdt)
         End Using
+        For Each img As Image In imgs
+            If img IsNot Nothing Then img.Dispose()
+        Next
         ' The preview holds the previous result bitmap, so disposing it here releases the old
         ' TmpBmp. The new one is already stored in TmpBmp and is assigned after this.
         If Not PreImg.Image Is Nothing Then
@@ -96,9 +101,9 @@ Public Class ImgJoin
         If SFD.ShowDialog = Windows.Forms.DialogResult.OK Then
             SupGenSystem.DoEvents()
             Dim ext As String = SFD.FileName
-            ' The format is picked from the last three characters of the name, for example
+            ' The format is picked from the extension of the name, for example
             ' "out.png" gives "png".
-            TmpBmp.Save(ext, SupExtImage.FormatByExt(ext.Substring(ext.Length - 3)))
+            TmpBmp.Save(ext, SupExtImage.FormatByExt(Path.GetExtension(ext).TrimStart("."c)))
         End If
     End Sub
     Private Sub RotImg_Click(sender As Object, e As EventArgs) Handles RotImg.Click
