@@ -21,7 +21,7 @@ Public Class ImgVecMul
                             ' Every image uses the same temporary output file, so images must be
                             ' processed one at a time.
                             Dim ExpVar As String = IO.Path.GetTempPath & "/" & "tempvect.ivo"
-                            Dim NPrc As New Process
+                            Using NPrc As New Process
                             With NPrc
                                 .StartInfo.UseShellExecute = False  'bunun kapatılması çıktının alınabilmesi için gerekli.
                                 .StartInfo.RedirectStandardOutput = True
@@ -29,10 +29,12 @@ Public Class ImgVecMul
                                 .StartInfo.Arguments = InQuotes(StrVar, """") & " " & InQuotes(ExpVar, """") & " " & InQuotes(TvsVar, """")
                                 .StartInfo.FileName = "imagvect.exe"
                                 .Start()  ' Bu harekeyt işlemi imagvect.exe programını çalıştırmaktadır.
+                                .StandardOutput.ReadToEnd()
                                 ' The output file is read right after this, so the tool must have
                                 ' exited before that point.
                                 .WaitForExit()
                             End With
+                            End Using
                             .Item(1, I).Value = "Complete"
                             Call DoEvents()
                             .Item(2, I).Value = "Pending ..."

@@ -1105,6 +1105,7 @@ Partial Public Module PdfReader
                             ' path of the vectorize*.exe files
                             .StartInfo.FileName = "imagvect.exe"
                             .Start()       'start the process
+                            .StandardOutput.ReadToEnd()
                             .WaitForExit() 'make the thread sleep until we've got an exit code from the process
                         End With
                     End Using
