@@ -28,6 +28,8 @@ Public Class ImgVecSng
             .StartInfo.Arguments = ImgFil.InQuotes("""") + " " + VctFil.InQuotes("""") + " " + PrmFil.InQuotes("""")
             .StartInfo.FileName = "imagvect.exe"
             .Start()
+            ' The tracer's output is read through to the end so its writes never stall.
+            .StandardOutput.ReadToEnd()
             ' Blocks until the tracer exits, so the vector file is complete before it is checked.
             .WaitForExit()
         End With
