@@ -104,9 +104,9 @@ Public Module InqCmdUtils
                 ' change, To minus From.
                 m_Slop = m_Res1.Value.DistanceTo(m_Res2.Value)
 
-                ' When LUNITS is 4 (architectural), distances are divided by 12 before formatting:
-                ' 120 becomes 10.
-                m_Fact = CDbl(IIf(m_Luni = 4, 12.0, 1.0))
+                ' Distances are formatted unscaled; architectural formatting (LUNITS 4) reads them
+                ' as inches, so 120 shows as 10 feet.
+                m_Fact = 1.0
 
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Horz: " & Bricscad.Runtime.Converter.DistanceToString(SupGenDouble.DivideBy(m_Horz, m_Fact)), True)
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Vert: " & Bricscad.Runtime.Converter.DistanceToString(SupGenDouble.DivideBy(m_Vert, m_Fact)), True)
@@ -160,6 +160,7 @@ Public Module InqCmdUtils
             ' object.
             Dim m_OsSet As Integer = Bricscad.ApplicationServices.Application.GetSystemVariable("OSMODE")
             Bricscad.ApplicationServices.Application.SetSystemVariable("OSMODE", 544)
+            Try
 
             Dim m_Pnt1Opt As New Bricscad.EditorInput.PromptPointOptions(vbCrLf & "DS> Pick 1st Point on Object:")
             Dim m_Pnt1Res As Bricscad.EditorInput.PromptPointResult = SupExtEditor.ActEdt.GetPoint(m_Pnt1Opt)
@@ -205,8 +206,10 @@ Public Module InqCmdUtils
 
             End If
 
+            Finally
             ' Restored after both picks, whether they succeeded or were cancelled.
             Bricscad.ApplicationServices.Application.SetSystemVariable("OSMODE", m_OsSet)
+            End Try
 
         End If
 
@@ -269,6 +272,7 @@ Public Module InqCmdUtils
                             ' two picks.
                             Dim m_OsSet As Integer = Bricscad.ApplicationServices.Application.GetSystemVariable("OSMODE")
                             Bricscad.ApplicationServices.Application.SetSystemVariable("OSMODE", 544)
+                            Try
 
                             Dim m_Pnt1OptB As New Bricscad.EditorInput.PromptPointOptions(vbCrLf & "DS> Pick 1st Point on Object:")
                             Dim m_Pnt1ResB As Bricscad.EditorInput.PromptPointResult = SupExtEditor.ActEdt.GetPoint(m_Pnt1OptB)
@@ -309,7 +313,9 @@ Public Module InqCmdUtils
                                 End If
                             End If
 
+                            Finally
                             Bricscad.ApplicationServices.Application.SetSystemVariable("OSMODE", m_OsSet)
+                            End Try
 
                         End If
                     Case "Fragment"
@@ -630,7 +636,7 @@ Public Module InqCmdUtils
                     Dim m_Comm As String
                     ' Sent as typed "x,y,z" input ending in a carriage return, the form a point
                     ' prompt accepts.
-                    m_Comm = p_Ofst.X.ToString + "," + p_Ofst.Y.ToString + "," + p_Ofst.Z.ToString + vbCr
+                    m_Comm = p_Ofst.X.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + p_Ofst.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) + "," + p_Ofst.Z.ToString(System.Globalization.CultureInfo.InvariantCulture) + vbCr
                     SupExtEditor.SendCommand(SupExtEditor.ActEdt, m_Comm, False, True, True)
 
                 End If
@@ -725,9 +731,10 @@ Public Module InqCmdUtils
                             Dim m_Vex4 As Vector2d = SupExtPoint3d.To2D(m_Pnts.Item(0)).GetVectorTo(SupExtPoint3d.To2D(m_Pnts.Item(3)))
 
                             ' Edge 0→1 must equal edge 3→2, and edge 1→2 must equal edge 0→3, so
-                            ' opposite sides are equal and run the same way. Shapes that fail are
+                            ' opposite sides are equal and run the same way, and the first two
+                            ' edges must be perpendicular. Shapes that fail are
                             ' skipped without a message.
-                            If m_Vex1.Equals(m_Vex3) And m_Vex2.Equals(m_Vex4) Then
+                            If m_Vex1.Equals(m_Vex3) And m_Vex2.Equals(m_Vex4) And m_Vex1.IsPerpendicularTo(m_Vex2) Then
 
                                 '   Gather Information
 

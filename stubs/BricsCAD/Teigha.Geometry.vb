@@ -108,6 +108,9 @@ Namespace Teigha.Geometry
         Public Function IsEqualTo(v As Vector2d) As Boolean
             Return New Vector2d(v.X - mX, v.Y - mY).Length <= GeTol.EqualVector
         End Function
+        Public Function IsPerpendicularTo(v As Vector2d) As Boolean
+            Return Math.Abs(GetNormal().X * v.GetNormal().X + GetNormal().Y * v.GetNormal().Y) <= GeTol.EqualVector
+        End Function
         Public Overrides Function Equals(obj As Object) As Boolean
             Return TypeOf obj Is Vector2d AndAlso IsEqualTo(CType(obj, Vector2d))
         End Function
