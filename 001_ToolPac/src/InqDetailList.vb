@@ -191,9 +191,8 @@ Public Class InqDetailList
                                         ' apply to the current entity; the catch leaves the
                                         ' sentinel so the row is skipped.
                                         Try
-                                            Using objInst As Object = Prp.GetValue(DwgEnt, Nothing)
-                                                PrpVal = objInst.ToString()
-                                            End Using
+                                            Dim objInst As Object = Prp.GetValue(DwgEnt, Nothing)
+                                            PrpVal = objInst.ToString()
                                         Catch ex As System.Exception
                                             ' Nothing here
                                         End Try
@@ -263,7 +262,7 @@ Public Class InqDetailList
                                     Dim vNdx As Integer = 1
                                     ' The padding width comes from the vertex count M x N; a 10 x
                                     ' 12 mesh gives 120, so the format is "000".
-                                    Dim vLnt As Long = CShort(ent.MSize * ent.NSize)
+                                    Dim vLnt As Long = CLng(ent.MSize) * ent.NSize
                                     Dim vFmt As String = StrDup(vLnt.ToString.Length, "0")
                                     For Each VtxOid As ObjectId In ent
                                         Dim vSub As Entity = DwgTrs.GetObject(VtxOid, OpenMode.ForRead)
@@ -310,10 +309,9 @@ Public Class InqDetailList
                                 PrpLst.Add("Height", imgEnt.Orientation.Yaxis.Length.ToString)
                                 PrpLst.Add("Origin", imgEnt.Orientation.Origin.ToString)
                                 PrpLst.Add("Organization", imgDef.Organization.ToString)
-                                ' This is the angle between the image X axis and the world X axis.
-                                ' GetAngleTo is unsigned, so the value lies between 0 and 180
-                                ' degrees.
-                                PrpLst.Add("Rotation", SupGenConvert.Rad2Deg(imgEnt.Orientation.Xaxis.GetAngleTo(New Vector3d(1, 0, 0))))
+                                ' This is the angle from the world X axis to the image X axis,
+                                ' counterclockwise about Z, between 0 and 360 degrees.
+                                PrpLst.Add("Rotation", SupGenConvert.Rad2Deg(New Vector3d(1, 0, 0).GetAngleTo(imgEnt.Orientation.Xaxis, Vector3d.ZAxis)))
                                 PrpLst.Add("Pixels", imgDef.Size.X.ToString & "x" & imgDef.Size.Y.ToString)
                                 PrpLst.Add("ResolutionUnits", imgDef.ResolutionUnits.ToString)
                                 PrpLst.Add("SourceFile", imgDef.SourceFileName)
@@ -441,6 +439,7 @@ Public Class InqDetailList
     End Sub
 
     Private Sub ReportGenerate()
+        If RepLst Is Nothing Then Return
         Dim filNam As String = Bricscad.ApplicationServices.Application.GetSystemVariable("DWGPREFIX") & Bricscad.ApplicationServices.Application.GetSystemVariable("DWGNAME")
         ' The first character of the size text is the HTML font size, 1 to 7.
         Dim BodTag As String = "<font face='" & HtmFnt.Text & "' size='" & HtmSiz.Text.Substring(0, 1) & "'>"
@@ -521,6 +520,7 @@ Public Class InqDetailList
     End Sub
 
     Private Sub TbrMtx_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrMtx.Click
+        If RepLst Is Nothing Then Return
         ' The grid is never shown; it only carries the rows to SendToTable and is disposed
         ' afterwards.
         Using tb As New DataGridView
