@@ -205,9 +205,9 @@ Public Class InqDwgStatus
             SymDic.Add("UCS Systems", ObjCnt)
 
             ObjCnt = 0
-            Dim VueTbl As ViewportTable = CurDrw.ViewportTableId.GetObject(OpenMode.ForRead)
+            Dim VueTbl As ViewTable = CurDrw.ViewTableId.GetObject(OpenMode.ForRead)
             For Each ActOid As ObjectId In VueTbl
-                Dim VueRec As ViewportTableRecord = ActTrn.GetObject(ActOid, OpenMode.ForRead)
+                Dim VueRec As ViewTableRecord = ActTrn.GetObject(ActOid, OpenMode.ForRead)
                 If Not VueRec.IsDependent Then
                     ObjCnt += 1
                 End If
