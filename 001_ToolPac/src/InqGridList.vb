@@ -145,7 +145,7 @@ Public Class InqGridList
                         Dim PrpNam As String = PrpInf.Name 'get the name
                         Dim PrpStr As String = "*ERROR*" 'initalize return string
                         Try 'Static text properties get value of text value 
-                            Using PrpObj As Object = PrpInf.GetValue(EntObj, Nothing) 'load property object
+                            Dim PrpObj As Object = PrpInf.GetValue(EntObj, Nothing) 'load property object
                                 PrpStr = PrpObj.ToString 'get value as string
                                 'remove parenthesis if exist
                                 If PrpStr.StartsWith("(") AndAlso PrpStr.EndsWith(")") Then
@@ -158,7 +158,6 @@ Public Class InqGridList
                                 ' filters values. A property whose getter or ToString throws,
                                 ' including a null value, leaves its cell empty.
                                 TblRow.Item(PrpNam) = PrpStr 'load value into row value
-                            End Using 'dispose mvar
                         Catch ex As System.Exception
                         End Try
                     Next PrpInf
