@@ -45,9 +45,11 @@ Public Class InqPstComp
         Next
     End Sub
     Private Sub PrcCmp_Click(sender As Object, e As EventArgs) Handles PrcCmp.Click
-        ' The extensions are compared case-insensitively. With no file chosen on either side, both
-        ' extensions are empty and pass.
-        If Path.GetExtension(PriFil.ToUpper) = Path.GetExtension(SecFil.ToUpper) Then
+        ' The extensions are compared case-insensitively. A compare with no file chosen on either
+        ' side is stopped first.
+        If PriFil = "" AndAlso SecFil = "" Then
+            MsgBox("Select both table files.", MsgBoxStyle.Exclamation, Text)
+        ElseIf Path.GetExtension(PriFil.ToUpper) = Path.GetExtension(SecFil.ToUpper) Then
             ProcessGrid()
         Else
             MsgBox("Table Type Mismatch!", MsgBoxStyle.Exclamation, Text)
@@ -264,21 +266,23 @@ Public Class InqPstComp
         Dim TmpBin() As Byte = My.Computer.FileSystem.ReadAllBytes(FilNam)
         Dim InpFil As String = System.IO.Path.GetTempFileName
         Dim OutFil As String = System.IO.Path.GetTempFileName
-        Array.Reverse(TmpBin)
-        ' Drop the first 60 bytes (header) and keep the rest for zlib. A 1000-byte file keeps
-        ' bytes 60 to 999. A file shorter than 60 bytes makes the new length negative, and
-        ' Array.Resize throws.
-        Array.Resize(TmpBin, TmpBin.Length - 60)
-        Array.Reverse(TmpBin)
-        My.Computer.FileSystem.WriteAllBytes(InpFil, TmpBin, False)
-        AppSupport.DecompressZlib(InpFil, OutFil)
-        ' The decompressed text is split on LF only, so each line may still end with CR; the
-        ' parser trims every line before it looks at it.
-        RtnLst.AddRange(My.Computer.FileSystem.ReadAllText(OutFil).Split(vbLf))
-        ' The temp files are deleted only on this path; if decompressing or reading throws, they
-        ' stay behind.
-        File.Delete(InpFil)
-        File.Delete(OutFil)
+        Try
+            Array.Reverse(TmpBin)
+            ' Drop the first 60 bytes (header) and keep the rest for zlib. A 1000-byte file keeps
+            ' bytes 60 to 999. A file shorter than 60 bytes makes the new length negative, and
+            ' Array.Resize throws.
+            Array.Resize(TmpBin, TmpBin.Length - 60)
+            Array.Reverse(TmpBin)
+            My.Computer.FileSystem.WriteAllBytes(InpFil, TmpBin, False)
+            AppSupport.DecompressZlib(InpFil, OutFil)
+            ' The decompressed text is split on LF only, so each line may still end with CR; the
+            ' parser trims every line before it looks at it.
+            RtnLst.AddRange(My.Computer.FileSystem.ReadAllText(OutFil).Split(vbLf))
+        Finally
+            ' The temp files are deleted whether or not decompressing or reading throws.
+            File.Delete(InpFil)
+            File.Delete(OutFil)
+        End Try
         Return RtnLst
     End Function
     ''' <summary>
