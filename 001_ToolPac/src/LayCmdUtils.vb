@@ -68,7 +68,7 @@ Public Module LayCmdUtils
                         Dim OriLay As LayerTableRecord = OriEnt.LayerId.GetObject(OpenMode.ForRead)
                         Dim OjbLst As List(Of ObjectId) = SupExtLayer.GetObjects(OriLay)
                         For Each ObjId As ObjectId In OjbLst
-                            Dim CurEnt As Entity = ObjId.GetObject(OpenMode.ForWrite)
+                            Dim CurEnt As Entity = ObjId.GetObject(OpenMode.ForWrite, False, True)
                             CurEnt.LayerId = DesEnt.LayerId
                         Next
                         Xtn.Commit()
@@ -162,7 +162,7 @@ Public Module LayCmdUtils
                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Adding Layer [" + CurLay.Name + "] to List", True)
                         Select Case UseOpt
                             Case 1 : CurLay.IsLocked = True
-                            Case 2 : CurLay.IsFrozen = True
+                            Case 2 : If CurID <> SupExtDatabase.ActDbs.Clayer Then CurLay.IsFrozen = True
                             Case 3 : CurLay.IsOff = True
                         End Select
                         ' Highlight selected layer for confirmation
