@@ -353,7 +353,7 @@ Public Class LayLibrarian
         ' This runs on every close, including the title bar close box, where neither Commit nor
         ' Abort has been called.
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
     End Sub
     Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -400,7 +400,7 @@ Public Class LayLibrarian
                 If .Color.ColorMethod = ColorMethod.ByAci Then
                     NewVal = .Color.ColorIndex.ToString
                 Else
-                    NewVal = SupExtColorSys.Rgb2Str(SupExtColorSys.ECL2RGB(CInt(.Color.Red.ToString & "," & .Color.Green.ToString & "," & .Color.Blue.ToString)))
+                    NewVal = .Color.Red.ToString & "," & .Color.Green.ToString & "," & .Color.Blue.ToString
                 End If
                 SetValue("LayCol", NewVal)
             End If
@@ -474,7 +474,7 @@ Public Class LayLibrarian
 
         Dim LayLst As List(Of String) = GenOther.LayerListX(False)
         LayLst.Sort()
-        If LayLst.Count > 1 Then
+        If LayLst.Count > 0 Then
             Dim Selected As String = GenSelectMod.SelectItem("Select Layer(s)", SupExtStrings.ToDictionary(LayLst, ""), True)
             If SupExtStrings.IsValid(Selected) Then
                 ' The selection comes back as names joined by '¦', not '|'.
@@ -542,7 +542,7 @@ Public Class LayLibrarian
     Private Sub RecFnd_Click(sender As Object, e As EventArgs) Handles RecFnd.Click
         Dim ViwStr As String = InputWindow("String:", "Find Grid Text", "")
         If SupExtStrings.IsValid(ViwStr) Then
-            For I As Integer = 0 To PrcGrd.RowCount - 1
+            For I As Integer = 0 To PrcGrd.RowCount - If(PrcGrd.AllowUserToAddRows, 2, 1)
                 ' The substring match ignores case. Rows that do not match are deselected.
                 If PrcGrd.Item("LayNam", I).Value.ToString.ToUpper.Contains(ViwStr.ToUpper) Then
                     PrcGrd.Rows(I).Selected = True

@@ -25,7 +25,7 @@ Partial Public Class LayManager
 
     ''' <summary>
     ''' Draw order is processed and saved before Commit so that it goes into the same transaction.
-    ''' Commit must come before Close, because FormClosing disposes TrnAct and DatBas.
+    ''' Commit must come before Close, because FormClosing disposes TrnAct.
     ''' </summary>
     Private Sub Accept_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Accept.Click
         If OrdTog.Checked = True Then
@@ -303,7 +303,7 @@ Partial Public Class LayManager
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
 
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
         ' StaMgr may never have been created, so it is only disposed when set.
         If StaMgr Is Nothing = False Then StaMgr.Dispose()
 

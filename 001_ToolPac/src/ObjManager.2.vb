@@ -495,15 +495,15 @@ Partial Public Class ObjManager
     End Sub
 
     ''' <summary>
-    ''' Closes the transaction and database before saving settings. Settings are saved only when the
+    ''' Closes the transaction before saving settings. Settings are saved only when the
     ''' form closes with OK.
     ''' </summary>
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
-        ' The transaction is disposed before the database it belongs to. Any changes must be
-        ' committed before this point, because disposing an uncommitted transaction aborts it.
+        ' Any changes must be committed before this point, because disposing an uncommitted
+        ' transaction aborts it.
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
         If DialogResult = Windows.Forms.DialogResult.OK Then
             ' Stores the combo index, not the purge level (index + 1).
             SupExtRegistry.RegPutValue("ToolPac", ObjKey, "PurLvl", PurLvl.SelectedIndex)

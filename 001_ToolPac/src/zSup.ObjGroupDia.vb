@@ -386,7 +386,7 @@ Partial Public Class ObjGroupDia
         ' Disposing a transaction that was never committed discards its changes, so Cancel or the
         ' close box drops every edit.
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
     End Sub
 
     Private Sub MainForm_Load(sender As Object, e As EventArgs) _
