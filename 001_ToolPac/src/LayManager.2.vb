@@ -204,7 +204,7 @@ Partial Public Class LayManager
 
         Select Case e.ColumnIndex
             Case PrcGrd.Columns("LayNam").Index
-                TmpStr = PrcGrd.Item("LayNam", e.RowIndex).Value
+                TmpStr = System.Convert.ToString(PrcGrd.Item("LayNam", e.RowIndex).Value)
                 ' The comparison ignores case, so a change of case alone is never written to the
                 ' layer. CurrentLayers is checked with the upper-cased name.
                 If TmpStr.ToUpper <> LyrAct.Name.ToUpper Then 'Value changed
