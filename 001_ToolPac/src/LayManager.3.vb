@@ -85,6 +85,7 @@ Partial Public Class LayManager
         ' IsBusy stops the handler from running again while rows are being hidden or shown.
         If Not IsBusy Then
             IsBusy = True
+            Try
             For Each Row As DataGridViewRow In PrcGrd.Rows
                 If NamFlt.Text.Length = 0 Then
                     Row.Visible = True
@@ -98,7 +99,11 @@ Partial Public Class LayManager
                     End If
                 End If
             Next
-            IsBusy = False
+            Catch ex As ArgumentException
+                ' An incomplete pattern leaves the rows as they are until the text is valid.
+            Finally
+                IsBusy = False
+            End Try
         End If
 
     End Sub
@@ -327,13 +332,20 @@ Partial Public Class LayManager
                 Dim LayOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
                 Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LayOid, OpenMode.ForWrite), LayerTableRecord)
                 Dim ExtLay As New Extents3d(New Point3d(0.0, 0.0, 0.0), New Point3d(0.0, 0.0, 0.0))
+                Dim ExtSet As Boolean = False
                 Using BlkTbl As BlockTable = CType(TrnAct.GetObject(DatBas.BlockTableId, OpenMode.ForRead), BlockTable)
                     Using BlkTbr As BlockTableRecord = CType(BlkTbl(BlockTableRecord.ModelSpace).GetObject(OpenMode.ForRead), BlockTableRecord)
                         For Each EntOid As ObjectId In BlkTbr
                             Using EntTmp As Entity = CType(TrnAct.GetObject(EntOid, OpenMode.ForRead), Entity)
                                 ' Only model space entities add to the extents. Paper space
                                 ' content is not considered.
-                                If EntTmp.LayerId = LayOid Then ExtLay.AddExtents(EntTmp.GeometricExtents)
+                                If EntTmp.LayerId = LayOid Then
+                                    If ExtSet Then
+                                        ExtLay.AddExtents(EntTmp.GeometricExtents)
+                                    Else
+                                        ExtLay = EntTmp.GeometricExtents : ExtSet = True
+                                    End If
+                                End If
                             End Using
                         Next
                     End Using
