@@ -624,7 +624,7 @@ Partial Public Class LayManager
                     .Columns.Add(ColAdd)
                 Next
 
-                .Rows.Add(PrcGrd.Rows.GetRowCount(DataGridViewElementStates.Visible))
+                If PrcGrd.Rows.GetRowCount(DataGridViewElementStates.Visible) > 0 Then .Rows.Add(PrcGrd.Rows.GetRowCount(DataGridViewElementStates.Visible))
 
                 Dim RowCou As Integer = 0
 
@@ -696,9 +696,9 @@ Partial Public Class LayManager
         FilCol = DtbTre.Root.NestedFilters
 
         ' Iterating backwards keeps the indices of filters not yet visited valid after a removal.
-        ' The last filter in the collection is never visited, and only filters that allow deletion
+        ' Every filter in the collection is visited, and only filters that allow deletion
         ' are removed.
-        For ItrFil = FilCol.Count - 2 To 0 Step -1
+        For ItrFil = FilCol.Count - 1 To 0 Step -1
             If FilCol(ItrFil).AllowDelete = True Then FilCol.Remove(FilCol(ItrFil))
         Next
 
