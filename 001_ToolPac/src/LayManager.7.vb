@@ -19,7 +19,7 @@ Partial Public Class LayManager
         Dim myFilCol As LayerFilterCollection = myFilTre.Root.NestedFilters
 
         ' Walks backwards so removing an entry does not shift the indices still to visit.
-        For n As Integer = myFilCol.Count - 2 To 0 Step -1
+        For n As Integer = myFilCol.Count - 1 To 0 Step -1
             If myFilCol(n).Name = myName Then
                 If myFilCol(n).AllowDelete Then
                     myFilCol.Remove(myFilCol(n))
@@ -369,8 +369,7 @@ Final:
 
         Using Dlg As New FolderBrowserDialog
             Dlg.SelectedPath = SupExtEditor.Prefix(SupExtEditor.ActEdt)
-            Dlg.ShowDialog()
-            If SupExtStrings.IsValid(Dlg.SelectedPath) Then
+            If Dlg.ShowDialog() = DialogResult.OK AndAlso SupExtStrings.IsValid(Dlg.SelectedPath) Then
                 Dim FilPat As String = Dlg.SelectedPath
                 For Each Nod As TreeNode In StaTop.Nodes
                     Dim FilNam As String = Nod.Text
@@ -399,7 +398,7 @@ Final:
 
         Dim myLat As String = ""
 
-        Dim Dlg As New OpenFileDialog
+        Using Dlg As New OpenFileDialog
 
         Dlg.Filter = "All Supported Formats|*.las;*.lsf;*.lay|AutoCAD Layer States (*.las)|*.las|ToolPac Layer States (*.lsf)|*.lsf|Express/SurvCADD States (*.lay)|*.lay"
         Dlg.Title = "Select Layer State File"
@@ -419,8 +418,10 @@ Final:
                 StaMgr.ImportLayerState(myFil)
             ElseIf mySuf = ".LAY" Then  'Express/SurvCADD Format
                 MsgBox("Feature Not Implemented Yet", MsgBoxStyle.Information, Text)
+                Continue For
             ElseIf mySuf = ".LSF" Then  'ToolPac Format
                 MsgBox("Feature Not Implemented Yet", MsgBoxStyle.Information, Text)
+                Continue For
             End If
             StaTop.Nodes.Add(DateTimeKey(Nothing), myNam, "StaItm", "StaItm")
             myLat = myNam
@@ -431,7 +432,7 @@ Final:
 
         ' The restore offer only appears when exactly one file was chosen. myLat holds the name of
         ' the last file processed.
-        If Dlg.FileNames.Length = 1 Then
+        If Dlg.FileNames.Length = 1 AndAlso myLat <> "" Then
             Dim StaAns As MsgBoxResult = MsgBox("Restore State [" & myLat & "] Now?", MsgBoxStyle.YesNo, Text)
             If StaAns = MsgBoxResult.Yes Then
                 For Each TreNod As TreeNode In StaTop.Nodes
@@ -445,6 +446,8 @@ Final:
                 Next TreNod
             End If
         End If
+
+        End Using
 
     End Sub
 
@@ -475,7 +478,7 @@ Final:
     ''' </summary>
     Private Sub StaOpt_Click(sender As Object, e As EventArgs) Handles AndCol.CheckedChanged, AndFrz.CheckedChanged,
             AndLok.CheckedChanged, AndLtp.CheckedChanged, AndNvf.CheckedChanged, AndOff.CheckedChanged,
-            AndPlt.CheckedChanged, AndPst.CheckedChanged, AndTrn.CheckedChanged
+            AndPlt.CheckedChanged, AndPst.CheckedChanged, AndTrn.CheckedChanged, AndLwt.CheckedChanged
 
         If IsInit Then Exit Sub
         StaMsk = 0
