@@ -272,7 +272,9 @@ Public Class LayReport
                         HtmStr.Append(CtrOpn & IIf(LayVew(RowIdx)("Status") = True, ".", "U") & CelCls)
                     End If
                 End If
-                HtmStr.Append(CelOpn & HtmTxt(LayVew(RowIdx)("Name")) & CelCls)
+                If FieldStatus("Name") Then
+                    HtmStr.Append(CelOpn & HtmTxt(LayVew(RowIdx)("Name")) & CelCls)
+                End If
                 If FieldStatus("Off") Then
                     If Not UseTxt.Checked Then
                         HtmStr.Append(ImgOpn & IIf(LayVew(RowIdx)("Off") = True, OffTru, OffFal) & ImgCls)
