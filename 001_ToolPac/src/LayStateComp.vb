@@ -296,7 +296,7 @@ Public Class LayStateComp
 
         Dim ClrSwt As Boolean = True
 
-        For DxsRow As Int16 = 0 To DatVue.Count - 1
+        For DxsRow As Integer = 0 To DatVue.Count - 1
 
             If TogDic(DatVue.Item(DxsRow).Item("StaNam")) Then
 
@@ -369,9 +369,9 @@ Public Class LayStateComp
 
             End If
 
-            ' Updated for every row, including rows of unticked states, so the next row is always
-            ' compared with the layer just above it in the view.
-            LayAct = DatVue.Item(DxsRow).Item("LayNam")
+            ' Updated only for rows of ticked states, so the next shown row is always compared
+            ' with the layer of the shown row just above it.
+            If TogDic(DatVue.Item(DxsRow).Item("StaNam")) Then LayAct = DatVue.Item(DxsRow).Item("LayNam")
 
         Next
 
