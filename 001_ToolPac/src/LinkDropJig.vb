@@ -30,13 +30,13 @@ Public Class LinkDropJig
         Dim MyBlkRef As BlockReference = Entity
 
         MyBlkRef.ScaleFactors = New Scale3d(BlkScl, BlkScl, BlkScl)
+        BasPnt = BlockIns
 
     End Sub
 
     Public Function StartJig() As PromptPointResult
         'Allow user to drag Jig randomly
-        'start with (0,0)
-        BasPnt = New Point3d(0.0, 0.0, 0.0)
+        'start where the entity was built
         PmtRes = DwgEdt.Drag(Me)
         Do
             Select Case PmtRes.Status
