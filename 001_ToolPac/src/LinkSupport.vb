@@ -434,8 +434,11 @@ Public Module LinkSupport
         Select Case IO.Path.GetExtension(FilNam).ToUpper
             Case ".DOCX", ".ODT"
                 Dim ZipDoc As New ZipDocRead(FilNam)
-                MtxObj.Contents = ZipDoc.GetMtextStr("")
-                ZipDoc.Dispose()
+                Try
+                    MtxObj.Contents = ZipDoc.GetMtextStr("")
+                Finally
+                    ZipDoc.Dispose()
+                End Try
             Case ".RTF"
                 Using TxtBox As New RichTextBox
                     ' LoadFile with only a path expects RTF content.
@@ -561,7 +564,7 @@ Public Module LinkSupport
                                     TxtLft = CelWid - TxtOfs
                                     TxtTop = CelHgt * 0.5
                                 Case 7
-                                    TxtLft = 0
+                                    TxtLft = TxtOfs
                                     TxtTop = CelHgt - TxtOfs
                                 Case 8
                                     TxtLft = CelWid * 0.5
@@ -682,7 +685,7 @@ Public Module LinkSupport
             TblObj.InsertColumns(TblCol - 1, 1.0, Abs(DifCol))
             TblCol += Abs(DifCol)
         ElseIf DifCol > 0 Then
-            TblObj.DeleteColumns(TblCol - 1, Abs(DifCol))
+            TblObj.DeleteColumns(TblCol - Abs(DifCol), Abs(DifCol))
             TblCol -= Abs(DifCol)
         End If
 
@@ -694,7 +697,7 @@ Public Module LinkSupport
             ' Allows one extra character: 8 characters at a text height of 0.18 gives 1.62.
             TblObj.Columns(i).Width = (ColWid(i) + 1) * StyRec.TextHeight(RowType.DataRow)
             If Not StyRec.IsHeaderSuppressed Then
-                TblObj.Cells(1, i).TextString = DatTbl.Columns(i).ColumnName
+                TblObj.Cells(ColRow - 1, i).TextString = DatTbl.Columns(i).ColumnName
             End If
         Next
 
