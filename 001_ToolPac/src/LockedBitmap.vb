@@ -106,6 +106,7 @@ Public Class LockedBitmap
                 Marshal.Copy(PixArr, 0, BmpOrg, PixArr.Length)
                 'Unlock the bits
                 SrcBmp.UnlockBits(BmpDat)
+                SrcBmp.Dispose()
             Catch ex As Exception
                 Throw ex
             End Try
