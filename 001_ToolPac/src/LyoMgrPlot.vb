@@ -5,6 +5,7 @@ Imports System.IO
 ''' </summary>
 Public Class LyoMgrPlot
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
+        Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
     Private Sub Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel.Click
@@ -41,8 +42,8 @@ Public Class LyoMgrPlot
                 .CpyCnt.Enabled = False
                 .FolDwg.Enabled = True
                 .FolOth.Enabled = True
-                .UseFol.Enabled = True
-                .FolSel.Enabled = True
+                .UseFol.Enabled = .FolOth.Checked
+                .FolSel.Enabled = .FolOth.Checked
             End With
         Else
             With Me
