@@ -15,6 +15,10 @@ Public Class LyoSelect
     ''' </summary>
     Dim WrkDic As New Dictionary(Of String, Bitmap)
     ''' <summary>
+    ''' Every layout name found at Load, in display order; each rescale starts from this list.
+    ''' </summary>
+    Dim LyoLst As New List(Of String)
+    ''' <summary>
     ''' Used both as the registry subkey for the saved scale and as the help topic key.
     ''' </summary>
     Dim ObjKey As String = "LyoQuiSel"
@@ -23,7 +27,7 @@ Public Class LyoSelect
 
     'normal end of dialog
     Private Sub Accept_Click(sender As Object, e As EventArgs) Handles Accept.Click
-        If Not SelLyo.Text.Equals("...") Then
+        If Not SelLyo.Text.Equals("...") AndAlso SelLyo.Text <> "" Then
             Bricscad.ApplicationServices.Application.SetSystemVariable("CTAB", SelLyo.Text)
         End If
         Me.Close()
@@ -70,6 +74,7 @@ Public Class LyoSelect
             Trs.Commit()
         End Using
 
+        LyoLst = NamLst
         WrkDic.Clear()
         For Each ActKey As String In NamLst
             ' Values stay Nothing until BuildImages; only the keys are needed here.
@@ -84,6 +89,8 @@ Public Class LyoSelect
         IsInit = False
         'build the grid
         BuildGrid()
+        'build the tooltips
+        BuildToolTip()
 
     End Sub
 
@@ -98,6 +105,7 @@ Public Class LyoSelect
 
     'selection clicked
     Private Sub PrcGrd_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles PrcGrd.CellClick
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
         'update tab label
         SelLyo.Text = PrcGrd(e.ColumnIndex, e.RowIndex).Tag
     End Sub
@@ -125,8 +133,8 @@ Public Class LyoSelect
         Using Trs As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
             'flip thought all the layouts
             Dim LydBly As Teigha.DatabaseServices.DBDictionary = SupExtDatabase.ActDbs.LayoutDictionaryId.GetObject(OpenMode.ForRead)
-            For Each ActKey In WrkDic
-                Dim ActLyd As Teigha.DatabaseServices.Layout = CType(LydBly(ActKey.Key), ObjectId).GetObject(OpenMode.ForRead)
+            For Each ActKey As String In LyoLst
+                Dim ActLyd As Teigha.DatabaseServices.Layout = CType(LydBly(ActKey), ObjectId).GetObject(OpenMode.ForRead)
                 Try
                     'activate the layout
                     If Not ActLyd.Thumbnail Is Nothing Then
@@ -144,7 +152,8 @@ Public Class LyoSelect
                                 GrpObj.DrawImage(PrcImg, New Rectangle(0, 0, NewImg.Width, NewImg.Height), 0, 0, PrcImg.Width, PrcImg.Height, GraphicsUnit.Pixel)
                             End Using
                             'set the new image
-                            PrcImg = NewImg.Clone
+                            PrcImg.Dispose()
+                            PrcImg = NewImg
                         End If
                         'upgrade the maximum width & height of the bitmaps
                         MaxWid = Math.Max(MaxWid, PrcImg.Width)
@@ -152,7 +161,7 @@ Public Class LyoSelect
                         ' smaller thumbnails leave a margin.
                         MaxHgt = Math.Max(MaxHgt, PrcImg.Height)
                         'put it back to the dictionary
-                        SndDic.Add(ActKey.Key, PrcImg)
+                        SndDic.Add(ActKey, PrcImg)
                     End If
                 Catch ex As Exception
                     'do nothing, skip this layout
@@ -162,8 +171,8 @@ Public Class LyoSelect
             Trs.Commit()
         End Using
 
-        ' Layouts without a thumbnail, or whose scaling failed, leave WrkDic here and do not come
-        ' back on later rescales.
+        ' Layouts without a thumbnail, or whose scaling failed, leave WrkDic here; LyoLst keeps
+        ' them, so later rescales try them again.
         WrkDic = SndDic
 
     End Sub
