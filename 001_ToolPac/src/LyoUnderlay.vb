@@ -48,8 +48,15 @@ Partial Public Class LyoUnderlay
                             Using def As New DwfDefinition
                                 def.SetUnderlayItem(FilNam.Text, FilNam.Text, ui)
                                 ' The definition is keyed by the sheet name in the underlay
-                                ' definitions dictionary.
-                                defId = uDs.SetAt(ui.Name, def)
+                                ' definitions dictionary, with a number appended when that
+                                ' name is already taken.
+                                Dim defKey As String = ui.Name
+                                Dim defNum As Integer = 1
+                                While uDs.Contains(defKey)
+                                    defKey = ui.Name & "-" & defNum.ToString()
+                                    defNum += 1
+                                End While
+                                defId = uDs.SetAt(defKey, def)
                                 tr.AddNewlyCreatedDBObject(def, True)
                             End Using
                             ' Get the layout's BTR to receive the new geometry
