@@ -55,6 +55,7 @@ Module MesCmdUtils
         objOptions.AllowNegative = False
         ' Enter with no value is allowed so the stored interval can be taken as it stands.
         objOptions.AllowNone = True
+        objOptions.UseDefaultValue = True
         ' The last interval is kept in the registry under ToolPac, with 1.0 when none is stored.
         objOptions.DefaultValue = SupExtRegistry.RegGetValue( _
             "ToolPac", sRegKey, "ConInt", 1.0)
@@ -110,7 +111,6 @@ Module MesCmdUtils
                     objDialog2.Title = "Save Mesh Object File"              '''"DS> Save Mesh Object File"
                     If objDialog2.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                         Dim dblStart As Date = Now
-                        Dim strTempFile As String = IO.Path.GetTempFileName
                         SupExtEditor.EchoString(
                             SupExtEditor.ActEdt, gs_Cmd & "Converting Mesh Object File ... ", False)
                         ' Lets the message show before the import starts.
@@ -184,7 +184,7 @@ Module MesCmdUtils
         Using trans As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
 
             Dim ms As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)
-            Dim check As Entity = objEntRes.ObjectId.GetObject(OpenMode.ForWrite)
+            Dim check As Entity = objEntRes.ObjectId.GetObject(OpenMode.ForRead)
             ' The prompt allows only these two types, so one branch below always fills the list.
             Dim vecTrg As New List(Of Triangle)
             If (TypeOf check Is PolyFaceMesh) Then
@@ -304,7 +304,7 @@ Module MesCmdUtils
         Dim colFil As New List(Of TypedValue)
         With colFil
             ' Filters on DXF type name; "POLYLINE" also matches plain 2D and 3D polylines, which
-            ' match neither branch and give no triangles.
+            ' match neither branch, give no triangles and are left in place.
             Dim objTyp1 As New TypedValue(System.Convert.ToInt32(DxfCode.Start), "MESH,POLYLINE")
             .Add(objTyp1)
         End With
@@ -354,7 +354,9 @@ Module MesCmdUtils
                 Next
                 ' The source is erased after its faces are added, in the same transaction, so a
                 ' failure leaves it in place.
-                objEnt.Erase()
+                If (TypeOf objEnt Is PolyFaceMesh) OrElse (TypeOf objEnt Is SubDMesh) Then
+                    objEnt.Erase()
+                End If
             Next
             trans.Commit()
         End Using
