@@ -152,7 +152,7 @@ Public Class MeshFile
             Case "PURPLE" : MatStr = "255,128,0,128"
             Case "RED" : MatStr = "255,255,0,0"
             Case "WHITE" : MatStr = "255,255,255,255"
-            Case "YELLOW" : MatStr = "255,128,128,0"
+            Case "YELLOW" : MatStr = "255,255,255,0"
         End Select
         Return MatStr
     End Function
@@ -643,7 +643,7 @@ Public Class MeshFile
                             TriangleCount = CInt(Math.Min(MaxCount, Integer.MaxValue))
                         End If
                         ' Loop through each triangle.
-                        For triI As UInt32 = 0 To TriangleCount - 1
+                        For triI As Integer = 0 To TriangleCount - 1
 
                             ' Read the triangles definition
                             ' *** We don't need the NORMAL (3 * 4)
@@ -736,7 +736,7 @@ Public Class MeshFile
                 Using swCSV As New System.IO.StreamWriter(FilNam, False, System.Text.Encoding.Default)
                     ' *** Write point content
                     For Each OnePnt In _PntLst
-                        swCSV.WriteLine(String.Format("{0},{1},{2}", OnePnt.X, OnePnt.Y, OnePnt.Z))
+                        swCSV.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1},{2}", OnePnt.X, OnePnt.Y, OnePnt.Z))
                     Next
                     swCSV.Close()
                     Result = True
@@ -814,7 +814,7 @@ Public Class MeshFile
                             Dim P2 As Point3d
                             Dim P3 As Point3d
 
-                            For FacIdxCou As UInt32 = 0 To _TriLst.Count - 1
+                            For FacIdxCou As Integer = 0 To _TriLst.Count - 1
                                 ' Get the 3 point triangle
                                 P1 = _PntLst(_TriLst(FacIdxCou).Id1)
                                 P2 = _PntLst(_TriLst(FacIdxCou).Id2)
@@ -859,7 +859,7 @@ Public Class MeshFile
                         Dim P1 As Point3d
                         Dim P2 As Point3d
                         Dim P3 As Point3d
-                        For FacIdxCou As UInt32 = 0 To _TriLst.Count - 1
+                        For FacIdxCou As Integer = 0 To _TriLst.Count - 1
                             ' Get the 3 point triangle
                             P1 = _PntLst(_TriLst(FacIdxCou).Id1)
                             P2 = _PntLst(_TriLst(FacIdxCou).Id2)
