@@ -73,7 +73,7 @@ Public Module MtxCmdUtils
                     If .ShowDialog = Windows.Forms.DialogResult.OK Then
                         ' The current text is written out first so the linked file starts with the
                         ' same content.
-                        IO.File.WriteAllText(.FileName, EntStr)
+                        IO.File.WriteAllText(.FileName, EntStr, New UTF8Encoding(True))
                         ' Link record layout used by every command here: index 0 is the app name
                         ' (group 1001), index 1 the file path (group 1000). Selection filters find
                         ' linked texts by this 1001 entry.
@@ -278,6 +278,8 @@ Public Module MtxCmdUtils
         Dim PKR As BE.PromptResult = ActEdt.GetKeywords(PKO)
         If PKR.Status = BE.PromptStatus.OK Then
             Dim PEO As New BE.PromptEntityOptions(vbLf & "DS> Pick Base Mtext Object:")
+            PEO.SetRejectMessage(vbLf & "DS> Object must be Mtext.")
+            PEO.AddAllowedClass(GetType(TD.MText), True)
             Dim SelTyp As New List(Of TD.TypedValue)
             SelTyp.Add(New TD.TypedValue(CInt(TD.DxfCode.Start), "MText"))
             Dim PEO_Res As BE.PromptEntityResult = ActEdt.GetEntity(PEO)
@@ -459,6 +461,8 @@ Public Module MtxCmdUtils
         ' The clipboard is checked before any prompt so nothing is picked in vain.
         If Windows.Forms.Clipboard.ContainsText Then
             Dim PEO As New BE.PromptEntityOptions(vbLf & "DS> DS> Select MTEXT object to update:")
+            PEO.SetRejectMessage(vbLf & "DS> Object must be Mtext.")
+            PEO.AddAllowedClass(GetType(TD.MText), True)
             Dim SelTyp As New List(Of TD.TypedValue)
             SelTyp.Add(New TD.TypedValue(CInt(TD.DxfCode.Start), "MText"))
             Dim PEO_Res As BE.PromptEntityResult = ActEdt.GetEntity(PEO)
