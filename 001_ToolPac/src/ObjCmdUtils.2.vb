@@ -406,7 +406,7 @@ Partial Public Module ObjCmdUtils
 
                                                         'Convert to ellipse
                                                         Dim pMajorAxis =
-                                                            New Vector3d(oldCObject.Radius, 0.0, 0.0)
+                                                            Vector3d.XAxis.TransformBy(Matrix3d.PlaneToWorld(oldCObject.Normal)).MultiplyBy(oldCObject.Radius)
                                                         Using newObject As Teigha.DatabaseServices.Ellipse =
                                                     New Teigha.DatabaseServices.Ellipse(oldCObject.Center,
                                                     oldCObject.Normal, pMajorAxis, 1.0, 0.0, 2 * Math.PI)
@@ -648,9 +648,7 @@ Partial Public Module ObjCmdUtils
                                                         'Draw solid
                                                         Dim newObject As Teigha.DatabaseServices.Solid =
                                                             SupExtBlockRec.AddSolid(btr, pts2d)
-                                                        btr.AppendEntity(newObject)
                                                         newObject.SetPropertiesFrom(oldFObject)
-                                                        tr.AddNewlyCreatedDBObject(newObject, True)
                                                         oldFObject.SwapIdWith(newObject.ObjectId, True, True)
 
                                                 End Select
@@ -987,7 +985,9 @@ Partial Public Module ObjCmdUtils
                                                 End Select
 
                                                 'Erase old object
-                                                lwpolypath.Erase()
+                                                If Not ((conversionType.StringResult = "Face" OrElse conversionType.StringResult = "sOlid") AndAlso pts.Count < 4) Then
+                                                    lwpolypath.Erase()
+                                                End If
 
                                                 'Increment progress bar
                                                 SupExtEditor.ProgressBump(SupExtEditor.ActEdt)

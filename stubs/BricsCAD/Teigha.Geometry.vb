@@ -461,6 +461,9 @@ Namespace Teigha.Geometry
         Public Shared Function PlaneToWorld(pl As Plane) As Matrix3d
             Return FromAxes(pl.PointOnPlane, pl.UAxis, pl.VAxis, pl.Normal)
         End Function
+        Public Shared Function PlaneToWorld(normal As Vector3d) As Matrix3d
+            Return PlaneToWorld(New Plane(Point3d.Origin, normal))
+        End Function
 
         ' Maps the "from" coordinate system onto the "to" coordinate system.
         Public Shared Function AlignCoordinateSystem(fromOrigin As Point3d, fromXAxis As Vector3d, fromYAxis As Vector3d, fromZAxis As Vector3d,
