@@ -8,8 +8,8 @@ Imports System.IO
 Partial Public Module ObjCmdUtils
 
     ''' <summary>
-    ''' Two objects count as copies when their type names and geometric extents match and a pair of
-    ''' entries from their property lists compares equal. The first object of each group is kept.
+    ''' Two objects count as copies when their type names and geometric extents match and every
+    ''' entry from their property lists has an equal value. The first object of each group is kept.
     ''' </summary>
     Public Sub DeleteDups()
         SetCommandHelp(ActEdt, "")
@@ -21,7 +21,7 @@ Partial Public Module ObjCmdUtils
         DupIds = New List(Of ObjectId)
         Dim UniqueIds As New List(Of ObjectId)
         Dim AllIds As New List(Of ObjectId)(PSR.Value.GetObjectIds)
-        PropTitles = New List(Of String)(New String() {"Handle", "ObjectId"})
+        PropTitles = New List(Of String)(New String() {"Handle", "ObjectId", "Id", "UnmanagedObject"})
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
             PropDictionary = New Dictionary(Of ObjectId, List(Of System.Reflection.PropertyInfo))
             ' Property lists are built once per object, because the pairwise loop below visits
@@ -44,17 +44,25 @@ Partial Public Module ObjCmdUtils
                                 If DupEnt.GeometricExtents.Equals(OtherEnt.GeometricExtents) Then
                                     Dim DupProp As List(Of System.Reflection.PropertyInfo) = PropDictionary.Item(DupId)
                                     Dim OtherProp As List(Of System.Reflection.PropertyInfo) = PropDictionary.Item(OtherId)
+                                    Dim AllSame As Boolean = True
                                     For X = 0 To DupProp.Count - 1
                                         Dim DupPropObj As System.Reflection.PropertyInfo = DupProp(X)
                                         Dim OtherPropObj As System.Reflection.PropertyInfo = OtherProp(X)
-                                        If DupPropObj.Equals(OtherPropObj) Then
-                                            DupIds.Add(OtherId)
-                                            IsMissing = False
+                                        Dim DupVal As Object = DupPropObj.GetValue(DupEnt, Nothing)
+                                        ' Values of reference types, such as collections, are new
+                                        ' objects on every read, so only plain values are compared.
+                                        If (DupVal Is Nothing OrElse DupVal.GetType.IsValueType OrElse TypeOf DupVal Is String) AndAlso
+                                            Not Object.Equals(DupVal, OtherPropObj.GetValue(OtherEnt, Nothing)) Then
+                                            AllSame = False
                                             ' This leaves only the property loop, so the search
                                             ' goes on and every copy of DupId is marked.
                                             Exit For
                                         End If
                                     Next
+                                    If AllSame Then
+                                        DupIds.Add(OtherId)
+                                        IsMissing = False
+                                    End If
                                 End If
                             End If
                         End If
@@ -101,9 +109,9 @@ Partial Public Module ObjCmdUtils
                                     IsEmpty = True
                                 End If
                             End If
-                            If IsEmpty Then
-                                ' Entities are read-only while scanned; only the empty ones are
-                                ' upgraded to write.
+                            If IsEmpty AndAlso Not CType(Trans.GetObject(TstObj.LayerId, OpenMode.ForRead), LayerTableRecord).IsLocked Then
+                                ' Entities are read-only while scanned; only the empty ones on
+                                ' unlocked layers are upgraded to write.
                                 TstObj.UpgradeOpen()
                                 TstObj.Erase()
                                 ObjCount += 1
@@ -134,7 +142,7 @@ Partial Public Module ObjCmdUtils
                         Dim ObjLay As Layout = Trans.GetObject(ObjBtr.LayoutId, OpenMode.ForRead)
                         For Each EntId As ObjectId In ObjBtr
                             Using BtrEnt As Entity = Trans.GetObject(EntId, OpenMode.ForRead)
-                                If BtrEnt.IsAProxy Then
+                                If BtrEnt.IsAProxy AndAlso Not CType(Trans.GetObject(BtrEnt.LayerId, OpenMode.ForRead), LayerTableRecord).IsLocked Then
                                     BtrEnt.UpgradeOpen()
                                     BtrEnt.Erase()
                                     If Not ProxyLayoutDictionary.ContainsKey(ObjLay.LayoutName) Then
@@ -247,15 +255,18 @@ Partial Public Module ObjCmdUtils
         ' The same temp file name is used for every object, so each export overwrites the previous
         ' one.
         Dim TmpFil As String = Path.GetTempPath & "tempfile.wmf"
+        Dim DoneIds As New List(Of ObjectId)
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
             For Each ObjId In OIC
                 ' The last argument opens objects on locked layers too, so locked geometry is
                 ' exploded along with the rest.
                 Dim ObjEnt As Entity = ObjId.GetObject(OpenMode.ForWrite, False, True)
+                Dim OldTxt As String = Nothing
                 If TypeOf ObjEnt Is MText Then
                     Dim ObjMText As MText = ObjEnt
-                    ' This edit only affects the exported picture, because the original is erased
-                    ' at the end.
+                    ' This edit only affects the exported picture: the original is erased at the
+                    ' end, or gets its text back when its export or import fails.
+                    OldTxt = ObjMText.Contents
                     ObjMText.Contents = "\W1.001x;" & ObjMText.Contents
                 End If
                 If ExportWMF(ObjId.ToList, TmpFil, True) Then
@@ -279,12 +290,13 @@ Partial Public Module ObjCmdUtils
                         TmpInsRef.ExplodeToOwnerSpace()
                         TmpInsRef.Erase()
                         TmpInsBtr.Erase()
+                        DoneIds.Add(ObjId)
                     End If
                 End If
+                If OldTxt IsNot Nothing AndAlso Not DoneIds.Contains(ObjId) Then CType(ObjEnt, MText).Contents = OldTxt
             Next
-            ' All selected originals are erased here, whether or not their export and import
-            ' succeeded.
-            ObjectErase(ActDbs, OIC)
+            ' Only originals whose export and import succeeded are erased here.
+            ObjectErase(ActDbs, DoneIds)
             Trans.Commit()
         End Using
     End Sub

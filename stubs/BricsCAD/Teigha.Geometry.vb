@@ -411,6 +411,19 @@ Namespace Teigha.Geometry
             End Get
         End Property
 
+        Public Overrides Function Equals(obj As Object) As Boolean
+            If Not TypeOf obj Is Matrix3d Then Return False
+            Dim o As Matrix3d = CType(obj, Matrix3d)
+            For i = 0 To 15
+                If Me(i \ 4, i Mod 4) <> o(i \ 4, i Mod 4) Then Return False
+            Next
+            Return True
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return Me(0, 0).GetHashCode() Xor Me(1, 1).GetHashCode() Xor Me(2, 2).GetHashCode() Xor Me(0, 3).GetHashCode()
+        End Function
+
         Friend Function Apply(x As Double, y As Double, z As Double, w As Double) As Point3d
             Dim rx As Double = Me(0, 0) * x + Me(0, 1) * y + Me(0, 2) * z + Me(0, 3) * w
             Dim ry As Double = Me(1, 0) * x + Me(1, 1) * y + Me(1, 2) * z + Me(1, 3) * w
