@@ -73,9 +73,12 @@ Partial Public Module ObjCmdUtils
                             obj1.UpgradeOpen()
                             If IsInverted(obj1.Normal) Then
                                 Dim pt As Point3d = obj1.Position
+                                Dim rt As Double = obj1.Rotation
+                                Dim sf As Scale3d = obj1.ScaleFactors
                                 obj1.Normal = New Vector3d(0, 0, 1)
                                 obj1.Position = pt
-                                obj1.Rotation += (Math.PI * 0.5)
+                                obj1.ScaleFactors = New Scale3d(sf.X, -sf.Y, -sf.Z)
+                                obj1.Rotation = Math.PI - rt
                             End If
                             obj_num += 1
                         End If
@@ -101,8 +104,6 @@ Partial Public Module ObjCmdUtils
                                 obj1.StartPoint = ps
                                 obj1.EndPoint = pe
                             Else
-                                Dim crs As New CircularArc3d(obj1.StartPoint, obj1.MidPoint, obj1.EndPoint)
-                                pts = crs.Points(0.1)
                                 pts.Insert(0, obj1.StartPoint)
                                 pts.Add(obj1.EndPoint)
                             End If
@@ -131,6 +132,8 @@ Partial Public Module ObjCmdUtils
                             For i As Integer = 0 To obj1.NumberOfVertices - 1
                                 vs.Add(New Vertex3d(obj1.GetPoint3dAt(i), obj1.GetBulgeAt(i)))
                             Next
+                            Dim bpts As List(Of Point3d) = Nothing
+                            If obj1.HasBulges Then bpts = obj1.Points(-1)
                             obj1.Normal = New Vector3d(0, 0, 1)
                             For i As Integer = 0 To obj1.NumberOfVertices - 1
                                 obj1.SetPointAt(i, vs(i).Point.To2D)
@@ -142,7 +145,7 @@ Partial Public Module ObjCmdUtils
                                 obj1.Elevation = RoundTo(vs(0).Point.Z, 2)
                             Else
                                 If obj1.HasBulges Then
-                                    pts = obj1.Points(-1)
+                                    pts = bpts
                                 Else
                                     pts = Vertex3dList.Points(vs)
                                 End If
@@ -209,6 +212,7 @@ Partial Public Module ObjCmdUtils
                         If SupExtPoint3d.IsFlat(pts, 2) Then
                             SupExtPoint3d.Flatten(pts, RoundTo(pts(0).Z, 2))
                             Dim pl As Polyline = AddLwPolyline(btr, pts, va)
+                            pl.SetPropertiesFrom(ent)
                             pl.Closed = isClosed
                             ' The swap moves the original ObjectId and handle onto the new
                             ' polyline, so references to the old object now resolve to the
