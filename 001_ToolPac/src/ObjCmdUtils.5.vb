@@ -38,7 +38,7 @@ Partial Public Module ObjCmdUtils
             Dim ofx As New List(Of ObjectId)
             Using acTrans As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
                 For Each acObjId As ObjectId In Sset
-                    Dim acEnt As Entity = acObjId.GetObject(OpenMode.ForWrite)
+                    Dim acEnt As Entity = acObjId.GetObject(OpenMode.ForRead)
 
                     ' Normal is read by reflection because the Entity base type has no such
                     ' property. An entity type without a Normal property is never excluded here.
@@ -98,7 +98,9 @@ Partial Public Module ObjCmdUtils
                     Case = "Circle"
                         Dim circ As Circle = ent
                         circ.Center = New Point3d(circ.Center.X, circ.Center.Y, pdr.Value)
-                    Case = "Dimension", "RotatedDimension"
+                    Case = "Dimension", "RotatedDimension", "AlignedDimension", "ArcDimension", "DiametricDimension",
+                           "LineAngularDimension2", "OrdinateDimension", "Point3AngularDimension", "RadialDimension",
+                           "RadialDimensionLarge"
                         Dim dim1 As Dimension = ent
                         Select Case True
                             Case TypeOf dim1 Is AlignedDimension
