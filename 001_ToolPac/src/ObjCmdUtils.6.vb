@@ -147,6 +147,7 @@ Partial Public Module ObjCmdUtils
                         Next 'record
                         For Each oid As ObjectId In objs
                             Dim enb As Entity = CType(tr.GetObject(oid, OpenMode.ForWrite), Entity)
+                            If enb.ColorIndex = 0 OrElse enb.ColorIndex = 256 Then Continue For
                             Dim nam As String = pres.StringResult & enb.ColorIndex.ToString("000")
                             If Not rets.ContainsKey(nam) Then rets.Add(nam, LayerAdd(ActDbs, nam, enb.ColorIndex))
                             enb.LayerId = rets(nam)
@@ -284,6 +285,7 @@ Partial Public Module ObjCmdUtils
         Dim cpsr As PromptSelectionResult = ActEdt.GetSelection(fltr)
         If cpsr.Status = PromptStatus.OK Then
             Dim dopt As New PromptDoubleOptions(vbCrLf & "DS> Scale Factor:")
+            dopt.AllowZero = False
             Dim dres As PromptDoubleResult = ActEdt.GetDouble(dopt)
             If dres.Status = PromptStatus.OK Then
                 If Not dres.Value.Equals(1.0R) Then
