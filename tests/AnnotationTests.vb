@@ -255,6 +255,15 @@ Public Class AnnotationTests
     End Sub
 
     <Fact>
+    Public Sub MtxJoiLinAsksAgainWhenTheBaseIsNotAnMText()
+        Using s As New HostSession(Numbers, "Space", "30", "31", "")
+            MtxCmdUtils.JoinLines()
+            Assert.Contains("DS> Object must be Mtext.", s.Output)
+            Assert.Equal("10 wall Wall", Text(s.Database, &H31))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MtxModCmdScalesMTextAboutItsLocation()
         Using s As New HostSession(Numbers, "31", "Scale", "2")
             MtxCmdUtils.Modify()
@@ -355,6 +364,17 @@ Public Class AnnotationTests
     End Sub
 
     <Fact>
+    Public Sub AnnFldUpdLeavesAHiddenTextHidden()
+        Using s As New HostSession(Fields.Select(Function(l) If(l.StartsWith("DBText"), l & "|Visible=False", l)).ToArray())
+            FieldCommand("UpdateAll")
+            Assert.Equal("5", Text(s.Database, &H30))
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Assert.False(Obj(Of DBText)(s.Database, tr, &H30).Visible)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnnFldFndShowsTheObjectsAFieldLinksTo()
         Using s As New HostSession(Fields, "30")
             FieldCommand("FindLink")
@@ -415,6 +435,17 @@ Public Class AnnotationTests
             Assert.StartsWith("ONE HUNDRED", Text(s.Database, &H30))
             Assert.Contains("FIVE", Text(s.Database, &H30))
             Assert.Equal("not a number", Text(s.Database, &H32))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnnNumWrdSpellsOutAFractionWithoutWholeDigits()
+        Using s As New HostSession({"DBText|30||Layer=0|TextString=.5|Position=0,0,0|Height=2.5"}, "30"), f As New AnnNumWords()
+            f.Show()
+            Click(f, "ObjSel")
+            Ctl(Of RadioButton)(f, "CasUpp").Checked = True
+            Click(f, "Accept")
+            Assert.Equal("ZERO POINT FIVE", Text(s.Database, &H30))
         End Using
     End Sub
 
@@ -492,6 +523,23 @@ Public Class AnnotationTests
                 Assert.Equal(CInt(1071), CInt(xd(2).TypeCode))
                 Assert.True(CInt(xd(2).Value) > 0)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnnEncTxtRestoresTheTextOfAnEntityThatAlsoHoldsOtherXData()
+        Using s As New HostSession({"DBText|30||Layer=0|TextString=plain|Position=0,0,0|Height=2.5|XData=1001:s:OTHERAPP;1000:s:note"}, "30", "30")
+            For Each pass In {"SECRET", "plain"}
+                Using f As New AnnEncrypt()
+                    f.Show()
+                    Click(f, "ObjSel")
+                    Ctl(Of TextBox)(f, "KeyTxt").Text = "1234"
+                    Ctl(Of TextBox)(f, "ConTxt").Text = "1234"
+                    Ctl(Of TextBox)(f, "DisTxt").Text = "SECRET"
+                    Click(f, "Accept")
+                End Using
+                Assert.Equal(pass, Text(s.Database, &H30))
+            Next
         End Using
     End Sub
 
@@ -663,6 +711,25 @@ Public Class AnnotationTests
                 Dim outline = Assert.Single(Entities(Of Polyline)(s.Database, tr))
                 Assert.Equal("DEFPOINTS", outline.Layer)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnnFndRepDeletesTheMatchOfAGridRowWithAnEmptyReplacement()
+        Dim list = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(AnnFindReplace).Assembly.Location), "Data", "MtxReplace.dat")
+        IO.File.Delete(list)
+        Using s As New HostSession(Numbers, "31"), f As New AnnFindReplace()
+            Try
+                f.Show()
+                Click(f, "ObjSel")
+                Ctl(Of TabControl)(f, "TabCon").SelectedIndex = 1
+                Ctl(Of CheckBox)(f, "IgnCas").Checked = False
+                Ctl(Of DataGridView)(f, "MulGrd").Rows.Add(" wall")
+                Click(f, "Accept")
+                Assert.Equal("10 Wall", Text(s.Database, &H31))
+            Finally
+                IO.File.Delete(list)
+            End Try
         End Using
     End Sub
 

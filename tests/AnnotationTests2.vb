@@ -52,6 +52,27 @@ Public Class AnnotationTests2
     End Sub
 
     <Fact>
+    Public Sub AnnEdtMulWritesTheEditedRowBackToAMultileader()
+        Using s As New HostSession({"MLeader|30||Layer=0|LineLeader=0|LineCounts=2|LineVertices=7,2,0;10,10,0|LeaderDoglegs=1,0,0|TextContents=old"}, "30")
+            Dim done = False
+            DialogAnswers.RunAnswering(Sub() Bricscad.ApplicationServices.Application.ShowModalDialog(New AnnEditMulti()),
+                                       Sub(f)
+                                           If Not f.Visible OrElse done Then Return
+                                           done = True
+                                           TypeInto(Ctl(Of DataGridView)(f, "PrcGrd"), 1, 0, "new")
+                                           Try
+                                               Ctl(Of Button)(f, "Accept").PerformClick()
+                                           Catch ex As Exception
+                                               f.Close()
+                                           End Try
+                                       End Sub)
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Assert.Equal("new", Obj(Of MLeader)(s.Database, tr, &H30).MText.Contents)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnnEdtMulClosesUnseenWhenTheSelectionIsCancelled()
         Using s As New HostSession({"DBText|30||Layer=0|TextString=first|Position=0,0,0|Height=2.5"}, "*CANCEL*")
             Dim left As New List(Of String)
@@ -138,6 +159,34 @@ Public Class AnnotationTests2
                 Assert.Equal("L=5", mt.Contents)
                 Assert.Equal(New Point3d(1.5, 2, 0), mt.Location)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnnFldAddWritesTheChosenUnitsAndThePlainFactorIntoTheFieldCode()
+        Using s As New HostSession({"Line|48||Layer=0|StartPoint=0,0,0|EndPoint=3,4,0"}), f As New FldLabelObj()
+            f.Show()
+            Ctl(Of ComboBox)(f, "FldPrp").Text = "Length"
+            Ctl(Of ComboBox)(f, "FldFmt").Text = "Architectural"
+            Ctl(Of TextBox)(f, "PreStr").Text = ""
+            Ctl(Of TextBox)(f, "SufStr").Text = ""
+            Dim factor = Ctl(Of TextBox)(f, "CnvFac")
+            Dim validated = Sub() f.GetType().GetMethod("CnvFac_Validated", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {factor, EventArgs.Empty})
+            factor.Text = "1000*2.5"
+            validated()
+            Assert.Equal("%<\AcObjProp Object(%<\_ObjId OBJECTID>%).Length \f ""%lu4%ct8[2500.0000000000000000]"">%", Ctl(Of TextBox)(f, "ExpTxt").Text)
+            factor.Text = "-2"
+            validated()
+            Assert.Equal("%<\AcObjProp Object(%<\_ObjId OBJECTID>%).Length \f ""%lu4%ct8[-2]"">%", Ctl(Of TextBox)(f, "ExpTxt").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnnFldEdtSaveBeforeAnyObjectIsOpenedChangesNothing()
+        Using s As New HostSession({"Line|48||Layer=0|StartPoint=0,0,0|EndPoint=3,4,0"}), f As New FldEditor()
+            f.Show()
+            Member(Of ToolStripButton)(f, "TbrSav").PerformClick()
+            Assert.Equal(0, Ctl(Of DataGridView)(f, "PrcGrd").RowCount)
         End Using
     End Sub
 

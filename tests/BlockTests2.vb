@@ -94,6 +94,16 @@ Public Class BlockTests2
     End Sub
 
     <Fact>
+    Public Sub BlkAttGrdShowsEachInsertOnceAfterASecondPick()
+        Using s As New HostSession(Drawing, "50 53 56", "50 53"), f As New AttGridEdit()
+            f.Show()
+            Click(f, "SelPik")
+            Click(f, "SelPik")
+            Assert.Equal(2, Fld(Of DataGridView)(f, "PrcGrd").RowCount)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BlkAttMulMakesTheChosenAttributesMultiline()
         Using s As New HostSession(Drawing), f As New AttMultiline()
             f.Show()
@@ -154,6 +164,23 @@ Public Class BlockTests2
         End Using
     End Sub
 
+    <Fact>
+    Public Sub BlkAttEvaShowsTheDecimalsSavedInAnEarlierSession()
+        Dim old = SupExtRegistry.RegGetValue("ToolPac", "BlkAttEva", "NumDec", "2")
+        Try
+            SupExtRegistry.RegPutValue("ToolPac", "BlkAttEva", "NumDec", "3")
+            Using s As New HostSession(Drawing), pal As New Bricscad.Windows.PaletteSet("BlkAttEva", Guid.NewGuid()), pane As New AttEvaluation()
+                pal.Add("BlkAttEva", pane)
+                pal.Visible = True
+                s.Document.Editor.SetImpliedSelection({Id(s.Database, &H50), Id(s.Database, &H53)})
+                Assert.Equal("6.000", CStr(Fld(Of DataGridView)(pane, "PrcGrd")(3, 0).Value))
+                pal.Close()
+            End Using
+        Finally
+            SupExtRegistry.RegPutValue("ToolPac", "BlkAttEva", "NumDec", old)
+        End Try
+    End Sub
+
     ' ---- blocks
 
     <Fact>
@@ -170,6 +197,29 @@ Public Class BlockTests2
     End Sub
 
     <Fact>
+    Public Sub BlkDefMgrListsASurveyFootBlockAndReadsACsvEndingInABlankLine()
+        Using s As New HostSession({"BlockTableRecord|42|1|Name=WINDOW|Units=21"}), f As New BlkDefManager()
+            Dim csv = Path.Combine(s.Folder, "desc.csv")
+            File.WriteAllLines(csv, {"window,Casement", ""})
+            f.Show()
+            ClickAnswering(f, "TbrDim", csv)
+            Click(f, "Accept")
+            Assert.Equal("Casement", Obj(Of BlockTableRecord)(s.Database, &H42).Comments)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlkDefMgrRenamesABlockByItsCaseOnly()
+        Using s As New HostSession(Drawing), f As New BlkDefManager()
+            f.Show()
+            Dim grid = Fld(Of DataGridView)(f, "PrcGrd")
+            DialogAnswers.RunAnswering(Sub() EditCell(grid, 0, 0, "Door"), Sub(w) If w IsNot f Then w.Close())
+            Click(f, "Accept")
+            Assert.Equal("Door", Obj(Of BlockTableRecord)(s.Database, &H40).Name)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BlkInqRevShowsTheBlockAndWritesItToADrawing()
         Using s As New HostSession(Drawing), f As New BlkReview()
             f.Show()
@@ -180,6 +230,16 @@ Public Class BlockTests2
             Dim dwg = Path.Combine(s.Folder, "win.dwg")
             ClickAnswering(f, "TbrExp", dwg)
             Assert.Contains(File.ReadAllLines(dwg), Function(l) l.StartsWith("Line|") AndAlso l.Contains("EndPoint=0,1,0"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlkInqRevSavesAJpegNamedImageAsJpeg()
+        Using s As New HostSession(Drawing), f As New BlkReview()
+            f.Show()
+            Dim jpg = Path.Combine(s.Folder, "door.jpeg")
+            ClickAnswering(f, "TbrSav", jpg)
+            Assert.Equal(New Byte() {&HFF, &HD8}, File.ReadAllBytes(jpg).Take(2).ToArray())
         End Using
     End Sub
 
@@ -303,6 +363,21 @@ Public Class BlockTests2
     End Sub
 
     <Fact>
+    Public Sub BlkRedProSkipsABlankRowAndReadsAPathWithAComma()
+        Using s As New HostSession(Drawing), f As New BlkRedefine()
+            Dim dwg = Path.Combine(s.Folder, "round, large.dwg")
+            File.WriteAllLines(dwg, {"Circle|30||Layer=0|Center=0,0,0|Radius=3"})
+            Dim red = Path.Combine(s.Folder, "list.red")
+            File.WriteAllLines(red, {"WINDOW," & dwg})
+            f.Show()
+            ClickAnswering(f, "TbrLod", red)
+            Fld(Of DataGridView)(f, "PrcGrd").Rows.Add()
+            Click(f, "Accept")
+            Assert.IsType(Of Circle)(Block(s.Database, "WINDOW").Single())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BlkSelAttSelectsTheInsertsWhoseAttributeMatches()
         Using s As New HostSession(Drawing), f As New BlkSelectAtt()
             f.Show()
@@ -344,6 +419,16 @@ Public Class BlockTests2
         End Using
     End Sub
 
+    <Fact>
+    Public Sub BlkVisStdKeepsTheDefinitionThatAnUnmodifiedDynamicInsertShares()
+        Dim lines = Drawing.Concat({"BlockReference|57||Layer=0|BlockTableRecord=40|DynamicBlock=40|Position=30,0,0|DynPropNames=Visibility|DynPropValues=0:s:Open"}).ToArray()
+        Using s As New HostSession(lines, "57")
+            DialogAnswers.RunAnswering(AddressOf BlkCmdUtils.DynVisToStd, Sub(w) Click(w, "Accept"))
+            Assert.Equal(3, Block(s.Database, "DOOR").Count)
+            Assert.Equal(3, Block(s.Database, "DOOROpen").Count)
+        End Using
+    End Sub
+
     ' ---- data links: the grid and its link records run without an OLE DB provider (Mono has none)
 
     <Fact>
@@ -361,6 +446,20 @@ Public Class BlockTests2
             Dim typ As Array = Nothing, data As Array = Nothing
             Assert.True(GenOther.XRecordGetX("DSTP_DATABLOCK", "parts", typ, data))
             Assert.Equal({"1.0", "DOOR", "NUM", "Doors", "Provider=Microsoft.Jet.OLEDB.4.0; Data Source='" & mdb & "';"}, data.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlkDatMgrAddsADataSourceBesideARowWithoutAName()
+        Using s As New HostSession(Drawing), f As New BlkDataLinkMgr()
+            Dim grid = Fld(Of DataGridView)(f, "PrcGrd")
+            DialogAnswers.RunAnswering(Sub()
+                                           f.Show()
+                                           System.Windows.Forms.Application.DoEvents()
+                                           grid.Rows.Add()
+                                           Click(f, "RowAdd")
+                                       End Sub, Sub(w) If w IsNot f Then w.Close(), Path.Combine(s.Folder, "parts.mdb"))
+            Assert.Equal("parts", grid(0, 1).Value)
         End Using
     End Sub
 End Class

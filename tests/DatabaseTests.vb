@@ -52,6 +52,20 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub BlkAttPopMatchesTheKeyAndTheColumnNamesWhateverTheirCase()
+        Using s As New HostSession(Drawing, "50 53"), f As New AttPopulate()
+            f.Show()
+            f.FltBlk.Checked = False
+            f.SelObj.PerformClick()
+            f.AttLst.Text = "SIZE"
+            PickCsv(s, f, Sub() f.FilSel.PerformClick(), "size,num", "a,7")
+            f.TblRet.PerformClick()
+            f.Accept.PerformClick()
+            Assert.Equal({"(5,5,0) NUM=7 SIZE=a", "(15,5,0) NUM=4 SIZE=B"}, Inserts(s.Database))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BlkInsPlcInsertsTheBlockAtEachRowsCoordinates()
         Using s As New HostSession(Drawing.Take(3).ToArray()), f As New BlkPlace()
             f.Show()
@@ -60,6 +74,20 @@ Public Class DatabaseTests
             Assert.Equal({"DOOR", "[XCOORD]", "[YCOORD]", "[SCALE]"}, {f.BlkNam.Text, f.BlkHor.Text, f.BlkVer.Text, f.BlkScl.Text})
             f.Accept.PerformClick()
             Assert.Equal({"(10,20,0) NUM=7 SIZE=", "(30,40,0) NUM=9 SIZE="}, Inserts(s.Database))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlkInsPlcTakesATableWithoutBlocksAndASourceWithoutTables()
+        Using s As New HostSession({"Line|62||Layer=0|StartPoint=0,5,0|EndPoint=10,5,0"}), f As New BlkPlace()
+            DialogAnswers.RunAnswering(Sub() f.Show(), Sub(w) If w IsNot f Then w.Close())
+            PickCsv(s, f, Sub() f.FilSel.PerformClick(), "XCOORD,YCOORD", "10,20")
+            f.TblRet.PerformClick()
+            Assert.Equal("rooms", f.TblLst.Text)
+            f.FilNam.Text = Path.Combine(s.Folder, "empty.mdb")
+            File.WriteAllText(f.FilNam.Text, "")
+            f.TblRet.PerformClick()
+            Assert.Empty(f.TblLst.Items)
         End Using
     End Sub
 

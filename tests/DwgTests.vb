@@ -151,6 +151,24 @@ Public Class DwgTests
         End Using
     End Sub
 
+    ' DisFltPik: unchecking the current layer in Layer Freeze
+    <Fact>
+    Public Sub PickListKeepsTheCurrentLayerThawed()
+        Using s As New HostSession({})
+            Using f As New Windows.Forms.Form(), pick As New DisFltPickList()
+                f.Controls.Add(pick)
+                f.Show()
+                Find(Of Windows.Forms.ComboBox)(f, "OptPop").Text = "Layer Freeze"
+                Dim chk = Find(Of Windows.Forms.CheckedListBox)(f, "ChkBox")
+                chk.SetItemChecked(chk.Items.IndexOf("0"), False)
+                Assert.True(chk.GetItemChecked(chk.Items.IndexOf("0")))
+            End Using
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Assert.False(DirectCast(tr.GetObject(s.Database.Clayer, OpenMode.ForRead), LayerTableRecord).IsFrozen)
+            End Using
+        End Using
+    End Sub
+
     ' DwgRenSym
     <Fact>
     Public Sub RenameSymbolsRenamesTheLayerInTheListedDrawing()
@@ -288,6 +306,34 @@ Public Class DwgTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub CompareDetailReportsAChangedVariableUnderACommaDecimalCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Using s As New HostSession(TwoLines)
+            Dim oldDwg = Path.Combine(s.Folder, "old.dwg"), newDwg = Path.Combine(s.Folder, "new.dwg")
+            File.WriteAllLines(oldDwg, {"Variables|0|0|LTSCALE=1"})
+            File.WriteAllLines(newDwg, {"Variables|0|0|LTSCALE=2"})
+            Using f As New DwgCompDetail()
+                f.Show()
+                For Each c In {f.ChkAid, f.ChkBlk, f.ChkDim, f.ChkGrp, f.ChkLay, f.ChkLyo, f.ChkLtp, f.ChkPcf, f.ChkTxt, f.ChkUcs, f.ChkVue, Find(Of Windows.Forms.CheckBox)(f, "ChkObj")}
+                    c.Checked = False
+                Next
+                f.ChkVar.Checked = True
+                Find(Of Windows.Forms.TextBox)(f, "OldFil").Text = oldDwg
+                Find(Of Windows.Forms.TextBox)(f, "NewFil").Text = newDwg
+                Try
+                    Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                    f.Accept.PerformClick()
+                Finally
+                    Threading.Thread.CurrentThread.CurrentCulture = culture
+                End Try
+                Dim rows = Find(Of Windows.Forms.DataGridView)(f, "ResGrd").Rows.Cast(Of Windows.Forms.DataGridViewRow)().
+                    Select(Function(r) String.Join("|", r.Cells.Cast(Of Windows.Forms.DataGridViewCell)().Select(Function(c) String.Concat(c.Value)))).ToList()
+                Assert.Contains("Variables|LTSCALE|1|2|Variable Differs", rows)
+            End Using
+        End Using
+    End Sub
+
     ' DisOrdLay
     <Fact>
     Public Sub OrderByLayerStoresTheOrderAndBringsTheFirstCheckedLayerToTheTop()
@@ -313,6 +359,23 @@ Public Class DwgTests
                 Dim ms = DirectCast(tr.GetObject(s.Database.CurrentSpaceId, OpenMode.ForRead), BlockTableRecord)
                 Dim dot = DirectCast(tr.GetObject(ms.DrawOrderTableId, OpenMode.ForRead), DrawOrderTable)
                 Assert.Equal({&H21L, &H20L}, dot.GetFullDrawOrder(0).Cast(Of ObjectId)().Select(Function(i) i.Handle.Value).ToArray())
+            End Using
+        End Using
+    End Sub
+
+    ' DisOrdLay: a save with no set selected, then another set added
+    <Fact>
+    Public Sub OrderByLayerSaveWithNoSetSelectedAddsNoNamelessSet()
+        Using s As New HostSession(TwoLines)
+            Using f As New DisOrderByLayer()
+                f.Show()
+                Dim bar = Find(Of Windows.Forms.ToolStrip)(f, "OrdBar")
+                For Each nam In {"Set1", "Set2"}
+                    bar.Items("AddNam").Text = nam
+                    DirectCast(bar.Items("OrdAdd"), Windows.Forms.ToolStripButton).PerformClick()
+                    DirectCast(Find(Of Windows.Forms.ToolStrip)(f, "PrcBar").Items("OrdSav"), Windows.Forms.ToolStripButton).PerformClick()
+                Next
+                Assert.Equal({"Set1", "Set2"}, Find(Of Windows.Forms.ListBox)(f, "OrdLst").Items.Cast(Of String)().ToArray())
             End Using
         End Using
     End Sub
@@ -502,6 +565,33 @@ Public Class DwgTests
         End Using
     End Sub
 
+    ' DwgSrcFil: a trailing comma leaves an empty term that matches nothing, and an unreadable drawing is skipped
+    <Fact>
+    Public Sub SearchFilesSkipsAnUnreadableDrawingAndAnEmptyTerm()
+        Using s As New HostSession(TwoLines)
+            Dim a = Path.Combine(s.Folder, "a.dwg"), b = Path.Combine(s.Folder, "b.dwg"), c = Path.Combine(s.Folder, "c.dwg")
+            File.WriteAllLines(a, {"DBText|60||TextString=PUMP 1|Position=0,0,0"})
+            File.WriteAllLines(b, {"damaged"})
+            File.WriteAllLines(c, {"DBText|60||TextString=VALVE 2|Position=0,0,0"})
+            Using f As New DwgSearch()
+                f.Show()
+                f.SrcStr.Text = "pump,"
+                f.MatCas.Checked = False
+                f.PatMat.Checked = False
+                f.HolOnl.Checked = False
+                Find(Of Windows.Forms.RadioButton)(f, "SrcAny").Checked = True
+                Find(Of Windows.Forms.CheckBox)(f, "SrcTxt").Checked = True
+                Dim grid = Find(Of Windows.Forms.DataGridView)(f, "PrcGrd")
+                grid.Rows.Add(a)
+                grid.Rows.Add(b)
+                grid.Rows.Add(c)
+                Find(Of Windows.Forms.Button)(f, "StartStop").PerformClick()
+                Assert.Equal({a}, f.SrcRes.Items.Cast(Of String)().ToArray())
+                Assert.Equal("Skipped, Drawing Could Not Be Read!", CStr(grid.Rows(1).Cells(1).Value))
+            End Using
+        End Using
+    End Sub
+
     ' DwgInsMul
     <Fact>
     Public Sub InsertMultipleInsertsEachListedDrawingAsABlock()
@@ -527,6 +617,37 @@ Public Class DwgTests
                 Assert.Equal("pump", ref.Name)
                 Assert.Equal(New Point3d(10, 20, 0), ref.Position)
                 Assert.Equal(2.0, ref.ScaleFactors.X)
+            End Using
+        End Using
+    End Sub
+
+    ' DwgInsMul with Explode: a second run in the same drawing explodes again, and the rotation turns the entities
+    <Fact>
+    Public Sub InsertMultipleExplodedTwiceLeavesTheRotatedEntities()
+        Using s As New HostSession(TwoLines)
+            File.WriteAllLines(Path.Combine(s.Folder, "pump.dwg"), {"Line|30||StartPoint=0,0,0|EndPoint=1,0,0"})
+            For Run As Integer = 1 To 2
+                Using f As New DwgInsMulti()
+                    f.Show()
+                    Find(Of Windows.Forms.CheckBox)(f, "InsExp").Checked = True
+                    Find(Of Windows.Forms.CheckBox)(f, "UseArr").Checked = False
+                    Find(Of Windows.Forms.Control)(f, "InsHor").Text = "10"
+                    Find(Of Windows.Forms.Control)(f, "InsVer").Text = "20"
+                    Find(Of Windows.Forms.Control)(f, "SclHor").Text = "1"
+                    Find(Of Windows.Forms.Control)(f, "SclVer").Text = "1"
+                    Find(Of Windows.Forms.Control)(f, "RotAng").Text = "90"
+                    Find(Of Windows.Forms.DataGridView)(f, "PrcGrd").Rows.Add("Model", "pump.dwg", s.Folder)
+                    Find(Of Windows.Forms.Button)(f, "Accept").PerformClick()
+                End Using
+            Next
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim ms = DirectCast(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(s.Database), OpenMode.ForRead), BlockTableRecord)
+                Dim ents = ms.Cast(Of ObjectId)().Select(Function(i) tr.GetObject(i, OpenMode.ForRead)).ToList()
+                Assert.Empty(ents.OfType(Of BlockReference)())
+                Dim parts = ents.OfType(Of Line)().Where(Function(l) l.StartPoint = New Point3d(10, 20, 0)).ToList()
+                Assert.Equal(2, parts.Count)
+                Assert.All(parts, Sub(l) Assert.True(l.EndPoint.DistanceTo(New Point3d(10, 21, 0)) < 0.000001))
+                Assert.False(DirectCast(tr.GetObject(s.Database.BlockTableId, OpenMode.ForRead), BlockTable).Has("ERASED-0"))
             End Using
         End Using
     End Sub
@@ -719,6 +840,26 @@ Public Class DwgTests
                 Assert.Equal("00:00", CStr(row.Cells("Total").Value))
             End Using
         End Using
+    End Sub
+
+    ' DwgHisDia: Last Month shows a drawing opened in the afternoon of that month's last day
+    <Fact>
+    Public Sub HistoryPaletteLastMonthShowsADrawingOpenedOnItsLastDay()
+        Dim history = Path.Combine(Path.GetDirectoryName(GetType(DwgHistory).Assembly.Location), "Data", "dwghist.xml")
+        Dim kept = If(File.Exists(history), File.ReadAllText(history), Nothing)
+        Dim opened = New Date(Now.Year, Now.Month, 1).AddHours(-9)
+        File.WriteAllText(history, "<DocumentElement>" & String.Concat({opened, opened.AddDays(-9)}.Select(Function(d) $"<DwgHistory><File>plan.dwg</File><Path>/tmp</Path><Opened>{d:s}</Opened><Closed>{d.AddHours(1):s}</Closed><Total>01:00</Total><GUID /></DwgHistory>")) & "</DocumentElement>")
+        Try
+            Using s As New HostSession(TwoLines)
+                Using f = InPalette(New DwgHistory())
+                    Find(Of Windows.Forms.ComboBox)(f, "RngLst").Text = "Last Month"
+                    Find(Of Windows.Forms.Button)(f, "RngApp").PerformClick()
+                    Assert.True(Find(Of Windows.Forms.DataGridView)(f, "PrcGrd").Rows(0).Visible)
+                End Using
+            End Using
+        Finally
+            If kept Is Nothing Then File.Delete(history) Else File.WriteAllText(history, kept)
+        End Try
     End Sub
 
     ' DwgHisDia: the host's exit closes the drawings, then the palette, which writes its log

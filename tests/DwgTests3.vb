@@ -211,12 +211,13 @@ Public Class DwgTests3
     Public Sub OpenFilesQueuesTheDrawingChosenInTheFolderList()
         Using s As New HostSession(TwoLines)
             File.WriteAllLines(Path.Combine(s.Folder, "plan.dwg"), TwoLines)
+            File.WriteAllLines(Path.Combine(s.Folder, "OLD.DWG"), TwoLines)
             AppSupport.OpnCol.Clear()
             Using f As New DwgOpen()
                 f.Show()
                 PickFolder(f, s.Folder)
                 Dim list = Ctl(Of ListView)(f, "LstVue")
-                Assert.Equal({"plan.dwg", "test.dwg"}, list.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
+                Assert.Equal({"OLD.DWG", "plan.dwg", "test.dwg"}, list.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray())
                 list.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "plan.dwg").Selected = True
                 f.Accept.PerformClick()
             End Using
@@ -327,6 +328,38 @@ Public Class DwgTests3
         End Using
     End Sub
 
+    ' DwgFndRep on a line without hyperlinks: a Hyperlink find entry after another entry fails, and a Hyperlink replace sets one
+    <Fact>
+    Public Sub FindReplaceJudgesAndSetsTheHyperlinkOfALineThatHasNone()
+        Using s As New HostSession({"LayerTableRecord|30|2|Name=Old", "Line|20||Layer=Old|StartPoint=0,0,0|EndPoint=10,0,0"})
+            Dim dwg = Path.Combine(s.Folder, "job.dwg"), rules = Path.Combine(s.Folder, "rules.frd")
+            File.Copy(Path.Combine(s.Folder, "test.dwg"), dwg)
+            File.WriteAllLines(rules, {"2", "ObjLine", "Layer»=»Old¦Hyperlink»=»Old", "Layer»=»Wrong", "ObjLine", "Layer»=»Old", "Hyperlink»=»plan.htm"}, Text.Encoding.Default)
+            AppSupport.FrmOpt = "Replace"
+            Using f As New DwgProcess()
+                Dim pages = Ctl(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()
+                Try
+                    f.Show()
+                    Ctl(Of CheckBox)(f, "DwgBak").Checked = False
+                    DialogAnswers.RunAnswering(Sub() Ctl(Of Button)(f, "ReplaceLoad").PerformClick(), Sub(x) Return, rules)
+                    Dim grid = Ctl(Of DataGridView)(f, "PrcLst")
+                    grid.Rows.Add(dwg, "", "", "")
+                    Ctl(Of Button)(f, "StartStop").PerformClick()
+                    Assert.Equal("Processed, Drawing File Updated!", CStr(grid.Rows(0).Cells(3).Value))
+                Finally
+                    For Each p In pages
+                        p.Dispose()
+                    Next
+                End Try
+            End Using
+            Using db = ReadBack(dwg), tr = db.TransactionManager.StartTransaction()
+                Dim ln = ModelSpace(db, tr).OfType(Of Line)().Single()
+                Assert.Equal("Old", ln.Layer)
+                Assert.Equal("plan.htm", ln.Hyperlinks(0).Name)
+            End Using
+        End Using
+    End Sub
+
     ' DwgCmpMul
     <Fact>
     Public Sub CompareMultipleReportsChangedMissingAndExtraDrawingsOfTheTwoFolders()
@@ -376,6 +409,29 @@ Public Class DwgTests3
             Assert.Contains("[" & dwg & "] Processed, Drawing File Updated!", s.Output)
             Using db = ReadBack(dwg), tr = db.TransactionManager.StartTransaction()
                 Assert.Equal({5.0, 1.0}, ModelSpace(db, tr).Cast(Of Circle)().Select(Function(c) c.Radius).ToArray())
+            End Using
+        End Using
+    End Sub
+
+    ' DwgEdtMul: the edited title of a drawing with no custom properties is saved
+    <Fact>
+    Public Sub MultiEditorWritesTheEditedTitleOfADrawingWithNoCustomProperties()
+        Using s As New HostSession(TwoLines)
+            Dim dwg = Path.Combine(s.Folder, "job.dwg")
+            File.WriteAllLines(dwg, TwoLines)
+            Using f As New DwgEditor()
+                f.Show()
+                Item(Of ToolStripMenuItem)(f, "DwgBak").Checked = False
+                DialogAnswers.RunAnswering(Sub() Item(Of ToolStripButton)(f, "FilOpn").PerformClick(), Sub(x) Return, dwg)
+                Dim grid = Ctl(Of DataGridView)(f, "PrpGrd")
+                grid.CurrentCell = grid(1, 0)
+                grid.BeginEdit(True)
+                grid.EditingControl.Text = "Plan"
+                grid.EndEdit()
+                Item(Of ToolStripButton)(f, "FilSav").PerformClick()
+            End Using
+            Using db = ReadBack(dwg)
+                Assert.Equal("Plan", db.SummaryInfo.Title)
             End Using
         End Using
     End Sub

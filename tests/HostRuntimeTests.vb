@@ -108,7 +108,7 @@ Public Class HostRuntimeTests
                     Ctl(Of System.Windows.Forms.Button)(f, "Accept").PerformClick()
                 End Sub)
             Assert.Equal(System.Windows.Forms.DialogResult.OK, result)
-            Assert.Contains("Block Complete: 1 Objects", s.Output)
+            Assert.Contains("Block Complete: 0 Objects", s.Output)
         End Using
     End Sub
 

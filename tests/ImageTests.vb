@@ -198,6 +198,17 @@ Public Class ImageTests
         End Using
     End Sub
     <Fact>
+    Public Sub ImgJoiMulMakesNoImageFromAnEmptyGrid()
+        Using s As New HostSession({})
+            Using f As New ImgJoin()
+                f.Show()
+                DirectCast(GetType(ImgJoin).GetProperty("ResGen", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f), System.Windows.Forms.ToolStripButton).PerformClick()
+                Assert.Null(GetType(ImgJoin).GetField("TmpBmp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f))
+                f.Close()
+            End Using
+        End Using
+    End Sub
+    <Fact>
     Public Sub ImgBatPrcScalesAndTurnsTheListedFiles()
         Using s As New HostSession({})
             Dim file = Path.Combine(s.Folder, "half.png")

@@ -91,6 +91,44 @@ Public Class ImageTests2
         End Using
     End Sub
 
+    ' ImgBndMul: an image turned clockwise gives an insert turned the same way
+    <Fact>
+    Public Sub ImgBndMulTurnsTheInsertAsTheImageIsTurned()
+        Using s As New HostSession({})
+            Dim id = PlaceImage(s, Picture(s, "tile.png", 4, 2), "tile", New Point3d(5, 5, 0), 10)
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                DirectCast(tr.GetObject(id, OpenMode.ForWrite), RasterImage).SetOrientation(New Point3d(5, 5, 0), New Vector3d(0, -10, 0), New Vector3d(5, 0, 0))
+                tr.Commit()
+            End Using
+            Using f As New ImgBindMul()
+                f.Show()
+                Ctl(Of ComboBox)(f, "OptMth").SelectedIndex = 0
+                Ctl(Of Button)(f, "Accept").PerformClick()
+            End Using
+            Assert.Equal(1.5 * Math.PI, Entities(Of BlockReference)(s.Database).Single().Rotation, 6)
+        End Using
+    End Sub
+
+    ' ImgBndMul: an image whose file is gone is skipped, and the other images are still bound
+    <Fact>
+    Public Sub ImgBndMulSkipsAnImageWhoseFileIsGone()
+        Using s As New HostSession({})
+            Dim gone = Picture(s, "gone.png", 4, 2)
+            Dim goneId = PlaceImage(s, gone, "gone", New Point3d(0, 0, 0), 10)
+            Dim id = PlaceImage(s, Picture(s, "tile.png", 4, 2), "tile", New Point3d(5, 5, 0), 10)
+            IO.File.Delete(gone)
+            Using f As New ImgBindMul()
+                f.Show()
+                Assert.Equal(2, Ctl(Of ListBox)(f, "DefLst").SelectedItems.Count)
+                Ctl(Of ComboBox)(f, "OptMth").SelectedIndex = 0
+                Ctl(Of Button)(f, "Accept").PerformClick()
+            End Using
+            Assert.False(goneId.IsErased)
+            Assert.True(id.IsErased)
+            Assert.Equal("tile", Entities(Of BlockReference)(s.Database).Single().Name)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ImgFaxInsWritesEachPageAndInsertsItScaled()
         Using s As New HostSession({})
@@ -177,6 +215,20 @@ Public Class ImageTests2
                 Dim img = Entities(Of RasterImage)(db).Single()
                 Assert.True(img.Orientation.Origin.IsEqualTo(New Point3d(99.75, 200.25, 0)), img.Orientation.Origin.ToString())
             End Using
+        End Using
+    End Sub
+
+    ' ImgWldKey: an image that can't be read is reported and the next file is still done
+    <Fact>
+    Public Sub ImgWldKeyGoesOnPastAnImageThatCantBeRead()
+        Using s As New HostSession({})
+            Dim bad = Path.Combine(s.Folder, "bad.png")
+            IO.File.WriteAllText(bad, "not an image")
+            IO.File.WriteAllLines(Path.Combine(s.Folder, "bad.pgw"), {"0.5", "0", "0", "-0.5", "100", "205"})
+            DialogAnswers.RunAnswering(AddressOf ImgCmdUtils.WorldMakeDwgs, bad & "|" & WorldImage(s))
+            Assert.Contains("DS> Total of (1) drawings created from world files.", s.Output)
+            Assert.True(IO.File.Exists(Path.Combine(s.Folder, "site.dwg")))
+            Assert.False(IO.File.Exists(Path.Combine(s.Folder, "bad.dwg")))
         End Using
     End Sub
 
@@ -269,6 +321,19 @@ Public Class ImageTests2
                                     f.Close()
                                 End Using
                             End Sub, "t2one.ctb", "t2two.ctb")
+        End Using
+    End Sub
+    <Fact>
+    Public Sub InqPstCmpComparesNothingBeforeATableIsChosen()
+        Using s As New HostSession({})
+            WithStyleFolder(Sub(folder)
+                                Using f As New InqPstComp()
+                                    f.Show()
+                                    ' the message asking for the tables is closed
+                                    RunAnswering(Sub() Ctl(Of ToolStripButton)(f, "PrcCmp").PerformClick(), Sub(w) If w IsNot f Then w.Close())
+                                    f.Close()
+                                End Using
+                            End Sub)
         End Using
     End Sub
     <Fact>

@@ -32,6 +32,19 @@ Public Class InquiryTests
     End Sub
 
     <Fact>
+    Public Sub InqDisHvsShowsFeetInArchitecturalUnits()
+        Using s As New HostSession({}, "0,0", "120,0")
+            Bricscad.ApplicationServices.Application.SetSystemVariable("LUNITS", 4)
+            Try
+                InqCmdUtils.Dist2Point()
+            Finally
+                Bricscad.ApplicationServices.Application.SetSystemVariable("LUNITS", 2)
+            End Try
+            Assert.Contains("DS> Horz: 10'-0""", s.Output)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub InqDisPreShowsSixteenDecimals()
         Using s As New HostSession({}, "0,0", "3,4")
             InqCmdUtils.DistPrecision()
@@ -136,6 +149,21 @@ Public Class InquiryTests
                 Dim rows = Cells(Ctl(Of DataGridView)(f, "PrcGrd"))
                 Assert.Contains("2|Line", rows)
                 Assert.Contains("1|Circle", rows)
+                f.Close()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InqDwgStaCountsTheNamedViewsOfTheDrawing()
+        Using s As New HostSession(Colored)
+            Using f As New InqDwgStatus()
+                f.Show()
+                Dim sym = Ctl(Of ToolStripButton)(f, "IncSym")
+                sym.Checked = False
+                sym.PerformClick()
+                Assert.Contains("0|Named Views", Cells(Ctl(Of DataGridView)(f, "PrcGrd")))
+                sym.Checked = False
                 f.Close()
             End Using
         End Using

@@ -54,6 +54,18 @@ Public Class LayerSurfaceTests
     End Sub
 
     <Fact>
+    Public Sub SurMesCnvConvertsABinaryStlWithNoTriangles()
+        Using s As New HostSession({})
+            Dim src = IO.Path.Combine(s.Folder, "in.stl"), dst = IO.Path.Combine(s.Folder, "out.stl"), bin = IO.Path.Combine(s.Folder, "bin.stl")
+            IO.File.WriteAllBytes(src, New Byte(83) {})
+            DialogAnswers.RunAnswering(Sub() Run("MesCmdUtils", "ConvertFile"), src, dst)
+            Assert.Equal({"solid out", "endsolid out"}, IO.File.ReadAllLines(dst))
+            DialogAnswers.RunAnswering(Sub() Run("MesCmdUtils", "ConvertFile"), src, "Stereolithography Surface Mesh Binary (*.stl)>" & bin)
+            Assert.Equal(84, IO.File.ReadAllBytes(bin).Length)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SurMesImpDrawsTheObjFileAsAMeshColouredByMaterial()
         Using s As New HostSession({})
             Dim src = IO.Path.Combine(s.Folder, "in.obj")
@@ -105,6 +117,22 @@ Public Class LayerSurfaceTests
     End Sub
 
     <Fact>
+    Public Sub LayTblRepLeavesOutTheNamesWhenTheNameFieldIsUnchecked()
+        Using s As New HostSession({"LayerTableRecord|41|2|Name=Doors|IsFrozen=True"})
+            Using f As New LayReport()
+                Dim rows = ShowReport(f, Sub()
+                                             Ctl(Of DataGridView)(f, "FldGrd").Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "Name:").Cells(1).Value = False
+                                             Dim txt = Ctl(Of ToolStripButton)(f, "UseTxt")
+                                             txt.Checked = False
+                                             txt.PerformClick()
+                                         End Sub)
+                SupExtRegistry.RegPutValue("ToolPac", "LayTblRep", "NameVal", True) ' the dialog keeps its fields for the next report
+                Assert.StartsWith("U . F .", rows(1))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LayStaCmpListsEachLayerInEachSavedStateAndLeavesTheLayersAsTheyWere()
         Using s As New HostSession({"LayerTableRecord|40|2|Name=Walls"})
             Dim walls As LayerTableRecord
@@ -125,6 +153,25 @@ Public Class LayerSurfaceTests
             End Using
             Assert.False(walls.IsOff)
             Assert.True(walls.IsLocked)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LayStaCmpNamesEachLayerOnItsFirstShownRow()
+        Using s As New HostSession({"LayerTableRecord|40|2|Name=Walls"})
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                s.Database.LayerStateManager.SaveLayerState("After", LayerStateMasks.All, ObjectId.Null)
+                s.Database.LayerStateManager.SaveLayerState("Before", LayerStateMasks.All, ObjectId.Null)
+                tr.Commit()
+            End Using
+            Using f As New LayStateComp()
+                ' the first state of each layer unticked: each layer's name shows on its row of the other state
+                Dim rows = ShowReport(f, Sub()
+                                             Ctl(Of DataGridView)(f, "StaGrd").Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells("StaNam").Value) = "After").Cells("StaTog").Value = False
+                                             Ctl(Of ToolStripButton)(f, "RepGen").PerformClick()
+                                         End Sub).Where(Function(r) r.Contains("Before")).ToList()
+                Assert.Equal({"0", "Walls"}, rows.Select(Function(r) r.Split(" "c)(0)))
+            End Using
         End Using
     End Sub
 
@@ -263,6 +310,27 @@ Public Class LayerSurfaceTests
     End Sub
 
     <Fact>
+    Public Sub LayTblLibFindsALayerWhileTheGridTakesNewRows()
+        Using s As New HostSession({})
+            Dim library = IO.Path.Combine(s.Folder, "std.lld")
+            IO.File.WriteAllLines(library, {"", "ToolPac Layer Librarian", "1", "", "Walls|Y|N|Y|1|Continuous|Default|Y|50|Outer walls|Arch"})
+            Using f As New LayLibrarian()
+                f.Show()
+                Answering(f, Sub() Ctl(Of Button)(f, "FilLod").PerformClick(), library)
+                Dim grd = Ctl(Of DataGridView)(f, "PrcGrd")
+                grd.ClearSelection()
+                RunAnswering(Sub() Ctl(Of Button)(f, "RecFnd").PerformClick(), Sub(w)
+                                                                                  If w Is f Then Return
+                                                                                  Ctl(Of TextBox)(w, "TxtBox").Text = "wall"
+                                                                                  w.DialogResult = DialogResult.OK
+                                                                              End Sub)
+                Assert.True(grd.Rows(0).Selected)
+                Ctl(Of Button)(f, "Cancel").PerformClick()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LyoMgrDiaListsTheLayoutsAndUppercasesTheTickedOnes()
         Using s As New HostSession({})
             LayoutManager.Current.CreateLayout("plan view")
@@ -301,6 +369,33 @@ Public Class LayerSurfaceTests
                 Dim lt As LayerTable = tr.GetObject(s.Database.LayerTableId, OpenMode.ForRead)
                 Dim w As LayerTableRecord = tr.GetObject(lt("Walls"), OpenMode.ForRead), d As LayerTableRecord = tr.GetObject(lt("Doors"), OpenMode.ForRead)
                 Assert.Equal({True, True, False, False}, {w.IsFrozen, w.IsLocked, d.IsFrozen, d.IsLocked})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LayTblManFiltersAgainAfterAnUnclosedBracket()
+        Using s As New HostSession({"LayerTableRecord|40|2|Name=Walls"})
+            Using f As New LayManager()
+                f.Show()
+                Dim flt = Ctl(Of TextBox)(f, "NamFlt")
+                flt.Text = "[W"
+                flt.Text = "W*"
+                Dim shown = Ctl(Of DataGridView)(f, "PrcGrd").Rows.Cast(Of DataGridViewRow)().Where(Function(r) r.Visible)
+                Assert.Equal({"Walls"}, shown.Select(Function(r) CStr(r.Cells("LayNam").Value)))
+                f.Cancel.PerformClick()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LayTblManSendsNoTableWhileTheFilterHidesEveryLayer()
+        Using s As New HostSession({})
+            Using f As New LayManager()
+                f.Show()
+                Ctl(Of TextBox)(f, "NamFlt").Text = "X*"
+                Ctl(Of ToolStripButton)(f, "TbrTbl").PerformClick()
+                f.Accept.PerformClick()
             End Using
         End Using
     End Sub

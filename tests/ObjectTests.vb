@@ -42,6 +42,16 @@ Public Class ObjectTests
     End Sub
 
     <Fact>
+    Public Sub ObjDelDupKeepsAnEqualLineOnAnotherLayer()
+        Using s As New HostSession({"LayerTableRecord|31|2|Name=Doors", "Line|40||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0",
+                                    "Line|41||Layer=Doors|StartPoint=0,0,0|EndPoint=10,0,0"}, "40 41")
+            ObjCmdUtils.DeleteDups()
+            Assert.False(Obj(s, &H41).IsErased)
+            Assert.Contains("No Duplicate", s.Output)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ObjDelZerErasesOnlyTheZeroLengthLine()
         Using s As New HostSession(Shapes, "20 22", "")
             ObjCmdUtils.DelZeroLen()
@@ -86,6 +96,15 @@ Public Class ObjectTests
             Assert.Equal(7.0, DirectCast(Obj(s, &H20), Line).EndPoint.Z, 9)
             Assert.Equal(7.0, DirectCast(Obj(s, &H26), Circle).Center.Z, 9)
             Assert.Equal(0.0, DirectCast(Obj(s, &H21), Line).EndPoint.Z, 9)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObjModFltSetsTheElevationOfAnAlignedDimension()
+        Using s As New HostSession({"AlignedDimension|50||Layer=0|XLine1Point=0,0,3|XLine2Point=10,0,3|DimLinePoint=5,5,3"}, "50", "No", "7")
+            ObjCmdUtils.Flatten()
+            Dim d = DirectCast(Obj(s, &H50), AlignedDimension)
+            Assert.Equal({7.0, 7.0, 7.0}, {d.XLine1Point.Z, d.XLine2Point.Z, d.DimLinePoint.Z})
         End Using
     End Sub
 
@@ -158,6 +177,15 @@ Public Class ObjectTests
             Dim ln = DirectCast(Obj(s, &H41), Entity)
             Assert.Equal("C_003", ln.Layer)
             Assert.True(ln.Color.IsByLayer)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObjLayColLeavesAByLayerObjectOnItsLayer()
+        Using s As New HostSession(Curves, "41 44", "C_")
+            ObjCmdUtils.LayerByColor()
+            Assert.Equal("C_003", DirectCast(Obj(s, &H41), Entity).Layer)
+            Assert.Equal("Doors", DirectCast(Obj(s, &H44), Entity).Layer)
         End Using
     End Sub
 
@@ -345,6 +373,24 @@ Public Class ObjectTests
             Assert.Equal(2 * Math.PI * 3, pl.Length, 6)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ObjCnvTypTurnsACircleOffTheXYPlaneIntoAnEllipseInItsPlane()
+        Using s As New HostSession({"Circle|64||Layer=0|Center=20,20,0|Radius=3|Normal=1,0,0"}, "Circle", "Ellipse", "64")
+            ObjCmdUtils.Convert()
+            Dim el = DirectCast(Added(s, &H65).Single(), Ellipse)
+            Assert.Equal(0.0, el.MajorAxis.DotProduct(Vector3d.XAxis), 9)
+            Assert.Equal(3.0, el.MajorAxis.Length, 9)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObjCnvTypKeepsAPolylineTooShortForASolid()
+        Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10|Bulges=0;0;0"}, "Polyline", "sOlid", "60")
+            ObjCmdUtils.Convert()
+            Assert.False(Obj(s, &H60).IsErased)
+        End Using
+    End Sub
     <Fact>
     Public Sub DrwPlnTrvDrawsThePolylineOfTheTraverse()
         Using s As New HostSession(Mixed, "0,0", "North", "10", "East", "5", "")
@@ -353,6 +399,13 @@ Public Class ObjectTests
             Assert.Equal(3, pl.NumberOfVertices)
             Assert.Equal(New Point3d(0, 10, 0), pl.GetPoint3dAt(1))
             Assert.Equal(New Point3d(5, 10, 0), pl.GetPoint3dAt(2))
+        End Using
+    End Sub
+    <Fact>
+    Public Sub DrwPlnTrvKeepsTheDirectionWhenTheAnglePromptIsCancelled()
+        Using s As New HostSession(Mixed, "0,0", "North", "Angle", "*CANCEL*", "10", "")
+            DrawCmdUtils.Traverse()
+            Assert.Equal(New Point3d(0, 10, 0), DirectCast(Added(s, &H65).Single(), Polyline).GetPoint3dAt(1))
         End Using
     End Sub
 

@@ -63,6 +63,14 @@ Public Class ObjectTests2
     End Sub
 
     <Fact>
+    Public Sub DrwLeaCruLeavesALinearDimensionsTextAlone()
+        Using s As New HostSession({"RotatedDimension|40||Layer=0|XLine1Point=0,0,0|XLine2Point=10,0,0|DimLinePoint=0,5,0|DimensionText=12"}, "40")
+            DrawCmdUtils.LeaderCoordUpd()
+            Assert.Equal("12", DirectCast(Obj(s, &H40), RotatedDimension).DimensionText)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DrwLeaDisLabelsTheLengthOfThePickedSegment()
         Using s As New HostSession(Shapes, "20@3,4", "10,10")
             DrawCmdUtils.LeaderDist()
@@ -241,6 +249,16 @@ Public Class ObjectTests2
     End Sub
 
     <Fact>
+    Public Sub ObjUcsFixRebuildsATiltedLineAsAPolylineThroughItsEnds()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=6,8,0|Normal=0,0.6,0.8"}, "20")
+            ObjCmdUtils.FixExtrusion()
+            Dim p = DirectCast(Obj(s, &H20), Polyline)
+            Assert.Equal({New Point3d(0, 0, 0), New Point3d(6, 8, 0)}, {p.GetPoint3dAt(0), p.GetPoint3dAt(1)})
+            Assert.Contains("Total of (1) Objects Processed", s.Output)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ObjGrpCmdCreatesANamedGroupOfTheSelection()
         Using s As New HostSession(Shapes, "Create", "G1", "my group", "20 21")
             ObjGroupCmd.ObjGrpCmd()
@@ -337,7 +355,7 @@ Public Class ObjectTests2
             Using tr = s.Database.TransactionManager.StartTransaction()
                 Dim lt = DirectCast(tr.GetObject(s.Database.LinetypeTableId, OpenMode.ForRead), LinetypeTable)
                 Dim rec = DirectCast(tr.GetObject(lt("GAS"), OpenMode.ForRead), LinetypeTableRecord)
-                Assert.Equal("GAS", rec.TextAt(0))
+                Assert.Equal("GAS", rec.TextAt(1))
                 Assert.Equal(-0.555, rec.DashLengthAt(1), 9)
             End Using
         End Using

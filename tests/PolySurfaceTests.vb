@@ -153,6 +153,15 @@ Public Class PolySurfaceTests
     End Sub
 
     <Fact>
+    Public Sub SurMesFrgLeavesAPlain3dPolylineInPlace()
+        Using s As New HostSession({Mesh, "Polyline3d|70||Positions=0,0,1;10,0,2;10,10,3"}, "90 70")
+            Run("MesCmdUtils", "ExplodeMesh")
+            Assert.True(s.Database.GetObjectId(False, New Handle(&H90), 0).IsErased)
+            Assert.False(s.Database.GetObjectId(False, New Handle(&H70), 0).IsErased)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SurDrwConDrawsContourLinesAtTheInterval()
         Using s As New HostSession({Mesh}, "90", "5")
             Run("MesCmdUtils", "Contour")
@@ -302,6 +311,14 @@ Public Class PolySurfaceTests
     End Sub
 
     <Fact>
+    Public Sub SurFacConBoundariesOfUprightFacesFormNoPolyline()
+        Using s As New HostSession({"Face|A1||Vertices=0,0,0;10,0,0;10,0,5;0,0,5"}, "Boundaries", "A1")
+            Run("FacCmdUtils", "FaceCmds")
+            Assert.Empty(Made(Of Polyline)(s))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PlnEdtElvListsPolylinesAndSavesTheEditedElevation()
         Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10;0,10|Bulges=0;0;0;0|Closed=True|Elevation=1"}, "60")
             Using f As New PolyEditElev()
@@ -363,6 +380,21 @@ Public Class PolySurfaceTests
                 Ctl(Of Button)(f, "Accept").PerformClick()
             End Using
             Assert.Equal("Extra", LayoutManager.Current.CurrentLayout)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LyoQuiSelIgnoresAHeaderClickAndAnAcceptWithNoLayoutPicked()
+        Using s As New HostSession({})
+            LayoutManager.Current.CreateLayout("Extra")
+            Dim before = LayoutManager.Current.CurrentLayout
+            Using f As New LyoSelect()
+                f.Show()
+                Dim grd = Ctl(Of DataGridView)(f, "PrcGrd")
+                f.GetType().GetMethod("PrcGrd_CellClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {grd, New DataGridViewCellEventArgs(0, -1)})
+                Ctl(Of Button)(f, "Accept").PerformClick()
+            End Using
+            Assert.Equal(before, LayoutManager.Current.CurrentLayout)
         End Using
     End Sub
 

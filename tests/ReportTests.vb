@@ -119,6 +119,27 @@ Public Class ReportTests
         End Using
     End Sub
 
+    ' ImgCatGen with Preview on, the same image added twice: listed once, its preview cell holding the picture alone
+    <Fact>
+    Public Sub ImgCatGenListsAnImageAddedTwiceOnceWithItsPreview()
+        Using s As New HostSession({})
+            Dim a = IO.Path.Combine(s.Folder, "a.png")
+            Using bmp As New Drawing.Bitmap(30, 20)
+                bmp.Save(a, Drawing.Imaging.ImageFormat.Png)
+            End Using
+            Dim rows = Report(Of ImgCatalog)(Sub() Bricscad.ApplicationServices.Application.ShowModalDialog(New ImgCatalog()),
+                Sub(f)
+                    For Each item As ToolStripMenuItem In Ctl(Of ToolStripDropDownButton)(f, "OptMnu").DropDownItems.OfType(Of ToolStripMenuItem)()
+                        item.Checked = {"ShoBmp", "ShoDim"}.Contains(item.Name)
+                    Next
+                    Ctl(Of ToolStripButton)(f, "PrcNew").PerformClick()
+                    Ctl(Of ToolStripButton)(f, "PrcAdd").PerformClick()
+                    Ctl(Of ToolStripButton)(f, "PrcGen").PerformClick()
+                End Sub, a & "|" & a)
+            Assert.Equal({"a.png 30x20"}, rows.Select(Function(r) r.Trim()))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub InqDetLstListsThePropertiesOfTheSelectedObject()
         Using s As New HostSession({"Line|30||Layer=0|StartPoint=1,1,0|EndPoint=4,5,0"})
@@ -132,6 +153,18 @@ Public Class ReportTests
             Assert.Contains("Length : 5", rows)
             Assert.Contains("StartPoint : 1,1,0", rows)
             Assert.Contains("EndPoint : 4,5,0", rows)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InqDetLstTakesAnotherSizeBeforeAnyObjectIsPicked()
+        Using s As New HostSession({})
+            Using f As New InqDetailList()
+                f.Show()
+                Dim size = Ctl(Of ToolStripComboBox)(f, "HtmSiz")
+                size.SelectedIndex = (size.SelectedIndex + 1) Mod size.Items.Count
+                f.Close()
+            End Using
         End Using
     End Sub
 

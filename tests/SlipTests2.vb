@@ -304,4 +304,21 @@ Public Class SlipTests2
             End Using
         End Using
     End Sub
+
+    ' ImpGraFil: a path with nine quoted attributes is still drawn
+    <Fact>
+    Public Sub ImpGraFilDrawsAPathWithNineAttributes()
+        Using s As New HostSession({}, "0,0")
+            Dim svg = Path.Combine(s.Folder, "nine.svg")
+            File.WriteAllText(svg, "<svg><path id=""p1"" class=""edge"" fill=""none"" stroke=""red"" stroke-width=""1"" stroke-linecap=""round"" " &
+                              "stroke-linejoin=""round"" opacity=""1"" d=""M1,1 L2,2"" /></svg>")
+            DialogAnswers.RunAnswering(Sub() Run("ImpCmdUtils", "VectorBlock"), svg)
+            Dim ref = ModelSpace(s.Database).OfType(Of BlockReference)().Single()
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim line = DirectCast(tr.GetObject(ref.BlockTableRecord, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().
+                    Select(Function(o) tr.GetObject(o, OpenMode.ForRead)).OfType(Of Polyline)().Single()
+                Assert.Equal("255,0,0 (1,-1) (2,-2)", $"{line.Color} {line.GetPoint2dAt(0)} {line.GetPoint2dAt(1)}")
+            End Using
+        End Using
+    End Sub
 End Class

@@ -226,6 +226,26 @@ Public Class XrefLinkTests
     End Sub
 
     <Fact>
+    Public Sub LnkUpdTblFitsTheTableToASourceWithFewerColumns()
+        Using s As New HostSession(Plain)
+            Dim dt As New System.Data.DataTable("parts")
+            dt.Columns.Add("name") : dt.Columns.Add("qty")
+            dt.Rows.Add("bolt", "4")
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim ms = DirectCast(tr.GetObject(s.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+                Dim t As New Table
+                t.SetSize(3, 4)
+                ms.AppendEntity(t) : tr.AddNewlyCreatedDBObject(t, True)
+                Dim st = DirectCast(tr.GetObject(s.Database.Tablestyle, OpenMode.ForWrite), TableStyle)
+                st.IsTitleSuppressed = True
+                LinkSupport.UpdateTblObject(t, st, dt)
+                Assert.Equal(2, t.Columns.Count)
+                Assert.Equal({"name", "qty", "bolt"}, {t.Cells(0, 0).TextString, t.Cells(0, 1).TextString, t.Cells(1, 0).TextString})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LnkAddSprPlacesTheSheetAsALinkedBlockOfCellTexts()
         Using s As New HostSession(Plain, "5,5")
             Dim xlsx = Path.Combine(s.Folder, "parts.xlsx")
