@@ -266,7 +266,7 @@ Public Module DwgCmdUtils
                                         Case "2007"
                                             .ActiveDocument.SaveAs(ConDno, 36)
                                         Case "2010"
-                                            .ActiveDocument.SaveAs(ConDno, 72)
+                                            .ActiveDocument.SaveAs(ConDno, 48)
                                         Case "2013"
                                             .ActiveDocument.SaveAs(ConDno, 60)
                                         Case "2018"
@@ -287,7 +287,7 @@ Public Module DwgCmdUtils
                                         Case "2007"
                                             .ActiveDocument.SaveAs(ConDno, 37)
                                         Case "2010"
-                                            .ActiveDocument.SaveAs(ConDno, 73)
+                                            .ActiveDocument.SaveAs(ConDno, 49)
                                         Case "2013"
                                             .ActiveDocument.SaveAs(ConDno, 61)
                                         Case "2018"
@@ -441,7 +441,7 @@ Public Module DwgCmdUtils
                     SupGenSystem.DoEvents()
                     ' In GetFiles, "?" matches zero or one character, so both .dwl and .dwl2 lock
                     ' files are found.
-                    Dim DwlAry() As String = Directory.GetFiles(FolDia.SelectedPath, "*.dwl?", SchOpt)
+                    Dim DwlAry() As String = SupGenSystem.GetFiles(FolDia.SelectedPath, "*.dwl?", SchOpt)
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Searching Designated Folders ... Done.", True)
                     SupGenSystem.DoEvents()
                     For Each CurFil As String In DwlAry

@@ -16,7 +16,7 @@ Public Module GenSelectMod
         '
         For Each Str As String In StrLst
             WinFrm.LstBox.Items.Add(Str)
-            ' The box starts empty, so "" raises no TextChanged and TagLst stays empty.
+            ' Each "" adds an empty description, so a TagLst index matches its item index.
             WinFrm.DesTxt.Text = ""
         Next
         If RetMul Then WinFrm.LstBox.SelectionMode = SelectionMode.MultiExtended Else WinFrm.LstBox.SelectionMode = SelectionMode.One
@@ -30,8 +30,9 @@ Public Module GenSelectMod
                     RetStr &= IIf(SupExtStrings.IsValid(RetStr), "¦", "") : RetStr &= Str
                 Next
             End If
-            WinFrm = Nothing
         End If
+        WinFrm.Dispose()
+        WinFrm = Nothing
         ' Cancel returns "".
         Return RetStr
     End Function
@@ -59,8 +60,9 @@ Public Module GenSelectMod
                     RetStr &= IIf(SupExtStrings.IsValid(RetStr), "¦", "") : RetStr &= Str
                 Next
             End If
-            WinFrm = Nothing
         End If
+        WinFrm.Dispose()
+        WinFrm = Nothing
         Return RetStr
     End Function
 

@@ -25,7 +25,7 @@ Partial Public Class LayManager
 
     ''' <summary>
     ''' Draw order is processed and saved before Commit so that it goes into the same transaction.
-    ''' Commit must come before Close, because FormClosing disposes TrnAct and DatBas.
+    ''' Commit must come before Close, because FormClosing disposes TrnAct.
     ''' </summary>
     Private Sub Accept_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Accept.Click
         If OrdTog.Checked = True Then
@@ -204,7 +204,7 @@ Partial Public Class LayManager
 
         Select Case e.ColumnIndex
             Case PrcGrd.Columns("LayNam").Index
-                TmpStr = PrcGrd.Item("LayNam", e.RowIndex).Value
+                TmpStr = System.Convert.ToString(PrcGrd.Item("LayNam", e.RowIndex).Value)
                 ' The comparison ignores case, so a change of case alone is never written to the
                 ' layer. CurrentLayers is checked with the upper-cased name.
                 If TmpStr.ToUpper <> LyrAct.Name.ToUpper Then 'Value changed
@@ -303,7 +303,7 @@ Partial Public Class LayManager
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
 
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
         ' StaMgr may never have been created, so it is only disposed when set.
         If StaMgr Is Nothing = False Then StaMgr.Dispose()
 
