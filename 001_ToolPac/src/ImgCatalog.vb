@@ -62,14 +62,8 @@ Public Class ImgCatalog
 
         ' Thumbnails and the report file are temporary and are removed here unless Retain Bitmaps
         ' is checked.
-        If Not RetBmp.Checked Then
-            File.Delete(TmpHtm)
-            For Each Ent As KeyValuePair(Of String, ImgInf) In ImgDic
-                If SupExtStrings.IsValid(Ent.Value.PngFil) Then
-                    File.Delete(Ent.Value.PngFil)
-                End If
-            Next
-        End If
+        If Not RetBmp.Checked Then File.Delete(TmpHtm)
+        PngDel()
 
     End Sub
 
