@@ -28,11 +28,7 @@ Public Class DisFltDwgStrip
     Const IsFree As Boolean = False
 #End If
     Private Sub AddDocEvents()
-        AddHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.CommandWillStart, AddressOf AppCommandStarted
-        AddHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf AppCommandEnded
-        AddHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.LispWillStart, AddressOf LspStarted
-        AddHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.LispCancelled, AddressOf LspEnded
-        AddHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.LispEnded, AddressOf LspEnded
+        HookDoc(Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument)
     End Sub
     Private Sub HookDoc(ByVal Doc As Bricscad.ApplicationServices.Document)
         AddHandler Doc.CommandWillStart, AddressOf AppCommandStarted
