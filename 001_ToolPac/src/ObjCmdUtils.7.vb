@@ -139,7 +139,7 @@ Partial Public Module ObjCmdUtils
                                                 Dim ellienty As Ellipse
                                                 ellienty = enty
                                                 ellienty.Center = SupExtPoint3d.ScaleBy(ellienty.Center, pnr.Value, sc3)
-                                                ellienty.RadiusRatio = ellienty.RadiusRatio * SupExtScale3d.Average2d(sc3)
+                                                ellienty.TransformBy(Matrix3d.Scaling(SupExtScale3d.Average2d(sc3), ellienty.Center))
                                             Case "Face"
                                                 Dim facenty As Face
                                                 facenty = enty
@@ -398,6 +398,7 @@ Partial Public Module ObjCmdUtils
             ' Zero and negative minimums are refused. Pressing Enter takes this tiny default,
             ' which excludes closed curves of zero area.
             prd.DefaultValue = 0.00000001
+            prd.UseDefaultValue = True
             prs1 = ActEdt.GetDouble(prd)
 
             If prs1.Status <> PromptStatus.OK Then
@@ -410,6 +411,7 @@ Partial Public Module ObjCmdUtils
             prd.AllowNone = True
             ' Pressing Enter gives no practical upper bound.
             prd.DefaultValue = Double.MaxValue
+            prd.UseDefaultValue = True
             prs2 = ActEdt.GetDouble(prd)
 
             If prs2.Status <> PromptStatus.OK Then
@@ -491,6 +493,7 @@ Partial Public Module ObjCmdUtils
             prd.AllowNone = True
             ' Pressing Enter gives no lower bound.
             prd.DefaultValue = Double.MinValue
+            prd.UseDefaultValue = True
             prs1 = ActEdt.GetDouble(prd)
 
             If prs1.Status <> PromptStatus.OK Then
@@ -502,6 +505,7 @@ Partial Public Module ObjCmdUtils
             prd.AllowNegative = True
             prd.AllowNone = True
             prd.DefaultValue = Double.MaxValue
+            prd.UseDefaultValue = True
             prs2 = ActEdt.GetDouble(prd)
 
             If prs2.Status <> PromptStatus.OK Then
