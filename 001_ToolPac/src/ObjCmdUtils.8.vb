@@ -154,6 +154,7 @@ Partial Public Module ObjCmdUtils
 		If Pr0.Status = PromptStatus.OK Then
 
 			Dim BndExts As Extents3d = Nothing
+			Dim HasExts As Boolean = False
 			Dim BndObjId As ObjectId = Nothing
 			Dim InsPntU, InsPntL As Point3d
 
@@ -169,7 +170,12 @@ Partial Public Module ObjCmdUtils
 					'→¿¿
 					If DbsObj.OwnerId = OrigBtr.ObjectId Then
 
-						BndExts.AddExtents(DbsObj.GeometricExtents)
+						If HasExts Then
+							BndExts.AddExtents(DbsObj.GeometricExtents)
+						Else
+							BndExts = DbsObj.GeometricExtents
+							HasExts = True
+						End If
 					End If
 					'√¿¿
 
@@ -504,13 +510,21 @@ Partial Public Module ObjCmdUtils
 									If DistanceTo(Pr1.Value, Splne.StartPoint, False) < _
 											DistanceTo(Pr1.Value, Splne.EndPoint, False) Then
 
-										' The first or last fit point is moved, not a control
-										' point.
-										Splne.SetFitPointAt(0, Pr1.Value)
+										' The first or last fit point is moved, or the control
+										' point when the spline has no fit points.
+										If Splne.NumFitPoints > 0 Then
+											Splne.SetFitPointAt(0, Pr1.Value)
+										Else
+											Splne.SetControlPointAt(0, Pr1.Value)
+										End If
 
 									Else
 
-										Splne.SetFitPointAt(Splne.NumFitPoints - 1, Pr1.Value)
+										If Splne.NumFitPoints > 0 Then
+											Splne.SetFitPointAt(Splne.NumFitPoints - 1, Pr1.Value)
+										Else
+											Splne.SetControlPointAt(Splne.NumControlPoints - 1, Pr1.Value)
+										End If
 									End If
 
 								End If

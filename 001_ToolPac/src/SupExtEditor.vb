@@ -1002,13 +1002,14 @@ Public Module SupExtEditor
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function Extents(CurEdt As Editor, OidLst As List(Of ObjectId)) As Extents3d
-        Dim RetVal As New Extents3d, CurEnt As Entity
+        Dim RetVal As New Extents3d, CurEnt As Entity, HasExt As Boolean = False
         For Each NxtOid In OidLst
             ' Erased objects are not opened, but entities on locked layers are. An empty list
             ' returns a default Extents3d.
             CurEnt = NxtOid.GetObject(OpenMode.ForRead, False, True)
-            'Here is the method for geometric extents.
-            RetVal.AddExtents(CurEnt.GeometricExtents)
+            'Here is the method for geometric extents: the first object's box starts it, so the origin is not taken in.
+            If HasExt Then RetVal.AddExtents(CurEnt.GeometricExtents) Else RetVal = CurEnt.GeometricExtents
+            HasExt = True
         Next
         Return RetVal
     End Function
