@@ -164,9 +164,9 @@ Partial Public Module ObjCmdUtils
                         ' Each step is one nth of the 2D length, and the loop stops one step short
                         ' of the end, giving n-1 interior break points; e.g. length 100 with 4
                         ' segments gives points at 25, 50 and 75.
-                        For dd As Double = dIntLen To dLen - dIntLen Step dIntLen
+                        For ii As Integer = 1 To resultInt.Value - 1
 
-                            PntCllD.Add(crvTmp.GetPointAtDist(dd))
+                            PntCllD.Add(crvTmp.GetPointAtDist(dIntLen * ii))
 
                         Next
 

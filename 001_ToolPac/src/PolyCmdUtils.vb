@@ -504,8 +504,8 @@ Public Module PolyCmdUtils
                     DisLst1.Add(0.0)
                     ' This builds stations 0, L/N, 2L/N … up to L. Example: length 100 with 4
                     ' divisions gives 0, 25, 50, 75, 100, which is Ndv + 1 points.
-                    For Interval As Double = LAvPln1 To PolLen1 - LAvPln1 Step LAvPln1
-                        DisLst1.Add(Interval)
+                    For Interval As Integer = 1 To Ndv - 1
+                        DisLst1.Add(LAvPln1 * Interval)
                     Next
                     DisLst1.Add(PolLen1)
                     Dim BasPntLst As List(Of PointXYZ) = GenOther.ObjPointsAtDistX(SrcPolIdLst(0), DisLst1)
@@ -514,8 +514,8 @@ Public Module PolyCmdUtils
                     Dim LAvPln2 As Double = PolLen2 / Ndv
                     Dim DisLst2 As New List(Of Double)
                     DisLst2.Add(0.0)
-                    For Interval As Double = LAvPln2 To PolLen2 - LAvPln2 Step LAvPln2
-                        DisLst2.Add(Interval)
+                    For Interval As Integer = 1 To Ndv - 1
+                        DisLst2.Add(LAvPln2 * Interval)
                     Next
                     DisLst2.Add(PolLen2)
                     Dim IntPntLst As List(Of PointXYZ) = GenOther.ObjPointsAtDistX(SrcPolIdLst(1), DisLst2)
