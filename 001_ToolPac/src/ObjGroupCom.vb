@@ -101,6 +101,8 @@ Public Module ObjGroupCom
                     ' saved list always reflects current membership rather than adding to an older
                     ' list.
                     ObjEnt.XData = NewBuf
+                Else
+                    ObjEnt.XData = New ResultBuffer(New TypedValue(1001, AppNam))
                 End If
             Next
         End Using
