@@ -53,6 +53,7 @@ Public Class ObjHyperEdit
             If DiaBox.ShowDialog() = DialogResult.OK Then
                 Dim ObjRow As Integer = PrcGrd.CurrentCell.RowIndex
                 PrcGrd("UrlNam", ObjRow).Value = DiaBox.FileName
+                PrcGrd("UrlNam", ObjRow).Style.ForeColor = Color.Red
             End If
         End Using
     End Sub
