@@ -87,7 +87,7 @@ Partial Public Class ObjManager
                     ' The cell holds comma-separated coordinates, so "1.5,2" becomes the point
                     ' (1.5, 2).
                     Case "Point2d" : Dim VecAry As New List(Of String)(CelVal.Split(",")) : Dim SngPnt As New Point2d(VecAry(0), VecAry(1)) : CallByName(PrcObj, FldVal, CallType.Set, SngPnt)
-                    Case "Point3d", "Vector3d" : Dim VecAry As New List(Of String)(CelVal.Split(",")) : Dim SngVec As New Point3d(VecAry(0), VecAry(1), VecAry(2)) : CallByName(PrcObj, FldVal, CallType.Set, SngVec)
+                    Case "Point3d", "Vector3d" : Dim VecAry As New List(Of String)(CelVal.Split(",")) : Dim SngVec As New Point3d(VecAry(0), VecAry(1), VecAry(2)) : If TypeOf PrpVal Is Vector3d Then CallByName(PrcObj, FldVal, CallType.Set, SngVec.GetAsVector()) Else CallByName(PrcObj, FldVal, CallType.Set, SngVec)
                     Case "String" : CallByName(PrcObj, FldVal, CallType.Set, CelVal)
                         ' After the path changes, only this xref is reloaded so the new path takes
                         ' effect.
@@ -100,8 +100,8 @@ Partial Public Class ObjManager
                     ' UnitsValue order. Text not found in UniLst gives -1.
                     Case "UnitsValue" : Dim NewUni As UnitsValue = UniLst.IndexOf(CelVal) : CallByName(PrcObj, FldVal, CallType.Set, NewUni)
                     ' Other types get the raw string. If the conversion fails, the property keeps
-                    ' its value and the grid text is left as typed.
-                    Case Else : Try : CallByName(PrcObj, FldVal, CallType.Set, CelVal) : Catch ex As Exception : End Try
+                    ' its value and the grid shows that value again.
+                    Case Else : Try : CallByName(PrcObj, FldVal, CallType.Set, CelVal) : Catch ex As Exception : PrcGrd.Item("ValCol", e.RowIndex).Value = PrpVal.ToString : End Try
                 End Select
                 ' A rename keeps the tree label in step with the object and re-sorts the tree.
                 If FldVal = "Name" Then
