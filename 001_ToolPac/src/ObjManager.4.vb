@@ -154,12 +154,12 @@ Partial Public Class ObjManager
         Dim WasLocked As New System.Collections.Generic.List(Of ObjectId)
 
         ' Each chosen layer is unlocked so that entities on it can be opened for write below. Its
-        ' id is kept so the layer can be locked again afterwards.
+        ' id is kept, if it was locked, so the layer can be locked again afterwards.
         Using LyrTable As LayerTable = DirectCast(DatBas.LayerTableId.GetObject(OpenMode.ForRead, False), LayerTable)
             For Each Oid As ObjectId In LyrTable
                 Dim LayTabRec As LayerTableRecord = DirectCast(TrnAct.GetObject(Oid, OpenMode.ForWrite, False), LayerTableRecord)
                 If OidCol.Contains(LayTabRec.ObjectId) Then
-                    WasLocked.Add(LayTabRec.ObjectId)
+                    If LayTabRec.IsLocked Then WasLocked.Add(LayTabRec.ObjectId)
                     LayTabRec.IsLocked = False
                 End If
             Next
