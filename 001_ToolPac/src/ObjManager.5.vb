@@ -52,7 +52,7 @@ Partial Public Class ObjManager
                     TabDis = TrnAct.GetObject(DicEnt.Value, OpenMode.ForRead)
                     For Each RowKey As RowType In RowTyp
                         If OidCol.Contains(TabDis.TextStyle(RowKey)) Then
-                            TabDis.UpgradeOpen()
+                            If Not TabDis.IsWriteEnabled Then TabDis.UpgradeOpen()
                             TabDis.SetTextStyle(StyId, RowKey)
                         End If
                     Next RowKey
@@ -124,7 +124,6 @@ Partial Public Class ObjManager
 
                                     DimEdt = BlkEnt
                                     If OidCol.Contains(DimEdt.TextStyleId) Then
-                                        DimEdt.UpgradeOpen()
                                         DimEdt.TextStyleId = StyId
                                     End If
                                     DimEdt = Nothing
