@@ -209,6 +209,10 @@ Partial Public Class ObjManager
                                     Dim XrfNod As TreeNode = XrfTop.Nodes.Add(CurXrf.ToString, XrfNam, "XrfItm", "XrfItm")
                                     XrfNod.Tag = CurXrf
                                     TrgIds.Add(CurXrf)
+                                    If SrcPth = "Relative" Then
+                                        Dim XrfRec As BlockTableRecord = TrnAct.GetObject(CurXrf, OpenMode.ForWrite)
+                                        XrfRec.PathName = GetRelativePath(FullName(ActEdt), FilNam)
+                                    End If
                                 Else
                                     ActEdt.EchoString("DS> Xref (" & XrfNam & ") Skipped, Name Already Exists !!!", True)
                                 End If
@@ -224,9 +228,9 @@ Partial Public Class ObjManager
                                 CurBrf.SetDatabaseDefaults(DatBas)
                                 ' Colour index 256 is ByLayer.
                                 CurBrf.ColorIndex = 256
-                                ' The rotation value is passed to Rotation unchanged, and that
-                                ' property is in radians.
-                                CurBrf.Rotation = TrgSrc : CurBrf.ScaleFactors = New Scale3d(TrgSfx, TrgSfx, TrgSfx)
+                                ' The rotation value is entered in degrees and converted, since
+                                ' the Rotation property is in radians.
+                                CurBrf.Rotation = TrgSrc * Math.PI / 180 : CurBrf.ScaleFactors = New Scale3d(TrgSfx, TrgSfx, TrgSfx)
                                 CurSpc.AppendEntity(CurBrf) : TrnAct.AddNewlyCreatedDBObject(CurBrf, True)
                             Next
                             ' Sorting moves the newly added reference nodes into name order.
