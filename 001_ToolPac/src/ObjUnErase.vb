@@ -64,7 +64,11 @@ Public Class ObjUnErase
                                     Idx = CLng(enti.Handle.Value.ToString)
                                     ALay = enti.Layer
                                     ACol = enti.Color.ColorNameForDisplay
-                                    ABnd = enti.GeometricExtents.MinPoint.ToString & " " & enti.GeometricExtents.MaxPoint.ToString
+                                    Try
+                                        ABnd = enti.GeometricExtents.MinPoint.ToString & " " & enti.GeometricExtents.MaxPoint.ToString
+                                    Catch ex As Exception
+                                        ABnd = ""
+                                    End Try
                                     ' Every found object starts ticked, and column 1 holds the
                                     ' handle value that ObjUne_Click turns back into a Handle.
                                     ResGrd.Rows.Add(True, Idx, AType, ALyo, ALay, ACol, ABnd)
