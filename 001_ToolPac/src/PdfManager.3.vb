@@ -60,6 +60,7 @@ Partial Public Class PdfManager
         If Not IsInit Then
             If LstPag <> "Settings" AndAlso TabCon.SelectedTab.Text <> "Settings" Then
                 VueWin.Document.Close()
+                LstFil = ""
             End If
         End If
         LstPag = TabCon.SelectedTab.Text
@@ -74,7 +75,12 @@ Partial Public Class PdfManager
             Dim msgStp As DateTime = Now
             EchoString(ActEdt, "DS> Downloading OCR Support ... ", False)
             DoEvents()
-            My.Computer.Network.DownloadFile(ocrPth, zipFil)
+            Try
+                My.Computer.Network.DownloadFile(ocrPth, zipFil)
+            Catch eX As Exception
+                MsgBox("" & eX.Message, MsgBoxStyle.Exclamation, "Download OCR Support")
+                Exit Sub
+            End Try
             EchoString(ActEdt, "DS> Downloading OCR Support ... " & Now.Subtract(msgStp).TotalSeconds.ToString("0.000 Seconds"), True)
             DoEvents()
             If File.Exists(zipFil) Then
@@ -103,14 +109,15 @@ Partial Public Class PdfManager
             Try
                 PdfFil = cFile
                 PagLst.Items.Clear()
+                LstFil = ""
                 VueDoc.Load(cFile)
                 For pPag As Short = 1 To VueDoc.PageCount
                     PagLst.Items.Add("Page " & pPag.ToString)
                 Next
                 PagLst.SelectedIndex = 0
                 Me.Text = "ToolPac PDF Import [" & PdfFil & "]"
-                Process.Enabled = True
             Catch eX As Exception
+                PdfFil = ""
                 MsgBox("" & eX.ToString)
             Finally
                 ZomPer.Text = CInt(VueWin.Zoom)
@@ -119,7 +126,7 @@ Partial Public Class PdfManager
             DoEvents()
             Cursor = Cursors.Default
             DoEvents()
-            Process.Enabled = True
+            Process.Enabled = SupExtStrings.IsValid(PdfFil)
         End If
     End Sub
     Private Sub PagLst_SelectedIndexChanged(sender As Object, e As EventArgs) Handles PagLst.SelectedIndexChanged
