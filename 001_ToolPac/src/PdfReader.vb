@@ -159,10 +159,7 @@ Partial Public Module PdfReader
                 DarVal = ((255 - TmpYel) * (255 - TmpBlk)) \ 255
                 RetVal = RGB(RedVal, GrnVal, DarVal)
             Else
-                RedVal = 255 - TmpCyn
-                GrnVal = 255 - TmpMag
-                DarVal = 255 - TmpYel
-                RetVal = RGB(RedVal, GrnVal, DarVal)
+                RetVal = RGB(0, 0, 0)
             End If
         ElseIf PdfCol.ColorSpace.Type = ColorSpaces.PDFColorSpaceType.ICCBased Then
             Dim TstIcc As PDFICCColor = CType(PdfCol, PDFICCColor)
