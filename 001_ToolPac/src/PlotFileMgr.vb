@@ -8,22 +8,23 @@ Public Class PlotFileMgr
         SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Sending Plot Files", PrcGrd.RowCount)
         For i As Short = 0 To PrcGrd.RowCount - 1
             Dim fil, cpy, pau, prt, cmd As String
+            Dim ncpy, npau As Double
             fil = PrcGrd.Item(0, i).Value
             prt = PrcGrd.Item(1, i).Value
             cpy = PrcGrd.Item(2, i).Value
             pau = PrcGrd.Item(3, i).Value
             ' Only existing files are sent, and only if the port holds no cmd metacharacters,
             ' because the port is pasted unquoted into a cmd line.
-            If System.IO.File.Exists(fil) AndAlso (prt Is Nothing OrElse prt.IndexOfAny("&|<>^%""".ToCharArray()) < 0) Then
+            If System.IO.File.Exists(fil) AndAlso (prt Is Nothing OrElse prt.IndexOfAny("&|<>^%""".ToCharArray()) < 0) AndAlso Double.TryParse(cpy, ncpy) AndAlso Double.TryParse(pau, npau) Then
                 ' For C:\a.plt on LPT1 this builds: cmd /c "copy "C:\a.plt" LPT1".
                 cmd = "cmd /c " & Chr(34) & "copy " & Chr(34) & fil & Chr(34) & " " & prt & Chr(34)
                 ' A copy count of zero or less sends nothing for this row.
-                For j As Short = 1 To CInt(cpy)
+                For j As Short = 1 To CInt(ncpy)
                     ' Waiting for the copy to finish means the pause starts only after each copy
                     ' ends.
                     Shell(cmd, AppWinStyle.Hide, True)
                     ' The pause is in seconds and may be fractional: "1.5" sleeps 1500 ms.
-                    Threading.Thread.Sleep(CInt(CDbl(pau) * 1000))
+                    Threading.Thread.Sleep(CInt(npau * 1000))
                 Next
             End If
             ' The bar advances once per row, skipped rows included, so it ends at RowCount.
@@ -89,22 +90,25 @@ Public Class PlotFileMgr
         If dlg.ShowDialog = DialogResult.OK Then
             inpfnm = dlg.FileName
             FileOpen(1, inpfnm, OpenMode.Input)
-            rader = LineInput(1)
-            ' Only the 1.0 header is read; any other header loads no rows.
-            Select Case rader
-                Case "ToolPac Plot File Data 1.0"
-                    ' The count line says how many row lines follow; each must have four '|'
-                    ' fields.
-                    Input(1, jmax)
+            Try
+                rader = LineInput(1)
+                ' Only the 1.0 header is read; any other header loads no rows.
+                Select Case rader
+                    Case "ToolPac Plot File Data 1.0"
+                        ' The count line says how many row lines follow; each must have four '|'
+                        ' fields.
+                        Input(1, jmax)
 
-                    For j = 1 To jmax
-                        rader = LineInput(1)
-                        itms = rader.Split(CChar("|"))
-                        PrcGrd.Rows.Add(itms(0), itms(1), itms(2), itms(3))
-                    Next j
+                        For j = 1 To jmax
+                            rader = LineInput(1)
+                            itms = rader.Split(CChar("|"))
+                            PrcGrd.Rows.Add(itms(0), itms(1), itms(2), itms(3))
+                        Next j
 
-            End Select
-            FileClose(1)
+                End Select
+            Finally
+                FileClose(1)
+            End Try
         End If
     End Sub
 
@@ -134,19 +138,23 @@ Public Class PlotFileMgr
         ' in LNG; the second call fills a buffer of that size.
         RetVal = EnumPorts(pname, 2, LPport, 0, LNG, pcreturned)
         LPport = Runtime.InteropServices.Marshal.AllocHGlobal(LNG + 1)
-        pname = ""
-        RetVal = EnumPorts(pname, 2, LPport, LNG, LNG, pcreturned)
-        If RetVal = 0 Then Exit Sub
-        ' ReDim gives pcreturned + 1 slots; slot 0 stays unused because the loop runs from 1.
-        ReDim structports(pcreturned)
-        pind = LPport
-        For i = 1 To CInt(pcreturned)
-            structports(i) = Runtime.InteropServices.Marshal.PtrToStructure(pind, GetType(PortInfo))
-            If Not structports(i).pPortName.Contains("\*") Then PrtLst.Items.Add(structports(i).pPortName)
-            ' Records lie back to back in the buffer, so each step moves forward by one PortInfo
-            ' size.
-            pind = CType(pind.ToInt32() + Runtime.InteropServices.Marshal.SizeOf(GetType(PortInfo)), IntPtr)
-        Next
+        Try
+            pname = ""
+            RetVal = EnumPorts(pname, 2, LPport, LNG, LNG, pcreturned)
+            If RetVal = 0 Then Exit Sub
+            ' ReDim gives pcreturned + 1 slots; slot 0 stays unused because the loop runs from 1.
+            ReDim structports(pcreturned)
+            pind = LPport
+            For i = 1 To CInt(pcreturned)
+                structports(i) = Runtime.InteropServices.Marshal.PtrToStructure(pind, GetType(PortInfo))
+                If Not structports(i).pPortName.Contains("\*") Then PrtLst.Items.Add(structports(i).pPortName)
+                ' Records lie back to back in the buffer, so each step moves forward by one PortInfo
+                ' size.
+                pind = New IntPtr(pind.ToInt64() + Runtime.InteropServices.Marshal.SizeOf(GetType(PortInfo)))
+            Next
+        Finally
+            Runtime.InteropServices.Marshal.FreeHGlobal(LPport)
+        End Try
 
     End Sub
 
