@@ -194,6 +194,7 @@ Public Class PlotMailMerge
 
             If TBLNAM.Count > 0 Then
 
+                TblLst.Enabled = True
                 TblLst.Items.Clear()
                 TblLst.Items.AddRange(TBLNAM.ToArray)
                 ' Setting the index raises TblLst_SelectedIndexChanged, which loads the
