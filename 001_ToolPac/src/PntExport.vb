@@ -80,8 +80,8 @@ Public Class PntExport
     FltVal(0) = "*"
     ' A new selection replaces the previous one rather than adding to it.
     HndCol = AcdApp.PmtGetSelection("DS> Select Objects ...", TypVal, FltVal)
+    SelRes.Text = "(" & HndCol.Count.ToString & ") Objects Selected"
     If HndCol.Count > 0 Then
-      SelRes.Text = "(" & HndCol.Count.ToString & ") Objects Selected"
       Accept.Enabled = True
     End If
     Me.Show()
