@@ -41,9 +41,14 @@ Public Class PolyEditElev
     Private Sub TbrPrc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrPrc.Click
         Dim Cell As DataGridViewCell
         'Apply Command
+        If Not IsNumeric(TbrVal.Text) Then
+            MsgBox("Enter a numeric value!", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Me.Text)
+            Exit Sub
+        End If
         For Each Cell In PrcGrd.SelectedCells
-            ' The choice must match the combo items exactly, and CDbl throws on empty or
-            ' non-numeric text.
+            ' Only the elevation column (index 3) is changed.
+            If Cell.ColumnIndex <> 3 Then Continue For
+            ' The choice must match the combo items exactly.
             Select Case TbrCmd.Text
                 Case "Add"
                     Cell.Value = Cell.Value + CDbl(TbrVal.Text)
