@@ -42,7 +42,7 @@ Public Class PolyEditor
 
   Private Sub PlnGrd_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles PrcGrd.KeyDown
     If (e.Control AndAlso e.KeyCode = Keys.Enter) Then
-      PrcGrd.CurrentCell = PrcGrd.Item(0, PrcGrd.CurrentCell.RowIndex + 1)
+      If PrcGrd.CurrentCell.RowIndex + 1 < PrcGrd.RowCount Then PrcGrd.CurrentCell = PrcGrd.Item(0, PrcGrd.CurrentCell.RowIndex + 1)
     End If
   End Sub
 
