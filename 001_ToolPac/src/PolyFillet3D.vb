@@ -13,8 +13,10 @@ Public Class PolyFillet3D
 
     Private Sub Accept_Click(sender As Object, e As EventArgs) Handles Accept.Click
         If HndCol.Count > 0 Then
-            Dim FilRadX As Double = FilRad.Text
+            Dim FilRadX As Double
+            Double.TryParse(FilRad.Text, FilRadX)
             If FilRadX > 0 Then
+                Application.SetSystemVariable("FILLETRAD", FilRadX)
                 SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Processing: ", HndCol.Count)
                 For Each Hnd As Long In HndCol
                     Dim PlyDs As New GenTypeDef.DsPolylineX
@@ -43,8 +45,9 @@ Public Class PolyFillet3D
                             Dim LinTwo As ObjectId = CurDb.GetObjectId(False, New Teigha.DatabaseServices.Handle(LinHnd.Item(LinInx + 1)), 0)
                             Dim ArcHndX As Long = FilletLines(LinOne, LinTwo)
                             ' The fillet counts as an arc only when the drawing's last handle
-                            ' moved past the one saved before filleting and that object is an Arc.
+                            ' moved past the one saved before this fillet and that object is an Arc.
                             If ArcHndX <> SaveHnd AndAlso GenOther.ObjTypeX(ArcHndX) = "Arc" Then ArcHnd.Add(ArcHndX)
+                            SaveHnd = ArcHndX
                         Next LinInx
                         ' The closing corner joins the last line back to the first, so it needs
                         ' its own fillet outside the pairwise loop.
