@@ -263,7 +263,7 @@ Public Module SupExtPolyline
             DisVal = SupGenMath.Distance(P0, P1, False)
             ' The comparison is against the direction of the last kept segment, not the previous
             ' segment. Gradual bends therefore still count once they add up to DefAng.
-            If Math.Abs(AngVal - AngPrv) >= DefAng Then
+            If Math.Min(Math.Abs(AngVal - AngPrv), 360 - Math.Abs(AngVal - AngPrv)) >= DefAng Then
                 If DisVal >= MinDis Then
                     VrtPrv.Add(I)
                     AngPrv = AngVal
@@ -275,6 +275,7 @@ Public Module SupExtPolyline
                 End If
             End If
         Next
+        VrtPrv.Add(PlnObj.NumberOfVertices - 1)
         VrtIdx = New List(Of Integer)
         For I As Integer = 0 To PlnObj.NumberOfVertices - 1
             If Not VrtPrv.Contains(I) Then

@@ -1416,7 +1416,7 @@ Partial Public Module SupExtPoint3d
             ' DefAng 5, MinDis 1 and MaxDis 50, a point turning 5 degrees or more is kept if it is
             ' at least 1 away, and a point running straight is kept only once it is 50 from the
             ' last kept point.
-            If Math.Abs(CurAzi - ValLvl) >= DefAng Then
+            If Math.Min(Math.Abs(CurAzi - ValLvl), 360 - Math.Abs(CurAzi - ValLvl)) >= DefAng Then
                 'Is far enough
                 If CurDis >= MinDis Then
                     'And is far enough
