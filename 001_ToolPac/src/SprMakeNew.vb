@@ -35,10 +35,14 @@ Partial Public Class SprMakeNew
 
                 'list of ranges ---------------------------------------------------------------------
 
-                Dim NamLst As List(Of String) = SprInf.GetRangeList
-                ' The range list is taken before disposing, so the file is released before the
-                ' combo is filled.
-                SprInf.Dispose()
+                Dim NamLst As List(Of String) = Nothing
+                Try
+                    NamLst = SprInf.GetRangeList
+                Finally
+                    ' The range list is taken before disposing, so the file is released before the
+                    ' combo is filled.
+                    SprInf.Dispose()
+                End Try
 
                 'load ranges ------------------------------------------------------------------------
 
