@@ -286,6 +286,7 @@ Public Class SupCtlDirTree
     ''' </summary>
     Public ReadOnly Property Path() As Object
         Get
+            If FolTre.SelectedNode Is Nothing Then Return CurPth
             Return FolTre.SelectedNode.Name
         End Get
     End Property
