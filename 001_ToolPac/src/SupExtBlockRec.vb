@@ -349,7 +349,7 @@ Public Module SupExtBlockRec
             AcTxt.Location = SupGenMath.PntPolar(EndPnt, 0.0, AcTxt.TextHeight * 0.5, Double.MinValue)
         Else
             AcTxt.Attachment = AttachmentPoint.MiddleRight
-            AcTxt.Location = SupGenMath.PntPolar(EndPnt, Math.PI / 2, AcTxt.TextHeight * 0.5, Double.MinValue)
+            AcTxt.Location = SupGenMath.PntPolar(EndPnt, 270.0, AcTxt.TextHeight * 0.5, Double.MinValue)
         End If
         SupExtText.SetContents(AcTxt, ConStr)
         ' Zero width keeps the MText from wrapping.
@@ -551,7 +551,7 @@ Public Module SupExtBlockRec
             Dim AcPla As New Polyline(PntLst.Count)
             AcPla.SetDatabaseDefaults()
             For VerInd As Integer = 0 To PntLst.Count - 1 Step 1
-                AcPla.AddVertexAt(VerInd, SupExtPoint3d.To2D(PntLst(VerInd)), 0.0, 0.0, 0.0)
+                AcPla.AddVertexAt(VerInd, SupExtPoint3d.To2D(PntLst(VerInd)), BulLst(VerInd), 0.0, 0.0)
             Next
             AcPla.Closed = IsClosed
             AcPla.Elevation = PntLst(0).Z
@@ -605,7 +605,7 @@ Public Module SupExtBlockRec
         Dim AcPla As New Polyline(PntLst.Count)
         AcPla.SetDatabaseDefaults()
         For VerInd As Integer = 0 To PntLst.Count - 1 Step 1
-            AcPla.AddVertexAt(VerInd, SupExtPoint3d.To2D(PntLst(VerInd)), 0.0, 0.0, 0.0)
+            AcPla.AddVertexAt(VerInd, SupExtPoint3d.To2D(PntLst(VerInd)), BulLst(VerInd), 0.0, 0.0)
         Next
         AcPla.Closed = IsClosed
         AcPla.Elevation = PntLst(0).Z
@@ -738,9 +738,9 @@ Public Module SupExtBlockRec
                     Dim AcPla As New Polyline(2)
                     Try
                         AcPla.SetDatabaseDefaults()
-                        AcPla.AddVertexAt(0, New Point2d(AcBeg.X, AcBeg.Y - (CDbl(SubItm(4)) - AcWid * 0.5)), AcTan, 0.0, 0.0)
+                        AcPla.AddVertexAt(0, New Point2d(AcBeg.X, AcBeg.Y - (CDbl(SubItm(4)) * 0.5 + AcWid * 0.5)), AcTan, 0.0, 0.0)
                         ' Inserted at index 0, so this vertex comes before the previous one.
-                        AcPla.AddVertexAt(0, New Point2d(AcBeg.X, AcBeg.Y + (CDbl(SubItm(4)) - AcWid * 0.5)), AcTan, 0.0, 0.0)
+                        AcPla.AddVertexAt(0, New Point2d(AcBeg.X, AcBeg.Y + (CDbl(SubItm(4)) * 0.5 + AcWid * 0.5)), AcTan, 0.0, 0.0)
                         AcPla.ConstantWidth = AcWid
                         AcPla.ColorIndex = SupExtStrings.ToInteger(SubItm(1))
                         AcPla.Closed = True
@@ -1230,6 +1230,7 @@ Public Module SupExtBlockRec
         Dim AcGph As Manager = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.GraphicsManager
         BmpDev = AcGph.CreateAutoCADOffScreenDevice()
         BlkMod = AcGph.CreateAutoCADModel()
+        Try
         Using BlkVie As Teigha.GraphicsSystem.View = AcGph.CreateAutoCADView(BlkRec)
             ' The device is one pixel larger each way than the captured rectangle.
             BmpDev.OnSize(New System.Drawing.Size(UseWid + 1, UseHgt + 1))
@@ -1243,6 +1244,10 @@ Public Module SupExtBlockRec
             BlkVie.EraseAll()
             BmpDev.Erase(BlkVie)
         End Using
+        Finally
+            BlkMod.Dispose()
+            BmpDev.Dispose()
+        End Try
         Return BlkBmp
     End Function
 
