@@ -81,7 +81,7 @@ Public Module SupExtBlockRef
             ' Erasing comes after collecting, because the recursion still reads the reference's
             ' attributes.
             If DelOld Then
-                BlkRef.UpgradeOpen()
+                If Not BlkRef.IsWriteEnabled Then BlkRef.UpgradeOpen()
                 BlkRef.Erase()
             End If
             Trans.Commit()
@@ -111,7 +111,8 @@ Public Module SupExtBlockRef
                 Try
                     ' Attribute definitions become plain DBText carrying the value of the
                     ' attribute reference with the same tag. With no matching tag the text stays
-                    ' empty, and any failure drops that attribute silently.
+                    ' empty, except that a constant definition keeps its own value, and any
+                    ' failure drops that attribute silently.
                     CpyEnt.TransformBy(UseMat)
                     Dim AttDef As AttributeDefinition = CpyEnt
                     Dim DbTxt As New DBText
@@ -125,6 +126,8 @@ Public Module SupExtBlockRef
                         DbTxt.AlignmentPoint = AttDef.AlignmentPoint
                     End If
                     DbTxt.Height = AttDef.Height
+                    DbTxt.Rotation = AttDef.Rotation
+                    If AttDef.Constant Then DbTxt.TextString = AttDef.TextString
                     For Each AttId As ObjectId In BlkRef.AttributeCollection
                         Dim AttRef As AttributeReference = AttId.GetObject(OpenMode.ForRead)
                         If AttRef.Tag = AttDef.Tag Then
@@ -254,7 +257,7 @@ Public Module SupExtBlockRef
                         Case 40
                             DynPro.Value = CDbl(PrpDic.Item(DynPro.PropertyName))
                         Case Else
-                            DynPro.Value = PrpDic.Item(DynPro.PropertyName)
+                            DynPro.Value = System.Convert.ChangeType(PrpDic.Item(DynPro.PropertyName), DynPro.Value.GetType())
                     End Select
                 End If
             Next
