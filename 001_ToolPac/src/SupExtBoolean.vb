@@ -51,9 +51,9 @@ Public Module SupExtBoolean
         ' to split.
         Dim AppStr As String = SupExtStrings.SplitChar(UseStr)
         Dim StrSep As New List(Of String)(UseStr.Split(CChar(AppStr)))
-        ' True returns the first part and False the second. IIf evaluates both, so text with fewer
-        ' than two parts throws even for True.
-        Return IIf(BooVal, StrSep.Item(0), StrSep.Item(1))
+        ' False returns the first part and True the second. IIf evaluates both, so text with fewer
+        ' than two parts throws even for False.
+        Return IIf(BooVal, StrSep.Item(1), StrSep.Item(0))
     End Function
 
     ''' <summary>
