@@ -6,9 +6,8 @@ Public Module SupExtCircularArc
     ''' <summary> Returns length of arc </summary>
     <Runtime.CompilerServices.Extension()> _
     Public Function ArcLength(CirArc As CircularArc2d) As Double
-        ' Treats EndAngle as the swept angle, so this is the arc length only when the arc's
-        ' parameter starts at zero.
-        Return CirArc.EndAngle * CirArc.Radius
+        ' The swept angle is the end angle less the start angle.
+        Return (CirArc.EndAngle - CirArc.StartAngle) * CirArc.Radius
     End Function
 
     ''' <summary> True if points run clockwise </summary>
@@ -209,8 +208,8 @@ Public Module SupExtCircularArc
     <Runtime.CompilerServices.Extension()> _
     Public Function Slope(CirArc As CircularArc3d) As Double
         Dim elevDel As Double = SupGenDouble.Subtract(CirArc.EndPoint.Z, CirArc.StartPoint.Z)
-        ' IIf evaluates both branches, so ArcLength2D runs even when the rise is zero.
-        Return IIf(elevDel.Equals(0.0), 0.0, elevDel / ArcLength2D(CirArc))
+        ' If evaluates only the chosen branch, so ArcLength2D is skipped when the rise is zero.
+        Return If(elevDel.Equals(0.0), 0.0, elevDel / ArcLength2D(CirArc))
     End Function
 
     ''' <summary> Set the arc using location and weight </summary>
@@ -241,8 +240,8 @@ Public Module SupExtCircularArc
                 ZValTot += tmpArc.Center.Z * WgtLst(indx)
                 radLst.Add(tmpArc.Radius)
             Next
-            ' The weighted sums are divided by the arc count, not by the total of the weights.
-            Dim tmpCnt As Double = SupExtInteger.ToDouble(TanArc.Count)
+            ' The weighted sums are divided by the total of the weights.
+            Dim tmpCnt As Double = WgtLst.GetRange(0, TanArc.Count).Sum()
             Dim CenYVal As Double = YValTot / tmpCnt
             Dim CenXVal As Double = XValTot / tmpCnt
             Dim CenZVal As Double = ZValTot / tmpCnt
@@ -263,10 +262,11 @@ Public Module SupExtCircularArc
                 ' The new mid point sits on the average radius, in line with the chord
                 ' midpoint.
                 Dim MidPnt As Point3d = SupGenMath.PntPolar(CenPnt, micAzm, radAvg, Double.MinValue)
-                SupExtPoint3d.SortByDist(PntLst, MidPnt)
+                Dim SrtLst As New List(Of Point3d)(PntLst)
+                SupExtPoint3d.SortByDist(SrtLst, MidPnt)
                 ' After sorting by distance from MidPnt, the first two list entries supply its
                 ' elevation.
-                SupExtPoint3d.SetElevOnGrade(MidPnt, PntLst(0), PntLst(1))
+                SupExtPoint3d.SetElevOnGrade(MidPnt, SrtLst(0), SrtLst(1))
                 CirArc = New CircularArc3d(StartPnt, MidPnt, EndPnt)
                 SetWeighted = True
             End If
