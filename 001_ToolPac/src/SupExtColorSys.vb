@@ -14,9 +14,9 @@ Public Module SupExtColorSys
             If AdjFac > 1.0 Then
                 If RedClr = 0 AndAlso GrnClr = 0 AndAlso BluClr = 0 Then
                     ' Black cannot be scaled up, so it is lifted to grey: 1.2 gives 51 on each
-                    ' channel. Factors much above 2 exceed 255 and CType throws
-                    ' OverflowException.
-                    Dim IncLvl As Byte = CType((AdjFac - 1.0) * 255, Byte)
+                    ' channel. Factors much above 2 would exceed 255, so the level is
+                    ' capped at 255.
+                    Dim IncLvl As Byte = CType(Math.Min((AdjFac - 1.0) * 255, 255.0), Byte)
                     RedClr = CType(IncLvl, Integer)
                     GrnClr = CType(IncLvl, Integer)
                     BluClr = CType(IncLvl, Integer)
