@@ -189,7 +189,8 @@ Public Module SupExtCurve
         Next
 
         For Each InsPar As KeyValuePair(Of Double, Point3d) In InsDic
-            If PntDic.ContainsKey(InsPar.Key) = False Then PntDic.Add(InsPar.Key, InsPar.Value)
+            Dim InsLen As Double = CrvObj.GetDistAtPoint(InsPar.Value)
+            If PntDic.ContainsKey(InsLen) = False Then PntDic.Add(InsLen, InsPar.Value)
         Next
 
         ' SortedDictionary yields points in ascending key order. Duplicate keys were dropped
@@ -205,7 +206,11 @@ Public Module SupExtCurve
     Public Function DirectionAtPoint(ByVal CrvObj As Curve, ByVal ChkPnt As Point3d, Optional ByVal SegFac As Double = 0.01) As Double
         DirectionAtPoint = Double.NaN
 
-        If CrvObj.IsPlanar = False Then CrvObj = SupExtCurve.Flattened(CrvObj)
+        Dim FlaObj As Curve = Nothing
+        If CrvObj.IsPlanar = False Then
+            FlaObj = SupExtCurve.Flattened(CrvObj)
+            CrvObj = FlaObj
+        End If
         Dim OfsPnt As Point3d = CrvObj.GetClosestPointTo(ChkPnt, False)
         Dim OfsPar As Double = CrvObj.GetParameterAtPoint(OfsPnt)
         Dim DirPnt As Point3d
@@ -216,19 +221,21 @@ Public Module SupExtCurve
         If SupGenDouble.FuzzEqual(OfsPar, 0.0, 0.00000001) = True Then
             Dim NxtPar As Double = OfsPar + SegFac
             DirPnt = CrvObj.GetPointAtParameter(NxtPar)
-            DirectionAtPoint = SupGenMath.Azimuth(ChkPnt, DirPnt)
+            DirectionAtPoint = SupGenMath.Azimuth(OfsPnt, DirPnt)
 
         ElseIf SupGenDouble.FuzzEqual(OfsPar, CrvObj.EndParam, 0.00000001) = True Then
             Dim PrvPar As Double = OfsPar - SegFac
             DirPnt = CrvObj.GetPointAtParameter(PrvPar)
-            DirectionAtPoint = SupGenMath.Azimuth(DirPnt, ChkPnt)
+            DirectionAtPoint = SupGenMath.Azimuth(DirPnt, OfsPnt)
 
         Else
             Dim NxtPar As Double = OfsPar + SegFac
             DirPnt = CrvObj.GetPointAtParameter(NxtPar)
-            DirectionAtPoint = SupGenMath.Azimuth(ChkPnt, DirPnt)
+            DirectionAtPoint = SupGenMath.Azimuth(OfsPnt, DirPnt)
 
         End If
+
+        If FlaObj IsNot Nothing Then FlaObj.Dispose()
 
     End Function
 
@@ -456,7 +463,7 @@ Public Module SupExtCurve
                                 PlyObj3D.SetDatabaseDefaults()
                                 PlyObj3D.SetPropertiesFrom(CrvObj)
                                 BloRec.AppendEntity(PlyObj3D)
-                                DocTra.AddNewlyCreatedDBObject(PlyObj3D, True)
+                                SupTrx.AddNewlyCreatedDBObject(PlyObj3D, True)
                                 Offsets.Add(PlyObj3D.ObjectId)
                             End Using
 
@@ -592,6 +599,7 @@ Public Module SupExtCurve
         'set Segment number of curveobject for a given input point; ROUNDING DOWN
 
         Dim MinElv As Double = CrvObj.GeometricExtents.MinPoint.Z
+        Dim ClnObj As Curve = Nothing
 
         ' If the curve varies in elevation, it is projected to the XY plane so the closest point
         ' is found in plan. Only the local reference is replaced.
@@ -601,7 +609,8 @@ Public Module SupExtCurve
 
             Using CrvPln As New Plane(BasPnt, NrmVec) 'XY
                 Using FlaObj As Curve = CrvObj.GetProjectedCurve(CrvPln, NrmVec)
-                    CrvObj = CType(FlaObj.Clone, Curve)
+                    ClnObj = CType(FlaObj.Clone, Curve)
+                    CrvObj = ClnObj
                 End Using
             End Using
 
@@ -611,6 +620,7 @@ Public Module SupExtCurve
         Dim OfsPar As Double = CrvObj.GetParameterAtPoint(OfsPnt)
         ' The raw parameter is returned, with its fractional part included.
         Segment = OfsPar
+        If ClnObj IsNot Nothing Then ClnObj.Dispose()
 
     End Function
 
@@ -699,6 +709,11 @@ Public Module SupExtCurve
 
         ' The last vertex gets bulge 0 so BulVal holds one entry per vertex.
         BulVal.Add(0.0)
+
+        If CrvObj.Closed = True Then
+            CrvPnt.RemoveAt(CrvPnt.Count - 1)
+            BulVal.RemoveAt(BulVal.Count - 1)
+        End If
 
         ToPolyline = New Polyline(CrvPnt.Count)
         ToPolyline.SetPropertiesFrom(CrvObj)
