@@ -1178,7 +1178,7 @@ Public Module SupExtDatabase
             LTP_Tmp.SetShapeOffsetAt(0, New Vector2d(0.1, -0.03125))
 
             ' Assign the pattern length 
-            LTP_Tmp.PatternLength = 0.625
+            LTP_Tmp.PatternLength = 3 + 0.185 * TxtStr.Length
 
             ' Add the object to the line type table and to the transaction stack. 
             LTP_Tbl.Add(LTP_Tmp)
@@ -1227,7 +1227,9 @@ Public Module SupExtDatabase
                 LID_Vlt.GetObject(OpenMode.ForRead, False)
 
             ' Add the linetype name and comment to the dictionary.
-            DCT_Srt.Add(LTP_Rec.Name, LTP_Rec.Comments)
+            If InStr(LTP_Rec.Name, "|") = 0 Or IncXrf = True Then
+                DCT_Srt.Add(LTP_Rec.Name, LTP_Rec.Comments)
+            End If
 
         Next
 
@@ -2358,7 +2360,7 @@ Public Module SupExtDatabase
         Dim BID_Vue As ObjectId
         For Each BID_Vue In BBT_Vue
             ' Identify the named view.
-            Using VBX_Var As ViewTableRecord = _
+            Dim VBX_Var As ViewTableRecord = _
                   BID_Vue.GetObject(OpenMode.ForRead)
                 ' The match ignores case, and the first match wins.
                 If VBX_Var.Name.ToUpper = VueNam.ToUpper Then
@@ -2366,7 +2368,6 @@ Public Module SupExtDatabase
                     VBX_Rtn = VBX_Var
                     Exit For
                 End If
-            End Using
         Next
 
         ' Return the viewtablerecord.
