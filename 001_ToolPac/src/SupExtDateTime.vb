@@ -76,12 +76,12 @@ Public Module SupExtDateTime
     <Runtime.CompilerServices.Extension()> _
     Public Function Hours2HMS(ByVal NumHrs As Double) As String
         Dim HldVar = New TimeSpan().FromHours(NumHrs)
-        Return HldVar.Hours.ToString & " Hours, " & HldVar.Minutes.ToString & " Minutes, " & HldVar.Seconds.ToString & " Seconds"
+        Return Math.Truncate(HldVar.TotalHours).ToString & " Hours, " & HldVar.Minutes.ToString & " Minutes, " & HldVar.Seconds.ToString & " Seconds"
     End Function
     <Runtime.CompilerServices.Extension()> _
     Public Function Seconds2HMS(ByVal NumSec As Double) As String
         Dim HldVar = New TimeSpan().FromSeconds(NumSec)
-        Return HldVar.Hours.ToString & " Hours, " & HldVar.Minutes.ToString & " Minutes, " & HldVar.Seconds.ToString & " Seconds"
+        Return Math.Truncate(HldVar.TotalHours).ToString & " Hours, " & HldVar.Minutes.ToString & " Minutes, " & HldVar.Seconds.ToString & " Seconds"
     End Function
 #End Region
 
