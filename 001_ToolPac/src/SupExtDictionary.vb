@@ -82,7 +82,7 @@ Public Module SupExtDictionary
                     Dim StrCol As List(Of String) = New List(Of String)(HldStr.Split(","c))
                     ' The first occurrence of a key wins, and keys already in PrcDic are not
                     ' overwritten.
-                    If Not PrcDic.ContainsKey(StrCol(0)) Then PrcDic.Add(StrCol(0), StrCol(1))
+                    If StrCol.Count > 1 AndAlso Not PrcDic.ContainsKey(StrCol(0)) Then PrcDic.Add(StrCol(0), StrCol(1))
                 Loop
                 LodRdr.Close()
             End Using
@@ -97,12 +97,13 @@ Public Module SupExtDictionary
             Using LodRdr As StreamReader = New StreamReader(FilNam, Encoding.Default)
 
                 'read required header
-                If LodRdr.ReadLine().ToUpper.Equals(ReqHdr.ToUpper) Then
-                    Do
+                Dim HdrStr As String = LodRdr.ReadLine()
+                If HdrStr IsNot Nothing AndAlso HdrStr.ToUpper.Equals(ReqHdr.ToUpper) Then
+                    Do Until LodRdr.EndOfStream
                         Dim KeyStr As String = LodRdr.ReadLine()
                         Dim ValStr As String = LodRdr.ReadLine()
                         If Not PrcDic.ContainsKey(KeyStr) Then PrcDic.Add(KeyStr, ValStr)
-                    Loop Until LodRdr.EndOfStream
+                    Loop
                 End If
                 LodRdr.Close()
             End Using
