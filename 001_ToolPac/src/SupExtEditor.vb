@@ -278,7 +278,7 @@ Public Module SupExtEditor
         JigRes = ActEdt.GetPoint(JigOpt)
         'Modify entities
         If JigRes.Status = PromptStatus.OK Then
-            Dim VecTor As Vector3d = NewLoc.GetVectorTo(JigRes.Value)
+            Dim VecTor As Vector3d = BasPnt.GetVectorTo(JigRes.Value)
             ' Needs an open top transaction: ActTrn supplies it to AddNewlyCreatedDBObject, and
             ' ActSpc opens the current space for write.
             Dim NewEnt As Entity, CurEnt As Entity, NxtEnt As ObjectId, Trnfrm As Matrix3d = Matrix3d.Displacement(VecTor)
@@ -355,7 +355,7 @@ Public Module SupExtEditor
     '-----------------------------------------------------------------------------------------------------
     Public Sub DrawCircle(CurEdt As Editor, CenPnt As Point3d, RadDis As Double, Optional DrwCol As Integer = 7)
         'Circle
-        Dim DscCir As New Circle(CenPnt, New Vector3d, RadDis)
+        Dim DscCir As New Circle(CenPnt, New Vector3d(0, 0, 1), RadDis)
         DscCir.ColorIndex = DrwCol                                                               'Color
         DrawAdd(ActEdt, DscCir)
     End Sub
@@ -1470,7 +1470,7 @@ Public Module SupExtEditor
                 ElseIf TypeOf (IdxEnt) Is Teigha.DatabaseServices.MLeader Then
                     Dim IdxLdr As Teigha.DatabaseServices.MLeader, IdxTyp As Teigha.DatabaseServices.ContentType, IdxMtx As MText
                     IdxLdr = CType(IdxEnt, Teigha.DatabaseServices.MLeader)
-                    If IdxLdr.GetLeaderIndexes()(0) > 0 Then
+                    If IdxLdr.GetLeaderIndexes().Count > 0 Then
                         IdxTyp = IdxLdr.ContentType
                         If IdxTyp = Teigha.DatabaseServices.ContentType.MTextContent Then
                             IdxMtx = IdxLdr.MText
@@ -1677,6 +1677,7 @@ Public Module SupExtEditor
             ' The document is looked up by file name only, so the folder part of DwgNam is
             ' ignored.
             AcaApp.Documents(Path.GetFileName(DwgNam)).Save
+            Succes = True
             AcaApp = Nothing
         Catch vbfup As Teigha.Runtime.Exception
             Succes = False
@@ -1853,7 +1854,7 @@ Public Module SupExtEditor
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function WindowsRect(CurEdt As Editor) As System.Drawing.Rectangle
-        Dim RetVal As New System.Drawing.Rectangle(CType(Application.MainWindow.GetSize, Drawing.Point), Application.MainWindow.GetSize)  'Dimensions of main window
+        Dim RetVal As New System.Drawing.Rectangle(Application.MainWindow.GetLocation, Application.MainWindow.GetSize)  'Dimensions of main window
         Return RetVal
     End Function
     '-----------------------------------------------------------------------------------------------------
@@ -1881,10 +1882,10 @@ Public Module SupExtEditor
         Dim ExtMax1 As Double = CorPt2.X + ((CorPt2.X - CorPt1.X) * PadPer)
         Dim ExtMax2 As Double = CorPt2.Y + ((CorPt2.Y - CorPt1.Y) * PadPer)
 
-        ' Below 0.5 units on either side, the view centres on the padded minimum corner with a
+        ' Below 0.5 units on either side, the view centres on the middle of the padded window with a
         ' view height of 1.
         If (ExtMax1 - ExtMin1 < 0.5 OrElse ExtMax2 - ExtMin2 < 0.5) Then            'Window too small, zoom on center
-            Application.AcadApplication.ZoomCenter({ExtMin1, ExtMin2}, 1.0)
+            Application.AcadApplication.ZoomCenter({(ExtMin1 + ExtMax1) / 2, (ExtMin2 + ExtMax2) / 2}, 1.0)
         Else
             Application.AcadApplication.ZoomWindow({ExtMin1, ExtMin2}, {ExtMax1, ExtMax2})
         End If

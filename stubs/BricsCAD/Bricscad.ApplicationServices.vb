@@ -231,6 +231,9 @@ Namespace Bricscad.ApplicationServices
         Public Function GetSize() As System.Drawing.Size
             Return mForm.Size
         End Function
+        Public Function GetLocation() As System.Drawing.Point
+            Return mForm.Location
+        End Function
     End Class
 
     ''' The host's automation (COM) object, as far as the plug-in calls it.
