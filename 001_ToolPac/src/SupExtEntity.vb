@@ -29,6 +29,7 @@ Public Module SupExtEntity
                 Dim NewFld As Field = CType(ColDic.GetAt("TEXT").GetObject(OpenMode.ForWrite), Field)
                 NewFld.Evaluate()
                 If IsNumeric(NewMt.Contents) Then Area2D = CDbl(NewMt.Contents)
+                NewMt.Erase()
             End Using
         ElseIf TypeOf ChkEnt Is Teigha.DatabaseServices.Region Then
             Dim RgnLoc As Teigha.DatabaseServices.Region = CType(ChkEnt, Teigha.DatabaseServices.Region)
@@ -167,20 +168,20 @@ Public Module SupExtEntity
                 ' result is empty when either entity is not a Curve.
                 CurCrv.IntersectWith(ObjCrv, Intersect.OnBothOperands, IntPnts, IntPtr.Zero, IntPtr.Zero)
                 IntersectPoints = ToList3D(IntPnts)
-                CurCrv.Dispose()
-                ObjCrv.Dispose()
+                If CurCrv IsNot PriEnt Then CurCrv.Dispose()
+                If ObjCrv IsNot SecEnt Then ObjCrv.Dispose()
             End If
         End If
     End Function
 
     Public Function LtypeShown(ChkEnt As Entity) As String
-        'Bylayer = LayerName
+        'Bylayer = Layer Linetype
         LtypeShown = "Continuous"
         If ChkEnt.Linetype = "BYLAYER" Then
             Dim LayTblRcd As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             Dim LinTblRcd As LinetypeTableRecord = CType(LayTblRcd.LinetypeObjectId.GetObject(OpenMode.ForRead), LinetypeTableRecord)
-            ' For BYLAYER the layer's name is returned.
-            LtypeShown = LayTblRcd.Name
+            ' For BYLAYER the layer's linetype name is returned.
+            LtypeShown = LinTblRcd.Name
         Else
             LtypeShown = ChkEnt.Linetype
         End If
@@ -428,7 +429,7 @@ Public Module SupExtEntity
                     Next
                     Points.Add(PrcSpl.EndPoint)
                 End If
-                If PrcSpl.Closed Then Points.Add(Points.Item(0))
+                If PrcSpl.Closed AndAlso Points.Count > 0 Then Points.Add(Points.Item(0))
             Case "DBText"
                 Dim PrcTxt As DBText = CType(ChkEnt, DBText)
                 Points.Add(PrcTxt.Position)
@@ -482,6 +483,8 @@ Public Module SupExtEntity
             Else
                 ColorShown = Teigha.Colors.EntityColor.LookUpAci(LayTblRcd.Color.Red, LayTblRcd.Color.Green, LayTblRcd.Color.Blue)
             End If
+        Else
+            ColorShown = ChkEnt.Color.ColorIndex
         End If
     End Function
 
@@ -872,6 +875,7 @@ Public Module SupExtEntity
                         PofVtx += 1
                     End If
                 Next
+                SetPoints = True
             Case "Polyline"
                 Dim PrcPly As Polyline = CType(ChkEnt, Polyline)
                 For i As Integer = 0 To PntLst.Count - 1
@@ -1115,6 +1119,7 @@ Public Module SupExtEntity
                 Dim Record As New Xrecord()
                 Record.Data = ResBuf
                 PrcDic.SetAt(DicKey, Record)
+                PrcEnt.Database.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(Record, True)
             End If
             XRecordSet = True
         End If
