@@ -210,7 +210,7 @@ Partial Public Module ObjCmdUtils
 			Using DbsTrans As Transaction = ActDbs.TransactionManager.StartTransaction
 
 				'→¿
-				If Not CurrExtents(ActEdt).Encloses(BndExts, False) Then
+				If Not CurrExtents(ActEdt).Encloses(BndExts, True) Then
 
 					' The whole frame is brought on screen before BOUNDARY traces it.
 					Call ZoomWindow(ActEdt, BndExts.MinPoint, BndExts.MaxPoint, 0.05)

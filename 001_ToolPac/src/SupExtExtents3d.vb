@@ -109,10 +109,10 @@ Public Module SupExtExtents3d
     Public Function Encloses(ByVal WrkExt As Extents3d, ByVal ChkExt As Extents3d, Optional IgnElv As Boolean = False) As Boolean
         Dim WrkPnts As List(Of Point3d) = ChkExt.Points3D
         Dim WrkLst As New List(Of Boolean)
-        ' Every one of ChkExt's eight corners must lie within this box in plan; a single corner
-        ' outside makes the result False.
+        ' Every one of ChkExt's eight corners must lie within this box, in plan only when IgnElv
+        ' is set; a single corner outside makes the result False.
         For Each IterPnt In ChkExt.Points3D
-            WrkLst.Add(WrkExt.Encloses(IterPnt, True))
+            WrkLst.Add(WrkExt.Encloses(IterPnt, IgnElv))
         Next
         Encloses = SupExtBoolean.AllTrue(WrkLst)
     End Function
@@ -178,9 +178,11 @@ Public Module SupExtExtents3d
             CornCnt += IIf(SecExt.Encloses(PriExt.UpperLeft, True), 1, 0)
             CornCnt += IIf(SecExt.Encloses(PriExt.UpperRight, True), 1, 0)
             CornCnt += IIf(SecExt.Encloses(PriExt.LowerRight, True), 1, 0)
+            CornCnt += IIf(SecExt.MinPoint.X >= PriExt.MinPoint.X AndAlso SecExt.MaxPoint.X <= PriExt.MaxPoint.X AndAlso PriExt.MinPoint.Y >= SecExt.MinPoint.Y AndAlso PriExt.MaxPoint.Y <= SecExt.MaxPoint.Y, 1, 0)
+            CornCnt += IIf(PriExt.MinPoint.X >= SecExt.MinPoint.X AndAlso PriExt.MaxPoint.X <= SecExt.MaxPoint.X AndAlso SecExt.MinPoint.Y >= PriExt.MinPoint.Y AndAlso SecExt.MaxPoint.Y <= PriExt.MaxPoint.Y, 1, 0)
             ' Past the separation test, the result stays True only if at least one of the eight
-            ' corners lies inside the other box; touching edges count because enclosure is
-            ' inclusive.
+            ' corners lies inside the other box, or the two boxes cross each other; touching edges
+            ' count because enclosure is inclusive.
             If CornCnt = 0 Then : Overlaps = False
             End If
         End If
