@@ -69,8 +69,9 @@ Public Module SupExtFace
 	<System.Runtime.CompilerServices.Extension()>
 	Public Function Average(ByVal FacObj As Face) As Double
 		If IsTriangle(FacObj) Then
-			' Only vertices 0 to 2 are averaged, so vertex 3 is ignored.
-			Return (FacObj.GetVertexAt(0).Z + FacObj.GetVertexAt(1).Z + FacObj.GetVertexAt(2).Z) / 3.0
+			' The three distinct corners are averaged, whichever slot holds the repeated one.
+			Dim U0 As List(Of Point3d) = UniquePoints(FacObj)
+			Return (U0(0).Z + U0(1).Z + U0(2).Z) / 3.0
 		Else
 			Return (FacObj.GetVertexAt(0).Z +
 					FacObj.GetVertexAt(1).Z +
@@ -98,9 +99,14 @@ Public Module SupExtFace
 	<System.Runtime.CompilerServices.Extension()>
 	Public Function Direction(ByVal FacObj As Face) As Double
 		Dim Pnt1 As Point3d = Centroid(FacObj)
-		' This point lies one unit along the normal, so its azimuth from the centroid is the plan
+		Dim Nrm As Vector3d = Normal(FacObj)
+		If Not IsTriangle(FacObj) Then
+			Pnt1 = FacObj.GetVertexAt(0)
+			Nrm = (FacObj.GetVertexAt(2) - FacObj.GetVertexAt(0)).CrossProduct(FacObj.GetVertexAt(3) - FacObj.GetVertexAt(1))
+		End If
+		' This point lies along the normal, so its azimuth from Pnt1 is the plan
 		' direction the face tilts toward.
-		Dim Pnt2 As Point3d = Pnt1.Add(Normal(FacObj))
+		Dim Pnt2 As Point3d = Pnt1.Add(Nrm)
 		Return SupGenMath.Azimuth(Pnt1, Pnt2)
 	End Function
 
@@ -136,12 +142,12 @@ Public Module SupExtFace
 		Dim Dis As Double
 		Dim MaxElm As Integer
 		Dim Elm As Integer
-		' This list only sets the count, so edges 0-1, 1-2 and 2-3 are measured. Zero lengths are
+		' This list only sets the count, so edges 0-1, 1-2, 2-3 and 3-0 are measured. Zero lengths are
 		' dropped unless IncZer is set.
 		Dim ConcList As New List(Of Integer)(New Integer() {0, 1, 2, 0})
-		MaxElm = ConcList.Count - 2
+		MaxElm = ConcList.Count - 1
 		For Elm = 0 To MaxElm
-			Dis = SupGenMath.Distance(FacObj.GetVertexAt(Elm + 0), FacObj.GetVertexAt(Elm + 1), False)
+			Dis = SupGenMath.Distance(FacObj.GetVertexAt(Elm + 0), FacObj.GetVertexAt((Elm + 1) Mod 4), False)
 			If Dis > 0.0 Then
 				Lengths2D.Add(Dis)
 			ElseIf IncZer Then
@@ -264,28 +270,32 @@ Public Module SupExtFace
 		SubDivide = New List(Of Face)
 		Dim PP As New List(Of Point3d)
 		' Points are spaced along edge 1-2 and along edge 0-3. Each grid row n1 is then split
-		' along the line from T1(n1) to PP(n1).
+		' along the line from T1(n1) to PP(n1). An upright edge or row has no plan length, so its
+		' true length is used and PntOnLine steps along it vertically.
 		DisInSubLn = SupGenMath.Distance(FacObj.GetVertexAt(1), FacObj.GetVertexAt(2), False)
+		If SupGenMath.PntEqual(FacObj.GetVertexAt(1), FacObj.GetVertexAt(2), False) Then DisInSubLn = SupGenMath.Distance(FacObj.GetVertexAt(1), FacObj.GetVertexAt(2), True)
 		IncInSubLn = DisInSubLn / NumDiv
 		LenOfSubLn = 0.0
 		Do
 			PP.Add(SupGenMath.PntOnLine(FacObj.GetVertexAt(1), FacObj.GetVertexAt(2), LenOfSubLn))
 			LenOfSubLn += IncInSubLn
-		Loop While LenOfSubLn <= (DisInSubLn + (IncInSubLn * 0.1))
+		Loop While PP.Count <= NumDiv
 		T1 = New List(Of Point3d)
 		DisInSubLn = SupGenMath.Distance(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), False)
+		If SupGenMath.PntEqual(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), False) Then DisInSubLn = SupGenMath.Distance(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), True)
 		IncInSubLn = DisInSubLn / NumDiv
 		LenOfSubLn = 0.0
 		Do
 			T1.Add(SupGenMath.PntOnLine(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), LenOfSubLn))
 			LenOfSubLn += IncInSubLn
-		Loop While LenOfSubLn <= (DisInSubLn + (IncInSubLn * 0.1))
+		Loop While T1.Count <= NumDiv
 		' The grid is filled only when both edges produced the same number of points.
 		If T1.Count = PP.Count Then
 			For n1 As Integer = 0 To T1.Count - 1
 				Dim pp0 As Point3d = T1(n1)
 				Dim pp1 As Point3d = PP(n1)
 				DisInSubLn = SupGenMath.Distance(pp0, pp1, False)
+				If SupGenMath.PntEqual(pp0, pp1, False) Then DisInSubLn = SupGenMath.Distance(pp0, pp1, True)
 				IncInSubLn = DisInSubLn / NumDiv
 				LenOfSubLn = 0.0
 				RowNum = 0
