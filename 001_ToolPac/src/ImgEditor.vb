@@ -133,7 +133,7 @@ Public Class ImgEditor
                 ' FileShare.ReadWrite lets the file open even while another process still has it
                 ' open for writing.
                 Using fStr As New FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                    PicBox.Image = Image.FromStream(fStr)
+                    Dim MemStr As New MemoryStream : fStr.CopyTo(MemStr) : PicBox.Image = Image.FromStream(MemStr)
                     fStr.Close()
                 End Using
                 ShowImgInfo()
@@ -165,7 +165,7 @@ Public Class ImgEditor
                     Text = "ToolPac Image Editor [" & FilNam & "]"
                     Cursor = Cursors.WaitCursor : DoEvents()
                     Using fStr As New FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                        PicBox.Image = Image.FromStream(fStr)
+                        Dim MemStr As New MemoryStream : fStr.CopyTo(MemStr) : PicBox.Image = Image.FromStream(MemStr)
                         fStr.Close()
                     End Using
                     ShowImgInfo()

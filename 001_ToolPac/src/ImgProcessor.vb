@@ -134,7 +134,7 @@ Partial Public Class ImgProcessor
             ' FileShare.ReadWrite lets a file be read even while another process has it open for
             ' writing.
             ImgDat = New FileStream(NamFrmFil, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            ImgOrg = CType(System.Drawing.Bitmap.FromStream(ImgDat), Bitmap)
+            Dim ImgMem As New MemoryStream : ImgDat.CopyTo(ImgMem) : ImgOrg = CType(System.Drawing.Bitmap.FromStream(ImgMem), Bitmap)
             ImgDat.Close()
             ImgDat.Dispose()
             ImgTmpBmp = CType(ImgOrg.Clone, Bitmap)

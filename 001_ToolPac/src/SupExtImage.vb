@@ -23,9 +23,8 @@ Public Module SupExtImage
         ' the caller can overwrite or delete the file right after loading.
         Dim objBmp As Bitmap = Nothing
         Dim bmpDat() As Byte = System.IO.File.ReadAllBytes(ImgFil)
-        Using ms As New MemoryStream(bmpDat)
-            objBmp = System.Drawing.Image.FromStream(ms)
-        End Using
+        Dim ms As New MemoryStream(bmpDat)
+        objBmp = System.Drawing.Image.FromStream(ms)
         LoadByStream = objBmp
 
     End Function
@@ -39,7 +38,7 @@ Public Module SupExtImage
     <System.Runtime.CompilerServices.Extension>
     Public Sub SaveByStream(SrcBmp As Bitmap, ImgFil As String)
 
-        Using ms As Object = New IO.MemoryStream()
+        Using ms As New IO.MemoryStream()
             ' Encoding goes to memory first and the file is opened only afterwards with
             ' FileMode.Create, so an encoding failure never truncates an existing file. The format
             ' comes from the extension of ImgFil; an extension FormatByExt does not recognise
@@ -75,7 +74,7 @@ Public Module SupExtImage
             Case ".BMP" : SrcBmp.Save(ImgFil, Imaging.ImageFormat.Bmp)
             Case ".GIF" : SrcBmp.Save(ImgFil, Imaging.ImageFormat.Gif)
             Case ".JPG"
-                Qty = 130L
+                Qty = JpgQty
                 ' JPEG goes through the codec overload so that an EncoderParameters holding one
                 ' Quality entry can be passed. The other formats use the codec's defaults.
                 Info = GetEncoder(Imaging.ImageFormat.Jpeg)
@@ -119,8 +118,9 @@ Public Module SupExtImage
 
         Dim ImgDat() As Byte
         Dim ms As IO.MemoryStream
-        Dim wc As New WebClient()
-        ImgDat = wc.DownloadData(ImgUrl)
+        Using wc As New WebClient()
+            ImgDat = wc.DownloadData(ImgUrl)
+        End Using
         ' The stream is not disposed because a Bitmap built from a stream needs that stream for
         ' the whole life of the bitmap.
         ms = New IO.MemoryStream(ImgDat)
@@ -178,8 +178,9 @@ Public Module SupExtImage
         ' The bytes are read up front so that the file is not held open while the size is taken.
         ImgDat = System.IO.File.ReadAllBytes(ImgFil)
         Using ms As New MemoryStream(ImgDat)
-            Dim TmpBmp As Bitmap = System.Drawing.Image.FromStream(ms)
-            ImageSize = New Size(TmpBmp.Width, TmpBmp.Height)
+            Using TmpBmp As Bitmap = System.Drawing.Image.FromStream(ms)
+                ImageSize = New Size(TmpBmp.Width, TmpBmp.Height)
+            End Using
         End Using
 
     End Function
@@ -277,8 +278,8 @@ Public Module SupExtImage
             ' 1) = 687194766 and Numer = 2147483644.
             Case Else
                 Try
-                    If SrcDbl > 1.0 Then
-                        Denom = CInt(Integer.MaxValue / SrcDbl - 1)
+                    If Math.Abs(SrcDbl) > 1.0 Then
+                        Denom = CInt(Integer.MaxValue / Math.Abs(SrcDbl) - 1)
                     Else
                         Denom = Integer.MaxValue
                     End If
@@ -462,7 +463,7 @@ Public Module SupExtInteger
     ''' <returns>Return True if number is odd.</returns>
     <System.Runtime.CompilerServices.Extension>
     Public Function IsOdd(ChkVal As Integer) As Boolean
-        Return ChkVal Mod 2 > 0
+        Return ChkVal Mod 2 <> 0
     End Function
 
     ''' <summary>
