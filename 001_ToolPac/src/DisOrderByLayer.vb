@@ -605,7 +605,7 @@ Public Class DisOrderByLayer
 
                 ProgressInit(ActEdt, "Processing: ", ChkLst.Count)
                 For Each LayNam In ChkLst
-                    Dim SelRes = ActEdt.SelectAll(New Bricscad.EditorInput.SelectionFilter(New Teigha.DatabaseServices.TypedValue() {New Teigha.DatabaseServices.TypedValue(8, LayNam), New Teigha.DatabaseServices.TypedValue(410, "Model")}))
+                    Dim SelRes = ActEdt.SelectAll(New Bricscad.EditorInput.SelectionFilter(New Teigha.DatabaseServices.TypedValue() {New Teigha.DatabaseServices.TypedValue(8, SupExtLayer.EscWild(LayNam)), New Teigha.DatabaseServices.TypedValue(410, "Model")}))
                     If SelRes.Value IsNot Nothing Then DrwOrd.MoveToTop(New Teigha.DatabaseServices.ObjectIdCollection(SelRes.Value.GetObjectIds))
                     ProgressBump(ActEdt)
                 Next

@@ -161,7 +161,7 @@ Partial Public Class LayManager
             Dim FlrVal(1) As TypedValue
             ' Filtering on the layout name limits the selection to the current space, which
             ' matches the draw order table being changed.
-            FlrVal.SetValue(New TypedValue(DxfCode.LayerName, EdtPrc), 0)
+            FlrVal.SetValue(New TypedValue(DxfCode.LayerName, SupExtLayer.EscWild(EdtPrc)), 0)
             FlrVal.SetValue(New TypedValue(DxfCode.LayoutName, LayOut.LayoutName), 1)
             Dim UsrFlt As New Bricscad.EditorInput.SelectionFilter(FlrVal)
             PmpUsr = ActEdt.SelectAll(UsrFlt)

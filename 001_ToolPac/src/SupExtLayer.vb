@@ -148,15 +148,27 @@ Public Module SupExtLayer
         GetObjects = New List(Of ObjectId)
         Dim SlcFlt As SelectionFilter
         Dim TypLst As New List(Of TypedValue)
-        ' DxfCode.LayerName values are matched as wildcard patterns, so a layer name containing
-        ' characters such as '*' or '#' can match other layers.
-        TypLst.Add(New TypedValue(DxfCode.LayerName, CType(LayObj, SymbolTableRecord).Name))
+        ' DxfCode.LayerName values are matched as wildcard patterns, so characters such as '*' or
+        ' '#' in the layer name are escaped to match only this layer.
+        TypLst.Add(New TypedValue(DxfCode.LayerName, EscWild(CType(LayObj, SymbolTableRecord).Name)))
         SlcFlt = New SelectionFilter(TypLst.ToArray)
         ' SelectAll covers only entities the editor can select, not entities inside block
         ' definitions. Any status other than OK, including an empty result, leaves the list empty.
         Dim AllRes As PromptSelectionResult = ActEdt.SelectAll(SlcFlt)
         If AllRes.Status = PromptStatus.OK Then GetObjects.AddRange(AllRes.Value.GetObjectIds)
 
+    End Function
+
+    ''' <summary>
+    ''' Escapes wildcard characters so the name is matched literally.
+    ''' </summary>
+    Public Function EscWild(Nam As String) As String
+        Dim Sb As New System.Text.StringBuilder
+        For Each Ch As Char In Nam
+            If "#@.*?~[]-,`".IndexOf(Ch) >= 0 Then Sb.Append("`"c)
+            Sb.Append(Ch)
+        Next
+        Return Sb.ToString
     End Function
     ''' <summary>
     ''' Highlights objects on given layer for visibility...
