@@ -52,7 +52,7 @@ Public Module SupExtLine
         Dim ProjPoint3d As New Point3d(Xn, Yn, 0)
 
         'Remaining is just a simple interpolation, at least where you have the 3D space
-        Dim Length1 As Double = Distance(LinObj.StartPoint, ProjPoint3d, False)
+        Dim Length1 As Double = Distance(LinObj.StartPoint, ProjPoint3d, False) * Math.Sign((Xn - LinObj.StartPoint.X) * (LinObj.EndPoint.X - LinObj.StartPoint.X) + (Yn - LinObj.StartPoint.Y) * (LinObj.EndPoint.Y - LinObj.StartPoint.Y))
         Dim Length2 As Double = Distance(LinObj.StartPoint, LinObj.EndPoint, False)
         ' Z is interpolated by the XY distance ratio. For example, start Z 0, end Z 10 and a
         ' projected point 3 along a line of length 10 give Z = 3.
