@@ -63,9 +63,9 @@ Public Module SupExtMesh
                 If FacPts.Count = 3 Then
                     Triangles.Add(New Triangle(FacPts(0), FacPts(1), FacPts(2), 0))
                 ElseIf FacPts.Count = 4 Then
-                    ' A four-corner face gives two triangles, from corners 0,1,2 and 1,2,3.
+                    ' A four-corner face gives two triangles, from corners 0,1,2 and 0,2,3.
                     Triangles.Add(New Triangle(FacPts(0), FacPts(1), FacPts(2), 0))
-                    Triangles.Add(New Triangle(FacPts(1), FacPts(2), FacPts(3), 0))
+                    Triangles.Add(New Triangle(FacPts(0), FacPts(2), FacPts(3), 0))
                 End If
             End If
         Next
@@ -159,7 +159,7 @@ Public Module SupExtMesh
                 VrtPts(FacPts(FacIdx + 2)),
                 0))
                 Triangles.Add(New Triangle(
-                VrtPts(FacPts(FacIdx + 1)),
+                VrtPts(FacPts(FacIdx + 0)),
                 VrtPts(FacPts(FacIdx + 2)),
                 VrtPts(FacPts(FacIdx + 3)),
                 0))
@@ -353,7 +353,7 @@ Public Module SupExtMesh
         Dim FacLst As Int32Collection = MesObj.FaceArray
         'Read Points from collection, and Flatten
         Dim WrkLst As List(Of Point3d) = MesObj.Vertices.ToList3D
-        WrkLst = WrkLst.Flattened(0)
+        WrkLst = WrkLst.Flattened(NewElv)
         'Create Collection to Set
         MesObj.SetSubDMesh(WrkLst.ToCollection, FacLst, 0)
     End Sub
