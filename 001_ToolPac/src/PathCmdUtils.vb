@@ -2012,7 +2012,7 @@ Public Module PathCmdUtils
                     'Get Figure ObjectId from Temp Xdata Values
                     Dim thsOid As ObjectId
                     ' The stored handle text is parsed as hex back into a handle.
-                    Dim idfLng As Long = Integer.Parse(pkyVal(1), System.Globalization.NumberStyles.HexNumber)
+                    Dim idfLng As Long = Long.Parse(pkyVal(1), System.Globalization.NumberStyles.HexNumber)
 
                     thsOid = ActDbs.GetObjectId(False, New Handle(idfLng), 0)
                     Dim thsEnt As Ent = thsOid.GetObject(OpenMode.ForRead)

@@ -30,7 +30,7 @@ Public Module SupExtObjectId
     ''' <remarks>AutoCAD provides a Numeric Indicator string ('0x') that needs to be removed before use.</remarks>
     Public Function ObjHnd2Dec(ByVal HndStr As String) As Int64
         'Obtained Result is converted in HEX Number by using Int.Parse Sub.
-        Return Int32.Parse(HndStr, Globalization.NumberStyles.HexNumber)
+        Return Int64.Parse(HndStr, Globalization.NumberStyles.HexNumber)
     End Function
     ''' <summary>
     ''' Takes a valid numeric value and converts it into the hexadecimal String of an AutoCAD Handle
@@ -121,7 +121,7 @@ Public Module SupExtObjectId
 	''' <returns>An ObjectId if the value was found</returns>
 	Public Function ObjHnd2Oid(ByVal HndStr As String) As Teigha.DatabaseServices.ObjectId
 		' Same hex parsing rules as ObjHnd2Dec, in the active document's database.
-		Return Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.GetObjectId(False, New Handle(Int32.Parse(HndStr, Globalization.NumberStyles.HexNumber)), 0)
+		Return Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database.GetObjectId(False, New Handle(Int64.Parse(HndStr, Globalization.NumberStyles.HexNumber)), 0)
 	End Function
 
 	''' <summary>
