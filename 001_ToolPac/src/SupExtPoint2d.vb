@@ -80,7 +80,7 @@ Public Module SupExtPoint2d
 					Dim NewOrdLst As New List(Of Point2d)(RpaLst.Count)
 					'Add only available Values
 					For Each PrcPnt In ChkPts
-						If RpaLst.Contains(PrcPnt) Then
+						If RpaLst.Remove(PrcPnt) Then
 							NewOrdLst.Add(PrcPnt)
 						End If
 					Next
