@@ -225,7 +225,7 @@ Public Module GenMath
     If EndPos > -1 Then HghIdx = EndPos
 
     ' X must be sorted ascending or descending; the order is detected from the two end items. An X
-    ' match within 1e-8 triggers a linear scan of the current range that ignores Z.
+    ' match within 1e-8 triggers a linear scan of the current range that compares Z if ConElv is set.
     If PreSrt = True Then
 
       'Ascending order binary search
@@ -240,7 +240,7 @@ Public Module GenMath
         If Math.Abs(ChkPts(AryIdx).X - ChkPnt.X) < 0.00000001 Then
 
           'Search within equal items to look for exact point
-          RetVal = GenMath.PntArrIndexX(ChkPnt, ChkPts, False, False, LowIdx, HghIdx)
+          RetVal = GenMath.PntArrIndexX(ChkPnt, ChkPts, False, ConElv, LowIdx, HghIdx)
           Exit Do
 
         End If

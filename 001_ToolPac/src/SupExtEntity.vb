@@ -363,9 +363,9 @@ Public Module SupExtEntity
                     Dim NewVtx As PolylineVertex3d = CType(VtxId.GetObject(OpenMode.ForRead), PolylineVertex3d)
                     Points.Add(New Point3d(NewVtx.Position.X, NewVtx.Position.Y, NewVtx.Position.Z))
                 Next
+                If TarSeg > 0 Then SupExtPoint3d.PurgeDups(Points, True)
                 If New3dPly.Closed Then Points.Add(Points.Item(0))
                 If TarSeg > 0 Then
-                    SupExtPoint3d.PurgeDups(Points, True)
                     ' Points are keyed by distance along the polyline. The SortedDictionary
                     ' returns them in path order and drops any that fall at a distance already
                     ' present.

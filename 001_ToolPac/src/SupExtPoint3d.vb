@@ -1165,7 +1165,7 @@ Partial Public Module SupExtPoint3d
                 If KepOrd = True Then
                     FilPnts = New List(Of Point3d)(PurPts.Count)
                     For Each ChkPnt As Point3d In ChkPts
-                        If PurPts.Contains(ChkPnt) Then
+                        If PurPts.Contains(ChkPnt) AndAlso FilPnts.Contains(ChkPnt) = False Then
                             FilPnts.Add(ChkPnt)
                         End If
                     Next
@@ -1528,7 +1528,7 @@ Partial Public Module SupExtPoint3d
                 If Math.Abs(ChkPts(CurPos).X - ChkPnt.X) < 0.00000001 Then
                     ' An X match only narrows the search. The current window is then scanned point
                     ' by point, so the first full match inside it is returned, or -1.
-                    RptPos = PntArrIndex(ChkPnt, ChkPts, False, False, FstPos, LstPos)
+                    RptPos = PntArrIndex(ChkPnt, ChkPts, False, ConElv, FstPos, LstPos)
                     Exit Do
                 End If
                 'Reassign the start or stop position depending on whether the search position is
@@ -1637,6 +1637,7 @@ Partial Public Module SupExtPoint3d
                             'Note: in figuring out these numbers Alpha values were removed
                             PntX = SupExtStrings.ToDouble(SupExtStrings.StripAlpha(SrcPts(0)))
                             PntY = SupExtStrings.ToDouble(SupExtStrings.StripAlpha(SrcPts(1)))
+                            PntZ = 0
                             If SrcPts.Count > 2 Then
                                 PntZ = SupExtStrings.ToDouble(SupExtStrings.StripAlpha(SrcPts(2)))
                             End If
@@ -1652,7 +1653,7 @@ Partial Public Module SupExtPoint3d
     ''' trigonometry. (1,0) gives 0, (1,1) gives 45, (0,1) gives 90, (-1,0) gives 180 and (0,-1)
     ''' gives 270.
     ''' </summary>
-    Private Function HullAngle(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer) As Double 'Duplicated
+    Private Function HullAngle(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double 'Duplicated
         Dim RptVal As Double
         Dim ChgXVl As Double
         Dim ChgYVl As Double
