@@ -53,8 +53,11 @@ Public Module SupExtRasterDef
         SltRes = SupExtEditor.ActEdt().SelectAll(SltFil)
         If SltRes.Status = Bricscad.EditorInput.PromptStatus.OK Then
             For Each SltObj In SltRes.Value.GetObjectIds
-                ImgObj = SltObj.GetObject(OpenMode.ForWrite)
+                ImgObj = SltObj.GetObject(OpenMode.ForRead)
                 If ImgObj.ImageDefId.Equals(ImgDef.ObjectId) Then
+                    ' A reference on a locked layer is opened too, so that it also shows the
+                    ' reloaded file.
+                    ImgObj = SltObj.GetObject(OpenMode.ForWrite, False, True)
                     ' Switching display and visibility off and on again makes each reference
                     ' redraw with the reloaded file.
                     ImgObj.ShowImage = False
