@@ -153,7 +153,7 @@ Public Module SupExtRasterRef
     Next
     ' The clip restricts the full-size draw at 0, 0 to the polygon. Pixels outside it stay white,
     ' and pixel positions match the source.
-    Dim DrwPth As New System.Drawing.Drawing2D.GraphicsPath
+    Using DrwPth As New System.Drawing.Drawing2D.GraphicsPath
     DrwPth.AddPolygon(PxlPts.ToArray)
     Using ImgBmp As New System.Drawing.Bitmap(ImageFile(ImgRef))
       Using BlnBmp As New System.Drawing.Bitmap(SupGenDouble.ToInteger(ImgRef.ImageWidth), SupGenDouble.ToInteger(ImgRef.ImageHeight))
@@ -164,6 +164,7 @@ Public Module SupExtRasterRef
         End Using
         BlnBmp.Save(FilNam, SupExtImage.FormatByExt(Path.GetExtension(FilNam)))
       End Using
+    End Using
     End Using
   End Sub
 
