@@ -13,13 +13,17 @@ Public Module SupExtRegion
   Public Function ToPolylines(RegObj As Region) As DBObjectCollection
     Dim PlnObjCol As New DBObjectCollection         'List of polylines
     Dim NonPlnObjCol As New DBObjectCollection      'List of exploded region components
-    ' Explode yields the boundary curves, plus Region objects for nested loops. The first element
-    ' must be a curve, because its start point anchors the plane.
+    ' Explode yields the boundary curves, plus Region objects for nested loops. The start point of
+    ' the first curve anchors the plane; with no curve, no polyline here uses the plane.
     RegObj.Explode(NonPlnObjCol)                    'Extract constituent elements
-    Dim CrvObj As Curve = TryCast(NonPlnObjCol(0), Curve)
+    Dim CrvObj As Curve = Nothing
+    For Each AnchObj As DBObject In NonPlnObjCol    'Find the first curve component
+      CrvObj = TryCast(AnchObj, Curve)
+      If CrvObj IsNot Nothing Then Exit For
+    Next
     ' The plane passes through the region along its normal, so Convert2d gives in-plane
     ' coordinates. The finished polyline is mapped back with PlaneToWorld.
-    Dim PlnObj As New Plane(CrvObj.StartPoint, RegObj.Normal)  'Define plane coincident with region
+    Dim PlnObj As New Plane(If(CrvObj Is Nothing, Point3d.Origin, CrvObj.StartPoint), RegObj.Normal)  'Define plane coincident with region
     Using PlnObj                                    'Insure plane is disposed properly
       Dim IsClosed As Boolean = False               'Set when all components have been processed
       While Not IsClosed
