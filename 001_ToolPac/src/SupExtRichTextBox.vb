@@ -18,9 +18,9 @@ Public Module SupExtRichTextBox
         Dim RtfPos As Integer
         FindStr = GenInputMod.InputWindow("Enter string:", "Find String", "")
         If SupExtStrings.IsValid(FindStr) Then
-            ' InStr positions are 1-based, so the caret index is clamped to at least 1.
+            ' InStr positions are 1-based, so the 0-based caret index is shifted by 1.
             ' CompareMethod.Text makes the match ignore case.
-            RtfPos = InStr(Math.Max(1, RtfBox.SelectionStart), RtfBox.Text, FindStr, CompareMethod.Text)
+            RtfPos = InStr(RtfBox.SelectionStart + 1, RtfBox.Text, FindStr, CompareMethod.Text)
 
             If RtfPos > 0 Then
                 ' Converts the 1-based InStr result to a 0-based selection start. For example,
@@ -61,20 +61,20 @@ Public Module SupExtRichTextBox
             SelEnd = RtfBox.SelectionLength
 
             HtmTxt = "<html>"
-            ' The starting state is read from whatever is selected on entry, before any
-            ' character is selected.
+            ' The starting state is read from the first character.
+            RtfBox.Select(0, 1)
             SelBol = RtfBox.SelectionFont.Bold    'initialise
             SelItl = RtfBox.SelectionFont.Italic
             FntNam = RtfBox.SelectionFont.FontFamily.Name
             FntSiz = RtfBox.SelectionFont.Size
             FntCol = ToHtmlRGB(RtfBox.SelectionColor)
             FntBck = ToHtmlRGB(RtfBox.SelectionBackColor)
-            FntTxt = "<font face='{0}' point-size='{1}pt' color='{2}' style=background-color:'{3}'>"
+            FntTxt = "<font face='{0}' color='{2}' style='font-size:{1}pt;background-color:{3}'>"
             HtmTxt = HtmTxt & String.Format(FntTxt, FntNam, FntSiz, FntCol, FntBck)
             HtmTxt = HtmTxt & IIf(SelBol, "<b>", "")
             HtmTxt = HtmTxt & IIf(SelItl, "<i>", "")
-            ' The first character is written raw, so the loop starts at the second character.
-            HtmTxt = HtmTxt & RtfBox.Text.Substring(0, 1)
+            ' The first character is written here, so the loop starts at the second character.
+            HtmTxt = HtmTxt & RtfBox.Text.Substring(0, 1).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
 
             RtfBox.Select(0, 1)
             ' The counter is 1-based. Select(iN - 1, 1) picks 0-based index iN - 1, so iN = 2
@@ -257,7 +257,7 @@ Public Module SupExtRichTextBox
         If EndPos > BegPos Then
             OrgPos = RtfBox.SelectionStart
             RtfBox.SelectionStart = BegPos
-            RtfBox.SelectionLength = EndPos - BegPos - 1
+            RtfBox.SelectionLength = EndPos - BegPos + 1
             RtfBox.SelectionBackColor = UseCol
             RtfBox.SelectionStart = OrgPos
         End If
@@ -296,6 +296,7 @@ Public Module SupExtRichTextBox
         Dim HtmStr As String
         Dim RtfStr As String
         Dim OrgPos As Integer
+        Dim ItlPos As Integer
         Dim ArlPos As Integer
         Dim HtmArk As List(Of Integer)
         Dim RtfPos As Integer
@@ -321,6 +322,9 @@ Public Module SupExtRichTextBox
                 FirIxj = HtmTxt.IndexOf(">", HtmIxj)
                 If FirIxj > -1 Then
                     HtmCol.Add(HtmTxt.Substring(HtmIxj, FirIxj - HtmIxj + 1))
+                Else
+                    HtmCol.Add(HtmTxt.Substring(HtmIxj))
+                    Exit Do
                 End If
                 HtmIxj = FirIxj
                 FirIxj = HtmTxt.IndexOf("<", HtmIxj)
@@ -360,8 +364,8 @@ Public Module SupExtRichTextBox
                                         HtmArk.Add(RtfPos)
                                     End If
                                 End If
-                            ' Bold and italic share one start offset, so opening one resets
-                            ' the start recorded for the other.
+                            ' Bold and italic each keep their own start offset, so nesting
+                            ' one inside the other keeps both starts.
                             Case "<B>"
                                 OrgPos = RtfStr.Length
                             Case "</B>"
@@ -370,10 +374,10 @@ Public Module SupExtRichTextBox
                                 RtfLen = RtfStr.Length - OrgPos
                                 RchArl.Add("Bold," & OrgPos.ToString & "," & RtfLen.ToString)
                             Case "<I>"
-                                OrgPos = RtfStr.Length
+                                ItlPos = RtfStr.Length
                             Case "</I>"
-                                RtfLen = RtfStr.Length - OrgPos
-                                RchArl.Add("Italic," & OrgPos.ToString & "," & RtfLen.ToString)
+                                RtfLen = RtfStr.Length - ItlPos
+                                RchArl.Add("Italic," & ItlPos.ToString & "," & RtfLen.ToString)
                         End Select
                     Else
                         RtfStr = RtfStr & ArlStr
@@ -428,6 +432,7 @@ Public Module SupExtRichTextBox
         Dim RdyFnd As Boolean
         Dim HtmChr As String
         Dim HtmPos As Integer
+        Dim ItlPos As Integer
         Dim HtmLen As Integer
         Dim HtmArk As Collection
         Dim HtmRch As Collection
@@ -442,13 +447,14 @@ Public Module SupExtRichTextBox
         Dim ItmPos As Integer
         Dim FntBol As Font
         Dim FntItl As Font
+        Dim FntReg As Font
 
         Htm2Rtf = ""
         HtmChr = ""
         HtmPrc = ""
         BegPos = 0
         EndNxt = 0
-        EndPos = 0
+        EndPos = -1
         RdyFnd = False
         HtmRch = New Microsoft.VisualBasic.Collection
 
@@ -458,16 +464,19 @@ Public Module SupExtRichTextBox
 
             If BegPos > -1 Then
                 EndNxt = HtmTxt.IndexOf(">", BegPos)
+            End If
+            If BegPos > -1 AndAlso EndNxt > -1 Then
                 HtmChr = HtmTxt.Substring(BegPos, EndNxt - BegPos + 1)
+                If EndPos + HtmChr.Length < EndNxt Then
+                    HtmPrc = HtmTxt.Substring(EndPos + 1, BegPos - EndPos - 1)
+                    HtmRch.Add(HtmPrc)
+                End If
+                HtmRch.Add(HtmChr)
+                EndPos = EndNxt
             Else
+                HtmRch.Add(HtmTxt.Substring(EndPos + 1))
                 RdyFnd = True
             End If
-            If EndPos + HtmChr.Length < EndNxt Then
-                HtmPrc = HtmTxt.Substring(EndPos + 1, BegPos - EndPos - 1)
-                HtmRch.Add(HtmPrc)
-            End If
-            HtmRch.Add(HtmChr)
-            EndPos = EndNxt
         Loop Until RdyFnd
 
         If HtmRch.Count > 0 Then
@@ -494,10 +503,10 @@ Public Module SupExtRichTextBox
                             HtmLen = RtfStr.Length - HtmPos
                             HtmLst.Add("Bold," & HtmPos.ToString & "," & HtmLen.ToString)
                         Case "<I>"
-                            HtmPos = RtfStr.Length
+                            ItlPos = RtfStr.Length
                         Case "</I>"
-                            HtmLen = RtfStr.Length - HtmPos
-                            HtmLst.Add("Italic," & HtmPos.ToString & "," & HtmLen.ToString)
+                            HtmLen = RtfStr.Length - ItlPos
+                            HtmLst.Add("Italic," & ItlPos.ToString & "," & HtmLen.ToString)
                     End Select
                 Else
                     RtfStr = RtfStr & HtmPrc
@@ -508,6 +517,9 @@ Public Module SupExtRichTextBox
                 .Font = New Font(FntNam, FntSiz, FontStyle.Regular)}
             RchTxt.SuspendLayout()
             RchTxt.Text = RtfStr
+            ' The box keeps the fonts of its text, so they are released only after the box.
+            FntBol = New Font(RchTxt.Font, FontStyle.Bold)
+            FntItl = New Font(RchTxt.Font, FontStyle.Italic)
 
             For Each ItmStr In HtmLst
                 ItmLst = ItmStr.Split(",")
@@ -518,10 +530,8 @@ Public Module SupExtRichTextBox
                 HtmPrc = RtfStr.Substring(RchTxt.SelectionStart, RchTxt.SelectionLength)
                 Select Case ItmLst(0)
                     Case "Bold"
-                        FntBol = New Font(RchTxt.Font, FontStyle.Bold)
                         RchTxt.SelectionFont = FntBol
                     Case "Italic"
-                        FntItl = New Font(RchTxt.Font, FontStyle.Italic)
                         RchTxt.SelectionFont = FntItl
                 End Select
             Next
@@ -535,6 +545,11 @@ Public Module SupExtRichTextBox
             Next
             RchTxt.ResumeLayout()
             Htm2Rtf = RchTxt.Rtf
+            FntReg = RchTxt.Font
+            RchTxt.Dispose()
+            FntReg.Dispose()
+            FntBol.Dispose()
+            FntItl.Dispose()
 
         End If
 
@@ -608,7 +623,7 @@ Public Module SupExtRichTextBox
                 If AsnItl Then
                     HtmTxt = HtmTxt & "<i>"
                 End If
-                HtmTxt = HtmTxt & RtfXrn.Text.Substring(0, 1)
+                HtmTxt = HtmTxt & RtfXrn.Text.Substring(0, 1).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
                 For [iN] = 2 To RtfXrn.Text.Length
                     RtfXrn.Select([iN] - 1, 1)
                     ' A line feed adds "<br>", and the character itself is still appended
@@ -636,7 +651,7 @@ Public Module SupExtRichTextBox
                     End If
                     ' Mid is 1-based, so it reads the same character that Select(iN - 1, 1)
                     ' selected.
-                    HtmTxt = HtmTxt & Mid(RtfXrn.Text, [iN], 1)
+                    HtmTxt = HtmTxt & Mid(RtfXrn.Text, [iN], 1).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
                     AsnBol = RtfXrn.SelectionFont.Bold
                     AsnItl = RtfXrn.SelectionFont.Italic
                     FntNam = RtfXrn.SelectionFont.FontFamily.Name
@@ -650,6 +665,7 @@ Public Module SupExtRichTextBox
                 End If
                 HtmTxt = HtmTxt & "</font></html>"
             End If
+            RtfXrn.Dispose()
         End If
         Return HtmTxt
     End Function
@@ -761,11 +777,13 @@ Public Module SupExtRichTextBox
                 OrgTxt = SupExtStrings.Remove(OrgTxt, "\A", ";", True)
             End If
             If (PrcOpt And 8192) <> 0 Then
-                SclVal = SupExtStrings.Remove(OrgTxt, "\S", ";", False)
-                NewTxt = SclVal.Replace("^", " ")
-                If NewTxt.Length > 0 Then
-                    OrgTxt = OrgTxt.Replace("\S" & SclVal & ";", NewTxt)
-                End If
+                For Each StkMat As System.Text.RegularExpressions.Match In System.Text.RegularExpressions.Regex.Matches(OrgTxt, "\\S([^;]*);")
+                    SclVal = StkMat.Groups(1).Value
+                    NewTxt = SclVal.Replace("^", " ")
+                    If NewTxt.Length > 0 Then
+                        OrgTxt = OrgTxt.Replace("\S" & SclVal & ";", NewTxt)
+                    End If
+                Next
             End If
         End If
         StripMtext = OrgTxt
