@@ -18,9 +18,8 @@ Public Module SupExtScale3d
         If SclFac.Z.Equals(0) Then
             Return (SclFac.X + SclFac.Y) * 0.5
         Else
-            ' 0.33333333 approximates 1/3. For example, (3, 3, 3) gives 2.99999999, not
-            ' exactly 3.
-            Return (SclFac.X + SclFac.Y + SclFac.Z) * 0.33333333
+            ' Divides the sum by three. For example, (3, 3, 3) gives 3.
+            Return (SclFac.X + SclFac.Y + SclFac.Z) / 3.0
         End If
     End Function
 
