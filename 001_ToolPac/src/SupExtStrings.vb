@@ -74,7 +74,7 @@ Public Module SupExtStrings
 					' The next search starts where the removed text was, so an occurrence right after it is not skipped.
 					RemEnd = RemInd
 				End If
-				If TmpRem.Length > RemEnd Then
+				If RemEnd > -1 AndAlso TmpRem.Length > RemEnd Then
 					RemBeg = TmpRem.IndexOf(BegStr, RemEnd)
 				Else
 					RemBeg = -1
@@ -103,6 +103,8 @@ Public Module SupExtStrings
 				StrMid = InStr(StrBeg, PrcStr, MidStr)
 				If StrBeg > 0 And StrEnd > 0 Then
 					PrcStr = Mid(PrcStr, 1, StrBeg - 1) & Mid(PrcStr, StrMid + 1, StrEnd - StrMid - 1) & Mid(PrcStr, StrEnd + 1, Len(PrcStr) - StrEnd + 1)
+				Else
+					Exit While
 				End If
 			End While
 		Else
@@ -137,7 +139,12 @@ Public Module SupExtStrings
 			ReDim SrcStr(SrcLng - 1)
 			SrcRed.Position = 0
 			Using ZipStream As New IO.Compression.GZipStream(SrcRed, IO.Compression.CompressionMode.Decompress)
-				ZipStream.Read(SrcStr, 0, SrcStr.Length)
+				Dim RedTot As Integer = 0
+				Dim RedCnt As Integer
+				Do
+					RedCnt = ZipStream.Read(SrcStr, RedTot, SrcStr.Length - RedTot)
+					RedTot += RedCnt
+				Loop While RedCnt > 0 AndAlso RedTot < SrcStr.Length
 			End Using
 			Return Text.Encoding.Unicode.GetString(SrcStr, 0, SrcStr.Length)
 		End Using
@@ -240,7 +247,12 @@ Public Module SupExtStrings
 			Dim DcrFnc As System.Security.Cryptography.ICryptoTransform = RijMng.CreateDecryptor(KeyByt, IniByt)
 			Dim DcrStm As New System.Security.Cryptography.CryptoStream(DcrMem, DcrFnc, Security.Cryptography.CryptoStreamMode.Read)
 
-			DcrStm.Read(DcrByt, 0, DcrByt.Length)
+			Dim DcrTot As Integer = 0
+			Dim DcrCnt As Integer
+			Do
+				DcrCnt = DcrStm.Read(DcrByt, DcrTot, DcrByt.Length - DcrTot)
+				DcrTot += DcrCnt
+			Loop While DcrCnt > 0 AndAlso DcrTot < DcrByt.Length
 			DcrMem.Close()
 			DcrStm.Close()
 
@@ -392,7 +404,7 @@ Public Module SupExtStrings
 	Public Sub ContainsReplace(ByRef PrcStr As String, ByVal FndStr As String, ByVal RepStr As String)
 
 		If PrcStr.ToUpper.Contains(FndStr.ToUpper) Then
-			PrcStr = PrcStr.Replace(FndStr, RepStr)
+			PrcStr = Strings.Replace(PrcStr, FndStr, RepStr, Compare:=CompareMethod.Text)
 		End If
 
 	End Sub
@@ -508,6 +520,8 @@ Public Module SupExtStrings
 
 		Dim RepTmp As String = OrgStr.Clone
 
+		If RepStr.Contains(FndStr) Then Return RepTmp.Replace(FndStr, RepStr)
+
 		While RepTmp.Contains(FndStr)
 			RepTmp = RepTmp.Replace(FndStr, RepStr)
 		End While
@@ -618,7 +632,7 @@ Public Module SupExtStrings
 		Dim SplLst As List(Of String) = New List(Of String)
 		Dim SplStr As String
 
-		For ChrInd As Integer = 0 To SrcStr.Length Step SplLen
+		For ChrInd As Integer = 0 To SrcStr.Length - 1 Step SplLen
 			SplStr = ""
 			If SrcStr.Length >= ChrInd + SplLen Then
 				SplStr = SrcStr.Substring(ChrInd, SplLen)
@@ -1143,7 +1157,10 @@ Public Module SupExtStrings
 					End If
 				Next
 				AlpStr = AlpStr.Trim
-				If Not DctStr.ContainsKey(AlpStr) Then DctStr.Add(AlpStr, TmpSng)
+				While DctStr.ContainsKey(AlpStr)
+					AlpStr += " "
+				End While
+				DctStr.Add(AlpStr, TmpSng)
 			Next
 
 			OrdStr = New List(Of String)
