@@ -77,12 +77,12 @@ Public Module SupExtTable
     ''' <remarks></remarks>
     <System.Runtime.CompilerServices.Extension()>
     Public Function HeaderRow(ByVal TblObj As Table) As Integer
-        ' Computes the same count as FirstRow.
+        ' Index of the header row, or -1 when the style suppresses it.
         HeaderRow = 0
         If TblObj.TableStyle.IsValid Then
             Dim Stl As TableStyle = TblObj.TableStyle.GetObject(OpenMode.ForRead)
             If Not Stl.IsTitleSuppressed Then HeaderRow += 1
-            If Not Stl.IsHeaderSuppressed Then HeaderRow += 1
+            If Stl.IsHeaderSuppressed Then HeaderRow = -1
         End If
     End Function
 
