@@ -356,6 +356,7 @@ WdgOut:
         ' converted copy that is not added to the database.
         MtxObj = ToMtext(TxtObj)
         TxtLst = Boundary(MtxObj)
+        MtxObj.Dispose()
         Return TxtLst
     End Function
     '@------------------------------------------------------------------
@@ -416,6 +417,7 @@ WdgOut:
                     Case TextHorizontalMode.TextLeft : MtxObj.Attachment = AttachmentPoint.BottomLeft
                     Case TextHorizontalMode.TextCenter : MtxObj.Attachment = AttachmentPoint.BottomCenter : MtxObj.Location = TxtObj.AlignmentPoint
                     Case TextHorizontalMode.TextRight : MtxObj.Attachment = AttachmentPoint.BottomRight : MtxObj.Location = TxtObj.AlignmentPoint
+                    Case Else : MtxObj.Attachment = AttachmentPoint.BottomLeft
                 End Select
 
         End Select
@@ -515,19 +517,19 @@ WdgOut:
                                             Dim AtbSdf As AttributeReference = AtbOid.GetObject(OpenMode.ForRead)
                                             With AtbSdf
                                                 ' Texts in a cell are ordered by distance from
-                                                ' PntOne, the cell's top-left corner. Two texts at
-                                                ' exactly the same distance make Add throw.
-                                                WrkTXT.Add(SupGenMath.Distance(PntOne, .Position, False), .TextString)
+                                                ' PntOne, the cell's top-left corner. Texts at
+                                                ' exactly the same distance share one entry.
+                                                AddCellText(WrkTXT, SupGenMath.Distance(PntOne, .Position, False), .TextString)
                                                 WrkRot.Add(SupGenDouble.ToDegrees(.Rotation))
                                             End With
                                         Next AtbOid
                                     ElseIf TypeOf (EntObj) Is MText Then
                                         Dim MtxObj As MText = CType(EntObj, MText)
-                                        WrkTXT.Add(SupGenMath.Distance(PntOne, EntPtn, False), MtxObj.Text)
+                                        AddCellText(WrkTXT, SupGenMath.Distance(PntOne, EntPtn, False), MtxObj.Text)
                                         WrkRot.Add(SupGenDouble.ToDegrees(MtxObj.Rotation))
                                     ElseIf TypeOf (EntObj) Is DBText Then
                                         Dim TxtObj As DBText = CType(EntObj, DBText)
-                                        WrkTXT.Add(SupGenMath.Distance(PntOne, EntPtn, False), TxtObj.TextString)
+                                        AddCellText(WrkTXT, SupGenMath.Distance(PntOne, EntPtn, False), TxtObj.TextString)
                                         WrkRot.Add(SupGenDouble.ToDegrees(TxtObj.Rotation))
                                     End If
                                     ClnFrl.Add(ObjIdn)
@@ -604,6 +606,13 @@ WdgOut:
         'OUTPUT: DATAGRIDVIEW
         Array2Table = AggDta
     End Function
+    Private Sub AddCellText(ByVal WrkTXT As SortedDictionary(Of Double, String), ByVal TxtDst As Double, ByVal TxtStr As String)
+        If WrkTXT.ContainsKey(TxtDst) Then
+            WrkTXT.Item(TxtDst) = WrkTXT.Item(TxtDst) & vbCrLf & TxtStr
+        Else
+            WrkTXT.Add(TxtDst, TxtStr)
+        End If
+    End Sub
     '@------------------------------------------------------------------
     '@
     '@ <PURPOSE>
@@ -704,17 +713,18 @@ WdgOut:
                 Loop
 
                 'STEP: SORT ON HEIGHT
-                Dim CldSrt As New SortedDictionary(Of Double, ObjectId)
+                Dim CldSrt As New SortedDictionary(Of Double, List(Of ObjectId))
                 For Each CldSrd As ObjectId In CldTmp
                     Dim CurQad As Quadrangle = QadDir.Item(CldSrd)
                     Dim CurCen As Point3d = CurQad.Centroid
-                    ' The cluster is keyed by centroid Y, so two members with exactly equal
-                    ' centroid Y make Add throw.
-                    CldSrt.Add(CurCen.Y, CldSrd)
+                    ' The cluster is keyed by centroid Y, so members with exactly equal
+                    ' centroid Y share one entry.
+                    If Not CldSrt.ContainsKey(CurCen.Y) Then CldSrt.Add(CurCen.Y, New List(Of ObjectId))
+                    CldSrt.Item(CurCen.Y).Add(CldSrd)
                 Next
                 Dim CldRdy As New List(Of ObjectId)
-                For Each CldSet As KeyValuePair(Of Double, ObjectId) In CldSrt
-                    CldRdy.Add(CldSet.Value)
+                For Each CldSet As KeyValuePair(Of Double, List(Of ObjectId)) In CldSrt
+                    CldRdy.AddRange(CldSet.Value)
                 Next
 
                 'REVERSE SO IT MATCHES WITH THE COLLECTION NOW ADDEN AT BOTTOM
