@@ -183,8 +183,8 @@ Public Module SupExtWebBrowser
 
       ' The title is written both as the document title and as a bold heading above the tables.
       If SupExtStrings.IsValid(WrkTit) = True Then
-        htm.Append("<title>" & WrkTit & "</title>")
-        htm.Append(sty1 & "<b>" & WrkTit & "</b>" & sty2 & "<br><br>")
+        htm.Append("<title>" & System.Net.WebUtility.HtmlEncode(WrkTit) & "</title>")
+        htm.Append(sty1 & "<b>" & System.Net.WebUtility.HtmlEncode(WrkTit) & "</b>" & sty2 & "<br><br>")
       End If
 
       ' Table Head
@@ -212,7 +212,7 @@ Public Module SupExtWebBrowser
       Dim col As String
       For col1 = 0 To WrkDat.Columns.Count - 1
         ' Spaces become non-breaking so a column heading never wraps inside its cell.
-        col = WrkDat.Columns(col1).ColumnName.Replace(" ", "&nbsp;")
+        col = System.Net.WebUtility.HtmlEncode(WrkDat.Columns(col1).ColumnName).Replace(" ", "&nbsp;")
         htm.Append(startH & col & endH)
       Next
       htm.Append("</tr>")
@@ -233,12 +233,14 @@ Public Module SupExtWebBrowser
           ElseIf WrkDat.Columns(col2).DataType Is GetType(String) Then
             ' Line breaks inside a string cell become <br>. A multi-line cell drops the &nbsp;
             ' padding at both ends so its lines start flush.
-            Dim item As String = WrkDat.Rows.Item(row).Item(col2).ToString.Replace(vbCrLf, "<br>")
+            Dim item As String = System.Net.WebUtility.HtmlEncode(WrkDat.Rows.Item(row).Item(col2).ToString).Replace(vbCrLf, "<br>")
             If item.Contains("<br>") Then
               htm.Append(startTD.Replace("&nbsp;", "").Replace("<td>", "<td valign='top'>") & item & endTD.Replace("&nbsp;", ""))
             Else
               htm.Append(startTD.Replace("<td>", "<td valign='top'>") & item & endTD)
             End If
+          Else
+            htm.Append(startTD.Replace("<td>", "<td valign='top'>") & System.Net.WebUtility.HtmlEncode(WrkDat.Rows.Item(row).Item(col2).ToString) & endTD)
           End If
         Next
         htm.Append("</tr>")
@@ -361,10 +363,11 @@ Public Module SupExtWebBrowser
               ParLst.Add("Italic," & StrAdd.ToString & "," & EndAdd.ToString)
           End Select
         Else
-          wrkRtf = wrkRtf & SubStr
+          wrkRtf = wrkRtf & System.Net.WebUtility.HtmlDecode(SubStr)
         End If
       Next HtmBts
-      With New RichTextBox
+      Using rtbBox As New RichTextBox
+      With rtbBox
         .SuspendLayout()
         .Text = wrkRtf
         Dim vals() As String
@@ -375,11 +378,13 @@ Public Module SupExtWebBrowser
           SubStr = wrkRtf.Substring(.SelectionStart, .SelectionLength)
           Select Case vals(0)
             Case "Bold"
-              Dim oFont As New System.Drawing.Font(.Font, FontStyle.Bold)
-              .SelectionFont = oFont
+              Using oFont As New System.Drawing.Font(.Font, FontStyle.Bold)
+                .SelectionFont = oFont
+              End Using
             Case "Italic"
-              Dim oFont As New System.Drawing.Font(.Font, FontStyle.Italic)
-              .SelectionFont = oFont
+              Using oFont As New System.Drawing.Font(.Font, FontStyle.Italic)
+                .SelectionFont = oFont
+              End Using
           End Select
         Next rtfFrm
         ' Breaks are inserted from the last offset back to the first, so each insertion leaves the
@@ -393,6 +398,7 @@ Public Module SupExtWebBrowser
         .ResumeLayout()
         RichText = .Rtf
       End With
+      End Using
     End If
     '
   End Function
@@ -559,7 +565,7 @@ Public Module SupExtWebBrowser
         End If
         ' Releasing the object and forcing collection drop this process's references, so the
         ' spreadsheet process can close once the user exits it.
-        Marshal.ReleaseComObject(oApp)
+        If oApp IsNot Nothing Then Marshal.ReleaseComObject(oApp)
         oApp = Nothing
         DoEvents()
         GC.Collect()
@@ -667,7 +673,7 @@ Public Module SupExtWebBrowser
           oApp.Selection.Paste()
         End If
         ' Releases the reference for the same reason as in SendToExcel.
-        Marshal.ReleaseComObject(oApp)
+        If oApp IsNot Nothing Then Marshal.ReleaseComObject(oApp)
         oApp = Nothing
         GC.Collect()
         GC.WaitForPendingFinalizers()
