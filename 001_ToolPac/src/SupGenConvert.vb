@@ -134,9 +134,9 @@ Public Module SupGenConvert
         SecVal = Fix(MinDec)
 
         SecDec = MinDec - SecVal
-        ' Whole seconds round half up, and 60 carries into minutes and then degrees, so
+        ' With no decimals, whole seconds round half up, and 60 carries into minutes and then degrees, so
         ' 10.99999999 prints as 11°00'00".
-        If SecDec >= 0.5 Then SecVal += 1
+        If NumDec = 0 AndAlso SecDec >= 0.5 Then SecVal += 1
         If NumDec = 0 Then      'If we have no decimals take the rounded values
             If SecVal = 60 Then
                 SecVal = 0
@@ -149,7 +149,7 @@ Public Module SupGenConvert
         Else
             ' On this path the seconds text comes from MinDec, so zeroing it makes a carried
             ' minute print 00 seconds.
-            If SecVal = 60 And MinVal < 60 Then
+            If Math.Round(MinDec, NumDec, MidpointRounding.AwayFromZero) >= 60 And MinVal < 60 Then
                 MinVal += 1
                 SecVal = 0
                 MinDec = 0
@@ -249,7 +249,7 @@ Public Module SupGenConvert
         End If
 
         ' The unstripped input is checked, so an S or W anywhere makes a positive result negative.
-        If DegMinSec.Contains("W") Or DegMinSec.Contains("S") Then
+        If DegMinSec.ToUpper.Contains("W") Or DegMinSec.ToUpper.Contains("S") Then
             If PrgDeg > 0.0 Then PrgDeg = 0 - PrgDeg 'Apply negative direction.
         End If
 
@@ -264,7 +264,7 @@ Public Module SupGenConvert
         Dim RevByt(ConByt.Length - 1) As Byte
         For i As Integer = 0 To ConByt.Length - 1
             For j As Integer = 0 To 7
-                RevByt(ConByt.Length - i - 1) += CByte((((ConByt(i) >> (j And &H7)) And &H1) * (&H80 >> j)))
+                RevByt(ConByt.Length - i - 1) += CByte((((ConByt(i) >> (j And &H7)) And &H1) * (1 << j)))
             Next
         Next
 
@@ -279,7 +279,7 @@ Public Module SupGenConvert
         Dim RevByt(ConByt.Length - 1) As Byte
         For i As Integer = 0 To ConByt.Length - 1
             For j As Integer = 0 To 7
-                RevByt(ConByt.Length - i - 1) += CByte((((ConByt(i) >> (j And &H7)) And &H1) * (&H80 >> j)))
+                RevByt(ConByt.Length - i - 1) += CByte((((ConByt(i) >> (j And &H7)) And &H1) * (1 << j)))
             Next
         Next
 
