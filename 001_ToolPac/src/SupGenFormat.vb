@@ -25,8 +25,10 @@ Public Module SupGenFormat
 			IntMin = CInt(Fix(DblMin))
 			DblSec = (DblMin - IntMin) * 60
 			IntSec = CInt(Fix(DblSec))
-			If (DblSec - IntSec) >= 0.5 Then
+			If UsePre = 0 AndAlso (DblSec - IntSec) >= 0.5 Then
 				IntSec += 1
+			ElseIf UsePre > 0 AndAlso Math.Round(DblSec, UsePre, MidpointRounding.AwayFromZero) >= 60 Then
+				IntSec = 60
 			End If
 			If IntSec = 60 Then
 				IntSec = 0
@@ -46,8 +48,8 @@ Public Module SupGenFormat
 			Else
 				ValFmt = "0." & StrDup(UsePre, "0")
 				' Keeps two integer digits, the point and the decimals, e.g. UsePre 2 and 5.25
-				' seconds give "05.25". Fractional seconds are not rounded up into the next
-				' minute.
+				' seconds give "05.25". Fractional seconds carry into the next minute only when
+				' they round to 60 at UsePre decimals.
 				ValSec = Right("0" & Format(DblSec, ValFmt), 2 + UsePre + 1)
 			End If
 			DmsAng = ValDeg & "°" & ValMin & "'" & ValSec & """"
@@ -121,14 +123,16 @@ Public Module SupGenFormat
 		Dim FmtStr As String
 		Dim ChrIdx As Integer
 		FmtStr = DblVal.ToString("0." & New String("0"c, MaxPre))
-		For ChrIdx = FmtStr.Length - 1 To 0 Step -1
-			If FmtStr.Substring(ChrIdx, 1) <> "0" Then
-				Exit For
+		If MaxPre > 0 Then
+			For ChrIdx = FmtStr.Length - 1 To 0 Step -1
+				If FmtStr.Substring(ChrIdx, 1) <> "0" Then
+					Exit For
+				End If
+			Next
+			FmtStr = FmtStr.Substring(0, ChrIdx + 1)
+			If FmtStr.EndsWith(".") Then
+				FmtStr &= "0"
 			End If
-		Next
-		FmtStr = FmtStr.Substring(0, ChrIdx + 1)
-		If FmtStr.EndsWith(".") Then
-			FmtStr &= "0"
 		End If
 		Return FmtStr
 	End Function
@@ -140,8 +144,13 @@ Public Module SupGenFormat
 		Dim stnStr As String
 		Dim stnArr() As String
 		Dim resStr As String
+		Dim IsNeg As Boolean
 		stnStr = Format(StaVal, FormatStr(NumDec))
 		stnArr = stnStr.Split(ChrW(&H2E))
+		IsNeg = stnArr(0).StartsWith("-")
+		If IsNeg Then
+			stnArr(0) = stnArr(0).Substring(1)
+		End If
 		Select Case stnArr(0).Length
 			Case Is = 1
 				stnArr(0) = "0+0" & stnArr(0)
@@ -150,6 +159,9 @@ Public Module SupGenFormat
 			Case Else
 				stnArr(0) = stnArr(0).Substring(0, stnArr(0).Length - 2) & "+" & stnArr(0).Substring(stnArr(0).Length - 2, 2)
 		End Select
+		If IsNeg Then
+			stnArr(0) = "-" & stnArr(0)
+		End If
 		resStr = Join(stnArr, ".")
 		Return resStr
 	End Function
