@@ -96,6 +96,7 @@ Public Module SupGenImage
             ' not disposed here.
             SrcBmp = CType(ImgTup.Clone, System.Drawing.Bitmap)
         End Using
+        ImgTup.Dispose()
     End Sub
     '---------------------------------------------------------------------
     ' MODIFY BITMAP BRIGHTNESS (POSITIVE VALUE INCREASES BRIGHTNESS)
@@ -243,6 +244,7 @@ Public Module SupGenImage
             ' As in BlackWhite, the caller's reference is replaced by a copy of the result.
             SrcBmp = CType(ImgTup.Clone, System.Drawing.Bitmap)
         End Using
+        ImgTup.Dispose()
     End Sub
     '---------------------------------------------------------------------
     ' CONVERT IMAGE TO A NEGATIVE IMAGE
@@ -266,6 +268,7 @@ Public Module SupGenImage
             GrpPrc.DrawImage(SrcBmp, New Rectangle(0, 0, SrcBmp.Width, SrcBmp.Height), 0, 0, SrcBmp.Width, SrcBmp.Height, GraphicsUnit.Pixel, ImgAtt)
             SrcBmp = CType(ImgTup.Clone, System.Drawing.Bitmap)
         End Using
+        ImgTup.Dispose()
     End Sub
     '---------------------------------------------------------------------
     ' CONVERT IMAGE TO SEPIA TONE
@@ -288,6 +291,7 @@ Public Module SupGenImage
             GrpPrc.DrawImage(SrcBmp, New Rectangle(0, 0, SrcBmp.Width, SrcBmp.Height), 0, 0, SrcBmp.Width, SrcBmp.Height, GraphicsUnit.Pixel, ImgAtt)
             SrcBmp = CType(ImgTup.Clone, System.Drawing.Bitmap)
         End Using
+        ImgTup.Dispose()
     End Sub
     '---------------------------------------------------------------------
     ' CONVERT IMAGE TO TRANSPARENT IMAGE
@@ -310,12 +314,12 @@ Public Module SupGenImage
             GrpPrc.DrawImage(SrcBmp, New Rectangle(0, 0, SrcBmp.Width, SrcBmp.Height), 0, 0, SrcBmp.Width, SrcBmp.Height, GraphicsUnit.Pixel, ImgAtt)
             SrcBmp = CType(ImgTup.Clone, System.Drawing.Bitmap)
         End Using
+        ImgTup.Dispose()
     End Sub
     '---------------------------------------------------------------------
     ' AUTO CROP IMAGE - REMOVE WHITE BORDERS
     '---------------------------------------------------------------------
     Public Sub AutoCrop(ByRef SrcBmp As System.Drawing.Bitmap)
-        Dim CopImg As New System.Drawing.Bitmap(SrcBmp)
         If SrcBmp IsNot Nothing Then
             SupGenSystem.DoEvents()
             ' The bounds start at the opposite extremes so that the first non-white pixel found
@@ -337,9 +341,9 @@ Public Module SupGenImage
                 Next
             Next
             ' If no pixel is non-white, the bounds stay inverted (PrvCol equals the width and
-            ' CurCol is 0), the size is negative, and the Bitmap constructor throws.
-            Dim OutWth As Integer = CurCol - PrvCol
-            Dim OutHgt As Integer = CurRow - PrvRow
+            ' CurCol is 0), the size is not positive, and the Bitmap constructor throws.
+            Dim OutWth As Integer = CurCol - PrvCol + 1
+            Dim OutHgt As Integer = CurRow - PrvRow + 1
             Using OutBmp As New System.Drawing.Bitmap(OutWth, OutHgt)
                 Using GrpTmp As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(OutBmp)
                     ' The source rectangle starts at the top-left non-white pixel and is drawn 1:1
@@ -516,11 +520,12 @@ Public Module SupGenImage
         Dim CrdPnt() As System.Drawing.Point = New Point() {TL, TR, BR, BL}
         Dim CrdTyp() As Byte = New Byte() {CType(System.Drawing.Drawing2D.PathPointType.Start, Byte), CType(System.Drawing.Drawing2D.PathPointType.Line, Byte), CType(System.Drawing.Drawing2D.PathPointType.Line, Byte), CType(System.Drawing.Drawing2D.PathPointType.Line, Byte)}
         ' Transform the path and Return Bounds
-        Dim RctPth As New System.Drawing.Drawing2D.GraphicsPath(CrdPnt, CrdTyp)
-        ' Transforming all four corners and taking their bounds gives the axis-aligned box of the
-        ' turned image in the matrix's origin-centred coordinates.
-        RctPth.Transform(UseMat)
-        Return System.Drawing.Rectangle.Round(RctPth.GetBounds())
+        Using RctPth As New System.Drawing.Drawing2D.GraphicsPath(CrdPnt, CrdTyp)
+            ' Transforming all four corners and taking their bounds gives the axis-aligned box of the
+            ' turned image in the matrix's origin-centred coordinates.
+            RctPth.Transform(UseMat)
+            Return System.Drawing.Rectangle.Round(RctPth.GetBounds())
+        End Using
     End Function
     '---------------------------------------------------------------------
     ' GET NEW BITMAP SCALED TO THE GIVEN SIZE
@@ -575,15 +580,12 @@ Public Module SupGenImage
             ' FromHbitmap builds a separate GDI+ bitmap from the DIB, so the GDI handles can be
             ' released afterwards. The caller's reference now points at this new bitmap.
             PrcBmp = System.Drawing.Image.FromHbitmap(Hmap)
+            SelectObject(FdcCrn, BrcCrn)
+            SelectObject(FdcCrn, HbmpCor)
+            SelectObject(GetDc, HbmpOld)
             DeleteObject(PrcBrc)
-            DeleteObject(SelectObject(FdcCrn, PrcBrc))
-            DeleteObject(SelectObject(FdcCrn, Hmap))
-            DeleteObject(SelectObject(GetDc, HdcImg))
-            DeleteObject(BrcCrn)
-            DeleteObject(BmpInf)
-            DeleteObject(HbmpCor)
-            DeleteObject(HbmpOld)
             DeleteObject(Hmap)
+            DeleteObject(HdcImg)
             DeleteDC(FdcCrn)
             DeleteDC(GetDc)
             HdcImg = CType(0, IntPtr)
