@@ -145,13 +145,13 @@ Public Module SupGenMath
     ''' <returns>The mathematical arc sighn</returns>
     Public Function ArcSin(ByVal InVal As Double) As Double
 
-        ' At |x| = 1 the divisor is zero, so that case returns π/2 without dividing.
+        ' At |x| = 1 the divisor is zero, so that case returns π/2 with the sign of x without dividing.
         Dim SinVal As Double = Math.Sqrt(-InVal * InVal + 1.0#)
 
         If Math.Abs(SinVal) <> 0.0# Then
             Return Math.Atan(InVal / SinVal)
         Else
-            Return Math.PI / 2.0#
+            Return Math.Sign(InVal) * Math.PI / 2.0#
         End If
 
     End Function
@@ -711,7 +711,7 @@ Public Module SupGenMath
         CalVal = (((EndPnt.Y - BegPnt.Y) * (PrjPnt.X - BegPnt.X)) - ((EndPnt.X - BegPnt.X) * (PrjPnt.Y - BegPnt.Y))) / (Math.Pow((EndPnt.Y - BegPnt.Y), 2) + Math.Pow((EndPnt.X - BegPnt.X), 2))
         PrjXxx = PrjPnt.X - (CalVal * (EndPnt.Y - BegPnt.Y))
         PrjYyy = PrjPnt.Y + (CalVal * (EndPnt.X - BegPnt.X))
-        HorDis = Distance(BegPnt, PrjPnt)
+        HorDis = Distance(BegPnt, New Point3d(PrjXxx, PrjYyy, 0.0#))
         VerDis = Distance(BegPnt, EndPnt)
         PrjZzz = BegPnt.Z + ((HorDis / VerDis) * (EndPnt.Z - BegPnt.Z))
 
