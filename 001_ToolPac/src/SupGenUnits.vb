@@ -56,7 +56,7 @@ Public Module SupGenUnits
         '###############################################################################################
         'Form to obtain the highest possible value of UnitEnum
         '###############################################################################################
-        UnitMax = 20
+        UnitMax = 21
     End Function
 
     ''' <summary>
@@ -168,7 +168,7 @@ Public Module SupGenUnits
             ElseIf SrcUni = -4 And TarUni = 6 Then 'Links to meters
                 Return 0.201168
             ElseIf SrcUni = -5 And TarUni = 1 Then 'Rods to inches
-                Return 198.00039370079
+                Return 198.0
             ElseIf SrcUni = -5 And TarUni = 2 Then 'Rods to feet
                 Return 16.5
             ElseIf SrcUni = -5 And TarUni = 6 Then 'Rods to meters
