@@ -18,8 +18,8 @@ Public Module SupGenWeights
       ' -----------------
       Dim wTemp As Single = SupExtStrings.ToSingle(StrVal)
       ' Reformatting to three decimals makes "0.25" and "0.25mm" both compare as "0.250". The text
-      ' uses the current culture's decimal separator.
-      StrVal = wTemp.ToString("0.000")
+      ' uses a period as decimal separator, whatever the current culture.
+      StrVal = wTemp.ToString("0.000", Globalization.CultureInfo.InvariantCulture)
       '
       ' Possible values
       ' ------------------
