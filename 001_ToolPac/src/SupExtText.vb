@@ -283,7 +283,7 @@ WdgOut:
 
         'STEP: GET POLYLINE
         Dim AggLst As List(Of Polyline)
-        AggLst = SupVectFont.FontPaths(StrTxt, MtxFrg.Location, MtxFrg.CapsHeight, FrgLgt, CurMtxRot, 7)
+        AggLst = SupVectFont.FontPaths(StrTxt, MtxFrg.Location, MtxFrg.CapsHeight, FrgLgt, CurMtxRot, 1)
         ' PlnLst is typed Object, so AddRange is resolved at run time. It expects the List(Of
         ' Polyline) passed by ToPolylines.
         PlnLst.AddRange(AggLst.ToArray)

@@ -153,17 +153,14 @@ Module SupVectFont
     AliY = 0
     ' Offsets are in font units and are applied before scaling. X uses DrwX, the farthest X any
     ' stroke reached, so half of it centers the string. Y uses the nominal 21-unit height, not the
-    ' real extents, so descenders and tall glyphs such as brackets do not count. Case 7 and any
+    ' real extents, so descenders and tall glyphs such as brackets do not count. Case 1 and any
     ' value outside 1 to 9 leave both offsets at zero.
     Select Case AliPos
       Case 1
-        AliY -= FntPnt
       Case 2
         AliX -= DrwX * 0.5
-        AliY -= FntPnt
       Case 3
         AliX -= DrwX
-        AliY -= FntPnt
       Case 4
         AliY -= FntPnt * 0.5
       Case 5
@@ -173,10 +170,13 @@ Module SupVectFont
         AliX -= DrwX
         AliY -= FntPnt * 0.5
       Case 7
+        AliY -= FntPnt
       Case 8
         AliX -= DrwX * 0.5
+        AliY -= FntPnt
       Case 9
         AliX -= DrwX
+        AliY -= FntPnt
     End Select
 
     '
@@ -315,7 +315,7 @@ Module SupVectFont
         RetVal.Add("=", "0,12 18,12 * 0,6 18,6 *")
         RetVal.Add(">", "0,18 16,9 0,0 *")
         RetVal.Add("?", "0,16 0,17 1,19 2,20 4,21 8,21 10,20 11,19 12,17 12,15 11,13 10,12 6,10 6,7 * 6,2 5,1 6,0 7,1 6,2 *")
-        RetVal.Add("@", "14,8 13,6 11,5 8,5 6,6 5,8 5,11 6,14 7,15 9,16 12,16 14,15 15,13 15,10 14,8 14,6 16,5 18,5 20,7 21,10 21,12 20,15 19,17 17,19 15,20 12,21 9,21 6,20 4,19 2,17 1,15 0,12 0,9 1,6 2,4 4,26,1 9,0 12,0 15,1 17,2 18,3 *")
+        RetVal.Add("@", "14,8 13,6 11,5 8,5 6,6 5,8 5,11 6,14 7,15 9,16 12,16 14,15 15,13 15,10 14,8 14,6 16,5 18,5 20,7 21,10 21,12 20,15 19,17 17,19 15,20 12,21 9,21 6,20 4,19 2,17 1,15 0,12 0,9 1,6 2,4 4,2 6,1 9,0 12,0 15,1 17,2 18,3 *")
         RetVal.Add("A", "0,0 8,21 16,0 * 3,7 13,7 *")
         RetVal.Add("Ã", "0,0 8,17 16,0 * 4,8 12,8 * 3,19 5,21, 7,21, 9,19 11,19 13,21 *")
         RetVal.Add("B", "0,0 0,21 9,21 12,20 13,19 14,17 14,15 13,13 12,12 9,11 12,10 13,9 14,7 14,4 13,2 12,1 9,0 0,0 * 0,11 9,11 *")
