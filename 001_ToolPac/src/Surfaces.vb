@@ -59,6 +59,8 @@ Public Module Surfaces
                                                MshCol.VertexArray(MshCol.FaceArray(Pnt + 3)),
                                                MshCol.VertexArray(MshCol.FaceArray(Pnt + 4)), 0))
                     Pnt += 5
+                Case Else
+                    Pnt += MshCol.FaceArray(Pnt) + 1
             End Select
         End While
     End Function
