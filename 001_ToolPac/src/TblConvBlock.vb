@@ -55,6 +55,8 @@ Public Class TblConvBlock
 
     Private Sub BlkFlt_SelectedIndexChanged(sender As Object, e As EventArgs) Handles BlkFlt.SelectedIndexChanged
         TblTit.Text = BlkFlt.Text + " Table"
+        HndCol.Clear()
+        Accept.Enabled = False
     End Sub
 
     Private Sub BlkSel_Click(sender As Object, e As EventArgs) Handles BlkSel.Click
@@ -68,7 +70,7 @@ Public Class TblConvBlock
         HndCol = AcdApp.PmtGetSelection("DS> Select [" + BlkFlt.Text + "] Inserts ...", FType0, FData0)
 
         BlkRes.Text = "(" + HndCol.Count.ToString + ") Inserts Selected"
-        If HndCol.Count > 0 Then Accept.Enabled = True
+        Accept.Enabled = HndCol.Count > 0
     End Sub
 
     Private Sub Help_Click(sender As Object, e As EventArgs) Handles Help.Click
