@@ -793,8 +793,11 @@ Public Module LinkSupport
         Select Case IO.Path.GetExtension(FilNam).ToUpper
             Case ".ODS", ".XLSX"
                 Dim ZipSpr As New ZipSprRead(FilNam)
-                RngRec = ZipSpr.GetRangeCells(RngNam)
-                ZipSpr.Dispose()
+                Try
+                    RngRec = ZipSpr.GetRangeCells(RngNam)
+                Finally
+                    ZipSpr.Dispose()
+                End Try
         End Select
 
         Return RngRec
@@ -838,9 +841,12 @@ Public Module LinkSupport
                 End Using
             Case ".ODS", ".XLSX"
                 Dim ZipSpr As New ZipSprRead(FilNam)
-                Dim CelDst As DataSet = ZipSpr.GetDataSet()
-                TmpDtb = CelDst.Tables(AreNam)
-                ZipSpr.Dispose()
+                Try
+                    Dim CelDst As DataSet = ZipSpr.GetDataSet()
+                    TmpDtb = CelDst.Tables(AreNam)
+                Finally
+                    ZipSpr.Dispose()
+                End Try
             Case ".XML"
                 Dim TmpDst As New DataSet()
                 Dim TmpFil As String = FilNam

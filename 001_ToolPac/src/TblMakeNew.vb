@@ -20,8 +20,12 @@ Public Class TblMakeNew
                 Select Case IO.Path.GetExtension(ActFil.Text).ToUpper
                     Case ".ODS", ".XLSX"
                         Dim Sprs = New ZipSprRead(ActFil.Text)
-                        Dim Lst As List(Of String) = Sprs.GetRangeList()
-                        Sprs.Dispose()
+                        Dim Lst As List(Of String) = Nothing
+                        Try
+                            Lst = Sprs.GetRangeList()
+                        Finally
+                            Sprs.Dispose()
+                        End Try
                         For Each RngNam As String In Lst
                             AreNam.Items.Add(RngNam)
                         Next
