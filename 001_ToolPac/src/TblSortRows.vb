@@ -165,6 +165,9 @@ Public Class TblSortRows
                     ") Columns"
 
                 Dim TblSty As TableStyle = Trx.GetObject(Tbl.TableStyle, OpenMode.ForRead)
+                Sp1Val.Items.Clear()
+                Sp2Val.Items.Clear()
+                Sp3Val.Items.Clear()
                 If TblSty.IsHeaderSuppressed Then
                     MsgBox("Table Header Suppressed", MsgBoxStyle.Exclamation, Me.Text)
                     Accept.Enabled = False
