@@ -199,10 +199,10 @@ Public Class Triangle
         End Get
     End Property
     Public Function Clockwise() As Boolean
-        Return Area2D < 0
+        Return (PointB.X - PointA.X) * (PointC.Y - PointA.Y) - (PointC.X - PointA.X) * (PointB.Y - PointA.Y) < 0
     End Function
     Public Function Clone() As Triangle
-        Return New Triangle(PointA, PointB, PointC, 0)
+        Return New Triangle(PointA, PointB, PointC, _I1, _I2, _I3)
     End Function
     ''' <summary>
     ''' Plan-only sign test that works for either vertex order. A point on an edge or vertex gives a
