@@ -36,12 +36,11 @@ Public Module Triangulation
         Dim HoldExt As Extents3d
         Dim Vrb3 As Boolean
 
-        Steps = PntLst.Count
-
         NuPnts.AddRange(PntLst.ToArray)
         NuPnts.PurgeDups(False)
 
         Nr = NuPnts.Count
+        Steps = Nr
         ' Storage holds up to Nr * 4 live triangles and Nr * 5 buffered edges for one insertion.
         ' The parallel arrays share one triangle index.
         ReDim NV1(Nr * 4) 'triangle vertices
@@ -224,8 +223,10 @@ Public Module Triangulation
                 yc = M1 * (xc - LessP1) + Qm1                              'crosspoint of bisectors in
             End If                                                'triangle
         End If
-        xB1 = P2.X - xc
-        yB1 = P2.Y - yc
-        r = xB1 * xB1 + yB1 * yB1                 'Radius of circle
+        If CircumCircle Then
+            xB1 = P2.X - xc
+            yB1 = P2.Y - yc
+            r = xB1 * xB1 + yB1 * yB1                 'Radius of circle
+        End If
     End Function
 End Module
