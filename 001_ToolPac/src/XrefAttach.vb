@@ -229,18 +229,19 @@ Public Class XrefAttach
         PrcGrd.Rows.Clear()
     End Sub
     Private Sub PrcAdd_Click(sender As Object, e As EventArgs) Handles PrcAdd.Click
-        Dim AddDlg = New System.Windows.Forms.OpenFileDialog
-        AddDlg.Filter = "AutoCAD Drawing Files (*.dwg)|*.dwg"
-        AddDlg.Title = "Select Drawings to Process"
-        AddDlg.Multiselect = True
-        If AddDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim FilNam, FolNam As String
-            For Each FulNam In AddDlg.FileNames
-                FolNam = Path.GetDirectoryName(FulNam)
-                FilNam = Path.GetFileName(FulNam)
-                PrcGrd.Rows.Add(FilNam, FolNam)
-            Next FulNam
-        End If
+        Using AddDlg = New System.Windows.Forms.OpenFileDialog
+            AddDlg.Filter = "AutoCAD Drawing Files (*.dwg)|*.dwg"
+            AddDlg.Title = "Select Drawings to Process"
+            AddDlg.Multiselect = True
+            If AddDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Dim FilNam, FolNam As String
+                For Each FulNam In AddDlg.FileNames
+                    FolNam = Path.GetDirectoryName(FulNam)
+                    FilNam = Path.GetFileName(FulNam)
+                    PrcGrd.Rows.Add(FilNam, FolNam)
+                Next FulNam
+            End If
+        End Using
     End Sub
     Private Sub ShoHlp_Click(sender As Object, e As EventArgs) Handles ShoHlp.Click
         SupExtEditor.ShowHelp(SupExtEditor.ActEdt(), ObjKey)
