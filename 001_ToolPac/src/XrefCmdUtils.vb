@@ -103,6 +103,9 @@ Public Module XrefCmdUtils
                 End Using
             Catch exp As Exception
                 Call EchoString(ActEdt, "DS> Error Processing: [" & DweName & "]", True)
+            Finally
+                If MyDbs IsNot Nothing Then MyDbs.Dispose()
+                MyDbs = Nothing
             End Try
             ' Runs for failed files too, so the progress count always reaches the number of chosen
             ' files.
@@ -215,13 +218,13 @@ Public Module XrefCmdUtils
                                 For Each vStr As String In nlist
                                     ResBuf.Add(New TypedValue(300, vStr))
                                 Next
-                                XreLay = New Xrecord
                                 If nobDic.Contains(DicKey) Then
                                     XreLay = nobDic.GetAt(DicKey).GetObject(OpenMode.ForWrite)
                                     ' An existing record has its data replaced rather than added
                                     ' to, so the saved list is always the latest full snapshot.
                                     XreLay.Data = ResBuf
                                 Else
+                                    XreLay = New Xrecord
                                     XreLay.Data = ResBuf
                                     nobDic.SetAt(DicKey, XreLay)
                                     ' Registers the new Xrecord with the transaction so that the
