@@ -47,6 +47,10 @@ Partial Public Class XrefExtract
                         EntPnt = Ent
                         MinPt = EntPnt.Position.P3D2XYZ
                         MaxPt = EntPnt.Position.P3D2XYZ
+                      Else
+                        ' Any other object without extents has no box, so it passes only when no
+                        ' boundary or elevation limit needs one.
+                        ChkFlg = Not BndAct AndAlso Not ElvMin.Text.IsValid AndAlso Not ElvMax.Text.IsValid
                       End If
                     End Try
                     If ChkFlg AndAlso ObjRes.Checked Then
@@ -250,7 +254,7 @@ Partial Public Class XrefExtract
           Dim BlkRcd As BlockTableRecord = Tx.GetObject(ObjRef.BlockTableRecord, OpenMode.ForRead)
           ' Picking a reference checks its xref and every layer prefixed "name|". Xrefs already
           ' checked leave their layers alone.
-          If Not XrfLst.CheckedItems.Contains(BlkRcd.Name) Then
+          If Not XrfLst.CheckedItems.Contains(BlkRcd.Name) AndAlso XrfLst.Items.Contains(BlkRcd.Name) Then
             Dim Idx1 As Integer = XrfLst.Items.IndexOf(BlkRcd.Name)
             XrfLst.SetItemChecked(Idx1, True)
             For Each ItmStr As String In LayLst.Items
