@@ -1,3 +1,5 @@
+Imports System.Linq
+'
 ''' <summary>
 ''' This window builds the xref report as HTML, writes it to a temp file and shows it in WebWin,
 ''' which also handles print, preview and save.
@@ -14,9 +16,9 @@ Public Class XrefReport
     Dim TmpDic As New SortedDictionary(Of String, String)
     ''' <summary>
     ''' The key is the chain of xref names from the top-level xref down, joined by "|", and the
-    ''' value is "status¦type¦path". The tree view relies on the sorted order putting each name
-    ''' before the names nested under it. TmpDic holds "handle¦status" for the same keys until Load
-    ''' turns it into XrfDic.
+    ''' value is "status¦type¦path". The tree view sorts the keys with "|" first, so each name
+    ''' comes just before the names nested under it. TmpDic holds "handle¦status" for the same keys
+    ''' until Load turns it into XrfDic.
     ''' </summary>
     Dim XrfDic As New SortedDictionary(Of String, String)
     '
@@ -113,7 +115,7 @@ Public Class XrefReport
                 Dim XrfLev As Integer = 0
                 '
                 ' ***********************************************
-                For Each Struct As System.Collections.Generic.KeyValuePair(Of String, String) In XrfDic
+                For Each Struct As System.Collections.Generic.KeyValuePair(Of String, String) In XrfDic.OrderBy(Function(Kvp) Kvp.Key.Replace("|"c, ChrW(0)), StringComparer.Ordinal)
                     ' ***********************************************
                     '
                     XrfInf = Struct.Key
@@ -136,7 +138,7 @@ Public Class XrefReport
                         XrfNod = Space(XrfLev - CnrInt).Replace(" ", "</ul>") & "<li>"
                     End If
                     '
-                    SB.Append(XrfNod & XrfPth)
+                    SB.Append(XrfNod & System.Net.WebUtility.HtmlEncode(XrfPth))
                     XrfLev = CnrInt
                     '
                     ' ***********************************************
@@ -208,14 +210,14 @@ Public Class XrefReport
                     ' ***********************************************
                     '
                     SB.Append("<tr>")
-                    SB.Append(FntTsb & FilNam & FntTdb)
+                    SB.Append(FntTsb & System.Net.WebUtility.HtmlEncode(FilNam) & FntTdb)
                     SB.Append(FntTsb & FilSta & FntTdb)
                     SB.Append(FntTsb & FilXrf & FntTdb)
                     ' Count and size cells are aligned right so the numbers line up.
                     SB.Append(FntTsb.Replace("<td>", "<td valign='top' align='right'>") & RetXrf.Count.ToString & FntTdb)
                     SB.Append(FntTsb.Replace("<td>", "<td valign='top' align='right'>") & FilSiz & FntTdb)
                     SB.Append(FntTsb & FilDat & FntTdb)
-                    SB.Append(FntTsb & FilPat & FntTdb)
+                    SB.Append(FntTsb & System.Net.WebUtility.HtmlEncode(FilPat) & FntTdb)
                     SB.Append("</tr>")
                     '
                     ' ***********************************************
@@ -314,7 +316,7 @@ Public Class XrefReport
                             Dim XrfHnd As Long = CLng(ObjPth(0))
                             ' Handles were stored as decimal strings of Handle.Value, so CLng
                             ' restores the value the Handle constructor needs.
-                            Dim XrfObj As Teigha.DatabaseServices.ObjectId = ActDwg.GetObjectId(False, New Teigha.DatabaseServices.Handle(XrfHnd), 0)
+                            Dim XrfObj As Teigha.DatabaseServices.ObjectId = If(Struct.Key.Contains("|"c), TmpBlt(Struct.Key), ActDwg.GetObjectId(False, New Teigha.DatabaseServices.Handle(XrfHnd), 0))
                             '
                             Using TmpBtr As Teigha.DatabaseServices.BlockTableRecord = CType(XrfObj.GetObject(Teigha.DatabaseServices.OpenMode.ForWrite), Teigha.DatabaseServices.BlockTableRecord)
                                 '
