@@ -84,6 +84,7 @@ Partial Public Module GenOther
                 ObjRif.Layout = OidLyo
                 ' Termina transizione
                 CurTrn.Commit()
+                ViewSetLayoutX = True
             End Using
 
     End Function
