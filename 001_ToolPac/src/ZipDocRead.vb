@@ -64,6 +64,10 @@ Public Class ZipDocRead
             ' For example, an item inside one nested list is level 2, which looks up key "L1:2".
             Do
               PrnNod = PrnNod.ParentNode
+              If PrnNod Is Nothing Then
+                LstStl = ""
+                Exit Do
+              End If
               If PrnNod.LocalName = "list" Then
                 If PrnNod.Attributes("text:style-name") Is Nothing Then Continue Do
                 LstStl = PrnNod.Attributes("text:style-name").InnerText
@@ -72,7 +76,7 @@ Public Class ZipDocRead
               OutLvl += 1
             Loop
             If ParNod.InnerText.Length > 0 Then
-              Dim LstFmtVal As OdtListStyle = DicLstStl(LstStl & ":" & OutLvl)
+              Dim LstFmtVal As OdtListStyle = If(PrnNod Is Nothing, New OdtListStyle With {.FmtChr = "", .SufStr = ""}, DicLstStl(LstStl & ":" & OutLvl))
               ' This writes the format character itself, not a running count. For example, level 2
               ' gives tab, "1.", tab, then the text.
               RetStr &= StrDup(OutLvl - 1, vbTab) & LstFmtVal.FmtChr & LstFmtVal.SufStr & vbTab & ParNod.InnerText & "\P"
@@ -93,19 +97,25 @@ Public Class ZipDocRead
   Public Sub New(FilNam As String)
     CurFil = FilNam
     CurZip = Ionic.Zip.ZipFile.Read(FilNam)
-    Dim ZipFrm As String = ""
-    Select Case Path.GetExtension(FilNam).ToUpper
-      Case ".DOCX"
-        ZipFrm = "\word\document.xml"
-      Case ".ODT"
-        ZipFrm = "content.xml"
-    End Select
-    Dim ZipEnt As Ionic.Zip.ZipEntry = CurZip(ZipFrm)
-    Dim TmpStrm As Stream = New MemoryStream
-    ZipEnt.Extract(TmpStrm)
-    ' Rewind is needed because Extract leaves the stream at its end.
-    TmpStrm.Seek(0, SeekOrigin.Begin)
-    XmlDoc.Load(TmpStrm)
+    Try
+      Dim ZipFrm As String = ""
+      Select Case Path.GetExtension(FilNam).ToUpper
+        Case ".DOCX"
+          ZipFrm = "\word\document.xml"
+        Case ".ODT"
+          ZipFrm = "content.xml"
+      End Select
+      Dim ZipEnt As Ionic.Zip.ZipEntry = CurZip(ZipFrm)
+      Dim TmpStrm As Stream = New MemoryStream
+      ZipEnt.Extract(TmpStrm)
+      ' Rewind is needed because Extract leaves the stream at its end.
+      TmpStrm.Seek(0, SeekOrigin.Begin)
+      XmlDoc.Load(TmpStrm)
+    Catch
+      CurZip.Dispose()
+      CurZip = Nothing
+      Throw
+    End Try
   End Sub
 
 End Class
