@@ -131,10 +131,13 @@ Public Class ZipSprRead
                     If HdrEmp = False Then Exit For
                     ChkTab.Columns.RemoveAt(CenIdx)
                 Next CenIdx
-                For ColIdx = 0 To ChkTab.Columns.Count - 1
-                    ChkTab.Columns(ColIdx).ColumnName = ChkTab.Rows(0).Item(ColIdx)
-                Next ColIdx
-                ChkTab.Rows(0).Delete()
+                If ChkTab.Rows.Count > 0 Then
+                    For ColIdx = 0 To ChkTab.Columns.Count - 1
+                        CelStr = ChkTab.Rows(0).Item(ColIdx).ToString
+                        If CelStr.Length > 0 AndAlso Not ChkTab.Columns.Contains(CelStr) Then ChkTab.Columns(ColIdx).ColumnName = CelStr
+                    Next ColIdx
+                    ChkTab.Rows(0).Delete()
+                End If
                 NewSet.Tables.Add(ChkTab)
             Next ShtNod
         ElseIf ChkExt = ".XLSX" Then
@@ -155,7 +158,7 @@ Public Class ZipSprRead
             Next LodNod
             For Each SheNam In ShtLst
                 WrkTab = New DataTable(SheNam)
-                LoadXmlFile("\xl\worksheets\" & SheNam & ".xml")
+                LoadXmlFile(XlsSheetFile(SheNam))
                 SubLst = XmlDoc.DocumentElement.GetElementsByTagName("col")
                 For Each LodNod In SubLst
                     SubAtt = LodNod.Attributes("max").InnerText
@@ -169,6 +172,11 @@ Public Class ZipSprRead
                     For ColPos = 0 To SubNod.ChildNodes.Count - 1
                         SelInt = -1
                         LodNod = SubNod.ChildNodes(ColPos)
+                        ColIdx = ColPos + 1
+                        If LodNod.Attributes("r") IsNot Nothing Then XlsRowCol(LodNod.Attributes("r").InnerText, RowIdx, ColIdx)
+                        Do While WrkTab.Columns.Count < ColIdx
+                            WrkTab.Columns.Add()
+                        Loop
                         SstAtt = LodNod.Attributes("t")
                         If SstAtt IsNot Nothing Then
                             If SstAtt.InnerText = "s" Then
@@ -176,14 +184,15 @@ Public Class ZipSprRead
                             End If
                         End If
                         If SelInt > -1 Then
-                            RowNew(ColPos) = BaaLst(SelInt)
+                            RowNew(ColIdx - 1) = BaaLst(SelInt)
                         Else
-                            RowNew(ColPos) = LodNod.InnerText
+                            RowNew(ColIdx - 1) = LodNod.InnerText
                         End If
                     Next
                 Next SubNod
                 For ColPos = 0 To WrkTab.Columns.Count - 1
-                    WrkTab.Columns(ColPos).ColumnName = WrkTab.Rows(0).Item(ColPos)
+                    CelStr = WrkTab.Rows(0).Item(ColPos).ToString
+                    If CelStr.Length > 0 AndAlso Not WrkTab.Columns.Contains(CelStr) Then WrkTab.Columns(ColPos).ColumnName = CelStr
                 Next
                 WrkTab.Rows(0).Delete()
                 NewSet.Tables.Add(WrkTab)
@@ -291,7 +300,7 @@ Public Class ZipSprRead
             'Start with creating the style information
             StyLst = XmlDoc.SelectNodes("/office:document-content/office:automatic-styles/style:style", XmlNsm)
             For Each StyNod As Xml.XmlNode In StyLst
-                StyCel.BrdLst = Nothing 'Set as no cell borders
+                StyCel = Nothing 'Set as no cell borders
                 StyNam = StyNod.Attributes("style:name").Value
                 ShcNam = StyNod.Attributes("style:family").Value
                 Select Case ShcNam
@@ -319,15 +328,17 @@ Public Class ZipSprRead
                         StyCel.FntNam = OdtAttString(TxtPrp, "style:font-name", "Arial")
                         StyCel.FntSiz = CDbl(OdtAttString(TxtPrp, "fo:font-size", "10pt").Replace("pt", ""))
                         StyCel.FntCol = OdtAttColor(TxtPrp, "fo:color", 0)
+                        StyCel.FntBld = OdtAttString(TxtPrp, "fo:font-weight", "").ToUpper = "BOLD"
+                        StyCel.FntIta = OdtAttString(TxtPrp, "fo:font-style", "").ToUpper = "ITALIC"
                         StyDic.Add(StyNam, StyCel)
                     Case "table-column"
                         ColNod = StyNod("style:table-column-properties")
                         SubStr = ColNod.Attributes("style:column-width").Value.Replace("in", "")
-                        ColLst.Add(StyNam, CDbl(SubStr))
+                        ColLst.Add(StyNam, OdtLenToInch(SubStr))
                     Case "table-row"
                         ColNod = StyNod("style:table-row-properties")
                         SubStr = ColNod.Attributes("style:row-height").Value.Replace("in", "")
-                        RowLst.Add(StyNam, CDbl(SubStr))
+                        RowLst.Add(StyNam, OdtLenToInch(SubStr))
                 End Select
             Next StyNod
             'Get the sheet we want
@@ -340,9 +351,11 @@ Public Class ZipSprRead
                 For Each SutNod In NodLst
                     StyNam = SutNod.Attributes("table:style-name").Value
                     ColSty = SutNod.Attributes("table:default-cell-style-name").Value : RepStr = OdtAttString(SutNod, "table:number-columns-repeated", "")
-                    ColLnk.Add(BadSdx, ColSty)
-                    RngDat.ColWid.Add(ColLst(StyNam))
-                    BadSdx += 1
+                    For ItmCol = 1 To Math.Max(CInt(Val(RepStr)), 1)
+                        ColLnk.Add(BadSdx, ColSty)
+                        RngDat.ColWid.Add(ColLst(StyNam))
+                        BadSdx += 1
+                    Next ItmCol
                 Next SutNod
                 RowLod = 1 : NodLst = SheNod.SelectNodes("table:table-row", XmlNsm)
                 For Each RowNod In NodLst
@@ -404,7 +417,10 @@ Public Class ZipSprRead
                                         Next StrPos
                                     Else ' There are no borders on the cell, so skip the repeat
                                         ItmCol = 0 ' Horrible bodge because End If seems to fail here
+                                        ColPos += (ItmRow - 1) * CelDat.ColSpn
                                     End If
+                                ElseIf 99 <= ItmRow Then
+                                    ColPos += (ItmRow - 1) * CelDat.ColSpn
                                 End If
                                 If Debugger.IsAttached Then
                                     Dim ed As Editor = SupExtEditor.ActEdt()
@@ -521,7 +537,7 @@ Public Class ZipSprRead
             '
             XlsAcc = New List(Of Integer)
             ColDel = New List(Of Integer)
-            LoadXmlFile("\xl\worksheets\" & ShtNam & ".xml")
+            LoadXmlFile(XlsSheetFile(ShtNam))
             SelLst = XmlDoc.DocumentElement.GetElementsByTagName("col")
             For Each NodGrd In SelLst
                 ColMin = NodGrd.Attributes("min").InnerText
@@ -529,7 +545,9 @@ Public Class ZipSprRead
                 ColWdt = NodGrd.Attributes("width").InnerText
                 GrdAtt = NodGrd.Attributes("hidden")
                 For ColIdx = ColMin To ColMax
-                    If RngDat.ColWid.Count < ColIdx Then RngDat.ColWid.Add(0)
+                    Do While RngDat.ColWid.Count < ColIdx
+                        RngDat.ColWid.Add(0)
+                    Loop
                     If XlsAcc.Count < ColIdx Then XlsAcc.Add(0)
                     RngDat.ColWid(ColIdx - 1) = ColWdt / 12
                     If GrdAtt IsNot Nothing Then
@@ -558,7 +576,7 @@ Public Class ZipSprRead
                 End If
                 If Not SstPed Then
                     NodAtt = RowNod.Attributes("ht")
-                    If NodAtt IsNot Nothing Then RowHgt = CDbl(NodAtt.InnerText)
+                    If NodAtt IsNot Nothing Then RowHgt = CDbl(NodAtt.InnerText) Else RowHgt = 1
                     RngDat.RowHgt.Add(RowHgt / 72)
                     ColPos = 0
                     Do While ColPos < RowNod.ChildNodes.Count
@@ -608,6 +626,9 @@ Public Class ZipSprRead
                                 If 0 < XlsTmp.FmtNum AndAlso CelDat.TxtStr.Length > 0 Then
                                     CelDat.TxtStr = XlsFormat(CelDat.TxtStr, XlsTmp.FmtNum)
                                 End If
+                                Do While XlsAcc.Count < CelDat.ColPos
+                                    XlsAcc.Add(0)
+                                Loop
                                 If MrgRow > XlsAcc(CelDat.ColPos - 1) Then
                                     XlsAcc(CelDat.ColPos - 1) = MrgRow : CelDat.BrdCol = XlsTmp.BrdLst
                                 End If
@@ -618,7 +639,13 @@ Public Class ZipSprRead
                             End If
                             RngDat.CelLst.Add(CelDat)
                         End If
-                        ColPos += ColSpn
+                        ColEnd = ColOld + ColSpn
+                        ColPos += 1
+                        Do While ColSpn > 1 AndAlso ColPos < RowNod.ChildNodes.Count
+                            XlsRowCol(RowNod.ChildNodes(ColPos).Attributes("r").InnerText, RowSta, ColSta)
+                            If ColSta >= ColEnd Then Exit Do
+                            ColPos += 1
+                        Loop
                     Loop
                 Else
                     RngDat.RowHgt.Add(0)
@@ -748,6 +775,35 @@ Public Class ZipSprRead
         End If
         Return RetVal
     End Function
+    Private Function OdtLenToInch(ByVal LenStr As String) As Double
+        Dim LenVal As Double = Val(LenStr)
+        If LenStr.EndsWith("cm") Then Return LenVal / 2.54
+        If LenStr.EndsWith("mm") Then Return LenVal / 25.4
+        If LenStr.EndsWith("pt") Then Return LenVal / 72
+        Return LenVal
+    End Function
+    Private Function XlsSheetFile(ByVal ShtNam As String) As String
+        Dim RelId As String = ""
+        Dim TgtStr As String
+        LoadXmlFile("/xl/workbook.xml")
+        For Each SheNod As Xml.XmlNode In XmlDoc.DocumentElement.GetElementsByTagName("sheet")
+            If String.Equals(SheNod.Attributes("name").Value, ShtNam, StringComparison.OrdinalIgnoreCase) Then
+                For Each SheAtt As Xml.XmlAttribute In SheNod.Attributes
+                    If SheAtt.LocalName = "id" Then RelId = SheAtt.Value
+                Next SheAtt
+            End If
+        Next SheNod
+        If RelId.Length = 0 Then Return "\xl\worksheets\" & ShtNam & ".xml"
+        LoadXmlFile("/xl/_rels/workbook.xml.rels")
+        For Each RelNod As Xml.XmlNode In XmlDoc.DocumentElement.GetElementsByTagName("Relationship")
+            If RelNod.Attributes("Id").Value = RelId Then
+                TgtStr = RelNod.Attributes("Target").Value
+                If TgtStr.StartsWith("/") Then Return TgtStr
+                Return "/xl/" & TgtStr
+            End If
+        Next RelNod
+        Return "\xl\worksheets\" & ShtNam & ".xml"
+    End Function
     Private Function XlsColor(ByVal StrVal As String) As Long
         Dim RedVal, GrnVal, BluVal As Integer
         Dim RetVal As Long
@@ -769,6 +825,7 @@ Public Class ZipSprRead
                     Case "56" : CeqStr = "00003366" : Case "57" : CeqStr = "00339966" : Case "58" : CeqStr = "00003300" : Case "59" : CeqStr = "00333300" : Case "60" : CeqStr = "00993300" : Case "61" : CeqStr = "00993366" : Case "62" : CeqStr = "00333399"
                     Case "63" : CeqStr = "00333333"
                 End Select
+                If CeqStr.Length = 0 Then Return &HFFFFFF 'White
                 StrInt = CInt("&H" & CeqStr.Substring(2, 2))
                 GrnVal = CInt("&H" & CeqStr.Substring(4, 2))
                 BluVal = CInt("&H" & CeqStr.Substring(6, 2))
@@ -801,27 +858,34 @@ Public Class ZipSprRead
             Case 11 : FmtStr = "0.00E+00"
             Case 12 : FmtStr = "# ?/?"
             Case 13 : FmtStr = "# ??/??"
-            Case 14 : FmtStr = "m/d/yyyy"
-            Case 15 : FmtStr = "d-mmm-yy"
-            Case 16 : FmtStr = "d-mmm"
-            Case 17 : FmtStr = "mmm-yy"
-            Case 18 : FmtStr = "h:mm AM/PM"
-            Case 19 : FmtStr = "h:mm:ss AM/PM"
-            Case 20 : FmtStr = "h:mm"
-            Case 21 : FmtStr = "h:mm:ss"
-            Case 22 : FmtStr = "m/d/yyyy h:mm"
+            Case 14 : FmtStr = "M/d/yyyy"
+            Case 15 : FmtStr = "d-MMM-yy"
+            Case 16 : FmtStr = "d-MMM"
+            Case 17 : FmtStr = "MMM-yy"
+            Case 18 : FmtStr = "h:mm tt"
+            Case 19 : FmtStr = "h:mm:ss tt"
+            Case 20 : FmtStr = "H:mm"
+            Case 21 : FmtStr = "H:mm:ss"
+            Case 22 : FmtStr = "M/d/yyyy H:mm"
             Case 37 : FmtStr = "#,##0_);(#,##0)"
             Case 38 : FmtStr = "#,##0_);[Red](#,##0)"
             Case 39 : FmtStr = "#,##0.00_);(#,##0.00)"
             Case 40 : FmtStr = "#,##0.00_);[Red](#,##0.00)"
             Case 45 : FmtStr = "mm:ss"
             Case 46 : FmtStr = "[h]:mm:ss"
-            Case 47 : FmtStr = "mm:ss.0"
+            Case 47 : FmtStr = "mm:ss.f"
             Case 48 : FmtStr = "##0.0E+0"
             Case 49 : FmtStr = "@"
         End Select
         If IsNumeric(StrVal) Then
-            RetVal = Format(Val(StrVal), FmtStr)
+            If FmtNum = 46 Then
+                Dim ElpSpn As TimeSpan = TimeSpan.FromSeconds(Math.Round(Val(StrVal) * 86400))
+                RetVal = Int(ElpSpn.TotalHours) & ElpSpn.ToString("\:mm\:ss")
+            ElseIf (14 <= FmtNum AndAlso FmtNum <= 22) OrElse (45 <= FmtNum AndAlso FmtNum <= 47) Then
+                RetVal = Format(DateTime.FromOADate(Val(StrVal)), FmtStr)
+            Else
+                RetVal = Format(Val(StrVal), FmtStr)
+            End If
         End If
         Return RetVal
     End Function
