@@ -21,6 +21,7 @@ Public Class AcdDwgDetails
             NBmp = New Bitmap(BmpOut.Width, BmpOut.Height)
             Dim GBmp As Graphics = Graphics.FromImage(NBmp)
             GBmp.DrawImage(BmpOut, 0, 0)
+            GBmp.Dispose()
             BmpOut.Dispose()
             PreImg.Image = NBmp
         Else
