@@ -438,7 +438,7 @@ Public Class AnnBackMask
                         For Each ActId As ObjectId In ColAtt
                             If Not ActId.IsErased Then
 
-                                Dim ActAtt As AttributeReference = CType(ActId.GetObject(OpenMode.ForWrite), AttributeReference)
+                                Dim ActAtt As AttributeReference = CType(ActId.GetObject(OpenMode.ForRead), AttributeReference)
 
                                 If ActAtt.IsMTextAttribute Then
                                     Dim AttTag As String = ActAtt.Tag

@@ -213,7 +213,7 @@ Public Class AnnBackMask
                         Dim AttList As AttributeCollection = CType(Ent, BlockReference).AttributeCollection
                         For Each OID As ObjectId In AttList
                             If OID.IsErased Then Continue For 'Must check here
-                            Dim AR As AttributeReference = CType(OID.GetObject(OpenMode.ForWrite), AttributeReference)
+                            Dim AR As AttributeReference = CType(OID.GetObject(OpenMode.ForRead), AttributeReference)
                             If AR.IsMTextAttribute AndAlso Not TagLst.Items.Contains(AR.Tag) Then TagLst.Items.Add(AR.Tag)
                         Next
                     End If
@@ -240,8 +240,9 @@ Public Class AnnBackMask
     End Sub
     Private Sub UseBak_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UseBak.CheckedChanged
         If Not IsInit Then
-            BakCol.Enabled = Not UseBak.Checked : BakSwt.Enabled = Not UseBak.Checked
-            BakSel.Enabled = Not UseBak.Checked : BakSwt.BackColor = CType(IIf(Not UseBak.Checked, BakSwt.Tag, BackColor), System.Drawing.Color)
+            Dim UseClr As Boolean = BakMsk.Checked AndAlso Not UseBak.Checked
+            BakCol.Enabled = UseClr : BakSwt.Enabled = UseClr
+            BakSel.Enabled = UseClr : BakSwt.BackColor = CType(IIf(UseClr, BakSwt.Tag, BackColor), System.Drawing.Color)
         End If
     End Sub
 #End Region
