@@ -300,7 +300,7 @@ Public Module AnnCmdUtils
   End Sub
 
   ''' <summary>
-  ''' Reports a word total for the selection, gathering the words through CheckAdd into one list.
+  ''' Reports a word total for the selection, gathering every word, repeats included, into one list.
   ''' </summary>
   Public Sub CountWords()
     '//
@@ -328,7 +328,7 @@ Public Module AnnCmdUtils
           Dim lstWords As New List(Of String)(strText.Split(" "c))
           '//
           For Each strWord As String In lstWords
-            SupExtStrings.CheckAdd(lstWordCnt, strWord)
+            lstWordCnt.Add(strWord)
           Next
           '//
         End If
@@ -505,7 +505,7 @@ Public Module AnnCmdUtils
     ' Request objects to be selected in the drawing area
     Dim lngIds As List(Of Long) = _
       AcdApp.PmtGetSelection("DS> Select Annotation Objects ...", New Short() {0}, _
-                       New String() {"DIMENSION,INSERT,MLEADER,MTEXT,TEXT"})
+                       New String() {"DIMENSION,INSERT,MULTILEADER,MTEXT,TEXT"})
     '//
     If lngIds.Count = 0 Then Exit Sub
     '//
@@ -563,7 +563,7 @@ Public Module AnnCmdUtils
           pntSbjPnt = acAttEnt.Position
         Else  ' Assuming Mleader
           ' Anything not handled above is read through a late-bound MText property. With the
-          ' selection filter, that leaves MLEADER objects.
+          ' selection filter, that leaves MULTILEADER objects.
           Dim acMldObj As MText = CallByName(acEntity, "MText", CallType.Get, Nothing)
           lstMthLns.Add(acMldObj.Text)
           pntSbjPnt = acMldObj.Location
@@ -861,6 +861,7 @@ Public Module AnnCmdUtils
             Else
               Using acMtxEnt As MText = CallByName(acEntity, "MText", CallType.Get, Nothing)
                 acMtxEnt.Contents = strPstTxt
+                CallByName(acEntity, "MText", CallType.Let, acMtxEnt)
               End Using
             End If
           Catch ex As Exception

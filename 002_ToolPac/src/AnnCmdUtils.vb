@@ -233,13 +233,13 @@ Public Module AnnCmdUtils
 
                 Dim lWords As New List(Of String)(sText.Split(" "))
                 For Each sWord As String In lWords
-                    CheckAdd(lWord, sWord)
+                    lWord.Add(sWord)
                 Next
             Next
             trans.Commit()
         End Using
 
-        ' The total is the size of lWord after each word has been passed to CheckAdd.
+        ' The total is the size of lWord after each word has been added to it.
         EchoString(ActEdt(), "DS> Total of " + CStr(lWord.Count) + " words", True)
     End Sub
 
@@ -360,7 +360,7 @@ Public Module AnnCmdUtils
         Dim iObjT(0) As Short
         Dim sObjV(0) As String
         iObjT(0) = DxfCode.Start
-        sObjV(0) = "DIMENSION,INSERT,MLEADER,MTEXT,TEXT"
+        sObjV(0) = "DIMENSION,INSERT,MULTILEADER,MTEXT,TEXT"
 
         ' This selection returns handles as Long values. Each one is converted back to an ObjectId
         ' below.
@@ -411,7 +411,7 @@ Public Module AnnCmdUtils
                     pt3dPos = txEnt.Position
 
                 Else
-                    ' Any other selected type (MLEADER from the filter) is read through its
+                    ' Any other selected type (MULTILEADER from the filter) is read through its
                     ' late-bound MText property.
                     Dim mlEnt As MText = CallByName(ent, "MText", CallType.Get)
                     lTxt.Add(mlEnt.Text)
@@ -670,7 +670,7 @@ Public Module AnnCmdUtils
                             ' Row and column counts come from the table, not from the text. The
                             ' text needs at least that many rows, and at least that many cells per
                             ' row.
-                            Dim aRows As New List(Of String)(sText.Split(ControlChars.Cr))
+                            Dim aRows As New List(Of String)(sText.Replace(vbLf, "").Split(ControlChars.Cr))
 
                             For nRowIdx As Integer = 0 To nRows - 1
                                 ' HandleCopy separates cells with " | ". That separator is reduced
@@ -694,6 +694,7 @@ Public Module AnnCmdUtils
                             ' property, as written by HandleCopy's fallback branch.
                             Using mlEnt As MText = CallByName(ent, "MText", CallType.Get)
                                 mlEnt.Contents = sText
+                                CallByName(ent, "MText", CallType.Set, mlEnt)
                             End Using
 
                         End If
@@ -1175,7 +1176,7 @@ Public Module AnnCmdUtils
 
                     ' New styles are stored under upper-case keys, and the lookup below also uses
                     ' upper case.
-                    If doName.ContainsKey(sStyleName) = False Then doName.Add(sStyleName.ToUpper, StyleAdd(ActDbs, sStyleName, sFont, bBold, bPic))
+                    If doName.ContainsKey(sStyleName.ToUpper) = False Then doName.Add(sStyleName.ToUpper, StyleAdd(ActDbs, sStyleName, sFont, bBold, bPic))
 
                     '   Remove Font Override and Apply Text Style ID
                     exTxt.Contents = SupExtStrings.Remove(exTxt.Contents, "\f", ";", True)
@@ -1220,10 +1221,10 @@ Public Module AnnCmdUtils
                 End If
                 exTxt.UpgradeOpen()
 
-                ' The defined width and height are set to the measured extents, so the MText box
-                ' fits its content.
-                exTxt.Width = exTxt.ActualWidth
-                exTxt.Height = exTxt.ActualHeight
+                ' The defined width and height are set to the measured extents times the scale
+                ' factor, so the MText box fits its content.
+                exTxt.Width = exTxt.ActualWidth * pdrSca.Value
+                exTxt.Height = exTxt.ActualHeight * pdrSca.Value
             Next
 
             '   Commit changes and dispose of the transaction
