@@ -70,6 +70,7 @@ Public Class AnnEditMulti
                             Using LdrMTx As Teigha.DatabaseServices.MText = CallByName(CurObj, "MText", CallType.Get)
 
                                 LdrMTx.Contents = NewTxt
+                                CallByName(CurObj, "MText", CallType.Let, LdrMTx)
                             End Using
 
                         End If
@@ -200,7 +201,7 @@ Public Class AnnEditMulti
                             Using ObjMTx As Teigha.DatabaseServices.MText = CallByName(ent, "MText", CallType.Get)
 
                                 PrcGrd.Rows.Add("", ObjMTx.Contents)
-                                PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = ObjMTx.ObjectId.Handle.Value
+                                PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = ent.ObjectId.Handle.Value
                             End Using
                         End If
                     End Using
