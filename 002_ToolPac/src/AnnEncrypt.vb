@@ -66,15 +66,21 @@ Public Class AnnEncrypt
                             Dim ntVerIdx As Integer = 0
                             Dim retByt() As Byte = Nothing
                             Dim trvValRbe As ResultBufferEnumerator = rebEnt.GetEnumerator
+                            Dim bInApp As Boolean = False
+                            Dim bKeyOk As Boolean = False
 
                             While trvValRbe.MoveNext
                                 Dim dtVal As TypedValue = trvValRbe.Current
+
+                                If dtVal.TypeCode = 1001 Then bInApp = (dtVal.Value.ToString = AppNam)
+                                If Not bInApp Then Continue While
 
                                 Select Case ntVerIdx
                                     Case 0
                                         'appan
                                     Case 1
                                         'keyhash
+                                        bKeyOk = KeyMatches(TryCast(dtVal.Value, Byte()), KeyTxt.Text)
                                     Case 2
                                         ReDim retByt(dtVal.Value - 1)
                                     Case Else
@@ -85,7 +91,8 @@ Public Class AnnEncrypt
                                 ntVerIdx += 1
                             End While
 
-                            Dim sKey As String = CStr(Decompressed(System.Text.Encoding.Unicode.GetString(retByt))(CInt(KeyTxt.Text)))
+                            Dim sKey As String = ""
+                            If bKeyOk AndAlso retByt IsNot Nothing Then sKey = CStr(Decompressed(System.Text.Encoding.Unicode.GetString(retByt))(CInt(KeyTxt.Text)))
 
                             If sKey.IsValid Then
 
@@ -178,6 +185,20 @@ Public Class AnnEncrypt
             Buffer.BlockCopy(saltByt, 0, outByt, 0, saltByt.Length)
             Buffer.BlockCopy(hashByt, 0, outByt, saltByt.Length, hashByt.Length)
             Return outByt
+        End Using
+    End Function
+
+    Private Function KeyMatches(ByVal stored() As Byte, ByVal sKey As String) As Boolean
+        If stored Is Nothing OrElse stored.Length <> 48 Then Return False
+        Dim saltByt(15) As Byte
+        Buffer.BlockCopy(stored, 0, saltByt, 0, 16)
+        Using kdf As New System.Security.Cryptography.Rfc2898DeriveBytes(sKey, saltByt, 10000)
+            Dim hashByt() As Byte = kdf.GetBytes(32)
+            Dim diff As Integer = 0
+            For i As Integer = 0 To 31
+                diff = diff Or (hashByt(i) Xor stored(16 + i))
+            Next
+            Return diff = 0
         End Using
     End Function
 
