@@ -44,6 +44,14 @@ Public Class AnnFindReplace
                     FndRepLst.Add(LclFndRep)
                 Next
             End If
+            For Each LclFndRep In FndRepLst
+                Try
+                    Dim TstReg As New Regex(LclFndRep.PatStr, RegOpt)
+                Catch ex As Exception
+                    MsgBox("Invalid Find Pattern !", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Me.Text)
+                    Exit Sub
+                End Try
+            Next
             DbMod = BAP.Application.DocumentManager.MdiActiveDocument.Database
             Using DbTrn As TDB.Transaction = DbMod.TransactionManager.StartTransaction
                 SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Processing: ", OidCol.Count)
@@ -106,12 +114,14 @@ Public Class AnnFindReplace
                         ElseIf TypeOf TxtObj Is TDB.MLeader Then
                             Dim MldObj As TDB.MLeader : MldObj = TxtObj
                             Dim MtxObj As TDB.MText : MtxObj = MldObj.MText
-                            Dim MtxAnnStr As String : MtxAnnStr = MtxObj.Contents
-                            For Each LclFndRep In FndRepLst
-                                MtxObj.Contents = System.Text.RegularExpressions.Regex.Replace(MtxObj.Contents, LclFndRep.PatStr, LclFndRep.RepStr, (RegOpt))
-                            Next
-                            If MtxObj.Contents <> MtxAnnStr Then OutExtLst.Add(MtxObj.GeometricExtents)
-                            MldObj.MText = MtxObj
+                            If MtxObj IsNot Nothing Then
+                                Dim MtxAnnStr As String : MtxAnnStr = MtxObj.Contents
+                                For Each LclFndRep In FndRepLst
+                                    MtxObj.Contents = System.Text.RegularExpressions.Regex.Replace(MtxObj.Contents, LclFndRep.PatStr, LclFndRep.RepStr, (RegOpt))
+                                Next
+                                If MtxObj.Contents <> MtxAnnStr Then OutExtLst.Add(MtxObj.GeometricExtents)
+                                MldObj.MText = MtxObj
+                            End If
                         End If
                     End Using
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
@@ -159,9 +169,8 @@ Public Class AnnFindReplace
                         Next
                     End If
                 End If
-                ' Nothing is stored until this commit. If anything throws before it, such as
-                ' Regex.Replace on an invalid pattern, the transaction is disposed uncommitted and
-                ' every change is dropped.
+                ' Nothing is stored until this commit. If anything throws before it, the
+                ' transaction is disposed uncommitted and every change is dropped.
                 DbTrn.Commit()
             End Using
             ' The grid is saved after the edit, even when it has no entered rows, whichever tab
@@ -241,7 +250,7 @@ Public Class AnnFindReplace
                             Dim BlkObj As TDB.BlockReference = TxtObj
                             Dim AtrCol As TDB.AttributeCollection = BlkObj.AttributeCollection
                             For Each AtrOid As TDB.ObjectId In AtrCol
-                                Dim AtrObj As TDB.AttributeReference = AtrOid.GetObject(TDB.OpenMode.ForWrite)
+                                Dim AtrObj As TDB.AttributeReference = AtrOid.GetObject(TDB.OpenMode.ForRead)
                                 If Not TagLst.Items.Contains(AtrObj.Tag) Then TagLst.Items.Add(AtrObj.Tag)
                             Next
                         End If

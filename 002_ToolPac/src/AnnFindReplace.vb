@@ -55,6 +55,14 @@ Public Class AnnFindReplace
 #End Region
             End If
 #End Region
+            For Each SngFim In MulFim
+                Try
+                    Dim TstReg As New Regex(SngFim.PatStr, RegStyle)
+                Catch ex As Exception
+                    MsgBox("Invalid Find Pattern !", CType(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, MsgBoxStyle), Text)
+                    Exit Sub
+                End Try
+            Next
             Dim Database As Database = IcadApp.DocumentManager.MdiActiveDocument.Database
             Using EntTrs As Transaction = Database.TransactionManager.StartTransaction
 #Region " Process Selection Loop Block "
@@ -110,6 +118,7 @@ Public Class AnnFindReplace
                         ElseIf TypeOf (TrsEnt) Is MLeader Then
                             Dim MulLdr As MLeader = CType(TrsEnt, MLeader)
                             Dim SngTxt As MText = MulLdr.MText
+                            If SngTxt IsNot Nothing Then
                             Dim RefStr As String = SngTxt.Contents
                             For Each SngFim In MulFim
                                 SngTxt.Contents = Regex.Replace(SngTxt.Contents, SngFim.PatStr, SngFim.RepStr, RegStyle)
@@ -118,6 +127,7 @@ Public Class AnnFindReplace
                             ' Assigned back after all replacements so the leader takes the edited
                             ' text. The extents were already taken from the edited copy above.
                             MulLdr.MText = SngTxt
+                            End If
                         End If
                     End Using
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
@@ -249,7 +259,7 @@ Public Class AnnFindReplace
                         If TypeOf (TrsEnt) Is BlockReference Then
                             Dim ObjAtt As AttributeCollection = CType(TrsEnt, BlockReference).AttributeCollection
                             For Each ObjRef As ObjectId In ObjAtt
-                                Dim AttRef As AttributeReference = CType(ObjRef.GetObject(OpenMode.ForWrite), AttributeReference)
+                                Dim AttRef As AttributeReference = CType(ObjRef.GetObject(OpenMode.ForRead), AttributeReference)
                                 If TagLst.Items.Contains(AttRef.Tag) = False Then TagLst.Items.Add(AttRef.Tag)
                             Next
                         End If
