@@ -70,6 +70,7 @@ Public Class AnnGenNotes
                     Indx += 1
                 Next
                 StrArg = IIf(UseSty.Checked, TmpBox.Rtf, TmpBox.Text)
+                TmpBox.Dispose()
             End If
             ' The form is hidden so points and entities can be picked in the drawing, and it is
             ' shown again after the transaction.
@@ -130,7 +131,7 @@ Public Class AnnGenNotes
                         Dim Res1 As PromptEntityResult = ActEdt.GetEntity(Opt1)
                         If Res1.Status = PromptStatus.OK Then
                             Dim TxtOid As ObjectId = Res1.ObjectId
-                            Dim TxtEnt As MText = TxtOid.GetObject(OpenMode.ForWrite)
+                            Dim TxtEnt As MText = TxtOid.GetObject(OpenMode.ForWrite, False, True)
                             SupExtText.SetContents(TxtEnt, StrArg)
                         End If
                 End Select
@@ -289,7 +290,9 @@ Public Class AnnGenNotes
     '@RtbChangeStyle: runs the style selected
     Private Sub RtbChangeStyle(ByVal fs As Drawing.FontStyle)
         ' Xor toggles just the one style bit and keeps the others. For example, Bold applied to
-        ' bold italic text gives italic.
+        ' bold italic text gives italic. A selection spanning several fonts has no SelectionFont
+        ' and is left as it is.
+        If RtfBox.SelectionFont Is Nothing Then Exit Sub
         RtfBox.SelectionFont = New Drawing.Font(RtfBox.SelectionFont.Name, RtfBox.SelectionFont.Size, RtfBox.SelectionFont.Style Xor fs)
     End Sub
 

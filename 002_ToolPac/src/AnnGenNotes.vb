@@ -60,6 +60,7 @@ Public Class AnnGenNotes
         Idx += 1
       Next
       Txt = IIf(UseSty.Checked, Rtb1.Rtf, Rtb1.Text)
+      Rtb1.Dispose()
     End If
 
     ' The form is hidden so the user can pick in the drawing. It is shown again only after the
@@ -121,7 +122,7 @@ Public Class AnnGenNotes
           Dim R1 As Civil3D.EditorInput.PromptEntityResult = SupExtEditor.ActEdt.GetEntity(P1)
           If R1.Status = Civil3D.EditorInput.PromptStatus.OK Then
             Oid = R1.ObjectId
-            Dim Txt1 As Teigha.DatabaseServices.MText = Oid.GetObject(Teigha.DatabaseServices.OpenMode.ForWrite)
+            Dim Txt1 As Teigha.DatabaseServices.MText = Oid.GetObject(Teigha.DatabaseServices.OpenMode.ForWrite, False, True)
             SupExtText.SetContents(Txt1, Txt)
           End If
       End Select
@@ -248,8 +249,9 @@ Public Class AnnGenNotes
     RtfBox.SelectionBullet = Not (RtfBox.SelectionBullet)
   End Sub
   Private Sub RtbChangeStyle(fs As FontStyle)
-    ' Xor toggles only the given style bit. SelectionFont must not be Nothing here, which a
-    ' selection spanning several fonts would give.
+    ' Xor toggles only the given style bit. A selection spanning several fonts gives no
+    ' SelectionFont, and then nothing is changed.
+    If RtfBox.SelectionFont Is Nothing Then Exit Sub
     RtfBox.SelectionFont = New Font(RtfBox.SelectionFont.Name, RtfBox.SelectionFont.Size, RtfBox.SelectionFont.Style Xor fs)
   End Sub
   Private Sub RtfInd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RtfInd.Click
