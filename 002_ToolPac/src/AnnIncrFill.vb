@@ -28,7 +28,7 @@ Public Class AnnIncrFill
             If IsNumeric(CVal) Then
                 ' A numeric start is formatted with the chosen decimals, so "2.5" with 2 decimals
                 ' gives "2.50". Any other start text is used as typed.
-                Text = PreTxt.Text + Val(CVal).ToString(DOut) + SufTxt.Text
+                Text = PreTxt.Text + CDbl(CVal).ToString(DOut) + SufTxt.Text
             Else
                 Text = PreTxt.Text + CVal + SufTxt.Text
             End If
@@ -49,7 +49,7 @@ Public Class AnnIncrFill
                     ' The value advances only after the repeat count of picks. For example, start
                     ' 1, step 2 and repeat 3 give 1, 1, 1, 3, 3, 3. With a repeat of 0 or less,
                     ' the count is never met and the value never advances.
-                    CVal = CVal + ToSingle(IncTxt.Text)
+                    If IsNumeric(CVal) Then CVal = CVal + ToSingle(IncTxt.Text)
                     ICtr = 0
                 End If
             Else
