@@ -374,13 +374,14 @@ Partial Public Class AnnKeyNotes
     End Sub
 
     Private Sub DatOpn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DatOpn.Click
-        Dim LodFil As New OpenFileDialog
-        LodFil.Filter = "Key Data Source (*.kds.xml)|*.kds.xml"
-        LodFil.Title = "Select File"
-        LodFil.InitialDirectory = ActEdt.Prefix
-        If LodFil.ShowDialog = Windows.Forms.DialogResult.OK Then
-            FileLoad(LodFil.FileName)
-        End If
+        Using LodFil As New OpenFileDialog
+            LodFil.Filter = "Key Data Source (*.kds.xml)|*.kds.xml"
+            LodFil.Title = "Select File"
+            LodFil.InitialDirectory = ActEdt.Prefix
+            If LodFil.ShowDialog = Windows.Forms.DialogResult.OK Then
+                FileLoad(LodFil.FileName)
+            End If
+        End Using
     End Sub
 
     Private Sub DatPrt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DatPrt.Click

@@ -622,7 +622,7 @@ Public Class AnnKeyNotes
 
     Private Sub DatOpn_Click(sender As Object, e As EventArgs) Handles DatOpn.Click
 
-        Dim DlgFil As New OpenFileDialog
+        Using DlgFil As New OpenFileDialog
 
         DlgFil.Filter = "Key Data Source (*.kds.xml)|*.kds.xml"
 
@@ -635,6 +635,8 @@ Public Class AnnKeyNotes
             FileLoad(DlgFil.FileName)
 
         End If
+
+        End Using
 
     End Sub
 
@@ -1056,7 +1058,7 @@ Public Class AnnKeyNotes
 
                 Dim KeyDes As String = PrcGrd.Item(3, RowIdx).Value
 
-                WrkGrd.Rows.Add({KeyCod, KeyDes})
+                WrkGrd.Rows(WrkGrd.Rows.Add({KeyCod, KeyDes})).Tag = PrcGrd("PrcBlk", RowIdx).Value
 
             End If
 
@@ -1115,10 +1117,10 @@ Public Class AnnKeyNotes
 
                 WrkGrd.Columns.Insert(0, SymCol)
 
-                ' Rows are paired by index: WrkGrd row i takes the block name from PrcGrd row i.
+                ' Each WrkGrd row carries in its Tag the block name copied from its PrcGrd row.
                 For RowIdx As Integer = 0 To WrkGrd.RowCount - 1
 
-                    Dim SymTxt As String = PrcGrd("PrcBlk", RowIdx).Value
+                    Dim SymTxt As String = WrkGrd.Rows(RowIdx).Tag
 
                     If IsValid(SymTxt) Then
 
