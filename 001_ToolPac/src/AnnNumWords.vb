@@ -28,9 +28,8 @@ Public Class AnnNumWords
                 Case "MText"
                     If GenOther.MtextGetX(Hnd, MtxDat) Then
                         ' Only text that passes IsNumeric is touched. Text that passes it but
-                        ' fails the stricter checks in NumberAsText receives that function's error
-                        ' message as its new value.
-                        If IsNumeric(MtxDat.Text) Then
+                        ' fails the stricter checks in NumberAsText is left unchanged.
+                        If IsNumeric(MtxDat.Text) AndAlso Not NumberAsText(MtxDat.Text).StartsWith("Error - ") Then
                             MtxDat.Text = NumberAsText(MtxDat.Text)
                             MtxDat.Text = SupExtStrings.ToCase(MtxDat.Text, CasOvr)
                             GenOther.MtextUpdateX(Hnd, MtxDat, True)
@@ -38,7 +37,7 @@ Public Class AnnNumWords
                     End If
                 Case "DBText"
                     If TextGetX(Hnd, TxtDat) Then
-                        If IsNumeric(TxtDat.Text) Then
+                        If IsNumeric(TxtDat.Text) AndAlso Not NumberAsText(TxtDat.Text).StartsWith("Error - ") Then
                             TxtDat.Text = NumberAsText(TxtDat.Text)
                             TxtDat.Text = SupExtStrings.ToCase(TxtDat.Text, CasOvr)
                             ' True limits the write to TextString; position, height, layer and
@@ -76,6 +75,9 @@ Public Class AnnNumWords
             ObjRes.Text = "(" + Format(HndCol.Count, "") + ") Objects Selected"
             ' OK stays disabled until a pick returns at least one object.
             Accept.Enabled = True
+        Else
+            ObjRes.Text = ""
+            Accept.Enabled = False
         End If
         Me.Show()
     End Sub
@@ -219,7 +221,7 @@ Public Class AnnNumWords
             Ones = Ones - Hundreds * 1000
         End If
         If Ones > 0 Then
-            If WhleNmb < 99 And WrkCopy = "" Then UseAnd = False
+            If WhleNmb <= 99 And WrkCopy = "" Then UseAnd = False
             NumWords = NumWords & HundredsTensUnits(Ones, UseAnd)
         End If
         ' Does the fractional part.
@@ -293,9 +295,9 @@ Public Class AnnNumWords
             HundredsTensUnits = NumberText(Digit) & " Hundred "
             TestValue = TestValue - Digit * 100
         End If
-        ' The "and" is added whether or not a hundreds word came before it; the caller decides
-        ' when it applies.
-        If UseAnd Then
+        ' The "and" is added whether or not a hundreds word came before it, but only when tens or
+        ' units follow; the caller decides when it applies.
+        If UseAnd And TestValue > 0 Then
             HundredsTensUnits = HundredsTensUnits & "and "
         End If
         If TestValue > 20 Then '2nd digit

@@ -44,7 +44,7 @@ Partial Public Class AnnNumWords
                 Case "MText"
                     If GenOther.MtextGetX(TxtHnd, MtxDat) = True Then
                         ' Text that does not hold only a number is left unchanged.
-                        If IsNumeric(MtxDat.Text) = True Then
+                        If IsNumeric(MtxDat.Text) = True AndAlso Not NumberAsText(MtxDat.Text).StartsWith("Error - ") Then
                             '---- Convert number to text ----------------------------
                             MtxDat.Text = NumberAsText(MtxDat.Text)
                             '---- Check to see if conversion to CASE is wanted. -----
@@ -56,7 +56,7 @@ Partial Public Class AnnNumWords
 
                 Case "DBText"
                     If TextGetX(TxtHnd, TxtDat) = True Then
-                        If IsNumeric(TxtDat.Text) = True Then
+                        If IsNumeric(TxtDat.Text) = True AndAlso Not NumberAsText(TxtDat.Text).StartsWith("Error - ") Then
                             '---- Convert number to text ----------------------------
                             TxtDat.Text = NumberAsText(TxtDat.Text)
                             '---- Check to see if conversion to CASE is wanted. -----
@@ -99,6 +99,9 @@ Partial Public Class AnnNumWords
             ObjRes.Text = "(" & Format(HndCol.Count) & ") Objects Selected"
             ' OK is enabled only after a selection returns at least one object.
             Accept.Enabled = True
+        Else
+            ObjRes.Text = ""
+            Accept.Enabled = False
         End If
         Me.Show()
     End Sub
@@ -225,7 +228,7 @@ Partial Public Class AnnNumWords
 
         ' "And" binds tighter than "Or" here. This rejects anything left that is not a digit, such
         ' as "1E5", which IsNumeric accepts.
-        If Not BefDec Like StrDup(Len(BefDec), "#") Or Not BefDecBil Like StrDup(Len(BefDecBil), "#") And Len(BefDecBil) > 0 Then
+        If Not BefDec Like StrDup(Len(BefDec), "#") Or Not BefDecBil Like StrDup(Len(BefDecBil), "#") And Len(BefDecBil) > 0 Or Not AftDec Like StrDup(Len(AftDec), "#") Then
             NumberAsText = "Error - Number improperly formed"
             Exit Function
         End If
@@ -273,7 +276,7 @@ Partial Public Class AnnNumWords
         If WrkVal > 0 Then
             ' Keeps a lone value such as 42 from coming out as "and Forty Two". HundredsTensUnits
             ' adds "and" even when there are no hundreds.
-            If BefDec < 99 And BefDecBil = "" Then
+            If BefDec <= 99 And BefDecBil = "" Then
                 UseAndChk = False
             End If
             WrkText = WrkText & HundredsTensUnits(WrkVal, UseAndChk)
@@ -357,7 +360,7 @@ Partial Public Class AnnNumWords
             TestValue = TestValue - HiVal * 100
         End If
         ' With UseAnd, 342 gives "Three Hundred and Forty Two".
-        If UseAnd = True Then WrkText += "and "
+        If UseAnd = True And TestValue > 0 Then WrkText += "and "
         If TestValue > 20 Then
             HiVal = TestValue \ 10
             ' Tens digits 2 to 9 map to indices 20 to 27, so 47 gives index 22, "Forty", then
