@@ -858,12 +858,12 @@ Public Class AppCommands
                         ' here.
                         Dim BlkNam As String = My.Application.Info.DirectoryPath & "\Data\" & DiaRes & ".dwg"
                         ' Each Chr(13) answers one prompt as Enter would. For DiaRes "X" in model
-                        ' space the queued answers are "_-Insert", the path ending "\Data\X.dwg",
+                        ' space the queued answers are "_-Insert", the quoted path ending "\Data\X.dwg",
                         ' "_S" and "1.0". The leading underscore selects the English command and
                         ' option names on any language build. The hyphen runs the prompt form of
                         ' Insert instead of its dialog. The string ends after the scale, so the
                         ' user still answers the insertion-point prompts.
-                        Dim InsStr As String = "_-Insert" & Chr(13) & BlkNam & Chr(13) & "_S" & Chr(13) & InsSca & Chr(13)
+                        Dim InsStr As String = "_-Insert" & Chr(13) & Chr(34) & BlkNam & Chr(34) & Chr(13) & "_S" & Chr(13) & InsSca & Chr(13)
 
                         ' === Activate Drawing, Send Command
                         AppActivate(SupExtEditor.Caption(SupExtEditor.ActEdt))
@@ -985,7 +985,7 @@ Public Class AppCommands
             ' A space ends input at a command prompt just as Enter does. So "_S 1.0" answers two
             ' prompts, the Scale option and then its value 1.0. Unlike BlkInsPts, the scale here
             ' stays 1.0 whatever TILEMODE holds.
-            Dim InsStr As String = "_-Insert" & Chr(13) & BlkNam & Chr(13) & "_S 1.0" & Chr(13)
+            Dim InsStr As String = "_-Insert" & Chr(13) & Chr(34) & BlkNam & Chr(34) & Chr(13) & "_S 1.0" & Chr(13)
 
             ' === Send Command to Drawing
             IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.SendStringToExecute(InsStr, False, True, True)
