@@ -11,7 +11,7 @@ Public Class AppIdRename
     Private ObjKey As String = "GenAidRen"
 
     Private Sub Accept_Click(sender As Object, e As EventArgs) Handles Accept.Click
-        If SupExtStrings.IsValid(NewNam.Text) Then
+        If SupExtStrings.IsValid(OldNam.Text) AndAlso SupExtStrings.IsValid(NewNam.Text) Then
             ' The list omits "ACAD", so it is checked on its own; names match regardless of case. An
             ' unedited new name equals the selected old name and is refused too.
             Dim dup As Boolean = OldNam.Items.Cast(Of String)().Any(Function(s) s <> OldNam.Text AndAlso String.Equals(s, NewNam.Text, StringComparison.OrdinalIgnoreCase))

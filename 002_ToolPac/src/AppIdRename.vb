@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Public Class AppIdRename
     Dim ObjKey As String = "GenAidRen" ' Holds the help file keyword
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
-        If IsValid(NewNam.Text) Then
+        If OldNam.Text <> "" AndAlso IsValid(NewNam.Text) Then
             ' Selecting an old name copies it into the new name box, so accepting without editing
             ' is reported as a duplicate.
             If Not OldNam.Items.Contains(NewNam.Text) Then
