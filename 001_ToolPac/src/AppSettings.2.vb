@@ -87,9 +87,9 @@ Partial Public Class AppSettings
         AppDefault.LayLitObj = LayLit.Checked
 
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaCmdLay", IIf(CmdTog.Checked, "1", "0"))
-        ' An empty grid leaves CmdLayer.dat untouched, so clearing all rows and accepting keeps
-        ' the old file.
-        If CmdGrd.RowCount > 1 Then
+        ' A grid with only its new-entry row writes an empty CmdLayer.dat, so clearing all rows
+        ' and accepting clears the file too.
+        If CmdGrd.RowCount > 0 Then
             Dim FilNam As String = My.Application.Info.DirectoryPath & "/Data/CmdLayer.dat"
             ' False overwrites the whole file. The encoding is the system ANSI code page.
             Using FilStrBlk As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
@@ -155,8 +155,7 @@ Partial Public Class AppSettings
     End Sub
 
     ''' <summary>
-    ''' This only empties the grid. CmdLayer.dat is not changed, and Accept does not rewrite it
-    ''' while the grid is empty.
+    ''' This only empties the grid. CmdLayer.dat is rewritten, empty, when Accept is pressed.
     ''' </summary>
     Private Sub CmdClr_Click(sender As System.Object, e As System.EventArgs) Handles CmdClr.Click
         CmdGrd.Rows.Clear()

@@ -84,10 +84,9 @@ Partial Public Class AppSettings
         AppDefault.LayLitObj = LayLit.Checked
 
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaCmdLay", IIf(CmdTog.Checked = True, "1", "0"))
-        ' RowCount - 2 leaves out the grid's last row. A grid with one row or none skips the
-        ' write, so the existing CmdLayer.dat stays as it was, even after CmdClr has cleared the
-        ' rows.
-        If CmdGrd.RowCount > 1 Then
+        ' RowCount - 2 leaves out the grid's last row. A grid with only that row writes an empty
+        ' CmdLayer.dat, so cleared rows are saved as cleared.
+        If CmdGrd.RowCount > 0 Then
             Dim CmdWrt As String = My.Application.Info.DirectoryPath + "\Data\CmdLayer.dat"
             Using CmdStm As New System.IO.StreamWriter(CmdWrt, False, System.Text.Encoding.Default)
                 For CmdInc As Integer = 0 To CmdGrd.RowCount - 2
@@ -116,11 +115,11 @@ Partial Public Class AppSettings
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaZomExt", ReaZomExt.Checked)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaSavDwg", ReaSavDwg.Checked)
 
-        ' CSng throws on blank or non-numeric text, and that ends the save here, so LodVar, the
-        ' variable file and Close() are never reached. A number from 5 to 500 inclusive is saved.
-        ' Anything outside that range only shows the message, and the rest of the settings are
+        ' Blank or non-numeric text is treated as out of range. A number from 5 to 500 inclusive
+        ' is saved. Anything else only shows the message, and the rest of the settings are
         ' still saved.
-        If CSng(ReaSavCnt.Text) < 5 Or CSng(ReaSavCnt.Text) > 500 Then
+        Dim SavCnt As Single
+        If Not Single.TryParse(ReaSavCnt.Text, SavCnt) OrElse SavCnt < 5 OrElse SavCnt > 500 Then
             MsgBox("Invalid Command Count, Entry Ignored!")
         Else
             SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaSavCnt", ReaSavCnt.Text)
@@ -176,10 +175,11 @@ Partial Public Class AppSettings
     End Sub
 
     Private Sub HovPst_Click(sender As Object, e As EventArgs) Handles HovPst.Click
-        ' This replaces the system clipboard with the field name before pasting it at the caret.
-        ' Clipboard.SetText throws when HovFld.Text is empty, so a field must be picked first.
-        Clipboard.SetText(HovFld.Text)
-        HovEdt.Paste()
+        ' This inserts the field name at the caret without touching the system clipboard.
+        ' Nothing is inserted until a field has been picked.
+        If HovFld.Text.Length > 0 Then
+            HovEdt.SelectedText = HovFld.Text
+        End If
         HovEdt.Focus()
     End Sub
 
