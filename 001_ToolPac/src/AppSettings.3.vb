@@ -382,12 +382,12 @@ Partial Public Class AppSettings
               'SPLIT STRING AT VERTICAL PIPE
               FleStr = FleRdr.ReadLine()
               ' The separator is the broken bar "¦", not "|", and the file is read in the system
-              ' ANSI code page, so it must be saved that way; a line without the separator makes
-              ' FleSpl(1) throw, and fields after the second are ignored.
+              ' ANSI code page, so it must be saved that way; a line without the separator is
+              ' skipped, and fields after the second are ignored.
               FleSpl = FleStr.Split("¦")
 
               'STORE BOTH VALUES IN DATA GRID
-              CmdGrd.Rows.Add(FleSpl(0), FleSpl(1))
+              If FleSpl.Length > 1 Then CmdGrd.Rows.Add(FleSpl(0), FleSpl(1))
 
             Loop
             FleRdr.Close()

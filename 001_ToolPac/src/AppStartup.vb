@@ -149,7 +149,7 @@ Public Class AppStartup
                     While FilStr.Peek >= 0
                         RowTmp = FilStr.ReadLine
                         RowCol = RowTmp.Split(ChrW(166))
-                        If Not CmdDic.ContainsKey(RowCol(0)) Then
+                        If RowCol.Length > 1 AndAlso Not CmdDic.ContainsKey(RowCol(0)) Then
                             CmdDic.Add(RowCol(0), RowCol(1))
                         End If
                     End While

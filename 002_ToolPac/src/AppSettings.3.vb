@@ -148,7 +148,7 @@ Partial Public Class AppSettings
                     ' Each line is read as name¦value. A line needs at least one ¦ for Ary(1) to
                     ' exist, and any fields after the second are dropped.
                     Dim Ary() As String = Rdr.ReadLine.Split("¦"c)
-                    CmdGrd.Rows.Add({Ary(0), Ary(1)})
+                    If Ary.Length > 1 Then CmdGrd.Rows.Add({Ary(0), Ary(1)})
 
                 Loop
 
