@@ -92,14 +92,14 @@ Public Class AttEvaluation
 
     Private Sub AddDocEvents()
 
-        ' Subscribes to the document that is active at call time. DocCreated calls this again for
-        ' each new document.
+        ' Subscribes to the document that is active at call time. DocCreated subscribes each new
+        ' document.
         AddHandler Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.ImpliedSelectionChanged, AddressOf Me.SelChanged
 
     End Sub
     Private Sub DocCreated(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
 
-        AddDocEvents()
+        AddHandler e.Document.ImpliedSelectionChanged, AddressOf Me.SelChanged
 
     End Sub
 #End Region

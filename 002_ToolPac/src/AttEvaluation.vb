@@ -48,7 +48,7 @@ End Sub
 
 Private Sub DocCreated(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
 
-  AddDocEvents()
+  AddHandler e.Document.ImpliedSelectionChanged, AddressOf SelChanged
 
 End Sub
 
@@ -148,6 +148,10 @@ Private Sub MainForm_Disposed(ByVal sender As Object, ByVal e As System.EventArg
 
   RemoveHandler Core.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
 
+  For Each Doc As Document In Core.Application.DocumentManager
+    RemoveHandler Doc.ImpliedSelectionChanged, AddressOf SelChanged
+  Next Doc
+
 End Sub
 
 Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -159,12 +163,12 @@ Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) H
   TogSum.Checked = RegGetValue("ToolPac", ObjKey, "TogSum", True)
   TogByb.Checked = RegGetValue("ToolPac", ObjKey, "TogByb", True)
 
+  NumDec.Text = 2
+
   NumDec.Text = RegGetValue("ToolPac", ObjKey, "NumDec", NumDec.Text)
 
   ' Documents opened later also get the selection handler through DocCreated.
   AddHandler Core.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
-
-  NumDec.Text = 2
 
   AddDocEvents()
 
@@ -303,8 +307,10 @@ End Sub
 
 Private Sub TogByb_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TogByb.CheckStateChanged
 
-  ' Only the column is hidden here; rows are regrouped on the next DisplayData call.
+  ' The column is shown or hidden, and the rows are regrouped by DisplayData.
   If PrcGrd.Columns.Contains("_Block") Then PrcGrd.Columns("_Block").Visible = TogByb.Checked
+
+  DisplayData()
 
 End Sub
 
