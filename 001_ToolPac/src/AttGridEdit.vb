@@ -46,7 +46,7 @@ Public Class AttGridEdit
                         AttNam = PrcGrd.Columns(C).Name.Substring(1)
                         ' If two columns share a tag, only the first column's value is written.
                         If Not AttLst.ContainsKey(AttNam) Then
-                            AttLst.Add(AttNam, PrcGrd.Item(C, R).Value)
+                            AttLst.Add(AttNam, System.Convert.ToString(PrcGrd.Item(C, R).Value))
                         End If
                     Next
                     SetAttributes(TgtBrf, AttLst)

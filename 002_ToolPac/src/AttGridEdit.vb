@@ -31,7 +31,7 @@ Public Class AttGridEdit
                         ' tag name. If a tag repeats, only its first column is written.
                         Dim HedNam As String = PrcGrd.Columns(Col).Name.Substring(1)
                         If Not AttDic.ContainsKey(HedNam) Then
-                            AttDic.Add(HedNam, CStr(PrcGrd(Col, Row).Value))
+                            AttDic.Add(HedNam, Convert.ToString(PrcGrd(Col, Row).Value))
                         End If
                     Next Col
                     SetAttributes(Blk, AttDic)
@@ -144,7 +144,7 @@ Public Class AttGridEdit
         StaLab.Text = "Total of (" & Tot & ") Cells Pasted"
     End Sub
 
-    Private Sub DefSrt_Click(sender As Object, e As EventArgs) Handles DefSrt.Click
+    Private Sub DefSrt_Click(sender As Object, e As EventArgs) Handles DefSrt.SelectedIndexChanged
         ' Load it up
         BlkNam_SelectedIndexChanged(Nothing, Nothing)
     End Sub
@@ -176,7 +176,7 @@ Public Class AttGridEdit
     Private Sub PrcGrd_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles PrcGrd.CellEndEdit
         ' Aw shit, we got changes so turn the press on
         PrcGrd(e.ColumnIndex, e.RowIndex).Style.ForeColor = Color.Red
-        StaLab.Text = "Cell R:" & e.RowIndex - 1 & " C:" & e.ColumnIndex - 1 & " Marked as Edited!"
+        StaLab.Text = "Cell R:" & e.RowIndex & " C:" & e.ColumnIndex & " Marked as Edited!"
     End Sub
 
     Private Sub PrcGrd_CurrentCellDirtyStateChanged(sender As Object, e As EventArgs) Handles PrcGrd.CurrentCellDirtyStateChanged
