@@ -74,9 +74,9 @@ Public Class AttMultiline
                                                 If SngLst.SelectedItems.Contains(AttTag) Or MulLst.SelectedItems.Contains(AttTag) Then
                                                     ' Only the text string carries over. Position, style
                                                     ' and the single or multiline form come from the
-                                                    ' definition. Dictionary.Add throws if one insert
-                                                    ' has two chosen attributes with the same tag.
-                                                    AttDct.Add(AttRef.Tag, AttRef.TextString)
+                                                    ' definition. A tag that appears twice on one
+                                                    ' insert keeps the text of its first reference.
+                                                    If Not AttDct.ContainsKey(AttRef.Tag) Then AttDct.Add(AttRef.Tag, AttRef.TextString)
                                                     AttRef.UpgradeOpen()
                                                     AttRef.Erase()
                                                 End If

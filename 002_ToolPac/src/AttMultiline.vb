@@ -95,14 +95,13 @@ Public Class AttMultiline
                                             If Not (AttId.IsErased) Then
                                                 '-----
                                                 Dim AttRef As AttributeReference = AttId.GetObject(OpenMode.ForRead)
-                                                ' A tag that appears twice on one insert makes
-                                                ' DicOld.Add throw, and the whole operation is
-                                                ' abandoned.
+                                                ' A tag that appears twice on one insert keeps
+                                                ' the text of its first reference.
                                                 Dim BlkTag As String = BtrPtr.Name & "|" & AttRef.Tag
                                                 '-----
                                                 If (SngLst.SelectedItems.Contains(BlkTag) Or MulLst.SelectedItems.Contains(BlkTag)) Then
                                                     '-----
-                                                    DicOld.Add(AttRef.Tag, AttRef.TextString)
+                                                    If Not (DicOld.ContainsKey(AttRef.Tag)) Then DicOld.Add(AttRef.Tag, AttRef.TextString)
                                                     '-----
                                                     AttRef.UpgradeOpen()
                                                     ' The old reference is erased so a new one can be
