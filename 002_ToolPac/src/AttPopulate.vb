@@ -41,7 +41,7 @@ Public Class AttPopulate
                         If InsertGetX(InsHnd, DataZ, AttD) AndAlso DataZ.HasAtt AndAlso AttD.ContainsKey(AttLst.Text) Then
                             Dim AKey As String = AttD(AttLst.Text).ToUpper
                             For X As Integer = 1 To Rws
-                                If DataA(X, KeyC) = AKey.ToUpper Then
+                                If UCase(DataA(X, KeyC)) = AKey.ToUpper Then
                                     For Z As Short = 0 To Cls
                                         ' Only columns whose header is already an attribute key of
                                         ' this insert are written. Other columns are ignored.
