@@ -121,9 +121,10 @@ Public Module BlkCmdUtils
                             ' Entities are opened even on locked layers so the whole definition
                             ' shifts.
                             Dim eNti As Entity = DirectCast(oTrx.GetObject(oId, OpenMode.ForWrite, False, True), Entity)
-                            dVector = New Vector3d(vx1, vy1, vz1)
+                            ' The world shift is turned into the definition's own coordinates.
+                            dVector = New Vector3d(vx1, vy1, vz1).TransformBy(blk.BlockTransform.Inverse())
                             eMove = Matrix3d.Displacement(dVector)
-                            eNti.TransformBy(eNti.Ecs.PostMultiplyBy(eMove))
+                            eNti.TransformBy(eMove)
                         Next
                         ' Select all inserts 
                         If pkRes.StringResult = "Yes" Then
@@ -273,11 +274,11 @@ Public Module BlkCmdUtils
                     ' Defined a unique block name
                     Dim newName As String = GenInputMod.InputWindow("Enter the new unique block name to use.", "Block Name", btrName)
                     If SupExtStrings.IsValid(newName) Then
-                        myInsert.ConvertToStaticBlock()
                         Dim bTable As BlockTable = CType(editDb.BlockTableId.GetObject(OpenMode.ForWrite), BlockTable)
-                        ' By this point the insert has already been converted. When the name
-                        ' exists, only the new definition and the replacement insert are skipped.
+                        ' The insert is converted only when the name is free. When the name
+                        ' exists, it is left as it was.
                         If Not bTable.Has(newName) Then
+                            myInsert.ConvertToStaticBlock()
                             Using nbtr As New BlockTableRecord()
                                 nbtr.Name = newName
                                 bTable.Add(nbtr)

@@ -161,8 +161,8 @@ Public Module BlkCmdUtils
                        Dim acEnt As Entity = tsxTemp.GetObject(idEntity, OpenMode.ForWrite, False, True)
 
                        ' And transform it back so it doesn't move
-                       Dim acTrans As Matrix3d = Matrix3d.Displacement(New Geometry.Vector3d(dblShiftX, dblShiftY, dblShiftZ))
-                       acEnt.TransformBy(acEnt.Ecs.PostMultiplyBy(acTrans))
+                       Dim acTrans As Matrix3d = Matrix3d.Displacement(New Geometry.Vector3d(dblShiftX, dblShiftY, dblShiftZ).TransformBy(obrTemp.BlockTransform.Inverse()))
+                       acEnt.TransformBy(acTrans)
 
                    Next
 
@@ -221,6 +221,7 @@ Public Module BlkCmdUtils
 
                    ' ATTSYNC runs as a separate command, so the definition changes are committed
                    ' before it is sent.
+                   Dim strBlkName As String = acBlkTblRec.Name
                    tsxTemp.Commit()
                    ActEdt.Regen()
                    ' Echo is turned off so the ATTSYNC prompts do not show on the command line,
@@ -232,7 +233,7 @@ Public Module BlkCmdUtils
                        ' followed by this block's name.
                        strscReturn.Add(New TypedValue(5005, "_ATTSYNC"))
                        strscReturn.Add(New TypedValue(5005, "_N"))
-                       strscReturn.Add(New TypedValue(5005, acBlkTblRec.Name))
+                       strscReturn.Add(New TypedValue(5005, strBlkName))
                        RunCommand(strscReturn)
                    End Using
                    Application.SetSystemVariable("CMDECHO", 1)
@@ -362,16 +363,15 @@ Public Module BlkCmdUtils
 
                    Dim strTemp As String = InputWindow("Enter the new unique block name to use.", "Block Name", strBlock)
                    If IsValid(strTemp) Then
-                       ' Conversion happens before the name check. If the name is already taken,
-                       ' the insert stays converted but is not replaced, and the transaction
-                       ' below still commits it.
-                       obrTemp.ConvertToStaticBlock()
+                       ' Conversion happens only after the name check. If the name is already
+                       ' taken, the insert is left as it was.
 
                        ' New block table contains a single block def symbol record
                        Dim btrTemp As BlockTable = DirectCast(dbsTemp.BlockTableId.GetObject(OpenMode.ForWrite), BlockTable)
                        If Not btrTemp.Has(strTemp) Then
+                           obrTemp.ConvertToStaticBlock()
 
-                           ' Move the anonymous block's contents into the new block
+                           ' Copy the anonymous block's contents into the new block
                            Using obtrTemp As BlockTableRecord = New BlockTableRecord
 
                                ' Set the block table record properties
@@ -386,10 +386,9 @@ Public Module BlkCmdUtils
                                        For Each obidTemp As ObjectId In obtrAnonymous
                                            erscTemp.Add(obidTemp)
                                        Next
-                                       ' AssumeOwnershipOf moves the entities rather than copying
-                                       ' them, which leaves the anonymous definition read before
-                                       ' conversion empty.
-                                       obtrTemp.AssumeOwnershipOf(erscTemp)
+                                       ' DeepCloneObjects copies the entities, so the definition
+                                       ' read before conversion keeps its contents.
+                                       dbsTemp.DeepCloneObjects(erscTemp, obtrTemp.ObjectId, perkTemp, False)
                                    End Using
                                End Using
 
