@@ -106,7 +106,7 @@ Partial Public Class BlkDataLinkMgr : Inherits Form
                 BlkAtt = BlockAttrTagsX(BlkNam)
                 ' This column list and the value loop below both walk BlkAtt. Their order must
                 ' stay the same so each value lands in its own column.
-                AttStr = Join(BlkAtt.ToArray, ",")
+                AttStr = "[" & Join(BlkAtt.ToArray, "],[") & "]"
 
                 'Create connection
                 Using OleCon As New OleDb.OleDbConnection(ConStr)

@@ -104,7 +104,7 @@ Public Class BlkDataLinkMgr
 
                 'Create new block table
                 Dim TagLst As List(Of String) = GenOther.BlockAttrTagsX(BlkNam$)
-                Dim Flds$ = Join(TagLst.ToArray, ",")
+                Dim Flds$ = "[" & Join(TagLst.ToArray, "],[") & "]"
 
                 Using OleConn As New OleDb.OleDbConnection(ConStr$)
 
@@ -287,7 +287,7 @@ Public Class BlkDataLinkMgr
             ' Names are compared without regard to case. The last row is the placeholder and is
             ' skipped.
             For I = 0 To PrcGrd.RowCount - 2
-                If PrcGrd(0, I).Value.ToString.ToUpper = KeyNam.ToUpper Then
+                If Convert.ToString(PrcGrd(0, I).Value).ToUpper = KeyNam.ToUpper Then
                     Prsnt = True
                     Exit For
                 End If
