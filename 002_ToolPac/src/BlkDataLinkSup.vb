@@ -50,7 +50,7 @@ Public Module BlkDataLinkSup
                                                 ' Only table columns that also exist as attributes
                                                 ' are copied, matched on upper-case names.
                                                 If dicInsert.ContainsKey(col.ColumnName.ToUpper) Then
-                                                    dicInsert(col.ColumnName.ToUpper) = row(col)
+                                                    dicInsert(col.ColumnName.ToUpper) = If(row.IsNull(col), "", CStr(row(col)))
                                                 End If
                                             Next
                                             GenOther.InsertUpdateX(entID, Nothing, dicInsert, True)
@@ -94,6 +94,19 @@ Public Module BlkDataLinkSup
                             Dim rsInsert As GenTypeDef.DsInsertX
                             rsInsert = New GenTypeDef.DsInsertX
                             Dim DicInsert As New Dictionary(Of String, String)
+                            ' Reads the table's column names once, so attributes without a
+                            ' column are skipped, and notes whether the key column holds text.
+                            Dim colNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+                            Dim keyIsText As Boolean = False
+                            command.CommandText = "SELECT * FROM " & QuoteName(tabNam)
+                            Using reader As Data.OleDb.OleDbDataReader = command.ExecuteReader(Data.CommandBehavior.SchemaOnly)
+                                For i As Integer = 0 To reader.FieldCount - 1
+                                    colNames.Add(reader.GetName(i))
+                                    If String.Equals(reader.GetName(i), blkCol, StringComparison.OrdinalIgnoreCase) Then
+                                        keyIsText = reader.GetFieldType(i) Is GetType(String)
+                                    End If
+                                Next
+                            End Using
 
                             For Each entID As Long In blkSelSet
                                 If GenOther.InsertGetX(entID, rsInsert, DicInsert) Then
@@ -104,6 +117,7 @@ Public Module BlkDataLinkSup
                                             ' The key attribute is never written, because it is
                                             ' what picks the row.
                                             If attNam.ToUpper = blkCol.ToUpper Then 'No need to change Key
+                                            ElseIf Not colNames.Contains(attNam) Then 'No column to write
                                             Else
                                                 Dim CmdStr As String = ""
                                                 CmdStr = CmdStr & "update " & QuoteName(tabNam) & " "
@@ -122,7 +136,7 @@ Public Module BlkDataLinkSup
                                                 End If
                                                 Dim keyValue As String = DicInsert(blkCol.ToUpper)
                                                 CmdStr = CmdStr & " where " & QuoteName(blkCol.ToUpper) & " = ?"
-                                                If IsNumeric(keyValue) Then
+                                                If IsNumeric(keyValue) AndAlso Not keyIsText Then
                                                     command.Parameters.AddWithValue("@key", CDbl(keyValue))
                                                 Else
                                                     command.Parameters.AddWithValue("@key", If(keyValue, ""))
