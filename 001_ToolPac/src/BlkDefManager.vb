@@ -403,7 +403,7 @@ Public Class BlkDefManager
     ''' </summary>
     Private Sub TbrExp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrExp.Click
         If PrcGrd.SelectedRows.Count > 0 Then
-            Dim BlkFol As New FolderBrowserDialog
+            Using BlkFol As New FolderBrowserDialog
             BlkFol.Description = "Output Folder"
             BlkFol.ShowNewFolderButton = False
             Dim RetVal As DialogResult = BlkFol.ShowDialog
@@ -421,13 +421,14 @@ Public Class BlkDefManager
                     End Using
                 Next
             End If
+            End Using
         Else
             SelectionError()
         End If
     End Sub
 
     Private Sub TbrImp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrImp.Click
-        Dim dlgLdr As New OpenFileDialog
+        Using dlgLdr As New OpenFileDialog
         dlgLdr.Filter = "Drawing Files (*.dwg)|*.dwg"
         dlgLdr.Title = "Select Files"
         dlgLdr.Multiselect = True
@@ -448,6 +449,7 @@ Public Class BlkDefManager
             ShowList()
             IsInit = False
         End If
+        End Using
     End Sub
 
     Private Sub TbrPrt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrPrt.Click

@@ -50,7 +50,7 @@ Public Class BlkDefManager
         RegPutValue("ToolPac", ObjKey, "ClnWgt", ClnWgt.Text)
         ' By this point Accept or Cancel has already committed or aborted TrnAct.
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
     End Sub
     '
     Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -81,10 +81,12 @@ Public Class BlkDefManager
                 Dim NamBlk As String = CStr(PrcGrd(e.ColumnIndex, e.RowIndex).Value)
                 ' Renames only when the new name is free. On a clash the record keeps its old name
                 ' and a message is shown.
-                If Not BlkTbl.Has(NamBlk) Then
+                If NamBlk = BlkTbr.Name Then
+                ElseIf Not BlkTbl.Has(NamBlk) Then
                     BlkTbr.Name = NamBlk
                 Else
                     MsgBox("Error Renaming Block", MsgBoxStyle.Exclamation, Text)
+                    PrcGrd(e.ColumnIndex, e.RowIndex).Value = BlkTbr.Name
                 End If
             Case "BlkOrg"
                 Dim OrgBlk As String = CStr(PrcGrd(e.ColumnIndex, e.RowIndex).Value)
@@ -292,8 +294,9 @@ Public Class BlkDefManager
                     Do While Rdr.Peek >= 0
                         Dim TmpStr As String = Rdr.ReadLine()
                         ' Each line is expected to be "name,description". Only the first two
-                        ' fields are used, and a line with no comma throws.
+                        ' fields are used, and a line with no comma is skipped.
                         Dim TmpArr As String() = TmpStr.Split(CChar(","))
+                        If TmpArr.Length < 2 Then Continue Do
                         Dim BlkNam As String = TmpArr(0)
                         Dim BlkDes As String = TmpArr(1)
                         If PrcGrd.Rows.Count > 0 Then
@@ -359,7 +362,7 @@ Public Class BlkDefManager
     '
     Private Sub TbrExp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TbrExp.Click
         If PrcGrd.SelectedRows.Count > 0 Then
-            Dim Dia As New FolderBrowserDialog
+            Using Dia As New FolderBrowserDialog
             With Dia
                 .Description = "Output Folder"
                 .ShowNewFolderButton = False
@@ -379,13 +382,14 @@ Public Class BlkDefManager
                     End Using
                 Next
             End If
+            End Using
         Else
             SelectionError()
         End If
     End Sub
     '
     Private Sub TbrImp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrImp.Click
-        Dim Dia As New OpenFileDialog
+        Using Dia As New OpenFileDialog
         With Dia
             .Filter = "Drawing Files (*.dwg)|*.dwg"
             .Title = "Select Files"
@@ -407,6 +411,7 @@ Public Class BlkDefManager
             ShowList()
             IsInit = False
         End If
+        End Using
     End Sub
     '
     Private Sub TbrPrt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrPrt.Click
