@@ -35,7 +35,7 @@ Public Class BlkDetach
                                                 ' Names are compared case-insensitively, and Exit
                                                 ' For adds each definition at most once even if the
                                                 ' list repeats a name.
-                                                If DetGrd.Item(1, Cnt).Value.ToUpper = BlkRec.Name.ToUpper Then BlkLst.Add(BlkRec.ObjectId) : Exit For
+                                                If System.Convert.ToString(DetGrd.Item(1, Cnt).Value).ToUpper = BlkRec.Name.ToUpper Then BlkLst.Add(BlkRec.ObjectId) : Exit For
                                             End If
                                         Next
                                     End If
@@ -67,9 +67,14 @@ Public Class BlkDetach
                                 End Using
                             Next
                             If BlkLst.Count > 0 Then
+                                ' A definition still placed inside another block is kept.
                                 For Each BlkNam As ObjectId In BlkLst
                                     Dim BlkTbl As BlockTableRecord = BlkNam.GetObject(OpenMode.ForWrite)
-                                    BlkTbl.Erase()
+                                    Dim InUse As Boolean = False
+                                    For Each RefId As ObjectId In BlkTbl.GetBlockReferenceIds(True, False)
+                                        If Not RefId.IsErased Then InUse = True
+                                    Next
+                                    If Not InUse Then BlkTbl.Erase()
                                 Next
                                 UpgOpn = True
                             End If

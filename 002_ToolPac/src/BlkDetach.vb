@@ -9,6 +9,7 @@ Public Class BlkDetach
         ProgressInit(ActEdt(), "Processing: ", PrcGrd.RowCount)
         For I As Integer = 0 To PrcGrd.RowCount - 1
             Dim Modified As Boolean = False
+            Dim TmpPth As String = ""
             ' Column 1 holds the folder and column 0 the file name, matching the order used in
             ' PrcAdd.
             Dim PrcPth As String = PrcGrd(1, I).Value & "\" & PrcGrd(0, I).Value
@@ -35,7 +36,7 @@ Public Class BlkDetach
                                         If DetGrd.Item(0, J).Value = True Then
                                             ' Names match case-insensitively, so "door" in the
                                             ' list removes a block named "DOOR".
-                                            If DetGrd.Item(1, J).Value.ToUpper = WrkBlkRec.Name.ToUpper Then
+                                            If Convert.ToString(DetGrd.Item(1, J).Value).ToUpper = WrkBlkRec.Name.ToUpper Then
                                                 BlkIdLst.Add(WrkBlkRec.ObjectId)
                                                 Exit For
                                             End If
@@ -77,10 +78,15 @@ Public Class BlkDetach
 
                             ' Remove the definitions of all requested blocks
                             If BlkIdLst.Count > 0 Then
-                                ' This runs after every matching reference is erased, so no
-                                ' placement is left pointing at an erased definition.
+                                ' This runs after every matching layout reference is erased; a
+                                ' definition still referenced from inside another block is kept.
                                 For Each ObjId As ObjectId In BlkIdLst
-                                    DirectCast(ObjId.GetObject(OpenMode.ForWrite), BlockTableRecord).Erase()
+                                    Dim DelBlkRec As BlockTableRecord = DirectCast(ObjId.GetObject(OpenMode.ForWrite), BlockTableRecord)
+                                    Dim InUse As Boolean = False
+                                    For Each RefId As ObjectId In DelBlkRec.GetBlockReferenceIds(True, False)
+                                        If Not RefId.IsErased Then InUse = True
+                                    Next
+                                    If Not InUse Then DelBlkRec.Erase()
                                 Next
                                 ' Only drawings with at least one matching block are committed,
                                 ' backed up and rewritten.
@@ -99,16 +105,18 @@ Public Class BlkDetach
                             System.IO.File.Delete(BakPth)
                             System.IO.File.Copy(PrcPth, BakPth)
                             WrkDwg.RetainOriginalThumbnailBitmap = True
-                            Dim TmpPth As String = Path.GetDirectoryName(PrcPth) & "\" & Path.GetFileNameWithoutExtension(PrcPth) & ".tmp"
+                            TmpPth = Path.GetDirectoryName(PrcPth) & "\" & Path.GetFileNameWithoutExtension(PrcPth) & ".tmp"
                             ' The drawing is saved to the temporary file first, so the original is
                             ' replaced only after SaveAs succeeds.
                             WrkDwg.SaveAs(TmpPth, DwgVersion.Current)
-                            System.IO.File.Delete(PrcPth)
-                            System.IO.File.Move(TmpPth, PrcPth)
                         End If
 
                     End Using
                 End Using
+                If Modified = True Then
+                    System.IO.File.Delete(PrcPth)
+                    System.IO.File.Move(TmpPth, PrcPth)
+                End If
             Catch ex As Exception
                 ' A failure in one drawing is logged and the batch moves on to the next file; that
                 ' drawing's transaction is not committed.
