@@ -100,6 +100,7 @@ Public Class BlkLegend
                             End If
                         Next
                         For Each KVP As KeyValuePair(Of String, Integer) In BlkDat
+                            If TblDtv.Columns.Count = 0 Then Exit For
                             Dim BlkDsc As String = String.Empty
                             Dim BlkSym As String = String.Empty
                             Dim BlkRow As Integer = TblDtv.Rows.Add()

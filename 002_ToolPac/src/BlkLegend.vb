@@ -93,6 +93,7 @@ Public Class BlkLegend
                             End If
                         Next
                         For Each SymKvp As KeyValuePair(Of String, Integer) In SymLst
+                            If DatTab.Columns.Count = 0 Then Exit For
                             Dim ItmSym As String = String.Empty
                             Dim ItmNam As String = String.Empty
                             Dim Indice As Integer = DatTab.Rows.Add
