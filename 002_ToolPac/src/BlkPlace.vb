@@ -18,7 +18,7 @@ Public Class BlkPlace
                 Dim Ids As New List(Of ObjectId)
                 Dim Max As Integer = UBound(Dta, 1)
                 Dim Wid As Integer = UBound(Dta, 2)
-                SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Processing: ", Dta.Length)
+                SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Processing: ", Max)
                 ' All inserts share one transaction; if anything throws before Commit, disposing
                 ' the uncommitted transaction discards the whole batch.
                 Using Trs As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
@@ -172,7 +172,7 @@ Public Class BlkPlace
             ' item, which raises SelectedIndexChanged and fills the column lists.
             If TblLst.Items.Contains("Sheet1") Then
                 TblLst.Text = "Sheet1"
-            Else
+            ElseIf TblLst.Items.Count > 0 Then
                 TblLst.SelectedIndex = 0
             End If
         Else
