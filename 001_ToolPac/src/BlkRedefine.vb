@@ -157,7 +157,8 @@ Public Class BlkRedefine
                     ' Each line is "block,drawing" in the system default encoding, as written by
                     ' Save; the first comma ends the block name and the rest is the drawing path.
                     Dim LinArr As New List(Of String)(CadRcd.Split(New Char() {","c}, 2))
-                    PrcGrd.Rows.Add(LinArr(0), LinArr(1))
+                    ' A blank line or one with no comma holds no entry and is skipped.
+                    If LinArr.Count > 1 Then PrcGrd.Rows.Add(LinArr(0), LinArr(1))
                 Loop
                 CadFil.Close()
             End Using

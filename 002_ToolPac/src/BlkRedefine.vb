@@ -12,11 +12,11 @@ Public Class BlkRedefine
             Using CurTrs As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
                 SupExtDatabase.BlockList(SupExtDatabase.ActDbs, False, False)
                 ' The upper bound stops before the grid's last row, the empty new-row placeholder,
-                ' whose cells hold Nothing and would fail on ToString. With only that row present,
+                ' whose cells hold Nothing. With only that row present,
                 ' the loop runs zero times.
                 For I = 0 To Me.PrcGrd.RowCount - 2
-                    Dim BlkNme As String = Me.PrcGrd.Item(0, I).Value.ToString.Trim
-                    Dim BlkDwg As String = Me.PrcGrd.Item(1, I).Value.ToString.Trim
+                    Dim BlkNme As String = Convert.ToString(Me.PrcGrd.Item(0, I).Value).Trim
+                    Dim BlkDwg As String = Convert.ToString(Me.PrcGrd.Item(1, I).Value).Trim
                     ' The file is checked first, so a missing drawing is reported apart from a
                     ' load that failed.
                     If File.Exists(BlkDwg) Then
@@ -159,9 +159,9 @@ Public Class BlkRedefine
                         Dim Lne As String = Fle.ReadLine
                         ' Each line is a block name, a comma, then the drawing path. Text after a
                         ' second comma is dropped, and a line with no comma has no second item and
-                        ' throws.
+                        ' is skipped.
                         Dim Prm As New List(Of String)(Lne.Split(","c))
-                        Me.PrcGrd.Rows.Add(Prm(0), Prm(1))
+                        If Prm.Count > 1 Then Me.PrcGrd.Rows.Add(Prm(0), Prm(1))
                     End While
                     Fle.Close()
                 End Using
@@ -197,9 +197,9 @@ Public Class BlkRedefine
             SavDlg.Title = "Specify File to Save"
             If SavDlg.ShowDialog() = DialogResult.OK Then
                 Using Fle As New StreamWriter(SavDlg.FileName, False, System.Text.Encoding.Default)
-                    ' This range includes the new-row placeholder, so the file ends with a line
-                    ' holding only a comma, which loads back as a row of two empty cells.
-                    For I = 0 To Me.PrcGrd.RowCount - 1
+                    ' This range stops before the new-row placeholder, so no line holding only a
+                    ' comma is written for it.
+                    For I = 0 To Me.PrcGrd.RowCount - 2
                         Fle.WriteLine(Me.PrcGrd.Item(0, I).Value & "," & Me.PrcGrd.Item(1, I).Value)
                     Next
                     Fle.Close()
