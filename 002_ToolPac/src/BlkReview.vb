@@ -12,8 +12,10 @@ Public Class BlkReview
         If IsInit = True Then Exit Sub
         ' The Using disposes the rendered bitmap, so the picture box is given a clone of it.
         Using LocBmp As Bitmap = BlockImageX(BlkLst.Text, PicBox.Width, PicBox.Height, CDbl(BufFac.Text))
+            Dim OldBmp As Bitmap = DisBmp
             DisBmp = CType(LocBmp.Clone, Bitmap)
             PicBox.Image = DisBmp
+            If OldBmp IsNot Nothing Then OldBmp.Dispose()
             DoEvents()
         End Using
 
@@ -78,9 +80,9 @@ Public Class BlkReview
         If SavDlg.ShowDialog = DialogResult.OK Then
             DoEvents()
             Dim FilNam As String = SavDlg.FileName
-            ' The format comes from the last three characters of the name, e.g. "Door.png" gives
+            ' The format comes from the extension of the name without its dot, e.g. "Door.png" gives
             ' "png".
-            DisBmp.Save(FilNam, FormatByExt(FilNam.Substring(FilNam.Length - 3)))
+            DisBmp.Save(FilNam, FormatByExt(IO.Path.GetExtension(FilNam).TrimStart("."c)))
         End If
 
     End Sub

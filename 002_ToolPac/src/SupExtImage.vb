@@ -231,9 +231,9 @@ Public Module SupExtImage
             Case ".BMP", "BMP" : Return ImageFormat.Bmp
             Case ".EMF", "EMF" : Return ImageFormat.Emf
             Case ".GIF", "GIF" : Return ImageFormat.Gif
-            Case ".JPG", "JPG" : Return ImageFormat.Jpeg
+            Case ".JPG", "JPG", ".JPEG", "JPEG" : Return ImageFormat.Jpeg
             Case ".PNG", "PNG" : Return ImageFormat.Png
-            Case ".TIF", "TIF" : Return ImageFormat.Tiff
+            Case ".TIF", "TIF", ".TIFF", "TIFF" : Return ImageFormat.Tiff
             Case ".WMF", "WMF" : Return ImageFormat.Wmf
         End Select
 
