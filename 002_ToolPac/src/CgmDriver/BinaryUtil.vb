@@ -38,7 +38,7 @@ Namespace CgmDriver
                     rawInt = (ReadWord(s) << 8) Or s.ReadByte
                     cleanInt = rawInt And &H7FFFFF
                 Case 32
-                    rawInt = (ReadWord(s) << 16) Or ReadWord(s)
+                    rawInt = (CLng(ReadWord(s)) << 16) Or ReadWord(s)
                     cleanInt = rawInt And &H7FFFFFFF
                 Case Else
                     rawInt = 0
@@ -95,7 +95,7 @@ Namespace CgmDriver
             Dim fpartDbl As Double
 
             ipartDbl = SupExtInteger.ToDouble(ipart)
-            fpartDbl = fpart / Pow(2, 16)
+            fpartDbl = fpart / Pow(2, precision \ 2)
 
             Return ipartDbl + fpartDbl
 
