@@ -6,14 +6,14 @@ Namespace CgmDriver
         Private config As DataTypeConfiguration
 
         ''' <summary>
-        ''' CIELAB, CIELUV and CMYK colours take four components; RGB, RGB-related and any
+        ''' CMYK colours take four components; RGB, CIELAB, CIELUV, RGB-related and any
         ''' unrecognised model take three.
         ''' </summary>
         Public ReadOnly Property ColorSegmentCount As Integer
             Get
                 Select Case config.ColorModel
-                    Case DataTypeConfiguration.ColorModels.CIELAB : Return 4
-                    Case DataTypeConfiguration.ColorModels.CIELUV : Return 4
+                    Case DataTypeConfiguration.ColorModels.CIELAB : Return 3
+                    Case DataTypeConfiguration.ColorModels.CIELUV : Return 3
                     Case DataTypeConfiguration.ColorModels.CMYK : Return 4
                     Case Else : Return 3
                 End Select

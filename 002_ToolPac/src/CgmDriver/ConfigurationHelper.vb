@@ -9,9 +9,9 @@ Namespace CgmDriver
                 ' RGB, RGBRelated and any unlisted model count as 3 components.
                 Select Case config.ColorModel
                     Case DataTypeConfiguration.ColorModels.CIELAB
-                        Return 4
+                        Return 3
                     Case DataTypeConfiguration.ColorModels.CIELUV
-                        Return 4
+                        Return 3
                     Case DataTypeConfiguration.ColorModels.CMYK
                         Return 4
                     Case Else
