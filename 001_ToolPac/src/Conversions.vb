@@ -341,6 +341,7 @@ Public Module Conversions
                 ' stripped from the suggested default.
                 pntOpt.AllowSpaces = False
                 pntOpt.DefaultValue = dbText.TextString.Replace(" ", "")
+                pntOpt.UseDefaultValue = True
                 Dim pntRes As PromptResult = SupExtEditor.ActEdt.GetString(pntOpt)
                 ' Leaving here disposes the transaction without Commit, so the text stays.
                 If pntRes.Status <> PromptStatus.OK Then Exit Sub

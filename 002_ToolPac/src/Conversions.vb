@@ -33,6 +33,7 @@ Partial Public Module Conversions
                     ' is the text with its spaces removed.
                     str.AllowSpaces = False
                     str.DefaultValue = tx.TextString.Replace(" ", "")
+                    str.UseDefaultValue = True
                     Dim strRes As PromptResult = ActEdt.GetString(str)
                     If strRes.Status = PromptStatus.OK Then
                         Dim sDxstr As String = strRes.StringResult
