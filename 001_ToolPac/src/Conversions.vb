@@ -189,13 +189,14 @@ Public Module Conversions
             mtx.SetDatabaseDefaults()
             ' The text sits past the end the object runs toward: left-attached when the path ends
             ' further right, otherwise right-attached. It is offset by half the text height (1.25
-            ' for a height of 2.5), along angle 0 or π/2.
+            ' for a height of 2.5), at azimuth 0 or 270 (west): PntPolar takes degrees clockwise
+            ' from north.
             If lastPnt.X > firstPnt.X Then
                 mtx.Attachment = AttachmentPoint.MiddleLeft
                 mtx.Location = SupGenMath.PntPolar(lastPnt, 0, mtx.TextHeight * 0.5, Double.MinValue)
             Else
                 mtx.Attachment = AttachmentPoint.MiddleRight
-                mtx.Location = SupGenMath.PntPolar(lastPnt, Math.PI / 2, mtx.TextHeight * 0.5, Double.MinValue)
+                mtx.Location = SupGenMath.PntPolar(lastPnt, 270, mtx.TextHeight * 0.5, Double.MinValue)
             End If
             SupExtText.SetContents(mtx, proStrRes.StringResult)
             ' A width of 0 turns off wrapping, so the text stays on one line however long the

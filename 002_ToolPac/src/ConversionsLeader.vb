@@ -46,7 +46,7 @@ Partial Public Module Conversions
                         mText.Location = PntPolar(plPx1, 0, mText.TextHeight * 0.5, Double.MinValue)
                     Else
                         mText.Attachment = AttachmentPoint.MiddleRight
-                        mText.Location = PntPolar(plPx1, Math.PI / 2, mText.TextHeight * 0.5, Double.MinValue)
+                        mText.Location = PntPolar(plPx1, 270, mText.TextHeight * 0.5, Double.MinValue)
                     End If
                     SetContents(mText, pCh.StringResult)
                     ' A width of zero means no wrapping, so the label is as wide as its text.
@@ -166,7 +166,7 @@ Partial Public Module Conversions
             Using act As Transaction = ActDbs.TransactionManager.StartTransaction()
                 Dim bTr As BlockTableRecord = act.GetObject(ActDbs.CurrentSpaceId, OpenMode.ForWrite)
                 Dim olLead As New List(Of ObjectId)(pr.Value.GetObjectIds)
-                Dim olMTxt As New List(Of ObjectId)(prMTxt.Value.GetObjectIds)
+                Dim olMTxt As New List(Of ObjectId)(If(prMTxt.Status = PromptStatus.OK, prMTxt.Value.GetObjectIds, New ObjectId() {}))
                 ProgressInit(ActEdt, "Processing: ", olLead.Count)
                 For Each oLead As ObjectId In olLead
                     Dim ldrCh As Leader = act.GetObject(oLead, OpenMode.ForWrite)
