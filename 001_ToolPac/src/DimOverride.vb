@@ -10,6 +10,8 @@ Public Class DimOverride
         If oidcol.Count > 0 Then
             Dim Doc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
             Dim Dbs As Database = Doc.Database
+            ' After a pick the form is shown again modeless, so the drawing is locked here.
+            Using Doc.LockDocument()
             With Dbs
                 Using Trn As Transaction = .TransactionManager.StartTransaction
                     For Each dimobjid As ObjectId In oidcol
@@ -29,6 +31,7 @@ Public Class DimOverride
                     Trn.Commit()
                 End Using
             End With
+            End Using
             Close()
         Else
             MsgBox("No Objects Selected !", vbExclamation, Me.Text)

@@ -19,6 +19,7 @@ Public Class DimOverride
             '
             '  Start the transaction
             '
+            Using AcaApp.DocumentManager.MdiActiveDocument.LockDocument()
             Using tr As Transaction = AcaApp.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 '
                 '  For each object id
@@ -54,6 +55,7 @@ Public Class DimOverride
                 ' Nothing is committed until every dimension is updated, so an error part way
                 ' through leaves all of them unchanged.
                 tr.Commit()
+            End Using
             End Using
             Me.Close()
         Else
