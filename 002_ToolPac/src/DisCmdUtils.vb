@@ -61,11 +61,17 @@ Public Module DisCmdUtils
                         ' Entities are only read here; Commit just ends the transaction.
                         Using myT As Teigha.DatabaseServices.Transaction = ActDbs.TransactionManager.StartTransaction
                             Dim ObjExtnt As New Teigha.DatabaseServices.Extents3d
+                            Dim HasExt As Boolean = False
                             ' The zoom window is the union of every selected entity's bounding
                             ' box.
                             For Each SelId In SelIds
                                 Dim SelEnt As Teigha.DatabaseServices.Entity = myT.GetObject(SelId, Teigha.DatabaseServices.OpenMode.ForRead)
-                                ObjExtnt.AddExtents(SelEnt.GeometricExtents)
+                                If HasExt Then
+                                    ObjExtnt.AddExtents(SelEnt.GeometricExtents)
+                                Else
+                                    ObjExtnt = SelEnt.GeometricExtents
+                                    HasExt = True
+                                End If
                             Next
                             ActEdt.ZoomWindow(ObjExtnt.MinPoint, ObjExtnt.MaxPoint, 0.05F)
                             myT.Commit()
