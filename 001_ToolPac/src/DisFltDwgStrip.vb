@@ -110,6 +110,7 @@ Public Class DisFltDwgStrip
         IsInit = False
     End Sub
     Private Sub DocDestroyed(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
+        UnhookDoc(e.Document)
         Dim DwgNme As String = IO.Path.GetFileNameWithoutExtension(e.Document.Name)
         If TabStr.TabPages.Item(DwgNme) Is Nothing Then Exit Sub
         TabStr.TabPages.Remove(TabStr.TabPages.Item(DwgNme))

@@ -86,6 +86,7 @@ Public Class DisFltDwgStrip
        If TabStr.TabPages(TabNam) Is Nothing = False Then
            TabStr.TabPages.Remove(TabStr.TabPages(TabNam))
        End If
+       RemoveDocEvents(e.Document)
 
    End Sub
 
@@ -99,7 +100,11 @@ Public Class DisFltDwgStrip
        Dim ImgInd As Short = CShort(IIf(AcdApp.GetVariableX(Thisdocument, "DBMOD") > 0, 1, 0))
        TabStr.TabPages.Add(TabNam, TabNam, ImgInd)
        TabStr.TabPages(TabNam).ToolTipText = Thisdocument
-       AddDocEvents()
+       AddHandler e.Document.CommandWillStart, AddressOf Me.AppCommandStarted
+       AddHandler e.Document.CommandEnded, AddressOf Me.AppCommandEnded
+       AddHandler e.Document.LispWillStart, AddressOf Me.LspStarted
+       AddHandler e.Document.LispCancelled, AddressOf Me.LspEnded
+       AddHandler e.Document.LispEnded, AddressOf Me.LspEnded
 
    End Sub
 
@@ -110,6 +115,9 @@ Public Class DisFltDwgStrip
        RemoveHandler CadApp.DocumentManager.DocumentCreated, AddressOf Me.DocCreated
        RemoveHandler CadApp.DocumentManager.DocumentBecameCurrent, AddressOf Me.DocActivated
        RemoveHandler CadApp.DocumentManager.DocumentToBeDestroyed, AddressOf Me.DocDestroyed
+       For Each Doc As IntelliCAD.ApplicationServices.Document In CadApp.DocumentManager
+           RemoveDocEvents(Doc)
+       Next
 
    End Sub
 
@@ -221,6 +229,16 @@ Public Class DisFltDwgStrip
        AddHandler CadApp.DocumentManager.MdiActiveDocument.LispWillStart, AddressOf Me.LspStarted
        AddHandler CadApp.DocumentManager.MdiActiveDocument.LispCancelled, AddressOf Me.LspEnded
        AddHandler CadApp.DocumentManager.MdiActiveDocument.LispEnded, AddressOf Me.LspEnded
+
+   End Sub
+
+   Private Sub RemoveDocEvents(ByVal Doc As IntelliCAD.ApplicationServices.Document)
+
+       RemoveHandler Doc.CommandWillStart, AddressOf Me.AppCommandStarted
+       RemoveHandler Doc.CommandEnded, AddressOf Me.AppCommandEnded
+       RemoveHandler Doc.LispWillStart, AddressOf Me.LspStarted
+       RemoveHandler Doc.LispCancelled, AddressOf Me.LspEnded
+       RemoveHandler Doc.LispEnded, AddressOf Me.LspEnded
 
    End Sub
 
