@@ -255,10 +255,13 @@ Public Class DisFltPickList
         AddHandler e.Document.LispEnded, AddressOf LspEnded
     End Sub
     Private Sub AddDocEvents()
-        AddHandler Application.DocumentManager.MdiActiveDocument().CommandEnded, AddressOf AppCommandEnded
-        AddHandler Application.DocumentManager.MdiActiveDocument().LispWillStart, AddressOf LspStarted
-        AddHandler Application.DocumentManager.MdiActiveDocument().LispCancelled, AddressOf LspEnded
-        AddHandler Application.DocumentManager.MdiActiveDocument().LispEnded, AddressOf LspEnded
+        ' Every drawing already open gets the per-document events; later ones get them in DocCreated.
+        For Each Dc As Document In Application.DocumentManager
+            AddHandler Dc.CommandEnded, AddressOf AppCommandEnded
+            AddHandler Dc.LispWillStart, AddressOf LspStarted
+            AddHandler Dc.LispCancelled, AddressOf LspEnded
+            AddHandler Dc.LispEnded, AddressOf LspEnded
+        Next
     End Sub
 
     Private Sub LspEnded(ByVal sender As Object, ByVal e As System.EventArgs)

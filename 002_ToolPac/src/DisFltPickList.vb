@@ -19,14 +19,13 @@ Public Class DisFltPickList
     Private FilAct As Boolean
 
     ''' <summary>
-    ''' Attaches to whichever document is active at the time of the call, so it must run after that
-    ''' document has become current.
+    ''' Attaches the command and LISP handlers to the given document.
     ''' </summary>
-    Private Sub AddDocEvents()
-        AddHandler Core.Application.DocumentManager.MdiActiveDocument.CommandEnded, AddressOf AppCommandEnded
-        AddHandler Core.Application.DocumentManager.MdiActiveDocument.LispWillStart, AddressOf LspStarted
-        AddHandler Core.Application.DocumentManager.MdiActiveDocument.LispCancelled, AddressOf LspEnded
-        AddHandler Core.Application.DocumentManager.MdiActiveDocument.LispEnded, AddressOf LspEnded
+    Private Sub AddDocEvents(Doc As Document)
+        AddHandler Doc.CommandEnded, AddressOf AppCommandEnded
+        AddHandler Doc.LispWillStart, AddressOf LspStarted
+        AddHandler Doc.LispCancelled, AddressOf LspEnded
+        AddHandler Doc.LispEnded, AddressOf LspEnded
     End Sub
 
     Private Sub AppCommandEnded(sender As Object, e As CommandEventArgs)
@@ -61,7 +60,11 @@ Public Class DisFltPickList
                             Select Case OptPop.Text
                                 Case "Layer Freeze"
                                     If State = False Then
-                                        LayTblRec.IsFrozen = True
+                                        If LayTblRec.ObjectId = WorDat.Clayer Then
+                                            e.NewValue = e.CurrentValue
+                                        Else
+                                            LayTblRec.IsFrozen = True
+                                        End If
                                     Else
                                         LayTblRec.IsFrozen = False
                                     End If
@@ -90,13 +93,14 @@ Public Class DisFltPickList
 
     Private Sub DocCreated(sender As Object, e As IntelliCAD.ApplicationServices.DocumentCollectionEventArgs)
         ListFill()
-        AddDocEvents()
+        AddDocEvents(e.Document)
     End Sub
 
     Private Sub FloatingPickList_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
         RemoveHandler Core.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
         RemoveHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
         RemoveHandler Core.Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+        RemoveHandler Core.Application.SystemVariableChanged, AddressOf SysVarChanged
 
     End Sub
 
@@ -106,6 +110,10 @@ Public Class DisFltPickList
         AddHandler Core.Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
 
         AddHandler Core.Application.SystemVariableChanged, AddressOf SysVarChanged
+
+        For Each Doc As Document In Core.Application.DocumentManager
+            AddDocEvents(Doc)
+        Next
 
         Me.OptPop.Items.Add("Layer States")
         Me.OptPop.Items.Add("Layer Freeze")
