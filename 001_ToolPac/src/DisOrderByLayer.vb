@@ -10,6 +10,11 @@ Public Class DisOrderByLayer
     ''' names in key order.
     ''' </summary>
     Dim WrkDic As New SortedDictionary(Of String, String)
+    ''' <summary>
+    ''' Legacy entries converted and stored sets deleted here; OK removes them from the drawing.
+    ''' </summary>
+    Dim CnvLeg As New List(Of String)
+    Dim DelLst As New List(Of String)
 
     Private Const OldOne As String = "DSDOBYLAY10" 'Obsolete Vers 10.0
     Private Const OldTwo As String = "DSDOBYLAY" 'Obsolete Current Vers
@@ -38,7 +43,7 @@ Public Class DisOrderByLayer
 
                 ' OldOne takes precedence. If both old entries exist, a second click is needed to
                 ' convert OldTwo.
-                If dBDictionary.Contains(OldOne) Then
+                If dBDictionary.Contains(OldOne) AndAlso Not CnvLeg.Contains(OldOne) Then
 
                     Dim xRecord As Teigha.DatabaseServices.Xrecord = Trans.GetObject(dBDictionary.GetAt(OldOne), Teigha.DatabaseServices.OpenMode.ForWrite)
 
@@ -79,13 +84,12 @@ Public Class DisOrderByLayer
 
                     End If
 
-                    ' The old entry is removed even when its record is empty. The removal only
-                    ' takes effect at Commit.
-                    dBDictionary.Remove(OldOne)
+                    ' The old entry is removed at OK, even when its record is empty.
+                    CnvLeg.Add(OldOne)
 
                     ListRefresh()
 
-                ElseIf dBDictionary.Contains(OldTwo) Then
+                ElseIf dBDictionary.Contains(OldTwo) AndAlso Not CnvLeg.Contains(OldTwo) Then
 
                     Dim Kees = XRecordKeys(ActDbs, OldTwo)
 
@@ -119,7 +123,7 @@ Public Class DisOrderByLayer
 
                         Next
 
-                        dBDictionary.Remove(OldTwo)
+                        CnvLeg.Add(OldTwo)
 
                         ListRefresh()
 
@@ -474,8 +478,8 @@ Public Class DisOrderByLayer
 
     Private Sub OrdDel_Click(sender As Object, e As EventArgs) Handles OrdDel.Click
 
-        ' Only WrkDic changes here; the drawing record is not touched.
-        WrkDic.Remove(OrdLst.Text)
+        ' The drawing record is removed at OK.
+        If WrkDic.Remove(OrdLst.Text) Then DelLst.Add(OrdLst.Text)
         ListRefresh()
 
     End Sub
@@ -580,6 +584,16 @@ Public Class DisOrderByLayer
         Using Trans = ActDbs.TransactionManager.StartTransaction
 
             EchoString(ActEdt, "DS> Storing XRecord Dictionary ... ", False)
+            Dim NodDic As Teigha.DatabaseServices.DBDictionary = Trans.GetObject(ActDbs.NamedObjectsDictionaryId, Teigha.DatabaseServices.OpenMode.ForWrite)
+            For Each LegNam In CnvLeg
+                If NodDic.Contains(LegNam) Then NodDic.Remove(LegNam)
+            Next
+            If NodDic.Contains(DicNam) Then
+                Dim OrdDic As Teigha.DatabaseServices.DBDictionary = Trans.GetObject(NodDic.GetAt(DicNam), Teigha.DatabaseServices.OpenMode.ForWrite)
+                For Each DelNam In DelLst
+                    If OrdDic.Contains(DelNam) Then OrdDic.Remove(DelNam)
+                Next
+            End If
             For Each WrkPrt In WrkDic
                 Using WrkBuf As New Teigha.DatabaseServices.ResultBuffer
                     For Each LayNam In WrkPrt.Value.Split(","c)

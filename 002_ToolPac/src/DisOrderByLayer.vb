@@ -13,6 +13,8 @@ Imports ted = Teigha.DatabaseServices
 Public Class DisOrderByLayer
 	Private WrkLst As List(Of String)
 	Private WrkDic As New SortedDictionary(Of String, String)
+	Private CnvLeg As New List(Of String)
+	Private DelLst As New List(Of String)
 
 
 	Private Const OldOne As String = "DSDOBYLAY10"
@@ -34,7 +36,7 @@ Public Class DisOrderByLayer
 			Dim LegDic As DBDictionary = WrkTrn.GetObject(WrkBse.NamedObjectsDictionaryId, OpenMode.ForWrite)
 			' Only the first legacy dictionary found is converted. The other stays until the
 			' button is pressed again.
-			If LegDic.Contains(OldOne) Then
+			If LegDic.Contains(OldOne) AndAlso Not CnvLeg.Contains(OldOne) Then
 				Dim Stuff As Array = DirectCast(WrkTrn.GetObject(LegDic.GetAt(OldOne), OpenMode.ForWrite), Xrecord).Data.AsArray
 				If Stuff.Length > 0 Then
 					Dim GrpKey As String = ""
@@ -54,9 +56,9 @@ Public Class DisOrderByLayer
 						End Select
 					Next
 				End If
-				LegDic.Remove(OldOne)
+				CnvLeg.Add(OldOne)
 				ListRefresh()
-			ElseIf LegDic.Contains(OldTwo) Then
+			ElseIf LegDic.Contains(OldTwo) AndAlso Not CnvLeg.Contains(OldTwo) Then
 				Dim Stuff As List(Of String) = XRecordKeys(ActDbs(), OldTwo)
 				If Stuff.Count > 0 Then
 					For Each Itm As String In Stuff
@@ -72,11 +74,11 @@ Public Class DisOrderByLayer
 									tmpStr = tmpStr & IIf(IsValid(tmpStr), ",", "")
 									tmpStr = tmpStr & Info(inx).Value
 								Next
-								WrkDic.Add(Itm, tmpStr)
+								WrkDic(Itm) = tmpStr
 							End If
 						End If
 					Next
-					LegDic.Remove(OldTwo)
+					CnvLeg.Add(OldTwo)
 					ListRefresh()
 				End If
 			Else
@@ -173,7 +175,7 @@ Public Class DisOrderByLayer
 
 	Private Sub MovBot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MovBot.Click
 
-		If LayLst.SelectedIndex < LayLst.Items.Count - 1 Then
+		If LayLst.SelectedIndex > -1 AndAlso LayLst.SelectedIndex < LayLst.Items.Count - 1 Then
 			Dim CurSta As Boolean = LayLst.GetItemChecked(LayLst.SelectedIndex)
 			' The copy at the end is added unchecked, so the saved state is put back after the
 			' original is removed.
@@ -200,7 +202,7 @@ Public Class DisOrderByLayer
 
 	Private Sub MovDnn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MovDnn.Click
 
-		If LayLst.SelectedIndex < LayLst.Items.Count - 1 Then
+		If LayLst.SelectedIndex > -1 AndAlso LayLst.SelectedIndex < LayLst.Items.Count - 1 Then
 			Dim CurSta As Boolean = LayLst.GetItemChecked(LayLst.SelectedIndex + 1)
 			' Same approach as MovUpp, mirrored: the item below is copied above the selection.
 			LayLst.Items.Insert(LayLst.SelectedIndex, LayLst.Items(LayLst.SelectedIndex + 1))
@@ -309,7 +311,7 @@ Public Class DisOrderByLayer
 	End Sub
 
 	Private Sub OrdDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OrdDel.Click
-		WrkDic.Remove(OrdLst.Text)
+		If WrkDic.Remove(OrdLst.Text) Then DelLst.Add(OrdLst.Text)
 		ListRefresh()
 	End Sub
 
@@ -367,7 +369,7 @@ Public Class DisOrderByLayer
 			tmpStr = tmpStr & itm
 		Next
 		' Keeps only checked layers in their list order. This stays in memory until OK stores it.
-		WrkDic(OrdLst.Text) = tmpStr
+		If OrdLst.SelectedIndex > -1 Then WrkDic(OrdLst.Text) = tmpStr
 
 	End Sub
 
@@ -377,6 +379,17 @@ Public Class DisOrderByLayer
 
 			EchoString(ActEdt, "DS> Storing XRecord Dictionary ... ", False)
 			DoEvents()
+
+			Dim NodDic As DBDictionary = WrkTrn.GetObject(ActDbs.NamedObjectsDictionaryId, OpenMode.ForWrite)
+			For Each LegNam As String In CnvLeg
+				If NodDic.Contains(LegNam) Then NodDic.Remove(LegNam)
+			Next
+			If NodDic.Contains(DicNam) Then
+				Dim OrdDic As DBDictionary = WrkTrn.GetObject(NodDic.GetAt(DicNam), OpenMode.ForWrite)
+				For Each DelNam As String In DelLst
+					If OrdDic.Contains(DelNam) Then OrdDic.Remove(DelNam)
+				Next
+			End If
 
 			' Every order is written, whether or not anything is ordered below. Each layer becomes
 			' one 1003 entry, and an order with no layers is written as one empty entry.
