@@ -181,6 +181,7 @@ Public Module DrawCmdUtils
                     Dim AcEnt As Entity
                     Dim SelPtsAr As Point3dCollection = Nothing
                     Dim FirPnt, SecPnt As Point3d
+                    Dim HasFir As Boolean
                     Dim AcPln As Polyline
                     Dim FirAzi As Double
                     Dim AcPlnSet As Polyline
@@ -188,10 +189,10 @@ Public Module DrawCmdUtils
                         AcEnt = AcTrans.GetObject(AcObjId, OpenMode.ForRead)
                         SelPtsAr = GenOther.ObjPointsGetX(AcEnt.Database, AcTrans, AcObjId, -1)
 
-                        ' FirPnt is reset for each object, so no strip joins the last vertex of
+                        ' HasFir is reset for each object, so no strip joins the last vertex of
                         ' one object to the first vertex of the next. The first vertex of each
                         ' object gets only its circle.
-                        FirPnt = Point3d.Origin
+                        HasFir = False
                         For Each SegPnt As Point3d In SelPtsAr
                             SecPnt = SegPnt
 
@@ -207,7 +208,7 @@ Public Module DrawCmdUtils
                             AcTrans.AddNewlyCreatedDBObject(AcPln, True)
                             AcObjIdSet.Add(AcPln.ObjectId)
 
-                            If FirPnt.Equals(Point3d.Origin) = False Then
+                            If HasFir Then
                                 AcPlnSet = New Polyline(4)
                                 AcPlnSet.SetDatabaseDefaults()
                                 FirAzi = GenMath.AzimuthX(GenTypeDef.P3D2XYZ(FirPnt), GenTypeDef.P3D2XYZ(SecPnt))
@@ -225,6 +226,7 @@ Public Module DrawCmdUtils
                                 AcObjIdSet.Add(AcPlnSet.ObjectId)
                             End If
                             FirPnt = SecPnt
+                            HasFir = True
                         Next
 
                     Next
@@ -578,8 +580,8 @@ InsXYZ.Z.ToString(MyFmt))
                             ' extension rather than on the curve itself.
                             AcPt1 = AcLinSeg.GetClosestPointTo(AcPmtPntRes.Value, True)
                             ' This is the distance along the curve from its start to the foot
-                            ' point.
-                            AcDis = AcLinSeg.GetDistAtPoint(AcPt1)
+                            ' point, or to the nearest end when the foot lies beyond it.
+                            AcDis = AcLinSeg.GetDistAtPoint(AcLinSeg.GetClosestPointTo(AcPt1, False))
                             ' The first line "D:" holds the along-curve distance. In "O:<>" the <>
                             ' is replaced by the dimension's measured length, the offset from the
                             ' picked point. N3 always gives three decimals with group separators
@@ -650,7 +652,7 @@ InsXYZ.Z.ToString(MyFmt))
                             End If
                             If SupExtPoint3d.IsValid(AcPt1) Then
                                 AcPt2 = AcLinSeg.GetClosestPointTo(AcPt1, True)
-                                AcDis = AcLinSeg.GetDistAtPoint(AcPt2)
+                                AcDis = AcLinSeg.GetDistAtPoint(AcLinSeg.GetClosestPointTo(AcPt2, False))
                                 DimStr = "D:" & AcDis.ToString("N3") & "\PO:<>"
                                 AcDim = SupExtBlockRec.AddDimAli(SupExtEditor.ActSpc, AcPt1, AcPt2, DimStr)
                                 AcDim.Dimse1 = True

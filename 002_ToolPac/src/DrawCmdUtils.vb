@@ -162,9 +162,10 @@ Public Module DrawCmdUtils
 					For Each ObjID In PromptSset.Value.GetObjectIds()
 						Dim GetObjPnts As Teigha.Geometry.Point3dCollection = GenOther.ObjPointsGetX(CType(DocTrans.GetObject(ObjID, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.Entity).Database, DocTrans, ObjID, -1.0)
 						' Declared inside the object loop, so it resets for each object and no
-						' band joins the last point of one object to the first of the next. The
-						' origin serves as the no-previous-point marker.
+						' band joins the last point of one object to the first of the next.
+						' HasLast marks whether a previous point exists.
 						Dim LastPnt As Teigha.Geometry.Point3d = Teigha.Geometry.Point3d.Origin()
+						Dim HasLast As Boolean = False
 						For Each CurPnt As Teigha.Geometry.Point3d In GetObjPnts
 							'// BUFFER EACH PT
 							Dim BuffPntLnOff As New Teigha.DatabaseServices.Polyline(2)
@@ -179,7 +180,7 @@ Public Module DrawCmdUtils
 							Call DocTrans.AddNewlyCreatedDBObject(BuffPntLnOff, True)
 							Call BuffObjs.Add(BuffPntLnOff.ObjectId())
 							'// BUFFER IF NOT FIRST POINT
-							If LastPnt.Equals(Teigha.Geometry.Point3d.Origin()) = False Then
+							If HasLast = True Then
 								Dim BuffPntLnOn As New Teigha.DatabaseServices.Polyline(4)
 								Call BuffPntLnOn.SetDatabaseDefaults()
 								' Offsets at azimuth +270 and +90 give the two perpendicular sides
@@ -196,6 +197,7 @@ Public Module DrawCmdUtils
 								Call BuffObjs.Add(BuffPntLnOn.ObjectId())
 							End If
 							LastPnt = CurPnt
+							HasLast = True
 						Next CurPnt
 					Next ObjID
 					Dim BuffOut As Teigha.DatabaseServices.DBObjectCollection = New Teigha.DatabaseServices.DBObjectCollection()
@@ -441,7 +443,8 @@ Public Module DrawCmdUtils
 	Public Sub LabelDisObj()
 		' For each linear object, dimensions from the picked point to the closest point on the
 		' object, extended if needed. The first line of text is the distance along the object to
-		' that foot; "<>" on the second line is the measured offset.
+		' that foot, measured to the nearest end when the foot lies beyond it; "<>" on the second
+		' line is the measured offset.
 		Call SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
 		'// LABEL DISTANCE TO OBJECT - PUT/GET POINT FROM, SELECT POLYLINE, NORMAL DISTANCE TO
 		Dim AcadPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Point to measure from:")
@@ -460,7 +463,7 @@ Public Module DrawCmdUtils
 					If SupExtEntity.IsLinear(CurEnt) = True Then
 						Dim CurCur As Teigha.DatabaseServices.Curve = CurEnt
 						Dim OfsPnt As Teigha.Geometry.Point3d = CurCur.GetClosestPointTo(StatusPnt.Value, True)
-						Dim OfsDis As Double = CurCur.GetDistAtPoint(OfsPnt)
+						Dim OfsDis As Double = CurCur.GetDistAtPoint(CurCur.GetClosestPointTo(OfsPnt, False))
 						' N3 always gives three decimals with group separators, independent of
 						' drawing precision.
 						Dim StrAli As String = "D:" & OfsDis.ToString("N3") & "\PO:<>"
@@ -512,7 +515,7 @@ Public Module DrawCmdUtils
 					End If
 					If SupExtPoint3d.IsValid(PntPick) = True Then
 						Dim OfsPnt As Teigha.Geometry.Point3d = CurCur.GetClosestPointTo(PntPick, True)
-						Dim OfsDis As Double = CurCur.GetDistAtPoint(OfsPnt)
+						Dim OfsDis As Double = CurCur.GetDistAtPoint(CurCur.GetClosestPointTo(OfsPnt, False))
 						Dim StrAli As String = "D:" & OfsDis.ToString("N3") & "\PO:<>"
 						Dim DimAli As Teigha.DatabaseServices.AlignedDimension = SupExtBlockRec.AddDimAli(SupExtEditor.ActSpc, PntPick, OfsPnt, StrAli)
 						DimAli.Dimse1 = True
@@ -638,6 +641,8 @@ Public Module DrawCmdUtils
 						Dim CurDim As Teigha.DatabaseServices.Dimension = CurEnt
 						If TypeOf CurDim Is Teigha.DatabaseServices.OrdinateDimension Then
 							CurPnt = CType(CurDim, Teigha.DatabaseServices.OrdinateDimension).Origin
+						Else
+							Continue For
 						End If
 					ElseIf TypeOf CurEnt Is Teigha.DatabaseServices.Leader Then
 						CurPnt = CType(CurEnt, Teigha.DatabaseServices.Curve).StartPoint
@@ -860,7 +865,8 @@ Public Module DrawCmdUtils
 						Case Is = "ANGLE" ' NEED ANGLE
 							Dim AziAng As PromptAngleOptions = New PromptAngleOptions(vbNewLine & "DS> Enter or Pick Two Points for New Angle Direction:")
 							AziAng.BasePoint = CurPnt : AziAng.UseBasePoint = True
-							TraDrg = SupGenMath.Math2Azimuth(SupExtEditor.ActEdt.GetAngle(AziAng).Value) ' MATH TO AZIMUTH
+							Dim AziRes As PromptDoubleResult = SupExtEditor.ActEdt.GetAngle(AziAng)
+							If AziRes.Status = 5100 Then TraDrg = SupGenMath.Math2Azimuth(AziRes.Value) ' MATH TO AZIMUTH
 						Case Is = "CLOSE"
 							DoneFlg = True : TraDir = 1 ' SET DEFAULTS
 						Case Is = "EAST"
