@@ -183,7 +183,7 @@ Partial Class DrawGridGen
         'CrdExt
         '
         Me.CrdExt.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.CrdExt.ImageIndex = 2
+        Me.CrdExt.ImageIndex = 1
         Me.CrdExt.ImageList = Me.BtnImg
         Me.CrdExt.Location = New System.Drawing.Point(125, 3)
         Me.CrdExt.Name = "CrdExt"
