@@ -54,6 +54,7 @@ Public Class DrawGridGen
         ' that corner. For example, E 1000 to 1300 with interval 100 gives lines at X offsets 0,
         ' 100, 200 and 300. The high edge gets a line only when the span is a whole multiple of
         ' the interval.
+        If HorDrw.Checked Then
         For xi As Double = dblLos To dblHis Step dblInc 'Construct Vertical Lines
             objLine.BegPnt.X = xi - dblLos : objLine.EndPnt.X = xi - dblLos
             If IntLin.Checked = True Then
@@ -74,7 +75,9 @@ Public Class DrawGridGen
             If LabBot.Checked = True Then : objText.Attach = 2 : objText.InsPnt.Y = dblRos - dblRos - objTic - (objText.Height * 0.9) : objDLst.Add(objText) : End If
             If LabTop.Checked = True Then : objText.Attach = 8 : objText.InsPnt.Y = dblTos - dblRos + objTic + (objText.Height * 0.9) : objDLst.Add(objText) : End If
         Next
+        End If
 
+        If VerDrw.Checked Then
         For yi As Double = dblRos To dblTos Step dblIns 'Construct Horizontal Lines
             objLine.BegPnt.Y = yi - dblRos : objLine.EndPnt.Y = yi - dblRos
             If IntLin.Checked = True Then
@@ -89,6 +92,7 @@ Public Class DrawGridGen
             If LabLft.Checked = True Then : objText.Attach = 6 : objText.InsPnt.X = dblLos - dblLos - objTic - (objText.Height * 0.9) : objDLst.Add(objText) : End If
             If LabRgt.Checked = True Then : objText.Attach = 4 : objText.InsPnt.X = dblHis - dblLos + objTic + (objText.Height * 0.9) : objDLst.Add(objText) : End If
         Next
+        End If
 
         ' Without full lines, the outer frame is drawn as four edges from the origin: up, across,
         ' down and back.

@@ -45,6 +45,7 @@ Public Class DrawGridGen
         ' Grid geometry is built relative to the lower-left corner (HorOrg, HorLow), because the
         ' block is inserted at that corner. With eastings 1000 to 1300 and interval 100, lines
         ' fall at block X 0, 100, 200, 300.
+        If HorDrw.Checked Then
         For HorLoc As Double = HorOrg To HorEnd Step HorInc
             SmpLin.BegPnt.X = HorLoc - HorOrg
             SmpLin.EndPnt.X = HorLoc - HorOrg
@@ -81,9 +82,11 @@ Public Class DrawGridGen
                 TmpLst.Add(SmpTxt)
             End If
         Next
+        End If
 
         ' Despite the loop variable name, this loop walks northings by VerInc and draws the
         ' horizontal grid lines.
+        If VerDrw.Checked Then
         For HorLoc As Double = HorLow To HorHgh Step VerInc
             SmpLin.BegPnt.Y = HorLoc - HorLow
             SmpLin.EndPnt.Y = HorLoc - HorLow
@@ -119,6 +122,7 @@ Public Class DrawGridGen
                 TmpLst.Add(SmpTxt)
             End If
         Next
+        End If
 
         ' The frame is drawn only in tic mode. The four edges go left, top, right, then bottom,
         ' each starting where the previous one ended.
@@ -196,9 +200,10 @@ Public Class DrawGridGen
         SupExtEditor.FormHide(SupExtEditor.ActEdt, Me, False)
 
         Dim PikOrg As GenTypeDef.PointXYZ, PikEnd As GenTypeDef.PointXYZ, PikCor As GenTypeDef.PointXYZ
-        ' The current snap mode is saved so it can be restored after picking. The snap unit is set
+        ' The current snap mode and snap unit are saved so they can be restored after picking. The snap unit is set
         ' to the intervals so the corners land on grid values.
         Dim PkActsta As Short = CadApp.GetSystemVariable("SNAPMODE")
+        Dim PkSnpUnt As Object = CadApp.GetSystemVariable("SNAPUNIT")
         CadApp.SetSystemVariable("SNAPMODE", CShort(1))
         CadApp.SetSystemVariable("SNAPUNIT", New Point2d(CDbl(HorInt.Text), CDbl(VerInt.Text)))
         SupExtEditor.EchoString(SupExtEditor.ActEdt, "Snap Temporarily Set (" + HorInt.Text + "," + VerInt.Text + ")", True)
@@ -214,6 +219,7 @@ Public Class DrawGridGen
         End If
 
         CadApp.SetSystemVariable("SNAPMODE", PkActsta)
+        CadApp.SetSystemVariable("SNAPUNIT", PkSnpUnt)
         SupExtEditor.FormShow(SupExtEditor.ActEdt, Me, False)
     End Sub
 
