@@ -187,10 +187,10 @@ Public Class DrawTextOutline
 
             ' Estrae altezza della 'H' maiuscola
             Dim BasHgt As Double = 0
-            Using Pth As New Drawing2D.GraphicsPath
+            Using Pth As New Drawing2D.GraphicsPath, PthFam As New Drawing.FontFamily(FntNam.Text)
                 ' The H is measured with the same family, style and em size used for the text, so
                 ' the ratio above stays valid whatever resolution is chosen.
-                Pth.AddString("H", New Drawing.FontFamily(FntNam.Text), UseSty, CSng(FntRes.Text), New Point(0, 0), Drawing.StringFormat.GenericTypographic)
+                Pth.AddString("H", PthFam, UseSty, CSng(FntRes.Text), New Point(0, 0), Drawing.StringFormat.GenericTypographic)
                 Dim BndBox As RectangleF = Pth.GetBounds
                 BasHgt = BndBox.Height
             End Using
@@ -216,10 +216,10 @@ Public Class DrawTextOutline
                 With CType(ActDrw.BlockTableId.GetObject(OpenMode.ForWrite), BlockTable)
 
                     ' GraphicsPath per estrazione contorni glifi
-                    Using GtrPth As New Drawing2D.GraphicsPath
+                    Using GtrPth As New Drawing2D.GraphicsPath, GtrFam As New FontFamily(FntNam.Text)
 
                         ' Valorizza path
-                        GtrPth.AddString(FntTxt.Text, New FontFamily(FntNam.Text), UseSty, CSng(FntRes.Text), New Point(0, 0), StringFormat.GenericTypographic)
+                        GtrPth.AddString(FntTxt.Text, GtrFam, UseSty, CSng(FntRes.Text), New Point(0, 0), StringFormat.GenericTypographic)
                         ' Flatten turns the glyph curves into straight segments, which is why
                         ' every vertex is added with zero bulge. A higher FntRes gives finer
                         ' segments.

@@ -16,10 +16,10 @@ Public Class DrawTextOutline
             Dim FntHgt As Double = 0#
             ' The measure uses the same family, style and em size (FntRes) as the text so the
             ' ratio in FntScl holds for every glyph.
-            Using MeaPth As New GraphicsPath
+            Using MeaPth As New GraphicsPath, MeaFam As New FontFamily(FntNam.Text)
                 ' Only Height is Required
                 MeaPth.AddString("H",
-                                 New FontFamily(FntNam.Text),
+                                 MeaFam,
                                  UseSty,
                                  CSng(FntRes.Text),
                                  New Point(0, 0),
@@ -41,9 +41,9 @@ Public Class DrawTextOutline
                 Using CurTrn As Transaction = .TransactionManager.StartTransaction
                     ' Open Block table
                     Dim BltBlk As BlockTable = CType(.BlockTableId.GetObject(OpenMode.ForWrite), BlockTable)
-                    Using GrpPat As New GraphicsPath
+                    Using GrpPat As New GraphicsPath, GrpFam As New FontFamily(FntNam.Text)
                         GrpPat.AddString(FntTxt.Text,
-                                         New FontFamily(FntNam.Text),
+                                         GrpFam,
                                          UseSty,
                                          CSng(FntRes.Text),
                                          New Point(0, 0),
