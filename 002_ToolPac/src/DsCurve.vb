@@ -213,7 +213,7 @@ Public Class DsCurve
         ' Only arcs built from points or an arc object have PtsSol set. The others return an
         ' empty list.
         If PtsSol Then
-            Dim AuxCrv As Double = (Radius * 2) * ArcCosine((Radius - DesMio) / Radius)
+            Dim AuxCrv As Double = Rad2Deg(2 * ArcCosine((Radius - DesMio) / Radius))
             If ClkWis Then ' Clockwise Curve
                 If EndAzi < BegAzi Then EndAzi += 360
             Else
