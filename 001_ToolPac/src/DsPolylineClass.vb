@@ -24,8 +24,8 @@ Public Class DsPolylineClass
     Private _XdaLst As List(Of String)
 
     ''' <summary>
-    ''' Writes the polyline as a new entity in the named space. The horizontal bulges are also sent
-    ''' as vertical bulges. The handle is kept only when the returned handle is positive.
+    ''' Writes the polyline as a new entity in the named space, with zero vertical bulges. The handle
+    ''' is kept only when the returned handle is positive.
     ''' </summary>
     Public Function AddToDrawingX(Optional DrwSpc As String = "Model") As Boolean
         Dim PolyNew As DsPolylineX
@@ -35,7 +35,7 @@ Public Class DsPolylineClass
             'NOTE ALL YSCALE ARE ASSUMED TO BE +1 !!!!
             .VtxPts = _VtxPts.ToArray
             .HorBul = _HorBul.ToArray
-            .VerBul = _HorBul.ToArray
+            .VerBul = New Double(_HorBul.Count - 1) {}
             .WidBeg = _WidBeg.ToArray
             .WidEnd = _WidEnd.ToArray
             .Color = _Color

@@ -29,7 +29,7 @@ Public Class DsPolylineClass
         Dim NwObj As New DsPolylineX
         NwObj.VtxPts = _VtxPts.ToArray
         NwObj.HorBul = _HorBul.ToArray
-        NwObj.VerBul = _HorBul.ToArray
+        NwObj.VerBul = New Double(_HorBul.Count - 1) {}
         NwObj.WidBeg = _WidBeg.ToArray
         NwObj.WidEnd = _WidEnd.ToArray
         NwObj.Color = _Color
@@ -639,14 +639,14 @@ Public Class DsPolylineClass
                     Next
                 End If
             Next
-            ' A chain that returns to its first point is closed. Lowering PtdCnt makes the resize
+            ' A chain that returns to its first point is closed. Lowering CurCnt makes the resize
             ' below one slot shorter, dropping the last slot. For example, four lines forming a
             ' square give five vertices, then four.
             If PntEqualX(_VtxPts(CurCnt), _VtxPts(0), False, 0.00000001) Then
                 _Closed = True
-                PtdCnt -= 1
+                CurCnt -= 1
             End If
-            ResizeX(PtdCnt + 2)
+            ResizeX(CInt(CurCnt) + 1)
         End If
         _Color = -256
         _Linetype = "Continuous"
