@@ -478,7 +478,7 @@ Public Class DwgCatalog
         For Each fil As String In FilLst.SelectedItems
 
           ' Define Image, Value, and Properties Strings
-          Dim fullnam As String = DirTre.Path & IO.Path.DirectorySeparatorChar & fil
+          Dim fullnam As String = Path.Combine(DirTre.Path, fil)
           Dim imgnam As String = ""
           ' ImgDic can still hold entries after previews are turned off, so ShoBmp is checked
           ' again here.

@@ -589,10 +589,10 @@ Public Class DwgCatalog
 
             For Each flstr As String In FilLst.SelectedItems
 
-                ' The lookup key is rebuilt as folder, backslash and file name. It must match the
+                ' The lookup key is rebuilt by combining the folder and file name. It must match the
                 ' full paths that Directory.GetFiles returned when ImgDic and PrpDic were filled,
                 ' or the image and properties are not found.
-                Dim dwgstr As String = DirTre.Path & "\" & flstr
+                Dim dwgstr As String = Path.Combine(DirTre.Path, flstr)
                 Dim pngstr As String = ""
                 If ShoBmp.Checked AndAlso ImgDic.ContainsKey(dwgstr) Then
                     pngstr = ImgDic(dwgstr).Trim
