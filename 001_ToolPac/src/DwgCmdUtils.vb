@@ -26,9 +26,12 @@ Public Module DwgCmdUtils
                 Dim CurNam As String = SupExtEditor.FullName(SupExtEditor.ActEdt)
                 NewNam = BakFol & "/" & Path.GetFileName(CurNam)
                 ' File.Copy without overwrite throws if the target exists, so any earlier copy is
-                ' deleted first. File.Delete does not throw when the file is missing.
-                File.Delete(NewNam)
-                File.Copy(CurNam, NewNam)
+                ' deleted first. File.Delete does not throw when the file is missing. A drawing
+                ' never saved has no file to copy.
+                If File.Exists(CurNam) Then
+                    File.Delete(NewNam)
+                    File.Copy(CurNam, NewNam)
+                End If
             Else
                 MsgBox("Backup Folder Not Found", MsgBoxStyle.Exclamation, "ToolPac Drawing Backup")
                 Exit Sub
@@ -53,8 +56,10 @@ Public Module DwgCmdUtils
                     ' Only the file name is kept, so open drawings with the same name from
                     ' different folders overwrite each other here, and the last one copied wins.
                     NewNam = BakFol & "/" & Path.GetFileName(CurNam)
-                    File.Delete(NewNam)
-                    File.Copy(CurNam, NewNam)
+                    If File.Exists(CurNam) Then
+                        File.Delete(NewNam)
+                        File.Copy(CurNam, NewNam)
+                    End If
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
                 Next CurNam
                 SupExtEditor.ProgressStop(SupExtEditor.ActEdt)
@@ -480,8 +485,8 @@ Public Module DwgCmdUtils
                         ' open here.
                         rdDb.ReadDwgFile(FilNam, System.IO.FileShare.Read, False, Nothing)
                         ' The file's contents become a block definition in the working drawing,
-                        ' named by the full path.
-                        Dim objId As ObjectId = ActDb.Insert(FilNam, rdDb, False)
+                        ' named by the file's base name.
+                        Dim objId As ObjectId = ActDb.Insert(Path.GetFileNameWithoutExtension(FilNam), rdDb, False)
                         Dim acBlkTblRec As BlockTableRecord
                         acBlkTblRec = Trans.GetObject(ActDb.CurrentSpaceId, OpenMode.ForWrite, True)
                         Dim blkId As Point3d = New Point3d(0, 0, 0)

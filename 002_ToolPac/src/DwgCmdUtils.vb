@@ -22,7 +22,7 @@ Public Module DwgCmdUtils
         Dim OriFil As String = FullName(ActEdt) : Dim BakFil As String = BakFol & "\" & Path.GetFileName(OriFil)
         ' File.Copy without overwrite fails on an existing target, so the old backup is deleted
         ' first. The copy is the file as saved on disk, without unsaved edits.
-        File.Delete(BakFil) : File.Copy(OriFil, BakFil)
+        If File.Exists(OriFil) Then File.Delete(BakFil) : File.Copy(OriFil, BakFil)
       Else : MsgBox("Backup Folder Not Found", 48, "ToolPac Drawing Backup") : End If
     Else : MsgBox("Backup Folder Undesignated", 48, "ToolPac Drawing Backup") : End If
   End Sub
@@ -38,7 +38,8 @@ Public Module DwgCmdUtils
           ' Drawings with the same file name from different folders share one backup name, and the
           ' later one replaces the earlier.
           BakFil = BakFol & "\" & Path.GetFileName(OriFil)
-          File.Delete(BakFil) : File.Copy(OriFil, BakFil) : ProgressBump(ActEdt)
+          If File.Exists(OriFil) Then File.Delete(BakFil) : File.Copy(OriFil, BakFil)
+          ProgressBump(ActEdt)
         Next
         ProgressStop(ActEdt)
       Else : MsgBox("Backup Folder Not Found", 48, "ToolPac Drawing Backup") : End If
@@ -196,7 +197,7 @@ Public Module DwgCmdUtils
                     Case "2000" : AcadApp.ActiveDocument.SaveAs(ExpFil, 12)
                     Case "2004" : AcadApp.ActiveDocument.SaveAs(ExpFil, 24)
                     Case "2007" : AcadApp.ActiveDocument.SaveAs(ExpFil, 36)
-                    Case "2010" : AcadApp.ActiveDocument.SaveAs(ExpFil, 72)
+                    Case "2010" : AcadApp.ActiveDocument.SaveAs(ExpFil, 48)
                     Case "2013" : AcadApp.ActiveDocument.SaveAs(ExpFil, 60)
                     Case "2018" : AcadApp.ActiveDocument.SaveAs(ExpFil, 64)
                   End Select
@@ -208,7 +209,7 @@ Public Module DwgCmdUtils
                     Case "2000" : AcadApp.ActiveDocument.SaveAs(ExpFil, 13)
                     Case "2004" : AcadApp.ActiveDocument.SaveAs(ExpFil, 25)
                     Case "2007" : AcadApp.ActiveDocument.SaveAs(ExpFil, 37)
-                    Case "2010" : AcadApp.ActiveDocument.SaveAs(ExpFil, 73)
+                    Case "2010" : AcadApp.ActiveDocument.SaveAs(ExpFil, 49)
                     Case "2013" : AcadApp.ActiveDocument.SaveAs(ExpFil, 61)
                     Case "2018" : AcadApp.ActiveDocument.SaveAs(ExpFil, 65)
                   End Select
@@ -382,7 +383,7 @@ Public Module DwgCmdUtils
               CurDwg.ReadDwgFile(FilNam, FileShare.Read, False, Nothing)
               ' Copies the read drawing into the working database as a block definition and
               ' returns its id.
-              Dim RtnId As ObjectId = BasDwg.Insert(FilNam, CurDwg, False)
+              Dim RtnId As ObjectId = BasDwg.Insert(Path.GetFileNameWithoutExtension(FilNam), CurDwg, False)
 
               Dim CurLay As BlockTableRecord = BasTrn.GetObject(BasDwg.CurrentSpaceId, OpenMode.ForWrite, True)
               Dim IstTxt As New BlockReference(New Point3d(0, 0, 0), RtnId)
