@@ -74,7 +74,7 @@ Public Class XrefLookup
                 Fil = Path.GetFileName(Xrf)
                 FndGrd.Rows.Add(Fil, Fol)
             Next
-            ResGrd.AutoResizeColumns()
+            FndGrd.AutoResizeColumns()
         End If
     End Sub
     Private Sub PrcNew_Click(sender As Object, e As EventArgs) Handles PrcNew.Click
@@ -142,7 +142,7 @@ Public Class XrefLookup
                                                 ResGrd.Rows.Add("Path+File", LupFnm, SrcFil)
                                             ElseIf Path.GetFileName(SrcLup).ToUpper = Path.GetFileName(TgtPth).ToUpper Then
                                                 ResGrd.Rows.Add("Name=Name", LupFnm, SrcFil)
-                                            ElseIf Path.GetFileName(SrcLup).ToUpper = Dwg.Name.ToUpper Then
+                                            ElseIf LupFnm.ToUpper = Dwg.Name.ToUpper Then
                                                 ResGrd.Rows.Add("Name=Block", LupFnm, SrcFil)
                                             End If
                                         Next
