@@ -45,9 +45,6 @@ Partial Public Class ObjGroupDia
 
     Private Sub Cancel_Click(sender As Object, e As EventArgs) _
       Handles Cancel.Click
-        ' PICKSTYLE is written directly by the combo box and not through the transaction. It has
-        ' to be put back by hand, since discarding the transaction does not undo it.
-        _Bcd.Application.SetSystemVariable("PICKSTYLE", OrgPsv)
         DialogResult = System.Windows.Forms.DialogResult.Cancel
         Close()
     End Sub
@@ -153,6 +150,7 @@ Partial Public Class ObjGroupDia
                                     MsgBoxStyle.Exclamation, Text)
                             End Try
                         Else
+                            GrpGrd.Item("ColNam", e.RowIndex).Value = KeyNam
                             MsgBox("Group Name Already Exists", _
                                 MsgBoxStyle.Exclamation, Text)
                         End If
@@ -378,6 +376,10 @@ Partial Public Class ObjGroupDia
             ' Options are saved only when the dialog closes with OK.
             SupExtRegistry.RegPutValue("ToolPac", ObjKey, "IncUnn", IncUnn.Checked)
             SupExtRegistry.RegPutValue("ToolPac", ObjKey, "OrdSho", OrdSho.Checked)
+        Else
+            ' PICKSTYLE is written directly by the combo box and not through the transaction. It
+            ' has to be put back by hand, since discarding the transaction does not undo it.
+            _Bcd.Application.SetSystemVariable("PICKSTYLE", OrgPsv)
         End If
         If CurEnt IsNot Nothing Then
             CurEnt.Unhighlight()
