@@ -49,7 +49,7 @@ Public Class AnnotationBlockTests
     End Sub
 
     <Fact>
-    Public Sub AnnCntWrdReportsTheNumberOfDistinctWords()
+    Public Sub AnnCntWrdReportsTheNumberOfWords()
         Using s As New HostSession(TextDrawing, "30 31")
             AnnCmdUtils.CountWords()
             Assert.Contains("DS> Total of 5 words", s.Output)

@@ -129,6 +129,16 @@ Public Class AnnotationTests
     End Sub
 
     <Fact>
+    Public Sub AnnFndLinDrawsALineToAMatchingMultileader()
+        Using s As New HostSession({"MLeader|32||Layer=0|LineLeader=0|LineCounts=2|LineVertices=7,2,0;10,10,0|LeaderDoglegs=1,0,0|TextContents=wall|TextLocation=20,10,0"}, "32", "wall", "100,50")
+            AnnCmdUtils.FindWithLine()
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Assert.Equal(New Point3d(20, 10, 0), Assert.Single(Entities(Of Line)(s.Database, tr)).EndPoint)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnnStyDisMovesAnInlineFontIntoANewTextStyle()
         Using s As New HostSession({"MText|31||Layer=0|Contents={\\fArial Narrow\|b1\|i0\|c0\|p34\;hello}|Location=0,10,0|TextHeight=2.5"}, "31")
             AnnCmdUtils.StyleDisEmbed()
@@ -450,6 +460,16 @@ Public Class AnnotationTests
     End Sub
 
     <Fact>
+    Public Sub AnnNumWrdLeavesANumberItCannotSpellAsItIs()
+        Using s As New HostSession({"DBText|30||Layer=0|TextString=1E5|Position=0,0,0|Height=2.5"}, "30"), f As New AnnNumWords()
+            f.Show()
+            Click(f, "ObjSel")
+            Click(f, "Accept")
+            Assert.Equal("1E5", Text(s.Database, &H30))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TblCnvTxtTurnsAnArrayOfTextsIntoATable()
         Using s As New HostSession({"DBText|30||Layer=0|TextString=A|Position=0,10,0|Height=1",
                                     "DBText|31||Layer=0|TextString=B|Position=10,10,0|Height=1",
@@ -466,6 +486,26 @@ Public Class AnnotationTests
                 Dim cells = String.Join(",", Enumerable.Range(0, t.Rows.Count).SelectMany(Function(r) Enumerable.Range(0, t.Columns.Count).Select(Function(c) t.TextString(r, c))))
                 Assert.Contains("A,B", cells)
                 Assert.Contains("C,D", cells)
+            End Using
+        End Using
+    End Sub
+
+    ' TblCnvTxt by linework: two texts of one cell at the same distance from its top-left corner share the cell
+    <Fact>
+    Public Sub TblCnvTxtJoinsTwoTextsOfACellAtTheSameDistanceFromItsCorner()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=20,0,0", "Line|21||Layer=0|StartPoint=0,10,0|EndPoint=20,10,0",
+                                    "Line|22||Layer=0|StartPoint=0,0,0|EndPoint=0,10,0", "Line|23||Layer=0|StartPoint=20,0,0|EndPoint=20,10,0",
+                                    "DBText|30||Layer=0|TextString=A|Position=2,5,0|Height=1",
+                                    "DBText|31||Layer=0|TextString=B|Position=5,8,0|Height=1"}, "20 21 22 23", "50,50"),
+              f As New TblConvText()
+            f.Show()
+            Ctl(Of RadioButton)(f, "MthLin").Checked = True
+            Click(f, "ObjSel")
+            Click(f, "Accept")
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim t = Assert.Single(Entities(Of Table)(s.Database, tr))
+                Dim cells = String.Join(",", Enumerable.Range(0, t.Rows.Count).SelectMany(Function(r) Enumerable.Range(0, t.Columns.Count).Select(Function(c) t.TextString(r, c))))
+                Assert.Contains("A" & vbCrLf & "B", cells)
             End Using
         End Using
     End Sub
@@ -711,6 +751,18 @@ Public Class AnnotationTests
                 Dim outline = Assert.Single(Entities(Of Polyline)(s.Database, tr))
                 Assert.Equal("DEFPOINTS", outline.Layer)
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnnFndRepRefusesAMalformedPatternAndChangesNothing()
+        Using s As New HostSession(Numbers, "31"), f As New AnnFindReplace()
+            f.Show()
+            Click(f, "ObjSel")
+            Ctl(Of TabControl)(f, "TabCon").SelectedIndex = 0
+            Ctl(Of TextBox)(f, "SngPat").Text = "wall("
+            Assert.Contains("Invalid Find Pattern", Assert.Single(MessagesOf(Sub() Click(f, "Accept"))))
+            Assert.Equal("10 wall Wall", Text(s.Database, &H31))
         End Using
     End Sub
 

@@ -120,6 +120,28 @@ Public Class BlockTests2
     End Sub
 
     <Fact>
+    Public Sub BlkAttMulConvertsABlockThatDefinesATagTwice()
+        Using s As New HostSession({"BlockTableRecord|40|1|Name=TWIN",
+                                    "AttributeDefinition|44|40|Layer=0|Tag=NUM|Prompt=Number|TextString=|Position=0,1,0|Height=1",
+                                    "AttributeDefinition|45|40|Layer=0|Tag=NUM|Prompt=Number|TextString=|Position=0,2,0|Height=1",
+                                    "BlockReference|50||Layer=0|BlockTableRecord=40|Position=5,5,0|ScaleX=1|ScaleY=1|ScaleZ=1",
+                                    "AttributeReference|51|50|Layer=0|Tag=NUM|TextString=7|Position=5,6,0|Height=1",
+                                    "AttributeReference|52|50|Layer=0|Tag=NUM|TextString=7|Position=5,7,0|Height=1"}), f As New AttMultiline()
+            f.Show()
+            SelectItems(Fld(Of ListBox)(f, "BlkLst"), "TWIN")
+            SelectItems(Fld(Of ListBox)(f, "SngLst"), "TWIN|NUM")
+            Click(f, "Accept")
+            Assert.True(Obj(Of AttributeDefinition)(s.Database, &H45).IsMTextAttributeDefinition)
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim ref = DirectCast(tr.GetObject(Id(s.Database, &H50), OpenMode.ForRead), BlockReference)
+                Dim atts = ref.AttributeCollection.Cast(Of ObjectId)().Where(Function(a) Not a.IsErased).Select(Function(a) DirectCast(tr.GetObject(a, OpenMode.ForRead), AttributeReference)).ToList()
+                Assert.Equal(2, atts.Count)
+                Assert.All(atts, Sub(a) Assert.True(a.IsMTextAttribute AndAlso a.TextString = "7"))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BlkAttOrdReordersTheDefinitionAndTheInsertsKeepingValues()
         Using s As New HostSession(Drawing), f As New AttOrder()
             f.Show()
@@ -179,6 +201,20 @@ Public Class BlockTests2
         Finally
             SupExtRegistry.RegPutValue("ToolPac", "BlkAttEva", "NumDec", old)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub BlkAttEvaFollowsTheSelectionOfADrawingOpenedLater()
+        Using s As New HostSession(Drawing), pal As New Bricscad.Windows.PaletteSet("BlkAttEva", Guid.NewGuid()), pane As New AttEvaluation()
+            pal.Add("BlkAttEva", pane)
+            pal.Visible = True
+            Dim other = IO.Path.Combine(s.Folder, "other.dwg")
+            IO.File.WriteAllLines(other, Drawing)
+            Dim doc = Bricscad.ApplicationServices.Application.DocumentManager.Open(other)
+            doc.Editor.SetImpliedSelection({Id(doc.Database, &H50)})
+            Assert.Equal(1, Fld(Of DataGridView)(pane, "PrcGrd").RowCount)
+            pal.Close()
+        End Using
     End Sub
 
     ' ---- blocks

@@ -222,6 +222,18 @@ Public Class CommandTableTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AppIdRenameRenamesNothingUntilAnOldNameIsChosen()
+        Using s As New HostSession(Drawing)
+            Using dlg As New AppIdRename()
+                dlg.Show()
+                Ctl(Of TextBox)(dlg, "NewNam").Text = "NEWAPP"
+                dlg.Accept.PerformClick()
+            End Using
+            Assert.Equal({"ACAD", "MYAPP", "OLDAPP", "USEDAPP"}, AppNames(s.Database).OrderBy(Function(n) n))
+        End Using
+    End Sub
+
     ' ---- ungated commands at the host's prompt
 
     <Fact>

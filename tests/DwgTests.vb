@@ -26,6 +26,26 @@ Public Class DwgTests
         End Using
     End Sub
 
+    ' DwgBakAll with a new drawing that was never saved
+    <Fact>
+    Public Sub BackupAllPassesOverADrawingThatWasNeverSaved()
+        Using s As New HostSession(TwoLines)
+            Dim bak = Path.Combine(s.Folder, "bak")
+            Directory.CreateDirectory(bak)
+            SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "BakFol", bak)
+            Dim cache = GetType(DwgCmdUtils).GetField("BakFol", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+            cache.SetValue(Nothing, "")
+            Dim unsaved = Application.DocumentManager.Add("")
+            Try
+                DwgCmdUtils.BackupAll()
+            Finally
+                unsaved.CloseAndDiscard()
+                cache.SetValue(Nothing, "")
+            End Try
+            Assert.True(File.Exists(Path.Combine(bak, "test.dwg")))
+        End Using
+    End Sub
+
     ' DwgOpnNxt / DwgOpnPrv
     <Fact>
     Public Sub OpenNextAndPreviousStepThroughTheFolderAndWrap()
@@ -376,6 +396,49 @@ Public Class DwgTests
                     DirectCast(Find(Of Windows.Forms.ToolStrip)(f, "PrcBar").Items("OrdSav"), Windows.Forms.ToolStripButton).PerformClick()
                 Next
                 Assert.Equal({"Set1", "Set2"}, Find(Of Windows.Forms.ListBox)(f, "OrdLst").Items.Cast(Of String)().ToArray())
+            End Using
+        End Using
+    End Sub
+
+    ' DisOrdLay: the old sets converted, then Cancel
+    <Fact>
+    Public Sub OrderByLayerKeepsTheOldSetsWhenCancelFollowsTheirConversion()
+        Using s As New HostSession(TwoLines)
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                SupExtDatabase.XRecordSet(s.Database, "DSDOBYLAY", "Old1", New ResultBuffer(New TypedValue(1000, "2.0"), New TypedValue(1003, "0")))
+                tr.Commit()
+            End Using
+            Using f As New DisOrderByLayer()
+                f.Show()
+                DirectCast(Find(Of Windows.Forms.ToolStrip)(f, "OrdBar").Items("CnvOld"), Windows.Forms.ToolStripButton).PerformClick()
+                Assert.Equal({"Old1"}, Find(Of Windows.Forms.ListBox)(f, "OrdLst").Items.Cast(Of String)().ToArray())
+                Find(Of Windows.Forms.Button)(f, "Cancel").PerformClick()
+            End Using
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim nod = DirectCast(tr.GetObject(s.Database.NamedObjectsDictionaryId, OpenMode.ForRead), DBDictionary)
+                Assert.True(nod.Contains("DSDOBYLAY"))
+            End Using
+        End Using
+    End Sub
+
+    ' DisOrdLay: a stored set deleted, then OK
+    <Fact>
+    Public Sub OrderByLayerTakesADeletedSetOutOfTheDrawing()
+        Using s As New HostSession(TwoLines)
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                SupExtDatabase.XRecordSet(s.Database, "DSDOBYLAYER", "Set1", New ResultBuffer(New TypedValue(1003, "0")))
+                tr.Commit()
+            End Using
+            Using f As New DisOrderByLayer()
+                f.Show()
+                Find(Of Windows.Forms.ListBox)(f, "OrdLst").SelectedItem = "Set1"
+                DirectCast(Find(Of Windows.Forms.ToolStrip)(f, "OrdBar").Items("OrdDel"), Windows.Forms.ToolStripButton).PerformClick()
+                Find(Of Windows.Forms.Button)(f, "Accept").PerformClick()
+            End Using
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Dim nod = DirectCast(tr.GetObject(s.Database.NamedObjectsDictionaryId, OpenMode.ForRead), DBDictionary)
+                Dim sets = DirectCast(tr.GetObject(nod.GetAt("DSDOBYLAYER"), OpenMode.ForRead), DBDictionary)
+                Assert.False(sets.Contains("Set1"))
             End Using
         End Using
     End Sub

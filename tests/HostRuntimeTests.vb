@@ -59,7 +59,7 @@ Public Class HostRuntimeTests
         End Using
     End Sub
 
-    ' PlnEdtElv: Apply with an empty value throws in the dialog's click handler (CDbl of "").
+    ' PlnEdtElv: Apply adding to an emptied elevation cell throws in the dialog's click handler ("" + 2).
     <Fact>
     Public Sub AnErrorInADialogsHandlerIsReportedAndTheDialogAndSessionGoOn()
         Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10;0,10|Bulges=0;0;0;0|Closed=True|Elevation=1"}, "60")
@@ -76,8 +76,9 @@ Public Class HostRuntimeTests
                         Dim grid = Ctl(Of System.Windows.Forms.DataGridView)(f, "PrcGrd")
                         grid.ClearSelection()
                         grid.Item(3, 0).Selected = True
-                        Ctl(Of System.Windows.Forms.ToolStripComboBox)(f, "TbrCmd").Text = "Set"
-                        Ctl(Of System.Windows.Forms.ToolStripTextBox)(f, "TbrVal").Text = ""
+                        grid.Item(3, 0).Value = ""
+                        Ctl(Of System.Windows.Forms.ToolStripComboBox)(f, "TbrCmd").Text = "Add"
+                        Ctl(Of System.Windows.Forms.ToolStripTextBox)(f, "TbrVal").Text = "2"
                     ElseIf ticks = 3 Then
                         ' the user clicks Apply
                         Dim apply = Ctl(Of System.Windows.Forms.ToolStripButton)(f, "TbrPrc")

@@ -125,6 +125,16 @@ Public Class ObjectTests
     End Sub
 
     <Fact>
+    Public Sub ObjSclXyzScalesAnEllipsesSizeAndKeepsItsShape()
+        Using s As New HostSession({"Ellipse|46||Layer=0|Center=0,0,0|MajorAxis=4,0,0|RadiusRatio=0.5"}, "46", "0,0", "2", "2", "1")
+            ObjCmdUtils.ScaleXYZ()
+            Dim el = DirectCast(Obj(s, &H46), Ellipse)
+            Assert.Equal(New Vector3d(8, 0, 0), el.MajorAxis)
+            Assert.Equal(0.5, el.RadiusRatio, 9)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DsSelectNonPicksObjectsWhoseNormalIsNotZ()
         Using s As New HostSession(Layers)
             ObjCmdUtils.SelectNon()
@@ -215,6 +225,14 @@ Public Class ObjectTests
             Assert.Equal(Point3d.Origin, DirectCast(Obj(s, &H41), Line).StartPoint)
             Assert.Equal(Point3d.Origin, DirectCast(Obj(s, &H44), Line).StartPoint)
             Assert.Equal(New Point3d(10, 5, 0), DirectCast(Obj(s, &H41), Line).EndPoint)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DsSnapEndsToPointMovesTheStartOfASplineWithoutFitPoints()
+        Using s As New HostSession({"Spline|45||Layer=0|ControlPoints=0,0,0;5,5,0;10,0,0;15,5,0|Knots=0;0;0;0;1;1;1;1|Degree=3"}, "45", "0,-1")
+            ObjCmdUtils.SnapEndsToPoint()
+            Assert.Equal(New Point3d(0, -1, 0), DirectCast(Obj(s, &H45), Spline).StartPoint)
         End Using
     End Sub
 
@@ -424,6 +442,18 @@ Public Class ObjectTests
     End Sub
 
     <Fact>
+    Public Sub ObjUndDelListsAnErasedConstructionLineAndTheObjectsAfterIt()
+        Using s As New HostSession({"Xline|20||Layer=0|BasePoint=0,0,0|UnitDir=1,0,0|Erased=True",
+                                    "Line|21||Layer=0|StartPoint=0,5,0|EndPoint=10,5,0|Erased=True"})
+            Using f As New ObjUnErase()
+                f.Show()
+                Ctl(Of System.Windows.Forms.ToolStripButton)(f, "ObjScn").PerformClick()
+                Assert.Equal(2, Ctl(Of System.Windows.Forms.DataGridView)(f, "ResGrd").RowCount)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ObjMgrDiaPurgesUnusedLayersOnAccept()
         Using s As New HostSession({"LayerTableRecord|30|2|Name=Unused", "LayerTableRecord|31|2|Name=Used",
                                     "Line|40||Layer=Used|StartPoint=0,0,0|EndPoint=10,0,0"})
@@ -435,6 +465,37 @@ Public Class ObjectTests
             End Using
             Assert.True(Obj(s, &H30).IsErased)
             Assert.False(Obj(s, &H31).IsErased)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObjMgrDiaPurgeLocksAgainOnlyTheLayersThatWereLocked()
+        Using s As New HostSession({"LayerTableRecord|31|2|Name=Used", "LayerTableRecord|32|2|Name=Held|IsLocked=True",
+                                    "Line|40||Layer=Used|StartPoint=0,0,0|EndPoint=10,0,0", "Line|41||Layer=Held|StartPoint=0,5,0|EndPoint=10,5,0"})
+            Using f As New ObjManager()
+                f.Show()
+                Ctl(Of System.Windows.Forms.ToolStripComboBox)(f, "PurLvl").SelectedIndex = 0
+                Ctl(Of System.Windows.Forms.ToolStripButton)(f, "PurAll").PerformClick()
+                Ctl(Of System.Windows.Forms.Button)(f, "Accept").PerformClick()
+            End Using
+            Assert.False(DirectCast(Obj(s, &H31), LayerTableRecord).IsLocked)
+            Assert.True(DirectCast(Obj(s, &H32), LayerTableRecord).IsLocked)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObjMgrDiaAttachesADrawingByItsRelativePathTurnedByTheAngleInDegrees()
+        Using s As New HostSession({}, "Relative", "0,0", "1", "90")
+            Dim site = IO.Path.Combine(s.Folder, "site.dwg")
+            IO.File.WriteAllLines(site, {"Circle|30||Layer=0|Center=0,0,0|Radius=3"})
+            Using f As New ObjManager()
+                f.Show()
+                DialogAnswers.RunAnswering(Sub() Ctl(Of System.Windows.Forms.ToolStripMenuItem)(f, "XrfAtt").PerformClick(), site)
+                Ctl(Of System.Windows.Forms.Button)(f, "Accept").PerformClick()
+            End Using
+            Dim ref = ModelSpace(s.Database).OfType(Of BlockReference)().Single()
+            Assert.Equal(Math.PI / 2, ref.Rotation, 9)
+            Assert.Equal("site.dwg", DirectCast(Obj(s, ref.BlockTableRecord.Handle.Value), BlockTableRecord).PathName)
         End Using
     End Sub
     <Fact>

@@ -133,6 +133,16 @@ Public Class ObjectTests2
         End Using
     End Sub
 
+    ' DrwLabDsp: the picked point lies beyond the end of the line
+    <Fact>
+    Public Sub DrwLabDspMeasuresAFootBeyondTheEndToThatEnd()
+        Using s As New HostSession(Shapes, "12,4", "20")
+            DrawCmdUtils.LabelDisObj()
+            Dim dm = DirectCast(Added(s, &H26).Single(), AlignedDimension)
+            Assert.Equal("D:10.000\PO:<>", dm.DimensionText)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DrwLabXyzLabelsAllThreeCoordinates()
         Using s As New HostSession(Shapes, "3dimensions", "1,2,3", "5,5")
@@ -149,6 +159,16 @@ Public Class ObjectTests2
             Dim pl = DirectCast(Added(s, &H26).Single(Function(e) Not e.IsErased), Polyline)
             Assert.Equal(Math.PI, pl.Area, 6)
             Assert.Equal(New Point3d(3, 3, 0), pl.StartPoint)
+        End Using
+    End Sub
+
+    ' DrwNetBuf: a line that starts at the origin
+    <Fact>
+    Public Sub DrwNetBufJoinsTheCirclesOfALineFromTheOrigin()
+        Using s As New HostSession(Shapes, "20", "1")
+            DrawCmdUtils.Buffer()
+            Dim pl = DirectCast(Added(s, &H26).Single(Function(e) Not e.IsErased), Polyline)
+            Assert.Equal(20 + Math.PI, pl.Area, 6)
         End Using
     End Sub
 
@@ -380,6 +400,20 @@ Public Class ObjectTests2
                 Assert.False(gd.Contains("G1"))
                 Assert.True(gd.Contains("G2"))
             End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObjGrpMgrPutsThePickStyleBackWhenClosedWithoutOk()
+        Using s As New HostSession(Shapes)
+            Bricscad.ApplicationServices.Application.SetSystemVariable("PICKSTYLE", 1)
+            Using f As New ObjGroupDia()
+                f.Show()
+                Ctl(Of System.Windows.Forms.ToolStripComboBox)(f, "GrpVar").SelectedIndex = 0
+                Assert.Equal(0, CInt(Bricscad.ApplicationServices.Application.GetSystemVariable("PICKSTYLE")))
+                f.Close()
+            End Using
+            Assert.Equal(1, CInt(Bricscad.ApplicationServices.Application.GetSystemVariable("PICKSTYLE")))
         End Using
     End Sub
 End Class

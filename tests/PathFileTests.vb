@@ -61,6 +61,24 @@ Public Class PathFileTests
     End Sub
 
     <Fact>
+    Public Sub GenSysDefWritesTheCommandLayerListEmptyOnceCleared()
+        Dim list = Path.Combine(DataFolder, "CmdLayer.dat")
+        Dim shipped = File.ReadAllLines(list)
+        Using s As New HostSession(Plain)
+            Try
+                Using f As New AppSettings()
+                    f.Show()
+                    Ctl(Of ToolStripButton)(f, "CmdClr").PerformClick()
+                    Ctl(Of Button)(f, "Accept").PerformClick()
+                End Using
+                Assert.Empty(File.ReadAllLines(list))
+            Finally
+                File.WriteAllLines(list, shipped)
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnnKeyNotShowsTheDefaultListWhenNoneWasChosen()
         My.Computer.Registry.CurrentUser.CreateSubKey("Software\AlreMex\ToolPac\AnnKeyNot").DeleteValue("LstFil", False)
         Using s As New HostSession(Plain), pal As New Bricscad.Windows.PaletteSet("AnnKeyNot", Guid.NewGuid())

@@ -339,6 +339,25 @@ Public Class PolySurfaceTests
     End Sub
 
     <Fact>
+    Public Sub PlnEdtElvChangesOnlyTheElevationOfTheSelectedRow()
+        Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10|Bulges=0;0;0|Elevation=1"}, "60")
+            Using f As New PolyEditElev()
+                f.Show()
+                Ctl(Of ToolStripButton)(f, "TbrSel").PerformClick()
+                Dim grd = Ctl(Of DataGridView)(f, "PrcGrd")
+                grd.ClearSelection()
+                grd.Item(0, 0).Selected = True
+                grd.Item(3, 0).Selected = True
+                Ctl(Of ToolStripComboBox)(f, "TbrCmd").Text = "Set"
+                Ctl(Of ToolStripTextBox)(f, "TbrVal").Text = "7"
+                Ctl(Of ToolStripButton)(f, "TbrPrc").PerformClick()
+                Ctl(Of ToolStripButton)(f, "TbrSav").PerformClick()
+            End Using
+            Assert.Equal(7.0, Ent(Of Polyline)(s, &H60).Elevation, 9)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PlnGrdRepListsTheGradeOfEachSegment()
         Using s As New HostSession({"Polyline3d|70||Positions=0,0,0;50,0,2"}, "70")
             Using f As New PolyGradeRep()

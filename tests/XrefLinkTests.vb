@@ -138,6 +138,22 @@ Public Class XrefLinkTests
     End Sub
 
     <Fact>
+    Public Sub XrfRevRefFindsAnXrefBlockNamedAfterTheLookupFile()
+        Using s As New HostSession(Plain)
+            Dwg(s, "d.dwg", "BlockTableRecord|40|1|Name=SITE|PathName=/other/base.dwg")
+            Using f As New XrefLookup()
+                f.Show()
+                Ctl(Of DataGridView)(f, "FndGrd").Rows.Add("site.dwg", "/proj")
+                Ctl(Of TextBox)(f, "SrcFol").Text = s.Folder
+                Ctl(Of Button)(f, "PrcTog").PerformClick()
+                Dim rows = Ctl(Of DataGridView)(f, "ResGrd").Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) r.Cells(0).Value & " " & r.Cells(1).Value & " " & Path.GetFileName(CStr(r.Cells(2).Value))).ToList()
+                Assert.Equal({"Name=Block site d.dwg"}, rows)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub XrfOpnDwgOpensTheTickedXrefDrawings()
         Using s As New HostSession({"BlockTableRecord|40|1|Name=SITE|PathName=site.dwg",
                                     "BlockTableRecord|42|1|Name=GRID|PathName=grid.dwg",
@@ -277,6 +293,55 @@ Public Class XrefLinkTests
             Assert.Equal({"SPR", "parts.xlsx", "Sheet1"}, Linked(ref).Skip(2).Take(3))
             Dim texts = All(s.Database).OfType(Of MText)().Where(Function(m) m.OwnerId = ref.BlockTableRecord).Select(Function(m) m.Text)
             Assert.Equal({"bolt", "nut"}, texts.OrderBy(Function(t) t))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LnkAddSprReadsASheetStoredUnderItsOwnPartName()
+        Using s As New HostSession(Plain, "5,5")
+            Dim xlsx = Path.Combine(s.Folder, "parts.xlsx")
+            ' Excel stores the sheet "Parts" as sheet1.xml and names that part in the workbook's relationships.
+            Using z As New Ionic.Zip.ZipFile()
+                z.AddEntry("xl/workbook.xml", "<workbook xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships"">" &
+                           "<sheets><sheet name=""Parts"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>")
+                z.AddEntry("xl/_rels/workbook.xml.rels", "<Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships"">" &
+                           "<Relationship Id=""rId1"" Target=""worksheets/sheet1.xml""/></Relationships>")
+                z.AddEntry("xl/sharedStrings.xml", "<sst><si><t>bolt</t></si></sst>")
+                z.AddEntry("xl/styles.xml", "<styleSheet><fonts><font><sz val=""10""/><name val=""Arial""/></font></fonts>" &
+                           "<fills><fill><patternFill patternType=""none""/></fill></fills><borders><border/></borders>" &
+                           "<cellXfs><xf fontId=""0"" fillId=""0"" borderId=""0"" numFmtId=""0""/></cellXfs></styleSheet>")
+                z.AddEntry("xl/worksheets/sheet1.xml", "<worksheet><cols><col min=""1"" max=""1"" width=""12""/></cols><sheetData>" &
+                           "<row r=""1""><c r=""A1"" t=""s"" s=""0""><v>0</v></c></row></sheetData></worksheet>")
+                z.Save(xlsx)
+            End Using
+            Dim clicked = False
+            RunAtPrompt("LnkAddSpr", Sub(f)
+                                         Dim d = TryCast(f, SprMakeNew)
+                                         If d Is Nothing OrElse clicked Then Return
+                                         clicked = True
+                                         f.BeginInvoke(Sub()
+                                                           d.ActSel.PerformClick()
+                                                           d.Accept.PerformClick()
+                                                       End Sub)
+                                     End Sub, xlsx)
+            Dim ref = All(s.Database).OfType(Of BlockReference)().Single()
+            Assert.Equal("Parts", Linked(ref)(4))
+            Assert.Equal({"bolt"}, All(s.Database).OfType(Of MText)().Where(Function(m) m.OwnerId = ref.BlockTableRecord).Select(Function(m) m.Text))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LnkAddDocReadsAnOdtListWithoutAStyleName()
+        Using s As New HostSession(Plain, "0,10", "20,10")
+            Dim odt = Path.Combine(s.Folder, "note.odt")
+            Using z As New Ionic.Zip.ZipFile()
+                z.AddEntry("content.xml", "<office:document-content xmlns:office=""urn:oasis:names:tc:opendocument:xmlns:office:1.0"" " &
+                           "xmlns:text=""urn:oasis:names:tc:opendocument:xmlns:text:1.0""><office:body><office:text>" &
+                           "<text:list><text:list-item><text:p>bolt</text:p></text:list-item></text:list></office:text></office:body></office:document-content>")
+                z.Save(odt)
+            End Using
+            RunAtPrompt("LnkAddDoc", Nothing, odt)
+            Assert.Contains("bolt", All(s.Database).OfType(Of MText)().Single().Contents)
         End Using
     End Sub
 
