@@ -273,10 +273,19 @@ Public Class SlipTests2
                              Dim p = grd.PointToScreen(grd.GetCellDisplayRectangle(2, row, False).Location + New Size(5, 5))
                              Return $"xdotool mousemove --sync {p.X} {p.Y} click 1 sleep 0.5"
                          End Function
-                Dim typing = Process.Start(New ProcessStartInfo("sh", $"-c ""{at(1)} type 'Plan A'; xdotool key Return; sleep 0.5; {at(2)} type 'Plan C'; " &
-                    $"xdotool key Tab; sleep 0.5; {at(0)} type 'Plan 1'; {at(1)}; echo""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-                Console.SetIn(typing.StandardOutput) ' the command line's answer comes as the typing ends
-                HostInput.ReadLine()
+                ' After each step the typing answers the command line every 0.2 s until it is told to go on.
+                Const wait = "until read -t 0.2 x; do echo; done"
+                Dim typing = Process.Start(New ProcessStartInfo("bash", $"-c ""{at(1)} type 'Plan A'; xdotool key Return; {wait}; {at(2)} type 'Plan C'; " &
+                    $"xdotool key Tab; {wait}; {at(0)} type 'Plan 1'; {at(1)}; {wait}""") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
+                Console.SetIn(typing.StandardOutput)
+                For Each name In {"Plan A", "Plan C", "Plan 1"}
+                    ' The next step is typed only once the rename has rebuilt the grid, however slow the machine.
+                    Dim deadline = Date.Now.AddSeconds(10)
+                    Do
+                        HostInput.ReadLine()
+                    Loop Until LayoutManager.Current.LayoutExists(name) OrElse Date.Now > deadline
+                    typing.StandardInput.WriteLine()
+                Next
                 Assert.Equal({"Plan 1", "Plan A", "Plan C"}, grd.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(2).Value)))
                 pal.Close()
             End Using
