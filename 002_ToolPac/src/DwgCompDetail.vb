@@ -38,6 +38,7 @@ Public Class DwgCompDetail
                 ' Both drawings are read into side databases with no document and no default
                 ' drawing contents. FileShare.ReadWrite lets a file that is open elsewhere still
                 ' be read. The empty string is the password argument.
+                Try
                 Using OldDwg As New Database(False, True), NewDwg As New Database(False, True)
                     OldDwg.ReadDwgFile(OldFil.Text, IO.FileShare.ReadWrite, False, "")
                     NewDwg.ReadDwgFile(NewFil.Text, IO.FileShare.ReadWrite, False, "")
@@ -162,7 +163,7 @@ Public Class DwgCompDetail
                                 For Each NewGrpEntry As DictionaryEntry In NewGrpDct
                                     Using NewDctGrp As Group = NewTx.GetObject(CType(NewGrpEntry.Value, ObjectId), OpenMode.ForRead)
                                         If Not OldGrpDct.Contains(NewDctGrp.Name) Then
-                                            ResGrd.Rows.Add("Groups", "", NewDctGrp.Name, "", "Added")
+                                            ResGrd.Rows.Add("Groups", "", "", NewDctGrp.Name, "Added")
                                         End If
                                     End Using
                                 Next
@@ -321,7 +322,7 @@ Public Class DwgCompDetail
                                                         End If
                                                     End Using
                                                 Next
-                                                If Not LayoutMatch Then ResGrd.Rows.Add("Layouts", "", NewLayDef.LayoutName, "", "Added")
+                                                If Not LayoutMatch Then ResGrd.Rows.Add("Layouts", "", "", NewLayDef.LayoutName, "Added")
                                             End Using
                                         End If
                                     End Using
@@ -355,51 +356,51 @@ Public Class DwgCompDetail
                                 For Each OldPlotEntry As DictionaryEntry In OldPltDct
                                     Using OldDctPlot As PlotSettings = OldTx.GetObject(CType(OldPlotEntry.Value, ObjectId), OpenMode.ForRead)
                                         ' Plot settings are looked up by their
-                                        ' PlotConfigurationName as the dictionary key, so a
+                                        ' PlotSettingsName as the dictionary key, so a
                                         ' renamed entry shows as Not Found plus Added.
-                                        If Not NewPltDct.Contains(OldDctPlot.PlotConfigurationName) Then
+                                        If Not NewPltDct.Contains(OldDctPlot.PlotSettingsName) Then
                                             ResGrd.Rows.Add("PlotConfigs", "", OldDctPlot.PlotConfigurationName, "", "Not Found")
                                         Else
-                                            Using NewDctPlot As PlotSettings = NewTx.GetObject(CType(NewPltDct(OldDctPlot.PlotConfigurationName), ObjectId), OpenMode.ForRead)
+                                            Using NewDctPlot As PlotSettings = NewTx.GetObject(CType(NewPltDct(OldDctPlot.PlotSettingsName), ObjectId), OpenMode.ForRead)
                                                 'Check Canonical Media Name
                                                 If OldDctPlot.CanonicalMediaName.ToUpper() <> NewDctPlot.CanonicalMediaName.ToUpper() Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.CanonicalMediaName, NewDctPlot.CanonicalMediaName, "Media Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.CanonicalMediaName, NewDctPlot.CanonicalMediaName, "Media Varies")
                                                 End If
                                                 'Check if plot is centered
                                                 If OldDctPlot.PlotCentered <> NewDctPlot.PlotCentered Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotCentered.ToString, NewDctPlot.PlotCentered.ToString, "Centered Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotCentered.ToString, NewDctPlot.PlotCentered.ToString, "Centered Varies")
                                                 End If
                                                 'Check Plot Configuration Name
                                                 If OldDctPlot.PlotConfigurationName.ToUpper() <> NewDctPlot.PlotConfigurationName.ToUpper() Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotConfigurationName, NewDctPlot.PlotConfigurationName, "Config Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotConfigurationName, NewDctPlot.PlotConfigurationName, "Config Varies")
                                                 End If
                                                 'Check if hidden lines are plotted
                                                 If OldDctPlot.PlotHidden <> NewDctPlot.PlotHidden Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotHidden.ToString, NewDctPlot.PlotHidden.ToString, "Hidden Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotHidden.ToString, NewDctPlot.PlotHidden.ToString, "Hidden Varies")
                                                 End If
                                                 'Check Origin
                                                 If OldDctPlot.PlotOrigin <> NewDctPlot.PlotOrigin Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotOrigin.ToString, NewDctPlot.PlotOrigin.ToString, "Origin Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotOrigin.ToString, NewDctPlot.PlotOrigin.ToString, "Origin Varies")
                                                 End If
                                                 'Check if Paper Units
                                                 If OldDctPlot.PlotPaperUnits <> NewDctPlot.PlotPaperUnits Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotPaperUnits.ToString, NewDctPlot.PlotPaperUnits.ToString, "Units Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotPaperUnits.ToString, NewDctPlot.PlotPaperUnits.ToString, "Units Varies")
                                                 End If
                                                 'Check if Plot Rotation
                                                 If OldDctPlot.PlotRotation <> NewDctPlot.PlotRotation Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotRotation.ToString, NewDctPlot.PlotRotation.ToString, "Rotation Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotRotation.ToString, NewDctPlot.PlotRotation.ToString, "Rotation Varies")
                                                 End If
                                                 'Check Plot Type
                                                 If OldDctPlot.PlotType <> NewDctPlot.PlotType Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotType.ToString, NewDctPlot.PlotType.ToString, "Type Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotType.ToString, NewDctPlot.PlotType.ToString, "Type Varies")
                                                 End If
                                                 'Check Plot Border
                                                 If OldDctPlot.PlotViewportBorders <> NewDctPlot.PlotViewportBorders Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotViewportBorders.ToString, NewDctPlot.PlotViewportBorders.ToString, "VpBorders Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.PlotViewportBorders.ToString, NewDctPlot.PlotViewportBorders.ToString, "VpBorders Varies")
                                                 End If
                                                 'Check PlotStdScale
                                                 If OldDctPlot.StdScale <> NewDctPlot.StdScale Then
-                                                    ResGrd.Rows.Add("Layouts", OldDctPlot.PlotConfigurationName, OldDctPlot.StdScale.ToString, NewDctPlot.StdScale.ToString, "StdScale Varies")
+                                                    ResGrd.Rows.Add("PlotConfigs", OldDctPlot.PlotConfigurationName, OldDctPlot.StdScale.ToString, NewDctPlot.StdScale.ToString, "StdScale Varies")
                                                 End If
                                             End Using
                                         End If
@@ -408,8 +409,8 @@ Public Class DwgCompDetail
                                 'Check if new file plotconfig dictionary contents exist in old
                                 For Each NewPlotEntry As DictionaryEntry In NewPltDct
                                     Using NewDctPlot As PlotSettings = NewTx.GetObject(CType(NewPlotEntry.Value, ObjectId), OpenMode.ForRead)
-                                        If Not OldPltDct.Contains(NewDctPlot.PlotConfigurationName) Then
-                                            ResGrd.Rows.Add("PlotConfigs", "", NewDctPlot.PlotConfigurationName, "", "Added")
+                                        If Not OldPltDct.Contains(NewDctPlot.PlotSettingsName) Then
+                                            ResGrd.Rows.Add("PlotConfigs", "", "", NewDctPlot.PlotConfigurationName, "Added")
                                         End If
                                     End Using
                                 Next
@@ -811,12 +812,15 @@ Public Class DwgCompDetail
                         End If
                     End Using
                 End Using
+                Catch ex As Exception
+                    EchoString(ActEdt, "Drawing Comparison Failed !!! " & ex.Message, True)
+                    Accept.Enabled = True
+                End Try
                 Using Tx As Transaction = ActDbs.TransactionManager.StartTransaction
                     ' The "." placeholder from the start is removed only when more than two
                     ' layouts are listed, that is, when colouring created layouts alongside it.
                     If LayoutList(ActEdt).Count > 2 Then
                         LayoutDelete(ActEdt, ".")
-                        Tx.Commit()
                     End If
                     Tx.Commit()
                     ' A regen makes the new colours visible in the editor.
