@@ -25,7 +25,7 @@ Public Class DwgCompMulti
         End If
     End Sub
     Private Function DocCompare(ByVal OrgFil As String, ByVal CmpFil As String) As Short
-        '-1 = Error on read for version above current
+        '-1 = Error on read (unreadable, or version above current)
         '0 = matches
         '1 = does not match
         '2 = do more detailed compare
@@ -56,8 +56,13 @@ Public Class DwgCompMulti
         Using OrgDb = New Database(False, True)
             Using CmpDb = New Database(False, True)
                 ' ReadWrite sharing lets drawings that are open elsewhere still be read.
-                OrgDb.ReadDwgFile(OrgFil, IO.FileShare.ReadWrite, False, Nothing)
-                CmpDb.ReadDwgFile(CmpFil, IO.FileShare.ReadWrite, False, Nothing)
+                Try
+                    OrgDb.ReadDwgFile(OrgFil, IO.FileShare.ReadWrite, False, Nothing)
+                    CmpDb.ReadDwgFile(CmpFil, IO.FileShare.ReadWrite, False, Nothing)
+                Catch ex As System.Exception
+                    DocCompare = -1
+                    Exit Function
+                End Try
                 'check if have same count of items
                 If OrgDb.ApproxNumObjects <> CmpDb.ApproxNumObjects Then
                     DocCompare = NoMatch
@@ -115,8 +120,8 @@ Public Class DwgCompMulti
         OrgFulLst = New System.Collections.Generic.List(Of String)
         CmbFulLst = New System.Collections.Generic.List(Of String)
 
-        OrgLen = Len(OrgFol.Text)
-        CmpLen = Len(CmpFol.Text)
+        OrgLen = Len(OrgFol.Text.TrimEnd(IO.Path.DirectorySeparatorChar))
+        CmpLen = Len(CmpFol.Text.TrimEnd(IO.Path.DirectorySeparatorChar))
 
         ' The same search option is used for both folders so relative paths line up between them.
         CmpSch = IIf(SrcNes.Checked = True, System.IO.SearchOption.AllDirectories, System.IO.SearchOption.TopDirectoryOnly)

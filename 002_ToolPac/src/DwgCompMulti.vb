@@ -44,8 +44,12 @@ Public Class DwgCompMulti
                 'Check number of Objects
                 Using ObjDbs1 As New Database(False, True)
                     Using ObjDbs2 As New Database(False, True)
-                        ObjDbs1.ReadDwgFile(OrgFil, FileShare.ReadWrite, False, Nothing)
-                        ObjDbs2.ReadDwgFile(CmpFil, FileShare.ReadWrite, False, Nothing)
+                        Try
+                            ObjDbs1.ReadDwgFile(OrgFil, FileShare.ReadWrite, False, Nothing)
+                            ObjDbs2.ReadDwgFile(CmpFil, FileShare.ReadWrite, False, Nothing)
+                        Catch ExcRd As Exception
+                            Return -1
+                        End Try
                         If ObjDbs1.ApproxNumObjects <> ObjDbs2.ApproxNumObjects Then
                             RetVal = 1
                             ' Jumping out of the Using blocks still disposes both databases.
@@ -94,8 +98,8 @@ CleanUp:
             PrcGrd.Rows.Clear()
             Dim CmpGrp As New List(Of String)
             Dim OrgGrp As New List(Of String)
-            Dim OrgLen As Short = Len(OrgFol.Text)
-            Dim CmpLen As Short = Len(CmpFol.Text)
+            Dim OrgLen As Short = Len(OrgFol.Text.TrimEnd("\"c))
+            Dim CmpLen As Short = Len(CmpFol.Text.TrimEnd("\"c))
             ' IIf returns Object, hence the conversion back to a number.
             Dim SrcOpt As SearchOption = CInt(IIf(SrcNes.Checked, SearchOption.AllDirectories, SearchOption.TopDirectoryOnly))
             CmpGrp.AddRange(System.IO.Directory.GetFiles(CmpFol.Text, "*.dwg", SrcOpt))
