@@ -152,11 +152,10 @@ Partial Public Class DwgEditor
                     For Each AttId As ObjectId In Ent.AttributeCollection
                       Dim AttRef As AttributeReference = AttId.GetObject(OpenMode.ForWrite)
                       For Each Rec As String In AttRec
-                        ' Each line is "TAG=value" and only the text between the first and second
-                        ' "=" is used, so "A=b=c" sets "b". Tags that are not listed keep their
-                        ' text.
-                        Dim AttSpl As String() = Rec.Replace(vbLf, "").Split("=")
-                        If AttRef.Tag = AttSpl(0) Then
+                        ' Each line is "TAG=value" and all the text after the first "=" is used,
+                        ' so "A=b=c" sets "b=c". Tags that are not listed keep their text.
+                        Dim AttSpl As String() = Rec.Replace(vbLf, "").Split(New Char() {"="c}, 2)
+                        If AttSpl.Length > 1 AndAlso AttRef.Tag = AttSpl(0) Then
                           AttRef.TextString = AttSpl(1)
                           ' AdjustAlignment works against the working database, so this drawing is
                           ' made current for the call and the previous one is restored afterwards.

@@ -93,7 +93,7 @@ Public Class DwgEditor
             Dim QueFlg As String = ""
             If Not IO.File.Exists(File) Then QueFlg = "Skipped, Drawing File Missing!" : GoTo DocLod
             ' A .dwl file beside the drawing marks it as open elsewhere.
-            If IO.File.Exists(Replace(File, "dwg", "dwl")) Then QueFlg = "Skipped, Drawing Lock Found!" : GoTo DocLod
+            If IO.File.Exists(IO.Path.ChangeExtension(File, "dwl")) Then QueFlg = "Skipped, Drawing Lock Found!" : GoTo DocLod
             ' The And tests the read-only bit, and any nonzero result counts as True.
             If IO.File.GetAttributes(File) And IO.FileAttributes.ReadOnly Then QueFlg = "Skipped, Drawing is Read Only!" : GoTo DocLod
             If DwgVersInt(File) > VersionNum(ActEdt()) Then QueFlg = "Skipped, Drawing Version Higher!" : GoTo DocLod
@@ -190,7 +190,7 @@ Public Class DwgEditor
                                                             Dim AttStr As String = ""
                                                             Dim AttCol As AttributeCollection = CurEntTyp.AttributeCollection
                                                             For Each ObjID As ObjectId In AttCol
-                                                                Dim Attrib As AttributeReference = ObjID.GetObject(OpenMode.ForWrite)
+                                                                Dim Attrib As AttributeReference = ObjID.GetObject(OpenMode.ForRead)
                                                                 AttStr &= IIf(IsValid(AttStr), vbCrLf, "") & Attrib.Tag & "=" & Attrib.TextString
                                                             Next
                                                             InsGrd.Item(6, InsGrd.RowCount - 1).Value = AttStr
@@ -433,8 +433,8 @@ DocNxt:     ProgressBump(ActEdt())
                                             For Each ObjID As ObjectId In AttCol
                                                 Dim Attrib As AttributeReference = ObjID.GetObject(OpenMode.ForWrite)
                                                 For Each CurAtt As String In AttRow
-                                                    Dim RowEnt() As String = CurAtt.Replace(vbLf, "").Split("=")
-                                                    If Attrib.Tag = RowEnt(0) Then
+                                                    Dim RowEnt() As String = CurAtt.Replace(vbLf, "").Split(New Char() {"="c}, 2)
+                                                    If RowEnt.Length > 1 AndAlso Attrib.Tag = RowEnt(0) Then
                                                         Attrib.TextString = RowEnt(1)
                                                         ' AdjustAlignment works against the working
                                                         ' database, so the drawing being edited is made
