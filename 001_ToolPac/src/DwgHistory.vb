@@ -31,9 +31,9 @@ Public Class DwgHistory
                 Dim OpnTim As Date = WrkDic(DwgGuid)
                 Dim ClsTim As Date = Now
                 Dim TotTim As TimeSpan = ClsTim - OpnTim
-                ' Hours is the hour part (0–23), not TotalHours, so a session of 1 day 2 h 5 min
-                ' shows "02:05".
-                Dim TimTxt As String = String.Format("{0:00}:{1:00}", TotTim.Hours, TotTim.Minutes)
+                ' Whole days are folded into the hours, so a session of 1 day 2 h 5 min shows
+                ' "26:05".
+                Dim TimTxt As String = String.Format("{0:00}:{1:00}", Math.Floor(TotTim.TotalHours), TotTim.Minutes)
                 Dim iGuid As String = e.Document.Database.FingerprintGuid
                 ' One row per File and Path pair: a reopened drawing overwrites its earlier row,
                 ' so only the latest session is kept. Single quotes are doubled to stay valid
@@ -116,7 +116,7 @@ Public Class DwgHistory
         If PrcGrd.RowCount > 0 Then
             ' Scrolls to the end of the list; e.g. 50 rows with 20 displayed makes row 29 the
             ' first shown.
-            PrcGrd.FirstDisplayedScrollingRowIndex = PrcGrd.RowCount - PrcGrd.DisplayedRowCount(False) - 1
+            PrcGrd.FirstDisplayedScrollingRowIndex = Math.Max(0, PrcGrd.RowCount - PrcGrd.DisplayedRowCount(False) - 1)
             PrcGrd.CurrentCell = PrcGrd("File", PrcGrd.Rows.Count - 1)
             SupGenSystem.DoEvents()
         End If

@@ -31,9 +31,9 @@ Public Class DwgHistory
   Private WrkDic As New Dictionary(Of String, DateTime)
 
   Private Sub DocCreated(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
-    ' Open times are keyed by FingerprintGuid. Dictionary.Add throws if a second open document has
-    ' the same fingerprint.
-    If e.Document IsNot Nothing Then WrkDic.Add(e.Document.Database.FingerprintGuid, Now)
+    ' Open times are keyed by FingerprintGuid. A second open document with the same fingerprint
+    ' replaces the earlier open time.
+    If e.Document IsNot Nothing Then WrkDic(e.Document.Database.FingerprintGuid) = Now
   End Sub
 
   Private Sub DocDestroyed(ByVal sender As Object, ByVal e As DocumentCollectionEventArgs)
@@ -46,9 +46,9 @@ Public Class DwgHistory
         Dim DocOpn As DateTime = WrkDic(TmpStr)
         Dim DocCls As DateTime = Now
         Dim SesSpn As TimeSpan = DocCls - DocOpn
-        ' Only Hours and Minutes are used, so whole days drop out. A session of 26 h 5 min shows
-        ' as "02:05".
-        Dim DurTim As String = String.Format("{0:00}:{1:00}", SesSpn.Hours, SesSpn.Minutes)
+        ' Whole days are folded into the hours, so a session of 26 h 5 min shows
+        ' as "26:05".
+        Dim DurTim As String = String.Format("{0:00}:{1:00}", Math.Floor(SesSpn.TotalHours), SesSpn.Minutes)
         Dim EndGUID = e.Document.Database.FingerprintGuid
         ' Each File and Path pair keeps a single row, and reopening a drawing overwrites it.
         ' Quotes are doubled for the Select filter syntax, so a'b becomes a''b.
@@ -121,7 +121,7 @@ Public Class DwgHistory
     GridColCollapse()
     ' RowCount only counts data rows because AllowUserToAddRows is False.
     If PrcGrd.RowCount > 0 Then
-      PrcGrd.FirstDisplayedScrollingRowIndex = PrcGrd.RowCount - PrcGrd.DisplayedRowCount(False) - 1
+      PrcGrd.FirstDisplayedScrollingRowIndex = Math.Max(0, PrcGrd.RowCount - PrcGrd.DisplayedRowCount(False) - 1)
       PrcGrd.CurrentCell = PrcGrd("File", PrcGrd.Rows.Count - 1)
       SupGenSystem.DoEvents()
     End If
@@ -179,32 +179,34 @@ Public Class DwgHistory
         EndDat.Value = Now
       Case "This Week"
         ' Weekday returns 1 for Sunday through 7 for Saturday. On a Wednesday NowDow is 4, so the
-        ' range runs from 3 days back (Sunday) to 3 days ahead (Saturday). Both ends keep the
-        ' current time of day.
+        ' range runs from 3 days back (Sunday) to 3 days ahead (Saturday). The start is at midnight
+        ' and the end keeps the current time of day.
         Dim NowDow As Integer = Weekday(Now, FirstDayOfWeek.Sunday)
-        BegDat.Value = DateAdd("d", -(NowDow) + 1, Now)
+        BegDat.Value = DateAdd("d", -(NowDow) + 1, Today)
         EndDat.Value = DateAdd("d", (7 - NowDow), Now)
       Case "Last Week"
         Dim NowDow As Integer = Weekday(Now, FirstDayOfWeek.Sunday)
         ' Adding 7 moves the same Sunday-to-Saturday window back by one week.
         NowDow += 7
-        BegDat.Value = DateAdd("d", -(NowDow) + 1, Now)
+        BegDat.Value = DateAdd("d", -(NowDow) + 1, Today)
         EndDat.Value = DateAdd("d", (7 - NowDow), Now)
       Case "This Month"
         BegDat.Value = DateSerial(Year(Now), Month(Now), 1)
-        ' The first of next month minus one day gives the last day of this month, at 00:00.
-        EndDat.Value = New DateTime(Now.Year, Now.Month, 1).AddMonths(1).AddDays(-1)
+        ' The first of next month minus one tick gives the last moment of this month.
+        EndDat.Value = New DateTime(Now.Year, Now.Month, 1).AddMonths(1).AddTicks(-1)
       Case "Last Month"
         BegDat.Value = New DateTime(Now.Year, Now.Month, 1).AddMonths(-1)
-        ' AddMonths(0) keeps the first of this month, and minus one day gives the last day of last
+        ' AddMonths(0) keeps the first of this month, and minus one tick gives the last moment of last
         ' month.
-        EndDat.Value = New DateTime(Now.Year, Now.Month, 1).AddMonths(0).AddDays(-1)
+        EndDat.Value = New DateTime(Now.Year, Now.Month, 1).AddMonths(0).AddTicks(-1)
     End Select
   End Sub
 
   Private Sub ShowPreview()
     If PreImg.Visible AndAlso PrcGrd.RowCount > 0 Then
+      Dim OldImg As System.Drawing.Image = PreImg.Image
       PreImg.Image = Nothing
+      If OldImg IsNot Nothing Then OldImg.Dispose()
       Dim SlcPat As String = PrcGrd("Path", PrcGrd.CurrentCell.RowIndex).Value
       Dim SlcFil As String = PrcGrd("File", PrcGrd.CurrentCell.RowIndex).Value
       Dim SlcDwg As String = SlcPat + "\" + SlcFil
@@ -218,6 +220,7 @@ Public Class DwgHistory
           Dim DspBmp As New System.Drawing.Bitmap(NewBmp.Width, NewBmp.Height)
           Dim Grx As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(CType(DspBmp, System.Drawing.Image))
           Grx.DrawImage(NewBmp, 0, 0)
+          Grx.Dispose()
           NewBmp.Dispose()
           PreImg.Image = DspBmp
         End If
@@ -254,6 +257,7 @@ Public Class DwgHistory
   End Sub
 
   Private Sub TbrDet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrDet.Click
+    If PrcGrd.CurrentCell Is Nothing Then Exit Sub
     Dim DrwPth As String = PrcGrd("Path", PrcGrd.CurrentCell.RowIndex).Value
     Dim DrwNam As String = PrcGrd("File", PrcGrd.CurrentCell.RowIndex).Value
     If System.IO.File.Exists(DrwPth + "\" + DrwNam) Then
