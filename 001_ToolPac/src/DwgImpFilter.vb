@@ -37,7 +37,7 @@ Public Class DwgImpFilter
                     If Not FilterNames.Contains(FltNam.ToUpper) Then
                         ' The type text is "Filter" or "Group", as written by FilOpn_Click.
                         If PrcGrd.Item(2, I).Value.ToString.ToUpper = "FILTER" Then
-                            Using LayerFilter As New LayerFilter
+                            Dim LayerFilter As New LayerFilter
                                 Try
                                     LayerFilter.Name = PrcGrd.Item(1, I).Value
                                     LayerFilter.FilterExpression = PrcGrd.Item(3, I).Value
@@ -49,9 +49,8 @@ Public Class DwgImpFilter
                                 Catch ex As Exception
                                     MsgBox("Cannot add filter [" & FltNam & "]: " & ex.Message)
                                 End Try
-                            End Using
                         ElseIf PrcGrd.Item(2, I).Value.ToString.ToUpper = "GROUP" Then
-                            Using LayerGroup As New LayerGroup
+                            Dim LayerGroup As New LayerGroup
                                 Try
                                     LayerGroup.Name = PrcGrd.Item(1, I).Value
                                     ' The data cell holds the layer names joined with commas in
@@ -86,7 +85,6 @@ Public Class DwgImpFilter
                                 Catch ex As Exception
                                     MsgBox("Cannot add group [" & FltNam & "]: " & ex.Message)
                                 End Try
-                            End Using
                         End If
                     End If
                 End If

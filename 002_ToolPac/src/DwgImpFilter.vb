@@ -37,7 +37,7 @@ Public Class DwgImpFilter
                         ' process accepted filters
                         If PrcGrd.Item(2, FtrIdx).Value.ToString.ToUpper = "FILTER" Then
                             '
-                            Using LayFlt As New Teigha.LayerManager.LayerFilter
+                            Dim LayFlt As New Teigha.LayerManager.LayerFilter
                                 '
                                 Try
                                     LayFlt.Name = PrcGrd.Item(1, FtrIdx).Value
@@ -46,15 +46,16 @@ Public Class DwgImpFilter
                                     ' add filter to list (x not currently in list)
                                     If LayFtr.Contains(LayFlt) = False Then
                                         LayFtr.Add(LayFlt)
+                                        FltLst.Add(FilNam.ToUpper)
                                     End If
                                     '
                                 Catch Exc As System.Exception
+                                    EchoString(ActEdt, "Cannot create filter (" & FilNam & "): " & Exc.Message, True)
                                 End Try
-                            End Using
                             ' process accepted groups
                         ElseIf PrcGrd.Item(2, FtrIdx).Value.ToString.ToUpper = "GROUP" Then
                             ' create layers in current drawing
-                            Using LayGrp As New Teigha.LayerManager.LayerGroup
+                            Dim LayGrp As New Teigha.LayerManager.LayerGroup
                                 '
                                 Try
                                     LayGrp.Name = PrcGrd.Item(1, FtrIdx).Value
@@ -83,11 +84,14 @@ Public Class DwgImpFilter
                                     Next
                                     '
                                     ' add group to list (x not currently in list)
-                                    If LayFtr.Contains(LayGrp) = False Then LayFtr.Add(LayGrp)
+                                    If LayFtr.Contains(LayGrp) = False Then
+                                        LayFtr.Add(LayGrp)
+                                        FltLst.Add(FilNam.ToUpper)
+                                    End If
                                     '
                                 Catch Exc As System.Exception
+                                    EchoString(ActEdt, "Cannot create group (" & FilNam & "): " & Exc.Message, True)
                                 End Try
-                            End Using
                         End If
                     End If
                 End If
