@@ -37,7 +37,7 @@ Public Class DwgImpUCS
             Dim ActDb As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             ' Replace makes a record of the same name in the active drawing take the source
             ' values; other names are added to its UCS table.
-            ActDb.WblockCloneObjects(idc, ActDb.UcsTableId, New IdMapping, DuplicateRecordCloning.Replace, False)
+            DatBas.WblockCloneObjects(idc, ActDb.UcsTableId, New IdMapping, DuplicateRecordCloning.Replace, False)
             Trans.Commit()
         End Using
         Me.Close()
@@ -60,6 +60,7 @@ Public Class DwgImpUCS
             If FolDlg.ShowDialog = Windows.Forms.DialogResult.OK Then
                 UcsLst.Items.Clear()
                 PrcFil.Text = FolDlg.FileName
+                If DatBas IsNot Nothing Then DatBas.Dispose()
                 DatBas = New Database(False, False)
                 ' FileShare.ReadWrite allows reading a drawing that is still open elsewhere.
                 DatBas.ReadDwgFile(FolDlg.FileName, IO.FileShare.ReadWrite, False, Nothing)
