@@ -197,11 +197,12 @@ Public Class DwgImpView
                 Dim ScnVueTbl As ViewTable = DatBas.ViewTableId.GetObject(OpenMode.ForRead)
                 Dim VueRcd As ViewTableRecord = TxBas.GetObject(ScnVueTbl.Item(VueLst.Text), OpenMode.ForRead)
 
-                ' A thumbnail that can't be read is ignored, so the numeric details still show.
+                ' A thumbnail that can't be read clears the preview, and the numeric details still
+                ' show.
                 Try
                     PrvImg.Image = VueRcd.Thumbnail
                 Catch ex As System.Exception
-
+                    PrvImg.Image = Nothing
                 End Try
 
                 VueHgt.Text = VueRcd.Height.ToString

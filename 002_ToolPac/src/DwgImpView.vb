@@ -27,17 +27,19 @@ Public Class DwgImpView
 
                     If VueRcd.Layout.IsValid Then
                         Dim VueLay As Teigha.DatabaseServices.Layout = CType(TrnSac.GetObject(VueRcd.Layout, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.Layout)
-                        Using BlkTbl As Teigha.DatabaseServices.BlockTable = ActDbs.BlockTableId.GetObject(Teigha.DatabaseServices.OpenMode.ForRead)
+                        Using ActTrn As Teigha.DatabaseServices.Transaction = ActDbs.TransactionManager.StartTransaction
+                        Using BlkTbl As Teigha.DatabaseServices.BlockTable = ActTrn.GetObject(ActDbs.BlockTableId, Teigha.DatabaseServices.OpenMode.ForRead)
                             For Each TblIdt As Teigha.DatabaseServices.ObjectId In BlkTbl
-                                Dim TblRcd As Teigha.DatabaseServices.BlockTableRecord = TrnSac.GetObject(TblIdt, Teigha.DatabaseServices.OpenMode.ForRead)
+                                Dim TblRcd As Teigha.DatabaseServices.BlockTableRecord = ActTrn.GetObject(TblIdt, Teigha.DatabaseServices.OpenMode.ForRead)
                                 If TblRcd.IsLayout Then
-                                    Dim ActLay As Teigha.DatabaseServices.Layout = CType(TrnSac.GetObject(TblRcd.LayoutId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.Layout)
+                                    Dim ActLay As Teigha.DatabaseServices.Layout = CType(ActTrn.GetObject(TblRcd.LayoutId, Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.Layout)
                                     ' Layout names are compared without regard to case here.
                                     If ActLay.LayoutName.ToUpper = VueLay.LayoutName.ToUpper Then
                                         AxiMap.Add(New Teigha.DatabaseServices.IdPair(VueLay.Id, ActLay.Id, False, False, False))
                                     End If
                                 End If
                             Next TblIdt
+                        End Using
                         End Using
                     End If
                     ' The view is queued even when no active layout matched its layout.
@@ -48,7 +50,7 @@ Public Class DwgImpView
             ' Replace overwrites views of the same name in the active drawing. The id map sends
             ' each source layout to its same-named active layout, so the copies refer to existing
             ' layouts instead of bringing layouts along.
-            ActDbs.WblockCloneObjects(ObjCol, ActDbs.ViewTableId, AxiMap, Teigha.DatabaseServices.DuplicateRecordCloning.Replace, False)
+            DatBas.WblockCloneObjects(ObjCol, ActDbs.ViewTableId, AxiMap, Teigha.DatabaseServices.DuplicateRecordCloning.Replace, False)
             TrnSac.Commit()
         End Using
         Me.Close()
@@ -82,6 +84,7 @@ Public Class DwgImpView
 
                 ' The source drawing stays open for the dialog's life so that preview and import
                 ' can read it. It is released in FormClosing.
+                If Not DatBas Is Nothing Then DatBas.Dispose()
                 DatBas = New Teigha.DatabaseServices.Database(False, False)
                 ' FileShare.ReadWrite allows reading a drawing that another process has open.
                 DatBas.ReadDwgFile(FilDlg.FileName, System.IO.FileShare.ReadWrite, False, Nothing)
@@ -121,7 +124,7 @@ Public Class DwgImpView
                 Try
                     PrvImg.Image = VueRcd.Thumbnail
                 Catch ex As Exception
-
+                    PrvImg.Image = Nothing
                 End Try
                 VueHgt.Text = VueRcd.Height.ToString
                 VueWid.Text = VueRcd.Width.ToString
