@@ -119,6 +119,7 @@ Public Class DwgInsMulti
                                     ' Z scale is the average of X and Y. For example, 1.0 and 3.0
                                     ' give 2.0.
                                     SymRef.ScaleFactors = New Scale3d(CDbl(SclHor.Text), CDbl(SclVer.Text), GblScl)
+                                    SymRef.Rotation = CDbl(RotAng.Text) * Math.PI / 180
                                     ProBTR.AppendEntity(SymRef)
 
                                     ' Must follow AppendEntity. BrkRef is taken before the Using
@@ -141,16 +142,19 @@ Public Class DwgInsMulti
 
                                     Dim BlkTmp As BlockTableRecord = ProTrn.GetObject(SymBts, OpenMode.ForWrite)
                                     ' The definition is renamed with a run counter so each
-                                    ' exploded one gets a distinct name, starting at ERASED-0.
-                                    ' This frees the drawing's own name.
+                                    ' exploded one gets a distinct name, using the first free
+                                    ' ERASED- number. This frees the drawing's own name.
+                                    Do While ProBlk.Has(String.Concat("ERASED-", CStr(SymCnt2)))
+                                        SymCnt2 += 1
+                                    Loop
                                     BlkTmp.Name = String.Concat("ERASED-", CStr(SymCnt2))
 
                                     'Purge if empty
                                     Dim OrpAry As New ObjectIdCollection
-                                    OrpAry.Add(ExpRef.ObjectId)
+                                    OrpAry.Add(SymBts)
                                     ProDcs.Purge(OrpAry)
                                     If OrpAry.Count = 1 Then
-                                        ExpRef.Erase()
+                                        BlkTmp.Erase()
                                     End If
 
                                     SymCnt2 += 1
