@@ -412,7 +412,8 @@ Public Class DwgOpen
                         DwgDtb.ReadDwgFile(DrwNam, FileShare.Read, True, "")
                         ' Copies the drawing's own thumbnail, not the scaled image shown in
                         ' PreImg.
-                        Clipboard.SetImage(DwgDtb.ThumbnailBitmap)
+                        Dim DwgThm As Bitmap = DwgDtb.ThumbnailBitmap
+                        If DwgThm IsNot Nothing Then Clipboard.SetImage(DwgThm)
                     End Using
                 Else
                     MsgBox("Skipped, Drawing Version Higher!", MsgBoxStyle.Exclamation, Me.Text)

@@ -78,9 +78,9 @@ Public Class DwgOpen
                         Case Is = "List"
                             LstVue.Items.Clear()
                             For Each FilLst As FileInfo In FilInf.GetFiles("*.*")
-                                ' List.Contains is case-sensitive, so only files whose extension
-                                ' is exactly ".dwg", ".dwt" or ".dxf" are listed.
-                                If tExt.Contains("*" & FilLst.Extension) Then
+                                ' The extension is lowered before List.Contains, so ".dwg", ".dwt"
+                                ' and ".dxf" files are listed whatever their case.
+                                If tExt.Contains("*" & FilLst.Extension.ToLower) Then
                                     Select Case FilLst.Extension.ToUpper
                                         Case Is = ".DWG"
                                             ' The version number becomes an image key, so 18 gives
@@ -101,7 +101,7 @@ Public Class DwgOpen
                             ' same filter, so tCnt never passes tTotal - 1.
                             Dim tFiles() As FileInfo = FilInf.GetFiles("*.*")
                             For Each FilLst As FileInfo In tFiles
-                                If tExt.Contains("*" & FilLst.Extension) Then tTotal += 1
+                                If tExt.Contains("*" & FilLst.Extension.ToLower) Then tTotal += 1
                             Next
                             FilGrd.Rows.Clear()
                             If tTotal > 0 Then
@@ -129,7 +129,7 @@ Public Class DwgOpen
                                 Dim tScale As Single = PrvScl.Text
                                 Dim tDoProp As Boolean = DoPropCheck()
                                 For Each FilLst As FileInfo In tFiles
-                                    If tExt.Contains("*" & FilLst.Extension) Then
+                                    If tExt.Contains("*" & FilLst.Extension.ToLower) Then
                                         If PrvTog.Checked Then
                                             If Not System.IO.Path.GetExtension(FilLst.FullName.ToUpper) = ".DXF" Then
                                                 Using ObjPrv As Bitmap = DwgThumbImage(FilLst.FullName)
@@ -223,8 +223,11 @@ Public Class DwgOpen
                         Dim tDesImg As New Bitmap(tSrcImg.Width, tSrcImg.Height)
                         Dim tGph As Graphics = Graphics.FromImage(tDesImg)
                         tGph.DrawImage(tSrcImg, 0, 0)
+                        tGph.Dispose()
                         tSrcImg.Dispose()
+                        Dim tOldImg As Image = PreImg.Image
                         PreImg.Image = tDesImg
+                        If Not tOldImg Is Nothing Then tOldImg.Dispose()
                         PreImg.Visible = True
                         NopLbl.Visible = False
                     Else
@@ -355,7 +358,7 @@ Public Class DwgOpen
     Private Sub PreImg_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PreImg.Click
     End Sub
     Private Sub PrvCpy_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PrvCpy.Click
-        If Not PreImg.Image Is Nothing Then
+        If Not PreImg.Image Is Nothing AndAlso LstVue.SelectedItems.Count > 0 Then
             Dim tFilSpc As String = DirTre.Path & "\" & LstVue.SelectedItems(0).Text
             If System.IO.File.Exists(tFilSpc) Then
                 ' Drawings newer than DwgVersMax are refused with a message rather than read.
@@ -366,7 +369,8 @@ Public Class DwgOpen
                         tDbs.ReadDwgFile(tFilSpc, FileShare.Read, True, "")
                         ' The clipboard gets the thumbnail stored in the file, not the picture
                         ' shown in PreImg.
-                        Clipboard.SetImage(tDbs.ThumbnailBitmap)
+                        Dim tThumb As Bitmap = tDbs.ThumbnailBitmap
+                        If Not tThumb Is Nothing Then Clipboard.SetImage(tThumb)
                     End Using
                 Else
                     MsgBox("Skipped, Drawing Version Higher!", vbExclamation, Me.Text)
