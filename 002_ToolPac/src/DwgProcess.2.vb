@@ -32,7 +32,9 @@ Partial Public Class DwgProcess
     End Sub
 
     Private Sub CmdDel_Click(sender As Object, e As EventArgs) Handles CmdDel.Click
-        CmdLst.Items.RemoveAt(CmdLst.SelectedIndex)
+        If CmdLst.SelectedIndex >= 0 Then
+            CmdLst.Items.RemoveAt(CmdLst.SelectedIndex)
+        End If
     End Sub
 
     Private Sub CmdLst_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CmdLst.SelectedIndexChanged
@@ -46,7 +48,7 @@ Partial Public Class DwgProcess
 
     Private Sub CmdMdn_Click(sender As Object, e As EventArgs) Handles CmdMdn.Click
         ' The last item is left where it is.
-        If CmdLst.SelectedIndex < CmdLst.Items.Count - 1 Then
+        If CmdLst.SelectedIndex >= 0 AndAlso CmdLst.SelectedIndex < CmdLst.Items.Count - 1 Then
             CmdLst.Items.Insert(CmdLst.SelectedIndex, CmdLst.Items(CmdLst.SelectedIndex + 1))
             CmdLst.Items.RemoveAt(CmdLst.SelectedIndex + 1)
         End If
