@@ -398,7 +398,7 @@ Partial Public Class DwgProcess
                 ' drawing is never opened.
                 If File.Exists(DwgFil) = False Then
                     DwgNam = "Skipped, Drawing File Missing!"
-                ElseIf File.Exists(Replace(DwgFil, "dwg", "dwl", Compare:=CompareMethod.Text)) Then
+                ElseIf File.Exists(IO.Path.ChangeExtension(DwgFil, ".dwl")) Then
                     DwgNam = "Skipped, Drawing Lock Found!"
                 ElseIf (File.GetAttributes(DwgFil) And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
                     DwgNam = "Skipped, Drawing is Read Only!"
@@ -429,6 +429,7 @@ Partial Public Class DwgProcess
                     ' Load the file in a Database
                     '---------------------------
                     DwgDb = New Database(False, True)
+                    Try
                     ' The database was created without a default drawing, since ReadDwgFile fills
                     ' it, and without a document, so the file is not opened in the editor.
                     ' FileShare.ReadWrite lets others keep the file open. No code-page conversion
@@ -447,11 +448,10 @@ Partial Public Class DwgProcess
                         ' Process Drawing
                         '-----------------------------
 
+                        ' Only Replace fills LayerRelock. Its names are locked again after the
+                        ' command loop.
+                        LayerRelock.Clear()
                         For Each PrgCmd As String In CmdPrc
-
-                            ' Only Replace fills LayerRelock. Its names are locked again after the
-                            ' command loop.
-                            LayerRelock.Clear()
 
                             'Load Command
                             CmdLst.Text = PrgCmd
@@ -819,6 +819,7 @@ Partial Public Class DwgProcess
 
                                     If PurDic.Checked Then
                                         PurDtc = tr.GetObject(DwgDb.NamedObjectsDictionaryId, OpenMode.ForWrite)
+                                        Dim PurKey As New List(Of String)
                                         For Each PurDcy In PurDtc
                                             LstDel = False
                                             ' PurAll marks every named-object dictionary entry
@@ -877,10 +878,11 @@ Partial Public Class DwgProcess
                                                     Exit For
                                                 Next
                                             End If
-                                            If LstDel Then
-                                                PurDtc.Remove(PurDcy.Key)
-                                                LstSav = True
-                                            End If
+                                            If LstDel Then PurKey.Add(PurDcy.Key.ToString)
+                                        Next
+                                        For Each DelKey As String In PurKey
+                                            PurDtc.Remove(DelKey)
+                                            LstSav = True
                                         Next
                                     End If
                                     If PurBla.Checked Then ' Purge Unnamed Blocks
@@ -918,11 +920,9 @@ Partial Public Class DwgProcess
                                         Dim FilTre As LayerFilterTree = DwgDb.LayerFilters
                                         Dim FilSub As LayerFilterCollection = FilTre.Root.NestedFilters
                                         ' Counting down keeps the indexes of unvisited filters
-                                        ' stable while items are removed. Starting at Count - 2
-                                        ' leaves the last nested filter untouched: with five
-                                        ' filters, indexes 3, 2, 1 and 0 are visited. Filters with
+                                        ' stable while items are removed. Filters with
                                         ' AllowDelete False are kept.
-                                        For PurRwm = FilSub.Count - 2 To 0 Step -1
+                                        For PurRwm = FilSub.Count - 1 To 0 Step -1
                                             LayFil = FilSub(PurRwm)
                                             If LayFil.AllowDelete Then
                                                 FilSub.Remove(LayFil)
@@ -1048,11 +1048,15 @@ Partial Public Class DwgProcess
                                     End If
                                     If PurPcf.Checked Then
                                         PurDtc2 = tr.GetObject(DwgDb.PlotSettingsDictionaryId, OpenMode.ForWrite)
+                                        Dim PurPid As New List(Of ObjectId)
                                         For Each PurDcy2 In PurDtc2
                                             PurPst = tr.GetObject(PurDcy2.Value, OpenMode.ForRead)
                                             ' Every page setup in the plot-settings dictionary is
                                             ' removed, by its object id.
-                                            PurDtc2.Remove(PurPst.Id)
+                                            PurPid.Add(PurPst.Id)
+                                        Next
+                                        For Each DelPid As ObjectId In PurPid
+                                            PurDtc2.Remove(DelPid)
                                             LstSav = True
                                         Next
                                     End If
@@ -1655,6 +1659,7 @@ Partial Public Class DwgProcess
                                                     If DwgLyt.Has(RepPrt(2)) = False Then
                                                         RepLyr = New LayerTableRecord
                                                         RepLyr.Name = RepPrt(2)
+                                                        If DwgLyt.IsWriteEnabled = False Then DwgLyt.UpgradeOpen()
                                                         DwgLyt.Add(RepLyr)
                                                         tr.AddNewlyCreatedDBObject(RepLyr, True)
                                                         If CreLog.Checked Then My.Computer.FileSystem.WriteAllText(DwgLog, String.Format("[{0}] Layer {1} Added" & vbCrLf, Now.ToString, RepPrt(2)), True)
@@ -1663,7 +1668,7 @@ Partial Public Class DwgProcess
                                                     If DwgLtt.Has(RepPrt(2)) = False Then
                                                         Try
                                                             DwgDb.LoadLineTypeFile(RepPrt(2), "ACAD.LIN")
-                                                            If CreLog.Checked Then My.Computer.FileSystem.WriteAllText(DwgLog, String.Format("[{0}] Linetype {1} Loaded" & vbCrLf, Now.ToString, RepPrt(3)), True)
+                                                            If CreLog.Checked Then My.Computer.FileSystem.WriteAllText(DwgLog, String.Format("[{0}] Linetype {1} Loaded" & vbCrLf, Now.ToString, RepPrt(2)), True)
                                                         Catch ex As System.Exception
                                                         End Try
 
@@ -1769,7 +1774,10 @@ Partial Public Class DwgProcess
                                                     Select Case RepEnt.GetType().Name
                                                         Case "Arc" : RepEdy = ReplArc
                                                         Case "Circle" : RepEdy = ReplCir
+                                                        Case "Ellipse" : RepEdy = ReplEllipse
                                                         Case "Face" : RepEdy = ReplFac
+                                                        Case "Hatch" : RepEdy = ReplHat
+                                                        Case "Leader" : RepEdy = ReplLea
                                                         Case "Line" : RepEdy = ReplLin
                                                         Case "Mline" : RepEdy = ReplMli
                                                         Case "MText" : RepEdy = ReplMtx
@@ -1779,6 +1787,7 @@ Partial Public Class DwgProcess
                                                         Case "Polyline3d" : RepEdy = ReplP3d
                                                         Case "RasterImage" : RepEdy = ReplImg
                                                         Case "Ray" : RepEdy = ReplRay
+                                                        Case "Region" : RepEdy = ReplReg
                                                         Case "Solid" : RepEdy = ReplSol
                                                         Case "Solid3d" : RepEdy = Replso3
                                                         Case "Spline" : RepEdy = ReplSpl
@@ -1821,8 +1830,8 @@ Partial Public Class DwgProcess
                                         ' converted. Example: Ltscale holds a Double, so "2.5" is
                                         ' set through CDbl. CDbl, CInt and the point parsing
                                         ' follow the current culture's number format.
-                                        VarGet = CallByName(DwgDb, VarFnc, CallType.Get)
                                         Try
+                                            VarGet = CallByName(DwgDb, VarFnc, CallType.Get)
                                             If TypeOf VarGet Is Double Then
                                                 CallByName(DwgDb, VarFnc, CallType.Set, CDbl(VarVal))
                                             ElseIf TypeOf VarGet Is Integer Then
@@ -2072,7 +2081,7 @@ Partial Public Class DwgProcess
                                         For Each TblGry In TblGrd
                                             TblTst = tr.GetObject(TblGry.Value, OpenMode.ForRead)
                                             Using TblTst
-                                                TablesDatLst.Add(String.Format("TableStyle¦{0}¦{1}¦{2}¦{3}¦{4}¦{5}¦{6}¦{7}", TblTst.Name, TblTst.FlowDirection.ToString, TblTst.HorizontalCellMargin.ToString, TblTst.IsHeaderSuppressed.ToString, TblTst.IsTitleSuppressed.ToString, TblTst.VerticalCellMargin.ToString, TblTst, TblTst.Description, DwgFil))
+                                                TablesDatLst.Add(String.Format("TableStyle¦{0}¦{1}¦{2}¦{3}¦{4}¦{5}¦{6}¦{7}", TblTst.Name, TblTst.FlowDirection.ToString, TblTst.HorizontalCellMargin.ToString, TblTst.IsHeaderSuppressed.ToString, TblTst.IsTitleSuppressed.ToString, TblTst.VerticalCellMargin.ToString, TblTst.Description, DwgFil))
                                             End Using
                                         Next
                                     End Using
@@ -2191,7 +2200,9 @@ Partial Public Class DwgProcess
                         End If
 
                     End Using
+                    Finally
                     DwgDb.Dispose()
+                    End Try
                 End If
                 ' Sizes are shown in whole kilobytes: 2,000,000 bytes is 1953.125 KB and shows as
                 ' "1953KB".

@@ -52,7 +52,7 @@ Partial Public Class DwgProcess
                 ' Act means the drawing is reported but never opened.
                 If Not IO.File.Exists(DwgFil) Then
                     Act = "Skipped, Drawing File Missing!"
-                ElseIf IO.File.Exists(Replace(DwgFil.ToLower, "dwg", "dwl")) Then
+                ElseIf IO.File.Exists(IO.Path.ChangeExtension(DwgFil, ".dwl")) Then
                     Act = "Skipped, Drawing Lock Found!"
                 ElseIf (IO.File.GetAttributes(DwgFil) And IO.FileAttributes.ReadOnly) = IO.FileAttributes.ReadOnly Then
                     Act = "Skipped, Drawing is Read Only!"
@@ -73,6 +73,7 @@ Partial Public Class DwgProcess
                     ' This is an empty database without a document. ReadDwgFile fills it from the
                     ' file, and it is disposed only after the transaction block ends.
                     Dim DwgObj As New td.Database(False, True)
+                    Try
                     DwgObj.ReadDwgFile(DwgFil, IO.FileShare.ReadWrite, False, Nothing)
                     ' Every command for this drawing runs in this one transaction and is committed
                     ' once after the last command. Later commands see the earlier commands'
@@ -83,8 +84,8 @@ Partial Public Class DwgProcess
                         Dim DwgLayTbl As td.LayerTable = DwgObj.LayerTableId.GetObject(td.OpenMode.ForRead)
                         Dim DwgLinTbl As td.LinetypeTable = DwgObj.LinetypeTableId.GetObject(td.OpenMode.ForRead)
                         'Cycle through the command actions loaded into the listbox
+                        LayerRelock.Clear()
                         For Each CmdStr As String In CmdTmp
-                            LayerRelock.Clear()
                             ' Leaving here skips the commit. Disposing the transaction at the end
                             ' of the Using block then drops every change made to this drawing, and
                             ' the file is not written.
@@ -400,6 +401,7 @@ Partial Public Class DwgProcess
                                 Case "Purge"
                                     If PurDic.Checked Then
                                         Dim DwgDic As td.DBDictionary = DwgTrn.GetObject(DwgObj.NamedObjectsDictionaryId, td.OpenMode.ForWrite)
+                                        Dim DelKey As New List(Of String)
                                         For Each devent As System.Collections.DictionaryEntry In DwgDic
                                             Dim Flg As Boolean = False
                                             ' Purge-all removes every entry in the named objects
@@ -434,7 +436,10 @@ Partial Public Class DwgProcess
                                                     End If
                                                 Next
                                             End If
-                                            If Flg Then DwgDic.Remove(devent.Key) : RewFlg = True
+                                            If Flg Then DelKey.Add(devent.Key.ToString)
+                                        Next
+                                        For Each DelStr As String In DelKey
+                                            DwgDic.Remove(DelStr) : RewFlg = True
                                         Next
                                     End If
                                     If PurBla.Checked Then
@@ -463,7 +468,7 @@ Partial Public Class DwgProcess
                                         Dim LayFil As lm.LayerFilter = Nothing
                                         Dim LayFlt As lm.LayerFilterTree = DwgObj.LayerFilters
                                         Dim LayFcl As lm.LayerFilterCollection = LayFlt.Root.NestedFilters
-                                        For Ix As Integer = LayFcl.Count - 2 To 0 Step -1
+                                        For Ix As Integer = LayFcl.Count - 1 To 0 Step -1
                                             LayFil = LayFcl.Item(Ix)
                                             If LayFil.AllowDelete Then LayFcl.Remove(LayFil) : RewFlg = True
                                         Next
@@ -561,9 +566,13 @@ Partial Public Class DwgProcess
                                         Dim PcfDic As td.DBDictionary = DwgTrn.GetObject(DwgObj.PlotSettingsDictionaryId, td.OpenMode.ForWrite)
                                         ' Every page setup entry is removed from the plot settings
                                         ' dictionary, whatever its name.
+                                        Dim PcfIds As New List(Of td.ObjectId)
                                         For Each DwgDicEnt As Collections.DictionaryEntry In PcfDic
                                             Dim DwgPsc As td.PlotSettings = DwgTrn.GetObject(DwgDicEnt.Value, td.OpenMode.ForRead)
-                                            PcfDic.Remove(DwgPsc.Id) : RewFlg = True
+                                            PcfIds.Add(DwgPsc.Id)
+                                        Next
+                                        For Each PcfId As td.ObjectId In PcfIds
+                                            PcfDic.Remove(PcfId) : RewFlg = True
                                         Next
                                     End If
                                     ' OldCol gathers purge candidates from every checked table.
@@ -1104,6 +1113,7 @@ Partial Public Class DwgProcess
                                                     If Not DwgLayTbl.Has(RepCmps(2)) Then
                                                         Dim NewLayer As New td.LayerTableRecord
                                                         NewLayer.Name = RepCmps(2)
+                                                        If Not DwgLayTbl.IsWriteEnabled Then DwgLayTbl.UpgradeOpen()
                                                         DwgLayTbl.Add(NewLayer)
                                                         DwgTrn.AddNewlyCreatedDBObject(NewLayer, True)
                                                         If CreLog.Checked Then My.Computer.FileSystem.WriteAllText(LogFil, String.Format("[{0}] Layer {1} Added" & vbCrLf, Now.ToString, RepCmps(2)), True)
@@ -1112,7 +1122,7 @@ Partial Public Class DwgProcess
                                                     If Not DwgLinTbl.Has(RepCmps(2)) Then
                                                         Try
                                                             DwgLinTbl.Database.LoadLineTypeFile(RepCmps(2), "ACAD.LIN")
-                                                            If CreLog.Checked Then My.Computer.FileSystem.WriteAllText(LogFil, String.Format("[{0}] Linetype {1} Loaded" & vbCrLf, Now.ToString, RepCmps(3)), True)
+                                                            If CreLog.Checked Then My.Computer.FileSystem.WriteAllText(LogFil, String.Format("[{0}] Linetype {1} Loaded" & vbCrLf, Now.ToString, RepCmps(2)), True)
                                                         Catch ex As System.Exception
                                                         End Try
                                                     End If
@@ -1201,22 +1211,26 @@ Partial Public Class DwgProcess
                                                     Select Case Dwgent.GetType.Name
                                                         Case "Arc" : TstLst = RprArc
                                                         Case "Circle" : TstLst = RprCir
-                                                        Case "Face" : TstLst = RprAll
+                                                        Case "Ellipse" : TstLst = RprEll
+                                                        Case "Face" : TstLst = RprFac
+                                                        Case "Hatch" : TstLst = RprHtc
+                                                        Case "Leader" : TstLst = RprLea
                                                         Case "Line" : TstLst = RprLin
-                                                        Case "Mline" : TstLst = RprAll
+                                                        Case "Mline" : TstLst = RprMln
                                                         Case "MText" : TstLst = RprMtx
                                                         Case "DBPoint" : TstLst = RprPnt
                                                         Case "Polyline" : TstLst = RprPol
                                                         Case "Polyline2d" : TstLst = RprPl2
                                                         Case "Polyline3d" : TstLst = RprPl3
                                                         Case "RasterImage" : TstLst = RprIMG
-                                                        Case "Ray" : TstLst = RprAll
+                                                        Case "Ray" : TstLst = RprRay
+                                                        Case "Region" : TstLst = RprReg
                                                         Case "Solid" : TstLst = RprSld
                                                         Case "Solid3d" : TstLst = RprSl3
                                                         Case "Spline" : TstLst = RprSpl
                                                         Case "Table" : TstLst = RprTbl
                                                         Case "DBText" : TstLst = RprTxt
-                                                        Case "Xline" : TstLst = RprAll
+                                                        Case "Xline" : TstLst = RprXln
                                                         Case Else
                                                             ' Any class whose name contains Dimension, such as
                                                             ' RotatedDimension or AlignedDimension, uses the
@@ -1246,8 +1260,8 @@ Partial Public Class DwgProcess
                                         ' object. Its current value's type decides how the text is
                                         ' converted. For example LTSCALE is a Double, so "0.5" is
                                         ' converted with CDbl.
-                                        Dim VarCur As Object = CallByName(DwgObj, VarNamStr, CallType.Get)
                                         Try
+                                            Dim VarCur As Object = CallByName(DwgObj, VarNamStr, CallType.Get)
                                             If TypeOf VarCur Is Double Then
                                                 CallByName(DwgObj, VarNamStr, CallType.Set, CDbl(VarValStr))
                                             ElseIf TypeOf VarCur Is Integer Then
@@ -1509,7 +1523,6 @@ Partial Public Class DwgProcess
                                                                 TblSyn.IsHeaderSuppressed.ToString,
                                                                 TblSyn.IsTitleSuppressed.ToString,
                                                                 TblSyn.VerticalCellMargin.ToString,
-                                                                TblSyn,
                                                                 TblSyn.Description,
                                                                 DwgFil))
                                             End Using
@@ -1629,7 +1642,9 @@ Partial Public Class DwgProcess
                             Act = "Processed, Drawing File Read!"
                         End If
                     End Using
+                    Finally
                     DwgObj.Dispose()
+                    End Try
                 End If
                 ' Sizes are rounded to whole KB. For example 3000 bytes shows as "3KB", and a
                 ' missing file shows "0KB".
