@@ -103,7 +103,7 @@ Partial Public Class DwgProcess
             For I As Short = 0 To LayerPrcGrd.RowCount - 1
                 Dim RowStr As String = ""
                 For J As Short = 0 To LayerPrcGrd.ColumnCount - 1
-                    RowStr &= IIf(SupExtStrings.IsValid(RowStr), "¦", "")
+                    RowStr &= IIf(J > 0, "¦", "")
                     RowStr &= LayerPrcGrd.Item(J, I).Value
                 Next
                 PrintLine(1, RowStr)
@@ -175,10 +175,10 @@ Partial Public Class DwgProcess
                             PrpFL6.Text = "<HyperlinkBase>"
                         Case "LASTSAVEDBY"
                             PrpLsb.Checked = True
-                            PrpFL7.Text = "<LastSavedBy>"
+                            PrpFL7.Text = "<" & Col.ColumnName & ">"
                         Case "REVISIONNUMBER"
                             PrpRev.Checked = True
-                            PrpFL8.Text = "<RevisionNumber>"
+                            PrpFL8.Text = "<" & Col.ColumnName & ">"
                         Case Else
                             ' Any other column becomes a custom property whose value is the
                             ' placeholder for that column.

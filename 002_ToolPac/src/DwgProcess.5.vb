@@ -123,7 +123,7 @@ Partial Public Class DwgProcess
                 ' Each row becomes one ¦-joined line in column order, which the .lpa branch of the
                 ' loader reads back by position.
                 For ColInd As Int16 = 0 To CShort(LayerPrcGrd.ColumnCount - 1)
-                    OutStg &= IIf(IsValid(OutStg), "¦", "")
+                    OutStg &= IIf(ColInd > 0, "¦", "")
                     OutStg &= LayerPrcGrd.Item(ColInd, RowInd).Value
                 Next
                 PrintLine(1, OutStg)
@@ -205,10 +205,10 @@ Partial Public Class DwgProcess
                             PrpFL6.Text = "<HyperlinkBase>"
                         Case "LASTSAVEDBY"
                             PrpLsb.Checked = True
-                            PrpFL7.Text = "<LastSavedBy>"
+                            PrpFL7.Text = "<" & UseCol.ColumnName & ">"
                         Case "REVISIONNUMBER"
                             PrpRev.Checked = True
-                            PrpFL8.Text = "<RevisionNumber>"
+                            PrpFL8.Text = "<" & UseCol.ColumnName & ">"
                         Case Else
                             ' Unrecognised columns become custom properties whose value is a
                             ' placeholder naming the column.
