@@ -166,6 +166,7 @@ Partial Public Class DwgProcess
         Dim NwNam As String
         ' A row must be current, and its column 0 must hold one of the exact, case-sensitive type
         ' names below.
+        If RenGrd.CurrentRow Is Nothing Then Exit Sub
         DefTyp = RenGrd.Item(0, RenGrd.CurrentRow.Index).Value
 
         Select Case DefTyp
@@ -178,6 +179,7 @@ Partial Public Class DwgProcess
             Case "TextStyle" : StrLst = RenameTxtLst
             Case "UCS" : StrLst = RenameUcsLst
             Case "View" : StrLst = RenameVueLst
+            Case Else : Exit Sub
         End Select
 
         ' This sorts the cached list in place, so it stays sorted for later picks.
@@ -205,11 +207,12 @@ Partial Public Class DwgProcess
 
             ' This uses file number 1, so that number must not already be open.
             FileOpen(1, DlgLod.FileName, Microsoft.VisualBasic.OpenMode.Input)
+            Try
             ' The first line holds the row count. It is read into an Int16, so it must be 32767 or
             ' less.
             DatRcd = LineInput(1)
             RenGrd.Rows.Clear()
-            RenGrd.Rows.Add(DatRcd)
+            If DatRcd > 0 Then RenGrd.Rows.Add(DatRcd)
             For F As Int16 = 0 To DatRcd - 1
                 DatLin = LineInput(1)
                 ' Each line must have at least three fields split by "¦". Any fields after the
@@ -219,7 +222,9 @@ Partial Public Class DwgProcess
                     RenGrd.Item(G, F).Value = LodDat(G)
                 Next
             Next
+            Finally
             FileClose(1)
+            End Try
             ReplaceListUpdate()
         End If
     End Sub
@@ -269,9 +274,10 @@ Partial Public Class DwgProcess
             FileOpen(1, DlgLod.FileName, Microsoft.VisualBasic.OpenMode.Input)
             ' The file is a row count followed by one line per cell, row by row, with no
             ' separators.
+            Try
             DatRcd = LineInput(1)
             RepathPrcGrd.Rows.Clear()
-            RepathPrcGrd.Rows.Add(DatRcd)
+            If DatRcd > 0 Then RepathPrcGrd.Rows.Add(DatRcd)
 
             For F As Int16 = 0 To DatRcd - 1
                 ' The column count is taken from the current grid, so the file must have been
@@ -280,7 +286,9 @@ Partial Public Class DwgProcess
                     RepathPrcGrd.Item(G, F).Value = LineInput(1)
                 Next
             Next
+            Finally
             FileClose(1)
+            End Try
             ReplaceListUpdate()
         End If
     End Sub

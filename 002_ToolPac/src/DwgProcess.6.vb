@@ -171,6 +171,7 @@ Partial Public Class DwgProcess
 
         ' Column 0 of the current row holds the object type, and that type chooses which collected
         ' list is offered.
+        If RenGrd.CurrentRow Is Nothing Then Exit Sub
         Dim ObjTyp As String = RenGrd(0, RenGrd.CurrentRow.Index).Value
         Select Case ObjTyp
             Case "Block" : GrdLst = RenameBlkLst
@@ -182,6 +183,7 @@ Partial Public Class DwgProcess
             Case "TextStyle" : GrdLst = RenameTxtLst
             Case "UCS" : GrdLst = RenameUcsLst
             Case "View" : GrdLst = RenameVueLst
+            Case Else : Exit Sub
         End Select
         ' Sorts the stored list in place, so later selections show the same order.
         GrdLst.Sort()
@@ -204,17 +206,20 @@ Partial Public Class DwgProcess
                 ' Rename file format: the first line is the row count, then one line per row with
                 ' type, old and new name separated by "¦". RenSav writes the same layout.
                 FileOpen(1, .FileName, Microsoft.VisualBasic.OpenMode.Input)
-                Dim RecCnt As Int16 = LineInput(1)
-                RenGrd.Rows.Clear()
-                ' Adds RecCnt empty rows first, so the loop below can fill cells by index.
-                RenGrd.Rows.Add(RecCnt)
-                For RowIdx As Int16 = 0 To RecCnt - 1
-                    Dim RowVal As String() = LineInput(1).Split("¦")
-                    For ColIdx As Int16 = 0 To 2
-                        RenGrd(ColIdx, RowIdx).Value = RowVal(ColIdx)
+                Try
+                    Dim RecCnt As Int16 = LineInput(1)
+                    RenGrd.Rows.Clear()
+                    ' Adds RecCnt empty rows first, so the loop below can fill cells by index.
+                    If RecCnt > 0 Then RenGrd.Rows.Add(RecCnt)
+                    For RowIdx As Int16 = 0 To RecCnt - 1
+                        Dim RowVal As String() = LineInput(1).Split("¦")
+                        For ColIdx As Int16 = 0 To 2
+                            RenGrd(ColIdx, RowIdx).Value = RowVal(ColIdx)
+                        Next
                     Next
-                Next
-                FileClose(1)
+                Finally
+                    FileClose(1)
+                End Try
 
                 ReplaceListUpdate()
             End If
@@ -271,15 +276,18 @@ Partial Public Class DwgProcess
                 ' row order. The column count is not stored, so a file loads correctly only into a
                 ' grid with the same number of columns it was saved from.
                 FileOpen(1, .FileName, Microsoft.VisualBasic.OpenMode.Input)
-                Dim RecCnt As Int16 = LineInput(1)
-                RepathPrcGrd.Rows.Clear()
-                RepathPrcGrd.Rows.Add(RecCnt)
-                For RowIdx As Int16 = 0 To RecCnt - 1
-                    For ColIdx As Int16 = 0 To RepathPrcGrd.ColumnCount - 1
-                        RepathPrcGrd(ColIdx, RowIdx).Value = LineInput(1)
+                Try
+                    Dim RecCnt As Int16 = LineInput(1)
+                    RepathPrcGrd.Rows.Clear()
+                    If RecCnt > 0 Then RepathPrcGrd.Rows.Add(RecCnt)
+                    For RowIdx As Int16 = 0 To RecCnt - 1
+                        For ColIdx As Int16 = 0 To RepathPrcGrd.ColumnCount - 1
+                            RepathPrcGrd(ColIdx, RowIdx).Value = LineInput(1)
+                        Next
                     Next
-                Next
-                FileClose(1)
+                Finally
+                    FileClose(1)
+                End Try
 
                 ReplaceListUpdate()
             End If
@@ -348,13 +356,15 @@ Partial Public Class DwgProcess
 
     Private Sub ReplaceClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReplaceClear.Click
         ReplaceData.Clear()
+        ReplaceEdit = False
+        ReplaceListUpdate()
         RepObjTyp.Text = "*"
         ReplaceFndGrd.Rows.Clear()
         ReplaceRepGrd.Rows.Clear()
     End Sub
 
     Private Sub ReplaceDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReplaceDelete.Click
-        If ReplacePrcLst.Items.Count > 0 Then
+        If ReplacePrcLst.Items.Count > 0 AndAlso ReplacePrcLst.SelectedIndex >= 0 Then
             ' The list box position is used as the ReplaceData index, so the two must stay in the
             ' same order.
             ReplaceData.RemoveAt(ReplacePrcLst.SelectedIndex)
