@@ -399,25 +399,21 @@ Partial Public Class DwgProcess
         ReplaceFndGrd.Rows.Clear()
         ReplaceRepGrd.Rows.Clear()
 
-        Using ColObj As DataGridViewComboBoxColumn = CType(ReplaceFndGrd.Columns(0), DataGridViewComboBoxColumn)
-            ColObj.Items.Clear()
-            ColObj.Items.AddRange(FndCol.ToArray())
-        End Using
+        Dim ColObj As DataGridViewComboBoxColumn = CType(ReplaceFndGrd.Columns(0), DataGridViewComboBoxColumn)
+        ColObj.Items.Clear()
+        ColObj.Items.AddRange(FndCol.ToArray())
 
-        Using ColObj As DataGridViewComboBoxColumn = CType(ReplaceFndGrd.Columns(1), DataGridViewComboBoxColumn)
-            ColObj.Items.Clear()
-            ColObj.Items.AddRange(BolOpr)
-        End Using
+        ColObj = CType(ReplaceFndGrd.Columns(1), DataGridViewComboBoxColumn)
+        ColObj.Items.Clear()
+        ColObj.Items.AddRange(BolOpr)
 
-        Using ColObj As DataGridViewComboBoxColumn = CType(ReplaceRepGrd.Columns(0), DataGridViewComboBoxColumn)
-            ColObj.Items.Clear()
-            ColObj.Items.AddRange(RepCol.ToArray())
-        End Using
+        ColObj = CType(ReplaceRepGrd.Columns(0), DataGridViewComboBoxColumn)
+        ColObj.Items.Clear()
+        ColObj.Items.AddRange(RepCol.ToArray())
 
-        Using ColObj As DataGridViewComboBoxColumn = CType(ReplaceRepGrd.Columns(1), DataGridViewComboBoxColumn)
-            ColObj.Items.Clear()
-            ColObj.Items.AddRange(RepOps)
-        End Using
+        ColObj = CType(ReplaceRepGrd.Columns(1), DataGridViewComboBoxColumn)
+        ColObj.Items.Clear()
+        ColObj.Items.AddRange(RepOps)
 
     End Sub
 
@@ -426,8 +422,8 @@ Partial Public Class DwgProcess
     End Sub
 
     ''' <summary>
-    ''' With no pending edits, loads the selected rule into the grids. Otherwise it only writes the
-    ''' grids back to the rule last loaded, and the new selection is not loaded.
+    ''' With no pending edits, loads the selected rule into the grids. Otherwise it first writes the
+    ''' grids back to the rule last loaded, then loads the new selection.
     ''' </summary>
     Private Sub ReplacePrcLst_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReplacePrcLst.SelectedIndexChanged
 
@@ -441,12 +437,12 @@ Partial Public Class DwgProcess
             ReplaceStr2Grd(ReplaceRepGrd, ReplaceTemp.RepDat)
             ReplaceLast = ReplacePrcLst.SelectedIndex
         Else
-            ' ReplaceLast is not moved here, so a further edit is still written to the same rule.
             ReplaceTemp = ReplaceData(ReplaceLast)
             ReplaceTemp.FndDat = ReplaceGrd2Str(ReplaceFndGrd)
             ReplaceTemp.RepDat = ReplaceGrd2Str(ReplaceRepGrd)
             ReplaceData(ReplaceLast) = ReplaceTemp
             ReplaceEdit = False
+            ReplacePrcLst_SelectedIndexChanged(sender, e)
         End If
 
     End Sub

@@ -35,7 +35,7 @@ Partial Public Class DwgProcess
                 PrcVal = CallByName(PrcObj, FndDat(0), CallType.Get)
             End If
             'Evaluate Property Value Fnd
-            If Not PrcVal Is Nothing Then
+            If FndDat(0) <> "BlockName" AndAlso Not PrcVal Is Nothing Then
                 ' Comparisons are late-bound, so a numeric property is compared as a number
                 ' against the rule text.
                 Select Case FndDat(1)
@@ -77,7 +77,7 @@ Partial Public Class DwgProcess
                     ' characters is added after the replace text. "ABC-12" with SrcStr "abc" and
                     ' replace "XY" gives "XY-12". Otherwise the replace text is written unchanged.
                     Dim SrcStr As String = PrcRul.FndDat.SplitLast("»")
-                    If PrcVal.ToString().ToUpper.StartsWith(SrcStr.ToUpper) Then
+                    If PrcVal IsNot Nothing AndAlso PrcVal.ToString().ToUpper.StartsWith(SrcStr.ToUpper) Then
                         RepDat(2) &= PrcVal.ToString().Substring(SrcStr.Length)
                     End If
                 ElseIf RepDat(1) = "RE" Then
@@ -85,7 +85,7 @@ Partial Public Class DwgProcess
                     ' and adds the replace text after them. "ABC-12" with SrcStr "abc" and replace
                     ' "-99" gives "ABC-99".
                     Dim SrcStr As String = PrcRul.FndDat.SplitLast("»")
-                    If PrcVal.ToString().ToUpper.StartsWith(SrcStr.ToUpper) Then
+                    If PrcVal IsNot Nothing AndAlso PrcVal.ToString().ToUpper.StartsWith(SrcStr.ToUpper) Then
                         RepDat(2) = PrcVal.ToString().Substring(0, SrcStr.Length) & RepDat(2)
                     End If
                 ElseIf RepDat(1) = "SP" Then
@@ -108,14 +108,16 @@ Partial Public Class DwgProcess
                     Using HypCol As HyperLinkCollection = PrcObj.Hyperlinks
                         ' The first link's description and sublocation are kept, all links are
                         ' removed, and one link with the new name is added.
-                        Dim HypEnt As HyperLink = HypCol(0)
+                        Dim HypEnt As HyperLink = If(HypCol.Count > 0, HypCol(0), Nothing)
                         Do While HypCol.Count > 0
                             HypCol.RemoveAt(0)
                         Loop
                         Using HypUpd As New HyperLink
                             HypUpd.Name = RepDat(2)
-                            HypUpd.Description = HypEnt.Description
-                            HypUpd.SubLocation = HypEnt.SubLocation
+                            If HypEnt IsNot Nothing Then
+                                HypUpd.Description = HypEnt.Description
+                                HypUpd.SubLocation = HypEnt.SubLocation
+                            End If
                             HypCol.Add(HypUpd)
                         End Using
                     End Using
@@ -153,7 +155,7 @@ Partial Public Class DwgProcess
         Dim RetVal As String = ""
         ' Stopping at RowCount - 2 leaves out the last row, the grid's entry row for new lines.
         For jj As Int16 = 0 To GrdObj.RowCount - 2
-            If GrdObj.Item(0, jj).Value.ToString.IsValid Then
+            If GrdObj.Item(0, jj).Value IsNot Nothing AndAlso GrdObj.Item(0, jj).Value.ToString.IsValid Then
                 ' Built in the format ReplaceEval splits: rows (Layer,=,0) and (ColorIndex,>,3)
                 ' give "Layer»=»0¦ColorIndex»>»3".
                 Holder = GrdObj.Item(0, jj).Value & "»" & GrdObj.Item(1, jj).Value & "»" & GrdObj.Item(2, jj).Value
@@ -299,22 +301,18 @@ Partial Public Class DwgProcess
         Dim RepCrt() = {"=", "RB", "RE", "SP", "SR", "SS"}
         ReplaceFndGrd.Rows.Clear()
         ReplaceRepGrd.Rows.Clear()
-        Using PrpCol = CType(ReplaceFndGrd.Columns(0), DataGridViewComboBoxColumn)
-            PrpCol.Items.Clear()
-            PrpCol.Items.AddRange(ObjFnd.ToArray)
-        End Using
-        Using PrpCol = CType(ReplaceFndGrd.Columns(1), DataGridViewComboBoxColumn)
-            PrpCol.Items.Clear()
-            PrpCol.Items.AddRange(FndCrt)
-        End Using
-        Using PrpCol = CType(ReplaceRepGrd.Columns(0), DataGridViewComboBoxColumn)
-            PrpCol.Items.Clear()
-            PrpCol.Items.AddRange(ObjRep.ToArray)
-        End Using
-        Using PrpCol = CType(ReplaceRepGrd.Columns(1), DataGridViewComboBoxColumn)
-            PrpCol.Items.Clear()
-            PrpCol.Items.AddRange(RepCrt)
-        End Using
+        Dim PrpCol As DataGridViewComboBoxColumn = CType(ReplaceFndGrd.Columns(0), DataGridViewComboBoxColumn)
+        PrpCol.Items.Clear()
+        PrpCol.Items.AddRange(ObjFnd.ToArray)
+        PrpCol = CType(ReplaceFndGrd.Columns(1), DataGridViewComboBoxColumn)
+        PrpCol.Items.Clear()
+        PrpCol.Items.AddRange(FndCrt)
+        PrpCol = CType(ReplaceRepGrd.Columns(0), DataGridViewComboBoxColumn)
+        PrpCol.Items.Clear()
+        PrpCol.Items.AddRange(ObjRep.ToArray)
+        PrpCol = CType(ReplaceRepGrd.Columns(1), DataGridViewComboBoxColumn)
+        PrpCol.Items.Clear()
+        PrpCol.Items.AddRange(RepCrt)
     End Sub
     Private Sub ReplaceRepGrd_CellEndEdit(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ReplaceRepGrd.CellEndEdit
         ReplaceEdit = True
@@ -330,13 +328,14 @@ Partial Public Class DwgProcess
             ReplaceStr2Grd(ReplaceRepGrd, ReplaceTemp.RepDat)
             ReplaceLast = ReplacePrcLst.SelectedIndex
         Else
-            ' An edit is saved into ReplaceLast, the rule the grids were showing, not into the
-            ' newly selected rule.
+            ' An edit is saved into ReplaceLast, the rule the grids were showing, then the newly
+            ' selected rule is loaded.
             ReplaceTemp = ReplaceData(ReplaceLast)
             ReplaceTemp.FndDat = ReplaceGrd2Str(ReplaceFndGrd)
             ReplaceTemp.RepDat = ReplaceGrd2Str(ReplaceRepGrd)
             ReplaceData(ReplaceLast) = ReplaceTemp
             ReplaceEdit = False
+            If ReplacePrcLst.SelectedIndex >= 0 Then ReplacePrcLst_SelectedIndexChanged(sender, e)
         End If
     End Sub
     Private Function ReplaceRules(ObjTyp As String) As List(Of RepRec)
