@@ -278,6 +278,8 @@ Public Class DwgPropsEdit
                              ByVal e As System.EventArgs) _
                              Handles TbrSav.Click
 
+        ' A drawing skipped on load (locked, read-only...) is not written.
+        If Not String.IsNullOrWhiteSpace(StaLab.Text) Then Exit Sub
         Dim DwgNam As String = DirTre.Path & "/" & FilLst.Text
         ' The time is captured before the save so it can be written back afterwards when PreDat is
         ' checked.

@@ -10,8 +10,8 @@ Public Class DwgPropsEdit
     ''' </summary>
     Private WasChg As Boolean = False      'edit in progress
     ''' <summary>
-    ''' While True, the tree and list handlers do nothing. This covers form setup and the list
-    ''' refill, since clearing the list raises SelectedIndexChanged.
+    ''' While True, the tree, list and summary field handlers do nothing. This covers form setup,
+    ''' the list refill, since clearing the list raises SelectedIndexChanged, and loading field values.
     ''' </summary>
     Private IsInit As Boolean = True       'suppress events
     Private CusDic As New Dictionary(Of String, String)    'custom properties
@@ -53,7 +53,9 @@ Public Class DwgPropsEdit
 
             'reset to defaults
             Me.FieldsReset()
+            IsInit = True
             Me.ValuesClear()
+            IsInit = False
 
             'drawing to ensure exists
             Dim DwgFilSpc As String = DirTre.Path & "\" & FilLst.Text
@@ -100,12 +102,13 @@ Public Class DwgPropsEdit
                         Using DwgTrn As Teigha.DatabaseServices.Transaction = DwgDtb.TransactionManager.StartTransaction
 
                             'clone file preview image
-                            Me.FilImg.Image = DwgDtb.ThumbnailBitmap.Clone
+                            Me.FilImg.Image = If(DwgDtb.ThumbnailBitmap Is Nothing, Nothing, DwgDtb.ThumbnailBitmap.Clone)
 
                             'retrieve summary information
                             Dim Sumry As New Teigha.DatabaseServices.DatabaseSummaryInfoBuilder(DwgDtb.SummaryInfo)
 
                             'summary values
+                            IsInit = True
                             Me.SumTit.Text = Sumry.Title
                             Me.SumSub.Text = Sumry.Subject
                             Me.SumAut.Text = Sumry.Author
@@ -114,6 +117,7 @@ Public Class DwgPropsEdit
                             Me.SumHyp.Text = Sumry.HyperlinkBase
                             Me.SumLas.Text = Sumry.LastSavedBy
                             Me.SumRev.Text = Sumry.RevisionNumber
+                            IsInit = False
 
                             'custom values
                             Me.CusGrd.Rows.Clear()
@@ -196,6 +200,7 @@ Public Class DwgPropsEdit
     Private Sub SummaryFieldChanged(sender As Object, e As EventArgs) Handles SumTit.TextChanged, SumSub.TextChanged, SumKey.TextChanged, SumAut.TextChanged
         ' Locks folder and file selection so that pending edits can't be dropped by picking
         ' another drawing.
+        If IsInit Then Exit Sub
         sender.ForeColor = Color.Red
         DirTre.Enabled = False
         FilLst.Enabled = False
@@ -206,6 +211,7 @@ Public Class DwgPropsEdit
     Private Sub TbrSav_Click(sender As System.Object, e As System.EventArgs) Handles TbrSav.Click
 
         'save selected
+        If Not String.IsNullOrWhiteSpace(Me.StaLab.Text) Then Exit Sub
         Dim DwgFilSpc As String = DirTre.Path & "\" & FilLst.Text
 
         'preserve existing last modification time
