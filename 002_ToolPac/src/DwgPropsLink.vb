@@ -52,7 +52,7 @@ Partial Public Class DwgPropsLink
 					If DwgMsg.Length = 0 Then	' Nothing previous
 						Dim doSave As Boolean = False					' Drawing will have to be saved
 						' Empty database with no document, to be filled by ReadDwgFile.
-						Dim Database As New Teigha.DatabaseServices.Database(False, True)
+						Using Database As New Teigha.DatabaseServices.Database(False, True)
 						' Taken before the drawing is read or saved, so the Preserve option can
 						' restore the time it had before processing.
 						Dim FileDat As Date = Directory.GetLastWriteTime(fName)
@@ -81,6 +81,7 @@ Partial Public Class DwgPropsLink
 								End If
 								DwgMsg = "Processed, Drawing File Updated!"
 							End If
+						End Using
 						End Using
 					End If
 					' Column 3 shows the status, which stays empty when a drawing passed the
