@@ -101,6 +101,7 @@ Public Class DwgPushObjs
 
                         Dim SrcDwg As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
 
+                        Try
                         For Each FsTrvNod As TreeNode In LyoTop.Nodes
 
                             If FsTrvNod.Checked Then
@@ -151,8 +152,9 @@ Public Class DwgPushObjs
                                 End Using
                             End If
                         Next
-
+                        Finally
                         HostApplicationServices.WorkingDatabase = SrcDwg
+                        End Try
 
                         ' This is the percentage after this row. For example, nObj = 1 and nTot =
                         ' 4 gives (2 / 4) * 100 = 50, and 1 of 3 gives 33.33, which is stored as
@@ -373,10 +375,13 @@ Public Class DwgPushObjs
         If Not PrcAct Then
             StartStop.Text = "Stop"
             PrcAct = True
-            DoProcess()
-            StartStop.Text = "Start"
-            PrcFrm.Text = "Processing"
-            PrcAct = False
+            Try
+                DoProcess()
+            Finally
+                StartStop.Text = "Start"
+                PrcFrm.Text = "Processing"
+                PrcAct = False
+            End Try
         Else
             StartStop.Text = "Start"
             PrcFrm.Text = "Processing"

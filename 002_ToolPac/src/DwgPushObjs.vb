@@ -121,7 +121,7 @@ Public Class DwgPushObjs
           Dim FilOld As Date = IO.Directory.GetLastWriteTime(FilNam)
 
           ' No default objects and no document; everything comes from ReadDwgFile.
-          Dim FilDwg As New Database(False, True)
+          Using FilDwg As New Database(False, True)
           FilDwg.ReadDwgFile(FilNam, IO.FileShare.ReadWrite, False, Nothing)
 
           ' Start a transaction
@@ -157,6 +157,7 @@ Public Class DwgPushObjs
             ' Copy all the layouts (other than the Model layout)
             Dim LstDwg As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
+            Try
             For Each TreChd As TreeNode In LyoTop.Nodes
               If TreChd.Checked Then
                 ' Get the current layout name
@@ -214,8 +215,10 @@ Public Class DwgPushObjs
               End If
             Next
 
-            ' Restore working database before committing
-            HostApplicationServices.WorkingDatabase() = LstDwg
+            Finally
+              ' Restore working database before committing
+              HostApplicationServices.WorkingDatabase() = LstDwg
+            End Try
 
             ' Commit changes
             ProBar.Value = ((ProCur + 1) / ProMax) * 100
@@ -255,6 +258,7 @@ Public Class DwgPushObjs
 
             ' Update status
             PrcSta = "Processed, Drawing File Updated!"
+          End Using
           End Using
         End If
 
@@ -515,12 +519,14 @@ Public Class DwgPushObjs
       PrcAct = True
 
       ' Process the files looking for tasks
-      DoProcess()
-
-      ' Set buttons to default
-      StartStop.Text = "Start"
-      PrcFrm.Text = "Processing"
-      PrcAct = False
+      Try
+        DoProcess()
+      Finally
+        ' Set buttons to default
+        StartStop.Text = "Start"
+        PrcFrm.Text = "Processing"
+        PrcAct = False
+      End Try
     Else
       ' Set buttons to default
       StartStop.Text = "Start"
@@ -551,6 +557,7 @@ Public Class DwgPushObjs
       Dim lPtr As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(TvItm))
       Marshal.StructureToPtr(TvItm, lPtr, False)
       SendMessage(ObjTre.Handle, TVM_SETITEM, IntPtr.Zero, lPtr)
+      Marshal.FreeHGlobal(lPtr)
     Next
 
   End Function
