@@ -252,7 +252,7 @@ Public Class DwgQuery
         ShowHelp(ActEdt, ObjKey)
     End Sub
     Private Sub TbrAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrAdd.Click
-        Dim Dlg As New Windows.Forms.OpenFileDialog
+        Using Dlg As New Windows.Forms.OpenFileDialog
         Dlg.Filter = "AutoCAD Drawing Files (*.dwg)|*.dwg"
         Dlg.Title = "Select Drawings to Process"
         Dlg.Multiselect = True
@@ -261,6 +261,7 @@ Public Class DwgQuery
                 PrcGrd.Rows.Add(New Object() {FilNam})
             Next
         End If
+        End Using
     End Sub
     Private Sub TbrDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrDel.Click
         RowDelete(PrcGrd)

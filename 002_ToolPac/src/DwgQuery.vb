@@ -61,6 +61,10 @@ Partial Public Class DwgQuery
                                         Dim TmpDbp = CType(TmpObj, DBPoint)
                                         LowExt = GenTypeDef.P3D2XYZ(TmpDbp.Position)
                                         UppExt = GenTypeDef.P3D2XYZ(TmpDbp.Position)
+                                    Else
+                                        ' With no extents the entity cannot be placed, so it is kept
+                                        ' only when no boundary or elevation limit is set.
+                                        IncObj = Not (Me.BndAct OrElse SupExtStrings.IsValid(Me.ElvMin.Text) OrElse SupExtStrings.IsValid(Me.ElvMax.Text))
                                     End If
                                 End Try
                                 '
@@ -240,7 +244,7 @@ Partial Public Class DwgQuery
         SupExtEditor.ShowHelp(SupExtEditor.ActEdt, ObjKey)
     End Sub
     Private Sub TbrAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrAdd.Click
-        Dim OpnFil As New System.Windows.Forms.OpenFileDialog
+        Using OpnFil As New System.Windows.Forms.OpenFileDialog
         OpnFil.Filter = "AutoCAD Drawing Files (*.dwg)|*.dwg"
         OpnFil.Title = "Select Drawings to Process"
         OpnFil.Multiselect = True
@@ -250,6 +254,7 @@ Partial Public Class DwgQuery
                 Me.PrcGrd.Rows.Add(New Object() {ImpTxt})
             Next
         End If
+        End Using
     End Sub
     Private Sub TbrDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrDel.Click
         SupExtDataGrid.RowDelete(Me.PrcGrd)
