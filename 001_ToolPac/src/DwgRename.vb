@@ -65,6 +65,7 @@ Public Class DwgRename
                         ' The database is created empty and without a document, because
                         ' ReadDwgFile must load into a database with no default contents.
                         Dim DwgObj As New Teigha.DatabaseServices.Database(False, True)
+                        Try
                         DwgObj.ReadDwgFile(Pthx,
                                            IO.FileShare.ReadWrite,
                                            False, Nothing)
@@ -149,9 +150,14 @@ Public Class DwgRename
                             End If
                             DwgTrn.Commit()
                         End Using
+                        Catch ex As System.Exception
+                            Msgx = "Skipped, Drawing Unreadable!"
+                            Txtx = ""
+                        Finally
                         ' The database is disposed before the copy or move so that it no longer
                         ' holds the source file open.
                         DwgObj.Dispose()
+                        End Try
                         If SupExtStrings.IsValid(Txtx) Then
                             If TarCpy.Checked Then
                                 ' The new name comes from drawing data and can hold "..\" or a
@@ -166,8 +172,9 @@ Public Class DwgRename
                                     Msgx = "Skipped, Target Name Outside Folder!"
                                 End If
                             ElseIf TarRen.Checked Then
-                                If InFolder(IO.Path.GetDirectoryName(Pthx), IO.Path.GetDirectoryName(Pthx) & "/" & Txtx & ".dwg") Then
-                                    ' File.Move throws when the destination already exists.
+                                If IO.File.Exists(IO.Path.GetDirectoryName(Pthx) & "/" & Txtx & ".dwg") AndAlso String.Compare(IO.Path.GetFullPath(IO.Path.GetDirectoryName(Pthx) & "/" & Txtx & ".dwg"), IO.Path.GetFullPath(Pthx), True) <> 0 Then
+                                    Msgx = "Skipped, Target File Exists!"
+                                ElseIf InFolder(IO.Path.GetDirectoryName(Pthx), IO.Path.GetDirectoryName(Pthx) & "/" & Txtx & ".dwg") Then
                                     IO.File.Move(Pthx, IO.Path.GetDirectoryName(Pthx) & "/" & Txtx & ".dwg")
                                     RepLst.Rows.Add(Pthx, "Renamed To", IO.Path.GetDirectoryName(Pthx) & "/" & Txtx & ".dwg")
                                 Else
@@ -313,6 +320,7 @@ Public Class DwgRename
                 If Msgx.Length = 0 Then
 
                     Dim DwgObj As New Teigha.DatabaseServices.Database(False, True)
+                    Try
                     DwgObj.ReadDwgFile(FilNam,
                                        IO.FileShare.ReadWrite,
                                        False, Nothing)
@@ -354,15 +362,19 @@ Public Class DwgRename
 
                         For Each Itmz As DictionaryEntry In CstPpt
                             Dim Addz As String = "[" & Itmz.Key & "]"
-                            ' Custom property names are stored in upper case, and only names not
+                            ' Custom property names are listed as stored, and only names not
                             ' already listed are added.
-                            If Not PrpLst.Items.Contains(Addz.ToUpper) Then
-                                PrpLst.Items.Add(Addz.ToUpper)
+                            If Not PrpLst.Items.Contains(Addz) Then
+                                PrpLst.Items.Add(Addz)
                             End If
                         Next
 
                     End Using
+                    Catch ex As System.Exception
+                        Msgx = "Skipped, Drawing Unreadable!"
+                    Finally
                     DwgObj.Dispose()
+                    End Try
 
                 End If
 

@@ -105,6 +105,7 @@ Public Class DwgRename
 
                         'creates empty drawing database and reads in drawing
                         Dim ExtDb As New Database(False, True)
+                        Try
                         ' The database is read without a document and without saving back, so the
                         ' source file is not changed.
                         ExtDb.ReadDwgFile(FilNam, IO.FileShare.ReadWrite, False, Nothing)
@@ -236,8 +237,13 @@ Public Class DwgRename
 
                         End Using
 
+                        Catch ex As System.Exception
+                            NewNam = "Skipped, Drawing Unreadable!"
+                            TxtVal = ""
+                        Finally
                         'releases drawing database
                         ExtDb.Dispose()
+                        End Try
 
                         'creates new filename and destination path
                         If TxtVal.IsValid Then
@@ -259,6 +265,10 @@ Public Class DwgRename
 
                                 'updates report
                                 DatGrid.Rows.Add(New Object() {FilNam, "Copied To", FolNam.Text & "\" & TxtVal & ".dwg"})
+
+                            ElseIf TarRen.Checked AndAlso File.Exists(Path.GetDirectoryName(FilNam) & "\" & TxtVal & ".dwg") AndAlso String.Compare(Path.GetDirectoryName(FilNam) & "\" & TxtVal & ".dwg", FilNam, True) <> 0 Then
+
+                                NewNam = "Skipped, Target File Exists!"
 
                                 'rename
                             ElseIf TarRen.Checked Then
@@ -433,6 +443,7 @@ Public Class DwgRename
 
                     'creates empty drawing database
                     Dim ExtDb As New Database(False, True)
+                    Try
 
                     'reads drawing
                     ExtDb.ReadDwgFile(FilNam, IO.FileShare.ReadWrite, False, Nothing)
@@ -481,18 +492,22 @@ Public Class DwgRename
                             Dim NewPrp As String = "[" & CusPrp.Key & "]"
 
                             'adds key value to list
-                            If PrpLst.Items.Contains(NewPrp.ToUpper) = False Then
-                                ' Custom property names are listed in upper case and deduplicated
+                            If PrpLst.Items.Contains(NewPrp) = False Then
+                                ' Custom property names are listed as stored and deduplicated
                                 ' in that form.
-                                PrpLst.Items.Add(NewPrp.ToUpper)
+                                PrpLst.Items.Add(NewPrp)
                             End If
 
                         Next CusPrp
 
                     End Using
 
+                    Catch ex As System.Exception
+                        ErrStr = "Skipped, Drawing Unreadable!"
+                    Finally
                     'releases drawing database
                     ExtDb.Dispose()
+                    End Try
 
                 End If
 
