@@ -847,6 +847,7 @@ Public Class DwgSearch
             DetFrm = New AcdDwgDetails
             DetFrm.SetDrawing(SrcRes.Text)
             DetFrm.ShowDialog()
+            DetFrm.Dispose()
         Else
             MsgBox("Multiple Files Selected", MsgBoxStyle.Exclamation, "ToolPac Search")
         End If

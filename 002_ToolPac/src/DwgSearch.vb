@@ -110,6 +110,7 @@ Public Class DwgSearch
                 Cursor = Cursors.WaitCursor
                 DoEvents()
 
+                FilLst = IO.Directory.GetFiles(DefPat, "*.dwg", IO.SearchOption.TopDirectoryOnly)
                 Dim DirInf As New IO.DirectoryInfo(DefPat)
                 ' Only child folders whose Attributes value equals one of these numbers exactly
                 ' are scanned. Any other combination of flags skips that folder and everything
@@ -132,7 +133,7 @@ Public Class DwgSearch
                         'Convert Arrays to Lists
                         Dim GrpLst As New List(Of String)
 
-                        ' FilLst starts as Nothing, so the first accepted folder's files seed it.
+                        ' FilLst already holds the chosen folder's own drawings, and each accepted folder's files are added to it.
                         If FilLst IsNot Nothing Then GrpLst.AddRange(FilLst)
                         GrpLst.AddRange(SubLst)
 
@@ -254,7 +255,7 @@ Public Class DwgSearch
                     End With
                 Else
                     ' Stop pressed. Rows not yet reached keep their previous Results text.
-                    Exit Sub
+                    Exit For
                 End If
 
                 ' Column 0 holds the full drawing path.
@@ -262,7 +263,7 @@ Public Class DwgSearch
 
                 If Not File.Exists(DwgFil) Then
                     DwgMsg = "Skipped, Drawing File Missing!"
-                ElseIf File.Exists(vb.Replace(DwgFil.ToLower, "dwg", "dwl")) Then
+                ElseIf File.Exists(Path.ChangeExtension(DwgFil, ".dwl")) Then
                     DwgMsg = "Skipped, Drawing Lock Found!"
                 ElseIf (File.GetAttributes(DwgFil) And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
                     DwgMsg = "Skipped, Drawing is Read Only!"
@@ -281,6 +282,7 @@ Public Class DwgSearch
                         TopFrm.Text = "Processing (" & DwgFil & ")"
 
                         'Open and Close Drawing
+                        Try
                         Using AcdDwg As New Database(False, False)
 
                             'Read the DWG into a side database
@@ -437,7 +439,7 @@ Public Class DwgSearch
                                                                             SearchCheckWord(AtrRef.TextString)
                                                                         End Using
 
-                                                                        Exit For
+                                                                        If SearchFound = True Then Exit For
                                                                     End If
                                                                 Next
                                                             End If
@@ -761,8 +763,11 @@ Public Class DwgSearch
                                 End If
                             End Using
                         End Using
+                        Catch Ex As System.Exception
+                            DwgMsg = "Skipped, Drawing could not be Read!"
+                        End Try
                     Else
-                        Exit Sub
+                        Exit For
                     End If
                 End If
 
@@ -1030,7 +1035,7 @@ Public Class DwgSearch
                 ElseIf HolOnl.Checked = False Then
 
                     'Search for Word in String
-                    If InStr(ChkStr, ChkStrg) Then SearchWords(Idx).Fnd = True
+                    If ChkStrg.Length > 0 AndAlso InStr(ChkStr, ChkStrg) Then SearchWords(Idx).Fnd = True
                 Else
 
                     'Search for Whole Word Only
@@ -1049,12 +1054,12 @@ Public Class DwgSearch
                 'Set Success Flag
                 If SearchWords(I).Fnd Then
                     AnyTru = True
-                Else
+                ElseIf SearchWords(I).Str.Length > 0 Then
                     AfaTru = True
                 End If
             Next
 
-            If AfaTru = False Then AllTru = True
+            If AfaTru = False AndAlso AnyTru Then AllTru = True
 
             'Check for All Match Search
             If AllTru And SrcAll.Checked Then
@@ -1092,10 +1097,11 @@ Public Class DwgSearch
 
         'Verify a Match was Found
         If SrcRes.SelectedItems.Count = 1 Then
-            Dim LstDlg As New AcdDwgDetails
+            Using LstDlg As New AcdDwgDetails
 
-            LstDlg.SetDrawing(SrcRes.Text)
-            LstDlg.ShowDialog()
+                LstDlg.SetDrawing(SrcRes.Text)
+                LstDlg.ShowDialog()
+            End Using
         Else
             MsgBox("Multiple Files Selected", vbExclamation, "ToolPac Search")
         End If
