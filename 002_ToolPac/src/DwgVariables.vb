@@ -954,10 +954,10 @@ Public Module DwgVariables
         For Each DtStr In DtList
             '17.10,19.10,N,E,3DCONVERSIONMODE
             Dim VarDt = New List(Of String)(DtStr.Split(","c))
-            ' The version text is converted implicitly to Single, so "17.10" and "17.1" give the
-            ' same value, 17.1. Ordering between versions is by numeric value, not by text.
-            ThisVar.MinVer = VarDt(0)
-            ThisVar.MaxVer = VarDt(1)
+            ' The version text is parsed to Single with the invariant culture, so "17.10" and "17.1"
+            ' give the same value, 17.1. Ordering between versions is by numeric value, not by text.
+            ThisVar.MinVer = Single.Parse(VarDt(0), System.Globalization.CultureInfo.InvariantCulture)
+            ThisVar.MaxVer = Single.Parse(VarDt(1), System.Globalization.CultureInfo.InvariantCulture)
             ' Any scope code other than "E" sets this flag, so "D" and "B" entries go into the "D"
             ' dictionary. An unrecognised code is treated like "B".
             ThisVar.DbsRes = IIf(VarDt(3) = "E", False, True)
