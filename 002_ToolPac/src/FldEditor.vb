@@ -100,6 +100,7 @@ Public Class FldEditor
             CurTxt = CType(tr.GetObject(CurFld.GetAt("TEXT"), OpenMode.ForWrite),           _
                               Field)                                        'Get the Field Text
                                                                             '--------- Regenerate Fields --------------------
+            PrcGrd.Rows.Clear()                                             'Clear the Table
             ChdFld = CurTxt.GetChildren
             For Each CurChd In ChdFld                                       'For each child in the Field
                 NewOid = CurChd.ObjectId                                    'Get the Child Field Object Id
