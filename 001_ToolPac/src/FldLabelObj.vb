@@ -115,7 +115,8 @@ Public Class FldLabelObj
                             ' The nested pick returns a handle value, which is turned into an
                             ' ObjectId of the same drawing.
                             Dim pObjectId As ObjectId = wrkDatabase.GetObjectId(False, New Handle(Long.Parse(ObjCnt.ToString)), 0)
-                            Dim attribute As AttributeReference = wrkTransaction.GetObject(pObjectId, OpenMode.ForWrite)
+                            Dim attribute As AttributeReference = TryCast(wrkTransaction.GetObject(pObjectId, OpenMode.ForWrite), AttributeReference)
+                            If attribute IsNot Nothing Then
                             ' This branch writes the Current Expression text, not the template, so
                             ' prefix text or extra lines in the template are not used here.
                             attribute.TextString = ExpTxt.Text.Replace("OBJECTID", ObjHnd2ID(SrvObj).ToString)
@@ -124,6 +125,7 @@ Public Class FldLabelObj
                                 Dim FldDic As DBDictionary = wrkTransaction.GetObject(ExtDic.GetAt("ACAD_FIELD"), OpenMode.ForRead)
                                 Dim Fldobj As Field = wrkTransaction.GetObject(FldDic.GetAt("TEXT"), OpenMode.ForWrite)
                                 Fldobj.Evaluate()
+                            End If
                             End If
                             DoEvents()
                         Else

@@ -104,7 +104,8 @@ Public Class FldLabelObj
                         BasPnt = New PointXYZ
                         If PmtGetObjNested(DnmStr, ObjNest, BasPnt) Then
                             Dim RefId As ObjectId = AcDbMod.GetObjectId(False, New Handle(ObjNest), 0)
-                            Dim RefTxt As AttributeReference = AcDbTrn.GetObject(RefId, OpenMode.ForWrite)
+                            Dim RefTxt As AttributeReference = TryCast(AcDbTrn.GetObject(RefId, OpenMode.ForWrite), AttributeReference)
+                            If RefTxt IsNot Nothing Then
                             ' This mode uses the current expression, not the template; OBJECTID
                             ' gets the id of the object picked first.
                             RefTxt.TextString = ExpTxt.Text.Replace("OBJECTID", ObjHnd2ID(ObjHnd).ToString)
@@ -112,6 +113,7 @@ Public Class FldLabelObj
                             Dim AcDbFld As DBDictionary = AcDbTrn.GetObject(AcDbDic.GetAt("ACAD_FIELD"), OpenMode.ForRead)
                             Dim AcDbEvl As Field = AcDbTrn.GetObject(AcDbFld.GetAt("TEXT"), OpenMode.ForWrite)
                             AcDbEvl.Evaluate()
+                            End If
                             ' Lets the drawing repaint between picks.
                             DoEvents()
                         Else
@@ -139,7 +141,7 @@ Public Class FldLabelObj
         If CnvFac.Text.Contains("*") Then
             Dim ValCol As New List(Of String)(CnvFac.Text.Split("*"))
             TxtVal = ValCol.Item(0) * ValCol.Item(1)
-            CnvFac.Text = TxtVal.ToString("n16")
+            CnvFac.Text = TxtVal.ToString("F16")
         ElseIf CnvFac.Text.Contains("/") Then
             Dim ValCol As New List(Of String)(CnvFac.Text.Split("/"))
             TxtVal = ValCol.Item(0) / ValCol.Item(1)
@@ -148,8 +150,9 @@ Public Class FldLabelObj
             Dim ValCol As New List(Of String)(CnvFac.Text.Split("+"))
             TxtVal = CDbl(ValCol.Item(0)) + CDbl(ValCol.Item(1))
             CnvFac.Text = TxtVal.ToString("n8")
-        ElseIf CnvFac.Text.Contains("-") Then
-            Dim ValCol As New List(Of String)(CnvFac.Text.Split("-"))
+        ElseIf CnvFac.Text.Length > 1 AndAlso CnvFac.Text.IndexOf("-"c, 1) > 0 Then
+            Dim SepPos As Integer = CnvFac.Text.IndexOf("-"c, 1)
+            Dim ValCol As New List(Of String)(New String() {CnvFac.Text.Substring(0, SepPos), CnvFac.Text.Substring(SepPos + 1)})
             TxtVal = ValCol.Item(0) - ValCol.Item(1)
             CnvFac.Text = TxtVal.ToString("n8")
         End If
@@ -175,8 +178,12 @@ Public Class FldLabelObj
                         ExpStr += "%lu5"
                     Case "Scientific"
                         ExpStr += "%lu1"
+                    Case "Architectural"
+                        ExpStr += "%lu4"
+                    Case "Engineering"
+                        ExpStr += "%lu3"
                     Case Else
-                        ' Every other choice, Decimal included, produces %lu2.
+                        ' Decimal, and any other choice, produces %lu2.
                         ExpStr += "%lu2"
                 End Select
                 If FldDec.Text <> "Current" Then
