@@ -244,8 +244,8 @@ Public Class GenCurve
 
         If PtsSol Then
             Dim DesIA As Double
-            DesIA = Radius * 2 *
-                    SupGenMath.ArcCosine((Radius - DesMio) / Radius)
+            DesIA = SupGenConvert.Rad2Deg(2 *
+                    SupGenMath.ArcCosine((Radius - DesMio) / Radius))
 
             ' This changes the EndAzi field itself so the stepping loop does not wrap through
             ' 0/360; later reads see the shifted value.
