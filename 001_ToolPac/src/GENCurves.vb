@@ -139,8 +139,10 @@ Public Module GenCurves
          End If
          ' (1/b − b)/2 with b = tan(Δ/4) equals cot(Δ/2). A semicircle (b = 1) gives 0.
          CrvInf.ArcCot = (1 / CrvInf.Bulge - CrvInf.Bulge) * 0.5
-         CrvInf.ArcMid = PntPolarX(CrvInf.CenPnt, AzimuthX(CrvInf.CenPnt, CrvInf.ChdMid), CrvInf.Radius)
-         CrvInf.IntPnt = PntPolarX(CrvInf.CenPnt, AzimuthX(CrvInf.CenPnt, CrvInf.ChdMid), CrvInf.ExtDis + CrvInf.Radius)
+         Dim MidAzi As Double = AzimuthX(CrvInf.CenPnt, CrvInf.ChdMid)
+         If PntWhichSideX(CrvInf.CenPnt, Pt1, Pt3) = PntWhichSideX(Pt2, Pt1, Pt3) Then MidAzi = MidAzi + 180.0
+         CrvInf.ArcMid = PntPolarX(CrvInf.CenPnt, MidAzi, CrvInf.Radius)
+         CrvInf.IntPnt = PntPolarX(CrvInf.CenPnt, MidAzi, CrvInf.ExtDis + CrvInf.Radius)
          ' Sector = R²Δ/2 and segment = R²(Δ − sinΔ)/2. For R = 10 and Δ = 90° these give 78.54
          ' and 28.54.
          CrvInf.SecAre = Abs((CrvInf.Radius * CrvInf.Radius * CrvInf.IntAng) / 2)
@@ -411,7 +413,7 @@ Public Module GenCurves
          CrvEls(LinPnt) = Curve3PntInfo(PntArr(0), PntArr(LinPnt + 1), PntArr(NumPnt - 1))
          CenPts(LinPnt) = CrvEls(LinPnt).CenPnt
          CenRad(LinPnt) = CrvEls(LinPnt).Radius
-         CenWgt(LinPnt) = PntWgt(LinPnt)
+         If CrvEls(LinPnt).ValSol Then CenWgt(LinPnt) = PntWgt(LinPnt)
       Next
       For Ind01 = 0 To UBound(CenPts)
          SumYYP = SumYYP + CenPts(Ind01).Y * CenWgt(Ind01)
@@ -470,11 +472,9 @@ Public Module GenCurves
       Dim cy As Double = 3 * (Resp3PN.Y - ResPnt.Y) - by
       Dim ay As Double = EndPnt.Y - BegPnt.Y - by - cy
       Dim Dmx, Dmy As Double
-      ' Index 0 is never written. Index 1 holds the tangent intersection, then the samples follow.
+      ' The samples start at index 0, where t = 0 gives BegPnt.
       ' Z is not set on any generated point.
-      LinPnt = 1
-      ResPts(1).Y = ResPnt.Y
-      ResPts(1).X = ResPnt.X
+      LinPnt = -1
       ' The Double step accumulates rounding, so the last sample may fall just short of t = 1.
       ' EndPnt is appended explicitly for that reason.
       For Step01 As Double = 0.0 To 1.0 Step 0.01
@@ -529,10 +529,10 @@ Public Module GenCurves
          Weight = IIf(DisBeg > DisEnd, DisBeg, DisEnd)
          BegWgt = DisMid / Weight * SplWgt
          InvNseg = 1.0 / SplSeg
-         IndPnt = 1
+         IndPnt = 0
          ResPts(IndPnt) = BegPnt
-         ' ItpW1 is BegPnt's share and falls toward 0, so the points run from begin to end. Index
-         ' 0 is never written. For example, SplSeg = 4 gives shares 0.75, 0.5 and 0.25.
+         ' ItpW1 is BegPnt's share and falls toward 0, so the points run from begin to end. For
+         ' example, SplSeg = 4 gives shares 0.75, 0.5 and 0.25.
          For LinPnt = SplSeg - 1 To 1 Step -1
             ItpW1 = InvNseg * LinPnt
             ItpW2 = 1.0 - ItpW1

@@ -126,8 +126,10 @@ Public Module GenCurves
       End If
       ' (1/b - b)/2 equals cot(IntAng/2) when b = tan(IntAng/4); a bulge of 1 gives 0.
       CrvTmp.ArcCot = (1.0 / CrvTmp.Bulge - CrvTmp.Bulge) * 0.5
-      CrvTmp.ArcMid = PntPolarX(CrvTmp.CenPnt, AzimuthX(CrvTmp.CenPnt, CrvTmp.ChdMid), CrvTmp.Radius)
-      CrvTmp.IntPnt = PntPolarX(CrvTmp.CenPnt, AzimuthX(CrvTmp.CenPnt, CrvTmp.ChdMid), CrvTmp.ExtDis + CrvTmp.Radius)
+      Dim MidAzi As Double = AzimuthX(CrvTmp.CenPnt, CrvTmp.ChdMid)
+      If PntWhichSideX(CrvTmp.CenPnt, Pt1, Pt3) = PntWhichSideX(Pt2, Pt1, Pt3) Then MidAzi = MidAzi + 180.0
+      CrvTmp.ArcMid = PntPolarX(CrvTmp.CenPnt, MidAzi, CrvTmp.Radius)
+      CrvTmp.IntPnt = PntPolarX(CrvTmp.CenPnt, MidAzi, CrvTmp.ExtDis + CrvTmp.Radius)
       CrvTmp.SecAre = Abs((CrvTmp.Radius * CrvTmp.Radius * CrvTmp.IntAng) / 2.0)
       CrvTmp.SegAre = Abs((CrvTmp.Radius * CrvTmp.Radius * ((CrvTmp.IntAng - Sin(CrvTmp.IntAng)))) / 2.0)
       CrvTmp.ValSol = True
@@ -369,7 +371,7 @@ Public Module GenCurves
       Crvs(I) = Curve3PntInfo(PntArr(0), PntArr(I + 1), PntArr(PntCnt - 1))
       CenPnts(I) = Crvs(I).CenPnt
       RadArr(I) = Crvs(I).Radius
-      WgtArr(I) = PntWgt(I)
+      If Crvs(I).ValSol Then WgtArr(I) = PntWgt(I)
     Next
     '** Compute Average Center Orientation of the Arc
     Dim WgtTot, AvgYZero, AvgXZero, AvgZZero As Double
@@ -414,9 +416,12 @@ Public Module GenCurves
   Public Function CrvBezierGen(ByVal BegRef As PointXYZ, ByVal BegPnt As PointXYZ, ByVal EndPnt As PointXYZ, ByVal EndRef As PointXYZ, ByRef ResPts() As PointXYZ) As Boolean
     ReDim ResPts(32000)
     Dim RefPnt As PointXYZ
-    PntIntDirDirX(BegRef, BegPnt, EndRef, EndPnt, RefPnt)
+    If PntIntDirDirX(BegRef, BegPnt, EndRef, EndPnt, RefPnt) <= 0 Then
+      RefPnt = P3D2XYZ(SupExtPoint3d.HalfWayTo(XYZ2P3D(BegPnt), XYZ2P3D(EndPnt)))
+    End If
     ' Both inner control points are the intersection of the two tangent lines BegRef-BegPnt and
-    ' EndRef-EndPnt, which turns the cubic's coefficients into a single-control-point shape.
+    ' EndRef-EndPnt, or the chord midpoint when they do not meet, which turns the cubic's
+    ' coefficients into a single-control-point shape.
     Dim CtlPnt As PointXYZ = RefPnt
     Dim NumPts As Integer
     Dim Ax, Ay, Cx, Cy As Double
@@ -426,10 +431,8 @@ Public Module GenCurves
     Dim C1Y As Double = 3 * (RefPnt.Y - BegPnt.Y)
     Cy = 3 * (CtlPnt.Y - RefPnt.Y) - C1Y
     Ay = EndPnt.Y - BegPnt.Y - C1Y - Cy
-    NumPts = 1
-    ' Index 1 receives the control point itself before the samples start at index 2.
-    ResPts(1).Y = RefPnt.Y
-    ResPts(1).X = RefPnt.X
+    NumPts = -1
+    ' The samples start at index 0, where t = 0 gives the start point.
     Dim YVal, XVal As Double
     ' This local Pass is the curve parameter t from 0 in steps of 0.01; it hides the module-level
     ' flag.
@@ -446,6 +449,7 @@ Public Module GenCurves
     ResPts(NumPts).Y = EndPnt.Y
     ResPts(NumPts).X = EndPnt.X
     ReDim Preserve ResPts(NumPts)
+    CrvBezierGen = True
   End Function
   ''' <summary>
   ''' Compute the Arc Planar Spline Curve.
@@ -478,8 +482,8 @@ Public Module GenCurves
       Dim MinValue As Double = CDbl(IIf(DisBegBeg > DisEndRef, DisBegBeg, DisEndRef))
       Dim Wgt1 As Double = DisEndEnd / MinValue * SplWgt
       IncV = 1.0 / SplSeg
-      NumPts = 1
-      ResPts(1) = BegPnt
+      NumPts = 0
+      ResPts(0) = BegPnt
       For Ndx = SplSeg - 1 To 1 Step -1
         ' OneMtV is the weight of BegPnt and falls from (SplSeg-1)/SplSeg to 1/SplSeg, so points
         ' run from start to end. SplSeg 4 gives 0.75, 0.5, 0.25.
