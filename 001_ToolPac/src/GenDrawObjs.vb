@@ -180,10 +180,10 @@ Public Module GenDrawObjs
                         Dim EntDwg As DBObject
                         ' XData is written whenever XdaLst was non-empty. If every entry was a
                         ' hyperlink, the buffer holds only the application name.
+                        Try
                         IdObjId = DatBas.GetObjectId(False, New Handle(LstIdx), 0)
                         EntDwg = CType(TrnLoc.GetObject(IdObjId, OpenMode.ForWrite), DBObject)
                         ''   create registry for the application
-                        Try
                             ' The table is opened for read and upgraded only when the name must be
                             ' added. XData under an application name can be set only after that
                             ' name is registered here.
@@ -290,8 +290,8 @@ Public Module GenDrawObjs
         Dim IdsDrw As ObjectIdCollection = New ObjectIdCollection ''object id of return object
 
         ' The caller owns the transaction and the commit. There is no progress bar, extents
-        ' tracking, hyperlink or XData handling here. Only the types listed below add an id, and
-        ' DsInsertX is not among them, so the result can be shorter than ObjCol.
+        ' tracking, hyperlink or XData handling here. Only the types listed below add an id, so
+        ' the result can be shorter than ObjCol.
         For Each DrwObj As Object In ObjCol
             If TypeOf DrwObj Is DsArcX Then
                 Dim DsArc As DsArcX
@@ -313,6 +313,10 @@ Public Module GenDrawObjs
                 Dim DsImg As DsImageX
                 DsImg = CType(DrwObj, Object)
                 IdsDrw.Add(ZalvaVio.GenOther.ImageAddX(DatBas, TrnAct, BlkRec, DsImg))
+            ElseIf TypeOf DrwObj Is DsInsertX Then
+                Dim DsIns As DsInsertX
+                DsIns = CType(DrwObj, Object)
+                IdsDrw.Add(ZalvaVio.GenOther.InsertAddX(DatBas, TrnAct, BlkRec, DsIns, Nothing))
             ElseIf TypeOf DrwObj Is DsLineX Then
                 Dim DsLin As DsLineX
                 DsLin = CType(DrwObj, Object)
@@ -718,10 +722,12 @@ Public Module GenDrawObjs
             ''   add hatch entities to database
             Try
                 With BlkRec
-                    ' The hatch is placed in the database before loops are appended and
-                    ' associativity is set.
+                    ' The hatch is placed in the database and associativity is set before loops
+                    ' are appended.
                     .AppendEntity(HatPat)
                     TrnAct.AddNewlyCreatedDBObject(HatPat, True)
+                    ''   make hatch associated to the loop
+                    HatPat.Associative = WrkDat.UseAssoc
                     ''-----------------------------------------------------------------------------------------------
                     ''   start with outer boundary
                     ''-----------------------------------------------------------------------------------------------
@@ -746,8 +752,6 @@ Public Module GenDrawObjs
                             HatPat.AppendLoop(HatchLoopTypes.Default, ObjLop)
                         Next
                     End If
-                    ''   make hatch associated to the loop
-                    HatPat.Associative = WrkDat.UseAssoc
                     ''   evaluate hatch (in the open, upon close this happens anyway!)
                     HatPat.EvaluateHatch(True)
                     ''   erase boundaries

@@ -26,6 +26,7 @@ Public Module GenDrawObjs
       PrvDbs = HostApplicationServices.WorkingDatabase      'PrevDbs
       HostApplicationServices.WorkingDatabase() = DatBas    'SetDbs
 
+      Try
       Using TrnAct = DatBas.TransactionManager.StartTransaction
          BlkRec = GenOther.GetBlockRecordX(DatBas, TrnAct, DrwSpc, OpenMode.ForWrite)
          NumObj = 0
@@ -97,9 +98,9 @@ Public Module GenDrawObjs
                      XdaLst.Remove(XdaDlt)
                   Next
 
-                  Dim EntOid As ObjectId = DatBas.GetObjectId(False, New Handle(ObjOid), 0)
-                  Dim EntDbo As DBObject = TrnAct.GetObject(EntOid, OpenMode.ForWrite)
                   Try
+                     Dim EntOid As ObjectId = DatBas.GetObjectId(False, New Handle(ObjOid), 0)
+                     Dim EntDbo As DBObject = TrnAct.GetObject(EntOid, OpenMode.ForWrite)
                      Dim AppTbl As RegAppTable =
                            DirectCast(TrnAct.GetObject(DatBas.RegAppTableId, OpenMode.ForRead), RegAppTable)
                      ' The application name must be in the RegApp table before xdata can use it.
@@ -167,7 +168,9 @@ Public Module GenDrawObjs
          SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Committing Transaction ... Done.", True) : SupGenSystem.DoEvents()
       End Using
 
+      Finally
       HostApplicationServices.WorkingDatabase() = PrvDbs    'ResetDbs
+      End Try
       Return OidLst
    End Function
 
@@ -195,6 +198,9 @@ Public Module GenDrawObjs
             Case TypeOf ObjDat Is GenTypeDef.DsImageX
                Dim ImgDat As GenTypeDef.DsImageX = DirectCast(ObjDat, GenTypeDef.DsImageX)
                OidAdd.Add(GenOther.ImageAddX(DatBas, TrnAct, BlkRec, ImgDat))
+            Case TypeOf ObjDat Is GenTypeDef.DsInsertX
+               Dim InsDat As GenTypeDef.DsInsertX = DirectCast(ObjDat, GenTypeDef.DsInsertX)
+               OidAdd.Add(GenOther.InsertAddX(DatBas, TrnAct, BlkRec, InsDat, Nothing))
             Case TypeOf ObjDat Is GenTypeDef.DsLineX
                Dim LinDat As GenTypeDef.DsLineX = DirectCast(ObjDat, GenTypeDef.DsLineX)
                OidAdd.Add(GenOther.LineAddX(DatBas, TrnAct, BlkRec, LinDat))
@@ -420,6 +426,7 @@ Public Module GenDrawObjs
             ' so the loops can refer to boundary objects by id.
             BlkRec.AppendEntity(HchObj)
             TrnAct.AddNewlyCreatedDBObject(HchObj, True)
+            HchObj.Associative = WrkDat.UseAssoc
 
             For Each RmvOid As ObjectId In HndRmv
                Dim OidTmp As New ObjectIdCollection(New ObjectId() {RmvOid})
@@ -434,7 +441,6 @@ Public Module GenDrawObjs
                Next
             End If
 
-            HchObj.Associative = WrkDat.UseAssoc
             ' The hatch is evaluated after its loops and associativity are set.
             HchObj.EvaluateHatch(True)
 
@@ -453,6 +459,7 @@ Public Module GenDrawObjs
             HchOid = HchObj.ObjectId
 
          Catch ex As Teigha.Runtime.Exception
+            If HchObj.ObjectId.IsNull = False Then HchObj.Erase()
             SupExtEditor.EchoString(SupExtEditor.ActEdt, ex.ToString, True)
          End Try
       End If
