@@ -19,6 +19,7 @@ Public Module GenInputMod
         If Frm.DialogResult = DialogResult.OK Then
             Rslt = Frm.TxtBox.Text
         End If
+        Frm.Dispose()
         Frm = Nothing
         Return Rslt
     End Function
