@@ -217,7 +217,7 @@ Partial Public Module GenOther
     ''' </summary>
     Public Function LtypeAddTextX(ByVal TxtStr As String, Optional ByVal StyNam As String = "Standard") As Boolean
         LtypeAddTextX = False
-        Using DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
                 Using LtpTbl As LinetypeTable = CType(DatBas.LinetypeTableId.GetObject(OpenMode.ForWrite), LinetypeTable)
                     Dim LtpRec As New LinetypeTableRecord
@@ -246,7 +246,6 @@ Partial Public Module GenOther
                 End Using
                 TrnAct.Commit()
             End Using
-        End Using
     End Function
     ''' <summary>
     ''' Returns the id of LtpNam, loading it from ACAD.LIN when it is not yet in the drawing. It
@@ -271,7 +270,7 @@ Partial Public Module GenOther
     End Function
     Public Function LtypeListX(ByVal IncXrf As Boolean) As List(Of String)
         LtypeListX = New List(Of String)
-        Using DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
                 Using LtpTbl As LinetypeTable = CType(DatBas.LinetypeTableId.GetObject(OpenMode.ForRead), LinetypeTable)
                     For Each LtpOid As ObjectId In LtpTbl
@@ -286,12 +285,11 @@ Partial Public Module GenOther
                     Next
                 End Using
             End Using
-        End Using
     End Function
 
     Public Function TableStyleListX(ByVal IncXrf As Boolean) As List(Of String)
         TableStyleListX = New List(Of String)
-        Using DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
                 Dim TblSty As DBDictionary = TrnAct.GetObject(DatBas.TableStyleDictionaryId, OpenMode.ForRead)
                 For Each Ent As System.Collections.DictionaryEntry In TblSty
@@ -299,13 +297,12 @@ Partial Public Module GenOther
                     TableStyleListX.Add(SymRec.Name)
                 Next
             End Using
-        End Using
     End Function
     ''' <summary>
     ''' Returns False when StyNam is not in the table style dictionary.
     ''' </summary>
     Public Function TableStyleHasTitleX(ByVal StyNam As String) As Boolean
-        Using DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
                 Dim TblSty As DBDictionary = TrnAct.GetObject(DatBas.TableStyleDictionaryId, OpenMode.ForRead)
                 If TblSty.Contains(StyNam) Then
@@ -313,7 +310,6 @@ Partial Public Module GenOther
                     TableStyleHasTitleX = Not Sty.IsTitleSuppressed
                 End If
             End Using
-        End Using
     End Function
 
     ''' <summary>
@@ -322,7 +318,7 @@ Partial Public Module GenOther
     ''' </summary>
     Public Function TableStyleNameX(ByVal StyOid As ObjectId) As String
         TableStyleNameX = "Standard"
-        Using DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
                 Dim TblSty As DBDictionary = TrnAct.GetObject(DatBas.TableStyleDictionaryId, OpenMode.ForRead)
                 For Each Ent As System.Collections.DictionaryEntry In TblSty
@@ -332,7 +328,6 @@ Partial Public Module GenOther
                     End If
                 Next
             End Using
-        End Using
     End Function
 
     ''' <summary>
@@ -379,7 +374,7 @@ Partial Public Module GenOther
 
     Public Function ViewListX() As List(Of String)
         ViewListX = New List(Of String)
-        Using DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
                 Using VewTbl As ViewTable = CType(DatBas.ViewTableId.GetObject(OpenMode.ForRead), ViewTable)
                     For Each VewOid As ObjectId In VewTbl
@@ -389,7 +384,6 @@ Partial Public Module GenOther
                     Next
                 End Using
             End Using
-        End Using
     End Function
 
 End Module
