@@ -45,10 +45,10 @@ Partial Public Module GenOther
       'alterar escala
       If (WrkDat.Scale.X <> Insert.ScaleFactors.X) Or
          (WrkDat.Scale.Y <> Insert.ScaleFactors.Y) Then
-        ' A uniform scale is applied as a ratio about the insertion point. For example, a current
-        ' X of 2 and a target of 3 gives a factor of 1.5. A non-uniform scale sets ScaleFactors
-        ' directly.
-        If WrkDat.Scale.X = WrkDat.Scale.Y Then
+        ' A uniform scale on a uniformly scaled insert is applied as a ratio about the insertion
+        ' point. For example, a current X of 2 and a target of 3 gives a factor of 1.5. Otherwise
+        ' ScaleFactors is set directly.
+        If WrkDat.Scale.X = WrkDat.Scale.Y AndAlso Insert.ScaleFactors.X = Insert.ScaleFactors.Y Then
           'escala uniforme
           sclX = WrkDat.Scale.X / Insert.ScaleFactors.X
           Insert.TransformBy(Matrix3d.Scaling(sclX, Insert.Position))

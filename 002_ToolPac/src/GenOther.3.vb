@@ -13,7 +13,7 @@ Partial Public Module GenOther
 
     Public Function ViewSetLayoutX(ByVal VueNam As String, ByVal LyoNam As String) As Boolean
 
-        Using acDb As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Dim acDb As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using acTrx As Transaction = acDb.TransactionManager.StartTransaction()
                 Dim LyoTrmOid As New ObjectId
                 ' The view named in VueNam must already exist in the view table; it is opened for
@@ -37,8 +37,8 @@ Partial Public Module GenOther
                 ' Layout is set to a null id.
                 ViewRec.Layout = LyoTrmOid
                 acTrx.Commit()
+                ViewSetLayoutX = True
             End Using
-        End Using
 
     End Function
 
@@ -76,8 +76,11 @@ Partial Public Module GenOther
         Dim acDb As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using acTrx As Transaction = acDb.TransactionManager.StartTransaction()
             Dim acBlkRec As BlockTableRecord = GetBlockRecordX(acDb, acTrx, DrwSpc, OpenMode.ForWrite)
-            ImageAddX = ImageAddX(acDb, acTrx, acBlkRec, WrkDat).Handle.Value
-            acTrx.Commit()
+            Dim ImgOid As Oid = ImageAddX(acDb, acTrx, acBlkRec, WrkDat)
+            If ImgOid.IsNull = False Then
+                ImageAddX = ImgOid.Handle.Value
+                acTrx.Commit()
+            End If
         End Using
 
     End Function
@@ -436,7 +439,7 @@ Partial Public Module GenOther
                 ' Only the X and Y scales are compared. A change to Z alone does not enter this
                 ' branch.
                 If Not WrkDat.Scale.X = Blkref.ScaleFactors.X Or Not WrkDat.Scale.Y = Blkref.ScaleFactors.Y Then
-                    If WrkDat.Scale.X = WrkDat.Scale.Y Then
+                    If WrkDat.Scale.X = WrkDat.Scale.Y AndAlso Blkref.ScaleFactors.X = Blkref.ScaleFactors.Y Then
                         ' For uniform scales, the reference is scaled by the ratio of new to
                         ' current about its position. For example, a current X scale of 2 and a
                         ' target of 3 gives a factor of 1.5.

@@ -147,8 +147,7 @@ Partial Public Module GenOther
     ''' <param name="DrwSpc">Spazio di disegno</param>
     ''' <param name="WrkDat">Struttura dati</param>
     ''' <returns>Handle entità<br/>
-    ''' 0 = immagine non creata<br/>
-    ''' -1 = errore</returns>
+    ''' -1 = immagine non creata o errore</returns>
     ''' <revisionHistory>
     ''' <revision date="13/02/2022">
     ''' Eliminata selezione SpzDis obsoleto
@@ -168,10 +167,13 @@ Partial Public Module GenOther
         ' Carica blocco
         Using CurTrn As Transaction = CurDrw.TransactionManager.StartTransaction
             ' Inserimento
-            ImageAddX = ImageAddX(CurDrw, CurTrn, GetBlockRecordX(CurDrw, CurTrn, DrwSpc, OpenMode.ForWrite), WrkDat).Handle.Value
+            Dim ImgOid As ObjectId = ImageAddX(CurDrw, CurTrn, GetBlockRecordX(CurDrw, CurTrn, DrwSpc, OpenMode.ForWrite), WrkDat)
+            If Not ImgOid.IsNull Then
+                ImageAddX = ImgOid.Handle.Value
 
-            ' Termina transizione
-            CurTrn.Commit()
+                ' Termina transizione
+                CurTrn.Commit()
+            End If
         End Using
 
     End Function
