@@ -65,6 +65,8 @@ Partial Public Module GenOther
                         Dim LayOid As ObjectId = LayMgr.GetLayoutId(LyoNam)
                         Dim CurLay As Layout = TrnAct.GetObject(LayOid, OpenMode.ForRead)
                         Dim BlkRec As BlockTableRecord = TrnAct.GetObject(CurLay.BlockTableRecordId, OpenMode.ForWrite)
+                        ClnIds = New ObjectIdCollection
+                        ClnIds.Add(IdsMap(ChkEnt.ObjectId).Value)
                         BlkRec.AssumeOwnershipOf(ClnIds)
                     End Using
                 End If

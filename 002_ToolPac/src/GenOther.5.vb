@@ -167,6 +167,8 @@ Partial Public Module GenOther
                         Dim LayOid As ObjectId = LayMgr.GetLayoutId(LyoNam)
                         Dim CurLay As Layout = TrnAct.GetObject(LayOid, OpenMode.ForRead)
                         Dim BlkRec As BlockTableRecord = TrnAct.GetObject(CurLay.BlockTableRecordId, OpenMode.ForWrite)
+                        ClnIds = New ObjectIdCollection
+                        ClnIds.Add(IdsMap(ChkEnt.ObjectId).Value)
                         BlkRec.AssumeOwnershipOf(ClnIds)
                     End Using
                 End If
@@ -286,7 +288,7 @@ Partial Public Module GenOther
             Dim ChkOid As ObjectId = DatBas.GetObjectId(False, New Teigha.DatabaseServices.Handle(ObjHnd), 0)
             ' This transaction is never committed. The Z flattening applied to the opened Line is
             ' discarded on disposal, and only its clone keeps it.
-            Dim ChkEnt As Entity = TrnAct.GetObject(ChkOid, OpenMode.ForWrite)
+            Dim ChkEnt As Entity = TrnAct.GetObject(ChkOid, OpenMode.ForWrite, False, True)
             ' Only Line and Polyline3d are flattened. Other curves are measured with their Z
             ' values as they are.
             If Not Use3D Then
@@ -340,7 +342,7 @@ Partial Public Module GenOther
         Dim DatBas As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
         Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
             Dim ChkOid As ObjectId = DatBas.GetObjectId(False, New Teigha.DatabaseServices.Handle(ObjHnd), 0)
-            Dim ChkEnt As Entity = TrnAct.GetObject(ChkOid, OpenMode.ForWrite)
+            Dim ChkEnt As Entity = TrnAct.GetObject(ChkOid, OpenMode.ForRead)
             Try
                 Dim EntCol As DBObjectCollection
                 ' Offsetting can yield several curves. All of them go into the original's owner
@@ -359,6 +361,7 @@ Partial Public Module GenOther
                 ' offsets are kept either way.
                 If DelOrg Then
                     If Not LayerLockedX(ChkEnt.Layer) Then
+                        ChkEnt.UpgradeOpen()
                         ChkEnt.Erase()
                         ChkEnt.Dispose()
                     End If
