@@ -217,7 +217,7 @@ Partial Public Module GenOther
                 End If
                 ' This applies to both branches, so the fit points of a closed spline are closed
                 ' too.
-                If Spl.Closed = True Then
+                If Spl.Closed = True AndAlso ObjPointsGetX.Count > 0 Then
                     ObjPointsGetX.Add(ObjPointsGetX(0))
                 End If
 
