@@ -77,7 +77,7 @@ Partial Public Module GenOther
                         MyDictData.Add("Name", MyObjBlockTblRec.Name)
                         ' "Name" is the record the reference points at, and "EffectiveName" is the
                         ' dynamic definition it came from. The two can differ.
-                        If MyObjBlockTblRec.IsDynamicBlock Then
+                        If MyBlkRef.IsDynamicBlock Then
                             Dim dbObjects = tr.GetObject(MyBlkRef.DynamicBlockTableRecord, OpenMode.ForRead, False)
                             Dim MyObjDynBlockTblRec As BlockTableRecord = CType(CType(dbObjects, BlockTableRecord), BlockTableRecord)
                             MyDictData.Add("EffectiveName", MyObjDynBlockTblRec.Name)
@@ -134,7 +134,7 @@ Partial Public Module GenOther
                                 Using obj
                                     If obj.GetType.Name = "MText" Then
                                         Using MyMText As MText = obj
-                                            MyDictData.Add("Text", MyMText.Text.Replace("/P", vbCrLf))
+                                            MyDictData.Add("Text", MyMText.Text)
                                             ' Jumping out of the loop still runs the pending Using
                                             ' disposals. It stops a second MText in the same block
                                             ' record from adding "Text" twice.
@@ -196,7 +196,7 @@ skip1:
                     ' readable property called "MText", this throws at run time rather than at
                     ' compile time.
                     Using MyMLeader As MText = CallByName(acEnt, "MText", CallType.Get)
-                        MyDictData.Add("Text", MyMLeader.Text.Replace("/P", vbCrLf))
+                        MyDictData.Add("Text", MyMLeader.Text)
                         MyDictData.Add("Closed", False)
                     End Using
                 Case "Mline"
@@ -216,7 +216,7 @@ skip1:
                         MyDictData.Add("Height", MyMText.TextHeight.ToString)
                         MyDictData.Add("Rotation", MyMText.Rotation.ToString)
                         MyDictData.Add("Width", MyMText.Width.ToString)
-                        MyDictData.Add("Text", MyMText.Text.Replace("/P", vbCrLf))
+                        MyDictData.Add("Text", MyMText.Text)
                         MyDictData.Add("Closed", False)
                     End Using
                 Case "DBPoint"

@@ -63,7 +63,7 @@ Partial Public Module GenOther
             DyPrps.Add("Name", Btr.Name)
             ' Name is the record the reference points to. EffectiveName is added only for dynamic
             ' blocks and comes from the dynamic definition.
-            If Btr.IsDynamicBlock Then
+            If BlkRef.IsDynamicBlock Then
               Dim dynBtr As BlockTableRecord = TR.GetObject(BlkRef.DynamicBlockTableRecord, OpenMode.ForRead, False)
               DyPrps.Add("EffectiveName", dynBtr.Name)
               DyPrps.Add("IsDynamic", "True")
@@ -118,7 +118,7 @@ Partial Public Module GenOther
                 Using DimEnt As Entity = TR.GetObject(DimObjId, OpenMode.ForRead)
                   If DimEnt.GetType().Name = "MText" Then
                     Using MT As MText = DimEnt
-                      DyPrps.Add("Text", MT.Text.Replace("/P", vbCrLf))
+                      DyPrps.Add("Text", MT.Text)
                       Exit For
                     End Using
                   End If
@@ -167,7 +167,7 @@ Partial Public Module GenOther
           ' Late-bound property read, so it needs Option Strict Off. It fails at run time if the
           ' object has no MText property.
           Using MText As MText = CallByName(Ent, "MText", CallType.Get)
-            DyPrps.Add("Text", MText.Text.Replace("/P", vbCrLf))
+            DyPrps.Add("Text", MText.Text)
             DyPrps.Add("Closed", CStr(False))
           End Using
         Case "Mline" '==========================================
@@ -187,7 +187,7 @@ Partial Public Module GenOther
             DyPrps.Add("Height", MText.TextHeight.ToString)
             DyPrps.Add("Rotation", MText.Rotation.ToString)
             DyPrps.Add("Width", MText.Width.ToString)
-            DyPrps.Add("Text", MText.Text.Replace("/P", vbCrLf))
+            DyPrps.Add("Text", MText.Text)
             DyPrps.Add("Closed", CStr(False))
           End Using
         Case "DBPoint" '========================================
