@@ -241,8 +241,8 @@ Partial Public Module GenOther
                 ' A missing dictionary returns False.
                 If NamObjDic.Contains(DicNam) Then
                     Using ObjDic As BrxDat.DBDictionary = CType(ThisTrans.GetObject(NamObjDic.GetAt(DicNam), OpenMode.ForRead), BrxDat.DBDictionary)
-                        ' A missing RecNam makes GetAt throw. There is no Catch here, so the
-                        ' exception reaches the caller.
+                        ' A missing RecNam returns False too.
+                        If Not ObjDic.Contains(RecNam) Then Exit Function
                         Using Rec As BrxDat.Xrecord = CType(ThisTrans.GetObject(ObjDic.GetAt(RecNam), OpenMode.ForRead, False), BrxDat.Xrecord)
                             Dim DatTyp As Array = Rec.Data.AsArray
                             Dim XdatLng As Integer = DatTyp.Length

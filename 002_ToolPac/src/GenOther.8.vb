@@ -326,6 +326,7 @@ Partial Public Module GenOther
                 ' A missing dictionary returns False with the outputs untouched.
                 If NamObj.Contains(DicNam) Then
                     Using AclDic As DBDictionary = ActTrn.GetObject(NamObj.GetAt(DicNam), OpenMode.ForRead)
+                        If AclDic.Contains(RecNam) Then
                         Using AclRes As Xrecord = ActTrn.GetObject(AclDic.GetAt(RecNam), OpenMode.ForRead, False)
                             Dim datAry As Array = AclRes.Data.AsArray
                             ' An empty xrecord also returns False, and the outputs stay untouched.
@@ -341,6 +342,7 @@ Partial Public Module GenOther
                                 XRecordGetX = True
                             End If
                         End Using
+                        End If
                     End Using
                 End If
             End Using
