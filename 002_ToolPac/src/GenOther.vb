@@ -178,8 +178,8 @@ Partial Public Module GenOther
     Public Function BlockExtentsX(ByVal BlkNam As String) As List(Of PointXYZ)
 
         BlockExtentsX = New List(Of PointXYZ)
-        Dim HldMax As New PointXYZ With {.X = Double.MaxValue, .Y = Double.MaxValue}
-        Dim HldMin As New PointXYZ With {.X = Double.MinValue, .Y = Double.MinValue}
+        Dim HldMax As New PointXYZ With {.X = Double.MinValue, .Y = Double.MinValue}
+        Dim HldMin As New PointXYZ With {.X = Double.MaxValue, .Y = Double.MaxValue}
 
         Dim Doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim DatBas As Database = Doc.Database
@@ -190,10 +190,10 @@ Partial Public Module GenOther
             Dim TmpMax As PointXYZ, TmpMin As PointXYZ
             For Each OutOid As ObjectId In BlkTrc
                 ObjBoundingBoxX(OutOid.Handle.Value, TmpMax, TmpMin)
-                HldMax.X = Math.Min(HldMax.X, TmpMax.X)
-                HldMin.X = Math.Max(HldMin.X, TmpMin.X)
-                HldMax.Y = Math.Min(HldMax.Y, TmpMax.Y)
-                HldMin.Y = Math.Max(HldMin.Y, TmpMin.Y)
+                HldMax.X = Math.Max(HldMax.X, TmpMax.X)
+                HldMin.X = Math.Min(HldMin.X, TmpMin.X)
+                HldMax.Y = Math.Max(HldMax.Y, TmpMax.Y)
+                HldMin.Y = Math.Min(HldMin.Y, TmpMin.Y)
             Next
             BlockExtentsX.Add(HldMax)
             BlockExtentsX.Add(HldMin)
@@ -256,15 +256,17 @@ Partial Public Module GenOther
             Using DbTrn As Transaction = DatBas.TransactionManager.StartTransaction
                 Dim BlkTbl As BlockTable = DatBas.BlockTableId.GetObject(OpenMode.ForWrite)
                 Dim BlkTrc As BlockTableRecord = DbTrn.GetObject(BlkTbl.Item(BlkNam), OpenMode.ForWrite)
-                BlkTrc.Name = DateTimeKey(Nothing)
                 Dim TrgCol As New ObjectIdCollection
                 TrgCol.Add(BlkTrc.ObjectId)
                 ' Purge leaves the id in TrgCol only when nothing references the block. A count of
                 ' 1 means it is unreferenced and may be erased.
                 DatBas.Purge(TrgCol)
-                ' When the block is still referenced it is not erased. The method still commits
-                ' and returns True.
-                If TrgCol.Count = 1 Then BlkTrc.Erase()
+                ' When the block is still referenced it is neither renamed nor erased. The method
+                ' still commits and returns True.
+                If TrgCol.Count = 1 Then
+                    BlkTrc.Name = DateTimeKey(Nothing)
+                    BlkTrc.Erase()
+                End If
                 DbTrn.Commit()
                 Return True
             End Using
