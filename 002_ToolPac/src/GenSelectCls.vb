@@ -46,6 +46,9 @@ Public Class GenSelectCls
     End Sub
 
     Private Sub MainForm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        Do While Me.TagLst.Count < Me.LstBox.Items.Count
+            Me.TagLst.Add(Me.DesTxt.Text)
+        Loop
         ' Multi mode opens with everything selected. In single mode the select and clear buttons
         ' have no use.
         If Me.LstBox.SelectionMode = SelectionMode.MultiExtended Then
@@ -78,8 +81,12 @@ Public Class GenSelectCls
 
     Private Sub DesTxt_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DesTxt.TextChanged
         If Me.IsInit Then
-            ' Each change during filling adds one entry, which keeps the index pairing with the
+            ' Each change during filling adds one entry, after first adding any entries whose text
+            ' matched the one before and raised no change, which keeps the index pairing with the
             ' list.
+            Do While Me.TagLst.Count < Me.LstBox.Items.Count - 1
+                Me.TagLst.Add(If(Me.TagLst.Count > 0, Me.TagLst.Item(Me.TagLst.Count - 1), ""))
+            Loop
             Me.TagLst.Add(Me.DesTxt.Text)
         End If
     End Sub
@@ -121,8 +128,10 @@ Public Module GenSelectMod
                     SelStr &= IIf(SelStr.IsValid, "¦", "") & obj
                 Next
             End If
+            GenSelect.Dispose()
             GenSelect = Nothing
         End If
+        If GenSelect IsNot Nothing Then GenSelect.Dispose()
         Return SelStr
     End Function
     ''' <summary>
@@ -154,8 +163,10 @@ Public Module GenSelectMod
                     SelStr &= IIf(SelStr.IsValid, "¦", "") & obj
                 Next
             End If
+            GenSelect.Dispose()
             GenSelect = Nothing
         End If
+        If GenSelect IsNot Nothing Then GenSelect.Dispose()
         Return SelStr
     End Function
 End Module
