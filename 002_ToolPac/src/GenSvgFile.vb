@@ -186,8 +186,8 @@ Public Module GenSvgFile
     Private Function SvgParse(inVal As String) As String()
         Dim BouIdx As Short = 0
         Dim PrvIdx As Integer = 1
-        ' Eight slots, indices 0 to 7. A ninth quoted value raises IndexOutOfRangeException at the
-        ' store below.
+        ' Eight slots to start, indices 0 to 7. The array grows at the store below when more
+        ' quoted values arrive.
         Dim StrOut(7) As String
         Dim BegStrIdx As Integer
         ' Only Chr(34) counts as a delimiter, so values in single quotes are not split. Mid is
@@ -202,6 +202,7 @@ Public Module GenSvgFile
                     ' Each slice runs from just after the previous closing quote, or from the
                     ' start, through this closing quote inclusive. The attribute name therefore
                     ' stays with its value.
+                    If BouIdx > UBound(StrOut) Then ReDim Preserve StrOut(BouIdx * 2 + 1)
                     BouIdx += 1 : StrOut(BouIdx - 1) = Trim(Mid(inVal, PrvIdx, EndStrIdx - PrvIdx + 1))
                     ' Text after an unpaired final quote is never stored.
                     BegStrIdx = 0 : EndStrIdx = 0 : PrvIdx = CurIdx + 1
