@@ -95,6 +95,19 @@ Public Module GenVectorize
                     End If
                 End If
             End While ' loop for all lines
+            If (VtxCol.Count > 0) Then
+                Dim ObjPly As New GenTypeDef.DsPolylineX
+                Dim PntDat As String()
+                ObjPly.Layer = "0" : ObjPly.Color = 256 : ObjPly.Linetype = "Continuous"
+                PolylineResizeX(ObjPly, VtxCol.Count, False)
+                For I1 = 0 To VtxCol.Count - 1
+                    PntDat = VtxCol(I1 + 1).Split(",")
+                    ObjPly.VtxPts(I1).X = PntDat(0)
+                    ObjPly.VtxPts(I1).Y = PntDat(1)
+                Next I1
+                VerLst.Add(ObjPly)
+                VtxCol.Clear()
+            End If
             ObjStr.Close()
         End Using
         Return VerLst
