@@ -121,39 +121,44 @@ Public Module HatchCmdUtils
                     ' OffsetId stays in the drawing.
                     BoundId = LastObjectId(ActDbs)
 
-                    ' The hatch is made non-associative because the offset copy it uses as an edge
-                    ' is erased below.
-                    Application.SetSystemVariable("HPASSOC", 0)
-                    BldObjVals = New ResultBuffer()
-                    Try
+                    ' Nothing is hatched when OFFSET made no copy, since the last object is then
+                    ' the boundary itself.
+                    If Not BoundId.Equals(OffsetId) Then
+                        ' The hatch is made non-associative because the offset copy it uses as an
+                        ' edge is erased below; HPASSOC then gets its former value back.
+                        Dim OldAssoc As Object = Application.GetSystemVariable("HPASSOC")
+                        Application.SetSystemVariable("HPASSOC", 0)
+                        BldObjVals = New ResultBuffer()
+                        Try
 
-                        BldObjVals.Add(New TypedValue(LispDataType.Text, "_-HATCH"))
-                        BldObjVals.Add(New TypedValue(LispDataType.Text, "_P"))
-                        BldObjVals.Add(New TypedValue(LispDataType.Text, HpResult.StringResult))
-                        ' SOLID is given no scale or angle, matching the prompts skipped above.
-                        If Not HpResult.StringResult.ToUpper.Equals("SOLID") Then
-                            BldObjVals.Add(New TypedValue(LispDataType.Double, HpScale))
-                            BldObjVals.Add(New TypedValue(LispDataType.Double, HpAngle))
-                        End If
-                        BldObjVals.Add(New TypedValue(LispDataType.Text, "_S"))
-                        ' Both loops are selected, so the fill covers only the band between the
-                        ' boundary and its offset.
-                        BldObjVals.Add(New TypedValue(LispDataType.ObjectId, OffsetId))
-                        BldObjVals.Add(New TypedValue(LispDataType.ObjectId, BoundId))
-                        ' The first empty string ends object selection, and the second finishes
-                        ' HATCH.
-                        BldObjVals.Add(New TypedValue(LispDataType.Text, ""))
-                        BldObjVals.Add(New TypedValue(LispDataType.Text, ""))
+                            BldObjVals.Add(New TypedValue(LispDataType.Text, "_-HATCH"))
+                            BldObjVals.Add(New TypedValue(LispDataType.Text, "_P"))
+                            BldObjVals.Add(New TypedValue(LispDataType.Text, HpResult.StringResult))
+                            ' SOLID is given no scale or angle, matching the prompts skipped above.
+                            If Not HpResult.StringResult.ToUpper.Equals("SOLID") Then
+                                BldObjVals.Add(New TypedValue(LispDataType.Double, HpScale))
+                                BldObjVals.Add(New TypedValue(LispDataType.Double, HpAngle))
+                            End If
+                            BldObjVals.Add(New TypedValue(LispDataType.Text, "_S"))
+                            ' Both loops are selected, so the fill covers only the band between the
+                            ' boundary and its offset.
+                            BldObjVals.Add(New TypedValue(LispDataType.ObjectId, OffsetId))
+                            BldObjVals.Add(New TypedValue(LispDataType.ObjectId, BoundId))
+                            ' The first empty string ends object selection, and the second finishes
+                            ' HATCH.
+                            BldObjVals.Add(New TypedValue(LispDataType.Text, ""))
+                            BldObjVals.Add(New TypedValue(LispDataType.Text, ""))
 
-                        RunCommand(BldObjVals)
-                    Finally
-                        If BldObjVals IsNot Nothing Then
-                            BldObjVals.Dispose()
-                        End If
-                    End Try
-                    Application.SetSystemVariable("HPASSOC", 1)
+                            RunCommand(BldObjVals)
+                        Finally
+                            If BldObjVals IsNot Nothing Then
+                                BldObjVals.Dispose()
+                            End If
+                        End Try
+                        Application.SetSystemVariable("HPASSOC", OldAssoc)
 
-                    ObjectErase(ActDbs, BoundId)
+                        ObjectErase(ActDbs, BoundId)
+                    End If
                 End If
 
                 Application.SetSystemVariable("CMDECHO", 1)

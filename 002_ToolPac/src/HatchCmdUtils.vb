@@ -127,8 +127,11 @@ Public Module HatchCmdUtils
                                 End Using
                                 ' Get new object
                                 BufferObject = SupExtDatabase.LastObjectId(SupExtDatabase.ActDbs)
+                                ' Nothing to hatch when the offset produced no new object.
+                                If Not BufferObject.Equals(PreBoundary) Then
 
                                 ' Dismiss hatch association
+                                Dim PrevHpAssoc As Object = IntelliCAD.ApplicationServices.Core.Application.GetSystemVariable("HPASSOC")
                                 Call IntelliCAD.ApplicationServices.Core.Application.SetSystemVariable("HPASSOC", 0)
 
                                 ' Run Hatch
@@ -157,10 +160,11 @@ Public Module HatchCmdUtils
                                 End Using
 
                                 ' Restore window settings
-                                Call IntelliCAD.ApplicationServices.Core.Application.SetSystemVariable("HPASSOC", 1)
+                                Call IntelliCAD.ApplicationServices.Core.Application.SetSystemVariable("HPASSOC", PrevHpAssoc)
 
                                 ' Delete Buffer Object
                                 Call SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs, BufferObject)
+                                End If
 
                             End If
 
