@@ -253,8 +253,6 @@ Public Class ImgBindMul
 
                             Next Col
 
-                            ProgressBump(ActEdt)
-
                         Next Row
 
                         ' Every raster that uses this definition, in any layout or block

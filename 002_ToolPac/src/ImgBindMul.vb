@@ -67,6 +67,7 @@ Public Class ImgBindMul
 
                     Dim ImgPth As String = ""
                     Dim ImgDID As ObjectId = ObjectId.Null
+                    Dim DefUse As Boolean = False
                     Dim ImgDef As RasterImageDef = Nothing
                     For Each DicRec As System.Collections.DictionaryEntry In ActImgDef
                         If DicRec.Key.ToString = SelDef Then
@@ -78,14 +79,14 @@ Public Class ImgBindMul
                     Next
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing [" & SelDef & "] ...", False)
 
-                    Dim ImgBmp As New Bitmap(ImgPth)
+                    Using ImgBmp As New Bitmap(ImgPth)
                     ' Pixels are drawn at y = -Row, so a 100 pixel high image spans y 0 to -100;
                     ' an origin of (0, -100) puts the block's base point at its bottom left
                     ' corner.
                     WrkBTR.Origin = New Point3d(0, -1 * ImgBmp.Height, 0)
                     For Row As Integer = 0 To ImgBmp.Height - 1
                         For Col As Integer = 0 To ImgBmp.Width - 1
-                            If ImgBmp.GetPixel(Col, Row) = Color.Transparent Then ImgBmp.SetPixel(Col, Row, Color.White)
+                            If ImgBmp.GetPixel(Col, Row).A = 0 Then ImgBmp.SetPixel(Col, Row, Color.White)
                         Next
                     Next
                     For Row As Integer = 0 To ImgBmp.Height - 1
@@ -157,7 +158,6 @@ Public Class ImgBindMul
                                 End If
                             End If
                         Next
-                        SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
                     Next
                     ' Every image in model or paper space that uses this definition is swapped for
                     ' an insert of the new block, keeping its layer and colour; images nested in
@@ -173,7 +173,7 @@ Public Class ImgBindMul
                                         Dim InsPnt As Point3d = ImgEnt.Orientation.Origin
                                         Dim ImgWid As Double = ImgEnt.Orientation.Xaxis.Length()
                                         Dim ImgHei As Double = ImgEnt.Orientation.Yaxis.Length
-                                        Dim RotAng As Double = ImgEnt.Orientation.Xaxis.GetAngleTo(New Vector3d(1, 0, 0))
+                                        Dim RotAng As Double = Vector3d.XAxis.GetAngleTo(ImgEnt.Orientation.Xaxis, Vector3d.ZAxis)
                                         ' Maps one pixel unit to the placed image size; a 200 unit
                                         ' wide placement of a 400 pixel image gives 0.5.
                                         Dim NewXsc As Double = ImgWid / ImgBmp.Width
@@ -190,12 +190,19 @@ Public Class ImgBindMul
                                     End If
                                 End If
                             Next
+                        ElseIf Not DefUse Then
+                            For Each ObjId As ObjectId In WrkBTR1
+                                Dim NstImg As RasterImage = TryCast(ActTrx.GetObject(ObjId, OpenMode.ForRead), RasterImage)
+                                If NstImg IsNot Nothing AndAlso NstImg.ImageDefId = ImgDID Then DefUse = True : Exit For
+                            Next
                         End If
                     Next
 
-                    ' Erased only after all placements are replaced, since they refer to it.
-                    ImgDef.Erase()
+                    ' Erased only after all placements are replaced, since they refer to it; kept
+                    ' while images nested in other blocks still use it.
+                    If Not DefUse Then ImgDef.Erase()
                     ImgBmp.Dispose()
+                    End Using
                     WrkBTR.Dispose()
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing [" & SelDef & "] ... Done.", True)
