@@ -366,11 +366,16 @@ Public Class ImgBindSng
         End If
 
         ' FileShare.ReadWrite lets the image open even while another process holds the file.
-        Using FilStr As New FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            Using SrcImg As System.Drawing.Image = System.Drawing.Image.FromStream(FilStr)
-                WrkBmp = New System.Drawing.Bitmap(SrcImg)
+        Try
+            Using FilStr As New FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                Using SrcImg As System.Drawing.Image = System.Drawing.Image.FromStream(FilStr)
+                    WrkBmp = New System.Drawing.Bitmap(SrcImg)
+                End Using
             End Using
-        End Using
+        Catch
+            Me.Cursor = Cursors.Default
+            Throw
+        End Try
 
         ' The block name defaults to the file name without its extension.
         BlkFld.Text = Path.GetFileNameWithoutExtension(FilNam)

@@ -93,7 +93,7 @@ Public Class ImgBindSng
                         Dim mrkBmp As New Bitmap(WrkBmp)
                         For py As Integer = 0 To mrkBmp.Height - 1
                             For px As Integer = 0 To mrkBmp.Width - 1
-                                If mrkBmp.GetPixel(px, py) = Color.Transparent Then
+                                If mrkBmp.GetPixel(px, py).A = 0 Then
                                     mrkBmp.SetPixel(px, py, Color.White)
                                 End If
                             Next
@@ -175,6 +175,7 @@ Public Class ImgBindSng
                                         sol.Color = Teigha.Colors.Color.FromRgb(CurCol.R, CurCol.G, CurCol.B)
                                         btr.AppendEntity(sol)
                                         mTrn.AddNewlyCreatedDBObject(sol, True)
+                                        EntCnt = EntCnt + 1
                                     End If
                                 End If
                             Next
@@ -182,6 +183,7 @@ Public Class ImgBindSng
                             SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
                         Next
                         SupExtEditor.ProgressStop(SupExtEditor.ActEdt)
+                        mrkBmp.Dispose()
                         ' Set only after the block is fully built, so the duplicate-name path does
                         ' not close from here.
                         OkToClose = True
@@ -317,9 +319,16 @@ Public Class ImgBindSng
         End If
 
         ' ReadWrite sharing lets a file still open in another program be read.
-        Dim bf As New FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-        WrkBmp = System.Drawing.Bitmap.FromStream(bf)
-        bf.Close()
+        Try
+            Using bf As New FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                Using img As Image = System.Drawing.Bitmap.FromStream(bf)
+                    WrkBmp = New Bitmap(img)
+                End Using
+            End Using
+        Catch
+            Me.Cursor = Cursors.Default
+            Throw
+        End Try
 
         ' The block name defaults to the file name without its extension.
         BlkFld.Text = IO.Path.GetFileNameWithoutExtension(FilNam)
@@ -340,6 +349,10 @@ Public Class ImgBindSng
 
             Me.Cursor = Cursors.WaitCursor : SupGenSystem.DoEvents()
 
+            If PicBox.Image IsNot Nothing Then
+                PicBox.Image.Dispose()
+                PicBox.Image = Nothing
+            End If
             WrkBmp = My.Computer.Clipboard.GetImage
             ' Clipboard images get a date-time based name, as there is no file name.
             BlkFld.Text = "CLIP" & SupExtDateTime.DateTimeKey(Nothing)
@@ -372,6 +385,7 @@ Public Class ImgBindSng
                 PicBox.Dock = DockStyle.Fill
                 PicPan.AutoScroll = False
             Else
+                PicBox.Dock = DockStyle.None
                 PicBox.SizeMode = PictureBoxSizeMode.AutoSize
                 PicPan.AutoScroll = True
             End If
