@@ -123,4 +123,8 @@ Public Class ImgBrowse
         DocCreated(Nothing, Nothing)
     End Sub
 
+    Private Sub ImgBrowse_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Disposed
+        RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+    End Sub
+
 End Class

@@ -121,9 +121,11 @@ Public Class ImgBrowse
                      Else
                         ' FileShare.ReadWrite lets the image open while another program has the
                         ' file open for writing.
-                        Dim tFilStm As New IO.FileStream(tFilNamStr, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                        PicBox.Image = Image.FromStream(tFilStm)
-                        tFilStm.Close()
+                        Using tFilStm As New IO.FileStream(tFilNamStr, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                           Using tStmImg As Image = Image.FromStream(tFilStm)
+                              PicBox.Image = New Bitmap(tStmImg)
+                           End Using
+                        End Using
                      End If
                      FilLbl.Text = tFilNamStr
                   End If
@@ -141,6 +143,10 @@ Public Class ImgBrowse
       ' Called once with Nothing arguments, so DocCreated must accept a null sender and e.
       DocCreated(Nothing, Nothing)   ' 實際作用
 
+   End Sub
+
+   Private Sub ImgBrowse_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+      RemoveHandler MgdApplication.DocumentManager.DocumentCreated, AddressOf DocCreated
    End Sub
 
 End Class
