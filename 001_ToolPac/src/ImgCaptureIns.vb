@@ -120,9 +120,10 @@ Public Class ImgCaptureIns
         ' Nothing is computed while IsInit is set. Load clears it only after the view size boxes
         ' are filled, because the counts divide by them.
         If Not IsInit Then
-            ' When the lower-left X box holds exactly this text, Accept is disabled and the result
-            ' fields are left unchanged.
-            If TarLLX.Text <> "1E+20" Then
+            ' When the lower-left X box holds exactly this text, or a target box holds no number,
+            ' Accept is disabled and the result fields are left unchanged.
+            If TarLLX.Text <> "1E+20" AndAlso IsNumeric(TarLLX.Text) AndAlso IsNumeric(TarLLY.Text) AndAlso
+               IsNumeric(TarURX.Text) AndAlso IsNumeric(TarURY.Text) Then
                 Dim DwgHgt As Double = CDbl(TarURY.Text) - CDbl(TarLLY.Text)
                 Dim DwgWid As Double = CDbl(TarURX.Text) - CDbl(TarLLX.Text)
                 ' Row and column counts always get one more tile than fits whole, even on an exact

@@ -168,7 +168,8 @@ Public Class ImgCaptureIns
 
         If Not IsInit Then
             ' A target LLX equal to 1E+20 counts as no target and disables OK.
-            If TarLLX.Text <> CStr(10 ^ 20) Then
+            If TarLLX.Text <> CStr(10 ^ 20) AndAlso IsNumeric(TarLLX.Text) AndAlso IsNumeric(TarLLY.Text) AndAlso
+               IsNumeric(TarURX.Text) AndAlso IsNumeric(TarURY.Text) Then
                 TarHgt = TarURY.Text - TarLLY.Text
                 TarWid = TarURX.Text - TarLLX.Text
 
