@@ -114,7 +114,7 @@ Public Class ReportTests
                     Ctl(Of ToolStripButton)(f, "PrcAdd").PerformClick()
                     Ctl(Of ToolStripButton)(f, "PrcGen").PerformClick()
                 End Sub, a & "|" & b)
-            Assert.Equal({"a.png KB " & day.ToString("d") & " 30x20 32bit", "b.png KB"}, rows.Select(Function(r) If(r.StartsWith("b"), r.Substring(0, 8), r)))
+            Assert.Equal({"a.png 0KB " & day.ToString("d") & " 30x20 32bit", "b.png 0KB"}, rows.Select(Function(r) If(r.StartsWith("b"), r.Substring(0, 9), r)))
             Assert.EndsWith(" 8x5 24bit", rows(1))
         End Using
     End Sub

@@ -162,7 +162,6 @@ Public Class ImgCatalog
     Private Sub ReportBuild()
 
         Dim TmpImg As ImgInf
-        Dim TmpDtm() As String
 
         Dim ImgWid As Integer
         Dim ImgHgt As Integer
@@ -201,13 +200,11 @@ Public Class ImgCatalog
 
             TmpImg.ShoNam = Path.GetFileName(FilPat)
             ' The size is shown in kilobytes, so 2,560,000 bytes shows as "2,500KB". A size that
-            ' rounds to zero prints as just "KB".
-            TmpImg.FilSiz = Format(FileLen(FilPat) / 1024, "###,###,###") & "KB"
-            ' This relies on the current culture putting a space between date and time. The time
-            ' is all the text after the first space.
-            TmpDtm = FileDateTime(FilPat).ToString.Split(CChar(" "))
-            TmpImg.FilDat = TmpDtm(0)
-            TmpImg.FilTim = String.Join(" ", TmpDtm, 1, TmpDtm.Length - 1)
+            ' rounds to zero prints as "0KB".
+            TmpImg.FilSiz = Format(FileLen(FilPat) / 1024, "###,###,##0") & "KB"
+            ' Date and time in the current culture's short date and long time formats.
+            TmpImg.FilDat = FileDateTime(FilPat).ToShortDateString
+            TmpImg.FilTim = FileDateTime(FilPat).ToLongTimeString
             TmpImg.WidHgt = ThmImg.Width.ToString & "x" & ThmImg.Height.ToString
 
             ' This matches on the PixelFormat name, so Format24bppRgb becomes "24bit". Any

@@ -107,9 +107,19 @@ Public Class ImgCatalog
   End Sub
   '----------------------------------------------------
   Private Sub PrcGen_Click(sender As System.Object, e As System.EventArgs) Handles PrcGen.Click
+    Call PngPurge()
     ImgDic.Clear()
     Call ReportBuild()
     Call ReportShow()
+  End Sub
+  '----------------------------------------------------
+  Private Sub PngPurge()
+    If RetBmp.Checked Then Exit Sub
+    For Each par As KeyValuePair(Of String, ImgInf) In ImgDic
+      If SupExtStrings.IsValid(par.Value.PngFil) Then
+        System.IO.File.Delete(par.Value.PngFil)
+      End If
+    Next
   End Sub
   '----------------------------------------------------
   ' Clear the List
@@ -121,6 +131,7 @@ Public Class ImgCatalog
   ' Fill the Image Structure
   '-----------------------------------------------
   Private Sub ReportBuild()
+    Call PngPurge()
     ImgDic.Clear()
     ' One progress step for each list entry. ProgressBump runs per file and ProgressStop after the
     ' loop.
@@ -137,27 +148,31 @@ Public Class ImgCatalog
         ' The path is kept so ReportShow can link the image and the close handler can delete it.
         TmpPic.PngFil = System.IO.Path.GetTempPath & SupExtDateTime.DateTimeKey(Nothing) & ".png"
         TmpBmp.Save(TmpPic.PngFil, Imaging.ImageFormat.Png)
+        TmpBmp.Dispose()
       End If
       TmpPic.ShoNam = System.IO.Path.GetFileName(document)
       ' Bytes shown as grouped kilobytes: 2,560,000 bytes / 1024 = 2500, shown as "2,500KB".
-      TmpPic.FilSiz = Microsoft.VisualBasic.Format(Microsoft.VisualBasic.FileLen(document) / 1024, "###,###,###") & "KB"
-      ' Splits the date in the current culture's format on spaces. Only the first two parts are
-      ' kept, as date and time.
-      Dim TmpDtm() As String = Microsoft.VisualBasic.FileDateTime(document).ToString.Split(CChar(" "))
-      TmpPic.FilDat = TmpDtm(0)
-      TmpPic.FilTim = TmpDtm(1)
+      TmpPic.FilSiz = Microsoft.VisualBasic.Format(Microsoft.VisualBasic.FileLen(document) / 1024, "###,###,##0") & "KB"
+      ' Date and time are taken in the current culture's short date and long time formats.
+      Dim TmpDtm As DateTime = Microsoft.VisualBasic.FileDateTime(document)
+      TmpPic.FilDat = TmpDtm.ToShortDateString
+      TmpPic.FilTim = TmpDtm.ToLongTimeString
       TmpPic.WidHgt = TmpImg.Width.ToString & "x" & TmpImg.Height.ToString
       ' The depth is read from the text of the PixelFormat name. A name that matches none of the
       ' tests gives "?bit".
       Dim TmpBit As String = TmpImg.PixelFormat.ToString
       If TmpBit.Contains("1bpp") Then
         TmpPic.BitDep &= "1bit"
-      ElseIf TmpBit.Contains("4bpp") Then
+      ElseIf TmpBit.Contains("Format4bpp") Then
         TmpPic.BitDep &= "4bit"
-      ElseIf TmpBit.Contains("8bpp") Then
+      ElseIf TmpBit.Contains("Format8bpp") Then
         TmpPic.BitDep &= "8bit"
       ElseIf TmpBit.Contains("16bpp") Then
         TmpPic.BitDep &= "16bit"
+      ElseIf TmpBit.Contains("24bpp") Then
+        TmpPic.BitDep &= "24bit"
+      ElseIf TmpBit.Contains("48bpp") Then
+        TmpPic.BitDep &= "48bit"
       ElseIf TmpBit.Contains("32bpp") Then
         TmpPic.BitDep &= "32bit"
       ElseIf TmpBit.Contains("64bpp") Then
@@ -165,6 +180,7 @@ Public Class ImgCatalog
       Else
         TmpPic.BitDep &= "?bit"
       End If
+      TmpImg.Dispose()
       If Not ImgDic.ContainsKey(document) Then ImgDic.Add(document, TmpPic)
       Call SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
     Next
