@@ -767,12 +767,12 @@ Public Module ImgCmdUtils
                             '---------------------------------------------------------------------------
                             '    Get pixelsizeX, a,b,c
                             '---------------------------------------------------------------------------
-                            Dim PixelsizeX As Double = Trim(WldLst.Item(0))     '  pixelsizeX
-                            Dim b As Double = Trim(WldLst.Item(1))              '  b
-                            Dim c As Double = Trim(WldLst.Item(2))              '  c
-                            Dim d As Double = Trim(WldLst.Item(3))              '  pixelsizeY
-                            Dim a As Double = Trim(WldLst.Item(4))              '  a
-                            Dim f As Double = Trim(WldLst.Item(5))              '  f
+                            Dim PixelsizeX As Double = Double.Parse(Trim(WldLst.Item(0)), Globalization.CultureInfo.InvariantCulture)     '  pixelsizeX
+                            Dim b As Double = Double.Parse(Trim(WldLst.Item(1)), Globalization.CultureInfo.InvariantCulture)              '  b
+                            Dim c As Double = Double.Parse(Trim(WldLst.Item(2)), Globalization.CultureInfo.InvariantCulture)              '  c
+                            Dim d As Double = Double.Parse(Trim(WldLst.Item(3)), Globalization.CultureInfo.InvariantCulture)              '  pixelsizeY
+                            Dim a As Double = Double.Parse(Trim(WldLst.Item(4)), Globalization.CultureInfo.InvariantCulture)              '  a
+                            Dim f As Double = Double.Parse(Trim(WldLst.Item(5)), Globalization.CultureInfo.InvariantCulture)              '  f
 
                             Dim NewDef As RasterImageDef = Nothing
                             Try
@@ -935,16 +935,16 @@ Public Module ImgCmdUtils
                     '---------------------------------------------------------------------------
                     '    Get pixelsizeX, a,b,c
                     '---------------------------------------------------------------------------
-                    Dim PixelsizeX As Double = Trim(WldLst.Item(0))      '  pixelsizeX
-                    Dim b As Double = Trim(WldLst.Item(1))               '  b
-                    Dim c As Double = Trim(WldLst.Item(2))               '  c
-                    Dim d As Double = Trim(WldLst.Item(3))               '  pixelsizeY
-                    Dim a As Double = Trim(WldLst.Item(4))               '  a
-                    Dim f As Double = Trim(WldLst.Item(5))
+                    Dim PixelsizeX As Double = Double.Parse(Trim(WldLst.Item(0)), Globalization.CultureInfo.InvariantCulture)      '  pixelsizeX
+                    Dim b As Double = Double.Parse(Trim(WldLst.Item(1)), Globalization.CultureInfo.InvariantCulture)               '  b
+                    Dim c As Double = Double.Parse(Trim(WldLst.Item(2)), Globalization.CultureInfo.InvariantCulture)               '  c
+                    Dim d As Double = Double.Parse(Trim(WldLst.Item(3)), Globalization.CultureInfo.InvariantCulture)               '  pixelsizeY
+                    Dim a As Double = Double.Parse(Trim(WldLst.Item(4)), Globalization.CultureInfo.InvariantCulture)               '  a
+                    Dim f As Double = Double.Parse(Trim(WldLst.Item(5)), Globalization.CultureInfo.InvariantCulture)
 
                     ' Creates a separate default drawing that is not opened as a document.
                     ' Each image gets its own database, saved and disposed in turn.
-                    Dim AdsDbs As Database = New Database(True, False)
+                    Using AdsDbs As Database = New Database(True, False)
                     Dim Trn As Transaction = AdsDbs.TransactionManager.StartTransaction
                     Dim KeyNam As String = UCase(Path.GetFileNameWithoutExtension(ImgFil))
                     Dim RasRef As RasterImage = New RasterImage
@@ -1059,7 +1059,7 @@ Public Module ImgCmdUtils
                         Call GenDrawObjs.DbZoomExtents(AdsDbs)
                         Call AdsDbs.SaveAs(FilNam, DwgVersion.Current)
                     End If
-                    AdsDbs.Dispose()
+                    End Using
                 End If
             Next
             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Total of (" & RegCnt.ToString & ") drawings created from world files.", True)
@@ -1101,12 +1101,12 @@ Public Module ImgCmdUtils
                         ' Encoding.Default is the system ANSI code page; False overwrites the file
                         ' instead of appending.
                         Using OutFile As New StreamWriter(WorFil, False, System.Text.Encoding.Default)
-                            OutFile.WriteLine(CooSys.Xaxis.X.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Xaxis.Y.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Yaxis.X.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Yaxis.Y.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Origin.X.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Origin.Y.ToString("f16"))
+                            OutFile.WriteLine(CooSys.Xaxis.X.ToString("f16", Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Xaxis.Y.ToString("f16", Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Yaxis.X.ToString("f16", Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Yaxis.Y.ToString("f16", Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Origin.X.ToString("f16", Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Origin.Y.ToString("f16", Globalization.CultureInfo.InvariantCulture))
                             OutFile.Close()
                         End Using
                         WOFICT += 1

@@ -5,6 +5,7 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports System.Runtime.InteropServices
 Imports System.Diagnostics
+Imports System.Globalization
 
 
 Imports Teigha.Colors
@@ -379,7 +380,7 @@ Public Module ImgCmdUtils
                 For Each BlkTbr As ObjectId In BlkTbl
                     Dim BlkRec As BlockTableRecord = DbTrans.GetObject(BlkTbr, OpenMode.ForWrite)
                     For Each EntId As ObjectId In BlkRec
-                        Dim BlkEnt As Entity = DbTrans.GetObject(EntId, OpenMode.ForWrite)
+                        Dim BlkEnt As Entity = DbTrans.GetObject(EntId, OpenMode.ForRead)
                         If TypeOf BlkEnt Is RasterImage Then
                             Dim RstImg As RasterImage = BlkEnt
                             Dim DefId As ObjectId = RstImg.ImageDefId
@@ -388,9 +389,11 @@ Public Module ImgCmdUtils
                             ' removed along with a chosen definition and is reported as
                             ' Referenced.
                             If DefId.IsNull Then
+                                RstImg.UpgradeOpen()
                                 RstImg.Erase()
                                 RemCnt = RemCnt + 1
                             ElseIf PurSetIds.Contains(RstImg.ImageDefId) Then
+                                RstImg.UpgradeOpen()
                                 RstImg.Erase()
                                 KeeCnt = KeeCnt + 1
                             End If
@@ -564,12 +567,12 @@ Public Module ImgCmdUtils
                             ' The six lines follow the world-file order A, D, B, E, C, F:
                             ' pixel size in X, two rotation terms, pixel size in Y, then X and
                             ' Y of the upper-left pixel.
-                            Dim IntWid As Double = Trim(LstWrt(0))
-                            Dim VerLnX As Double = Trim(LstWrt(1))
-                            Dim HorLnY As Double = Trim(LstWrt(2))
-                            Dim IntHig As Double = Trim(LstWrt(3))
-                            Dim MndXVl As Double = Trim(LstWrt(4))
-                            Dim MndYVl As Double = Trim(LstWrt(5))
+                            Dim IntWid As Double = Double.Parse(Trim(LstWrt(0)), CultureInfo.InvariantCulture)
+                            Dim VerLnX As Double = Double.Parse(Trim(LstWrt(1)), CultureInfo.InvariantCulture)
+                            Dim HorLnY As Double = Double.Parse(Trim(LstWrt(2)), CultureInfo.InvariantCulture)
+                            Dim IntHig As Double = Double.Parse(Trim(LstWrt(3)), CultureInfo.InvariantCulture)
+                            Dim MndXVl As Double = Double.Parse(Trim(LstWrt(4)), CultureInfo.InvariantCulture)
+                            Dim MndYVl As Double = Double.Parse(Trim(LstWrt(5)), CultureInfo.InvariantCulture)
                             ' Any exception skips this file, and it is not counted. Images
                             ' added earlier stay in the shared transaction, which is committed
                             ' after the loop.
@@ -593,7 +596,7 @@ Public Module ImgCmdUtils
                                     RefIdn = ImgDic.SetAt(DefKey, DefObj)
                                     ' Only new definitions are loaded here; a definition
                                     ' already in the dictionary is used as it is.
-                                    If LodDef = "Yes" Then DefObj.Load()
+                                    DefObj.Load()
                                     ImgTrn.AddNewlyCreatedDBObject(DefObj, True)
                                 End If
                                 Using ImgObj As RasterImage = New RasterImage
@@ -663,6 +666,7 @@ Public Module ImgCmdUtils
                                     ImgCnt = ImgCnt + 1
                                 End Using
                             Catch ex As System.Exception
+                                SupExtEditor.EchoString(SupExtEditor.ActEdt(), "DS> [" & Path.GetFileNameWithoutExtension(ImgStr) & "] " & ex.Message, True)
                             End Try
                         Else
                             SupExtEditor.EchoString(SupExtEditor.ActEdt(), "DS> [" & Path.GetFileNameWithoutExtension(ImgStr) & "] World File Not Found !!!", True)
@@ -695,15 +699,15 @@ Public Module ImgCmdUtils
                 If File.Exists(WrtStr) = True Then
                     Dim DwsStr As String = ImgStr.Replace(Path.GetExtension(ImgStr), ".dwg")
                     Dim LstWrt As List(Of String) = ReadWorldFile(WrtStr)
-                    Dim IntWid As Double = Trim(LstWrt(0))
-                    Dim VerLnX As Double = Trim(LstWrt(1))
-                    Dim HorLnY As Double = Trim(LstWrt(2))
-                    Dim IntHig As Double = Trim(LstWrt(3))
-                    Dim MndXVl As Double = Trim(LstWrt(4))
-                    Dim MndYVl As Double = Trim(LstWrt(5))
+                    Dim IntWid As Double = Double.Parse(Trim(LstWrt(0)), CultureInfo.InvariantCulture)
+                    Dim VerLnX As Double = Double.Parse(Trim(LstWrt(1)), CultureInfo.InvariantCulture)
+                    Dim HorLnY As Double = Double.Parse(Trim(LstWrt(2)), CultureInfo.InvariantCulture)
+                    Dim IntHig As Double = Double.Parse(Trim(LstWrt(3)), CultureInfo.InvariantCulture)
+                    Dim MndXVl As Double = Double.Parse(Trim(LstWrt(4)), CultureInfo.InvariantCulture)
+                    Dim MndYVl As Double = Double.Parse(Trim(LstWrt(5)), CultureInfo.InvariantCulture)
                     ' This is a new database with default contents and no document. It is
                     ' saved and disposed below.
-                    Dim LtsDwg As Database = New Database(True, False)
+                    Using LtsDwg As Database = New Database(True, False)
                     Using LtsTrn As Transaction = LtsDwg.TransactionManager.StartTransaction
                         Dim DefKey As String = UCase(Path.GetFileNameWithoutExtension(ImgStr))
                         Dim ImgObj As RasterImage = New RasterImage
@@ -758,7 +762,7 @@ Public Module ImgCmdUtils
                     End Using
                     GenDrawObjs.DbZoomExtents(LtsDwg)
                     LtsDwg.SaveAs(DwsStr, DwgVersion.Newest)
-                    LtsDwg.Dispose()
+                    End Using
                 End If
             Next
             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Total of (" & ImgCnt.ToString & ") " & "drawings created from world files.", True)
@@ -802,12 +806,12 @@ Public Module ImgCmdUtils
                             ' Lines are written in the world-file order A, D, B, E, C, F: X
                             ' axis X and Y, Y axis X and Y, then origin X and Y. Each is
                             ' fixed-point with 16 decimals.
-                            WrfObj.WriteLine(IsrPnt.Xaxis.X.ToString("f16"))
-                            WrfObj.WriteLine(IsrPnt.Xaxis.Y.ToString("f16"))
-                            WrfObj.WriteLine(IsrPnt.Yaxis.X.ToString("f16"))
-                            WrfObj.WriteLine(IsrPnt.Yaxis.Y.ToString("f16"))
-                            WrfObj.WriteLine(IsrPnt.Origin.X.ToString("f16"))
-                            WrfObj.WriteLine(IsrPnt.Origin.Y.ToString("f16"))
+                            WrfObj.WriteLine(IsrPnt.Xaxis.X.ToString("f16", CultureInfo.InvariantCulture))
+                            WrfObj.WriteLine(IsrPnt.Xaxis.Y.ToString("f16", CultureInfo.InvariantCulture))
+                            WrfObj.WriteLine(IsrPnt.Yaxis.X.ToString("f16", CultureInfo.InvariantCulture))
+                            WrfObj.WriteLine(IsrPnt.Yaxis.Y.ToString("f16", CultureInfo.InvariantCulture))
+                            WrfObj.WriteLine(IsrPnt.Origin.X.ToString("f16", CultureInfo.InvariantCulture))
+                            WrfObj.WriteLine(IsrPnt.Origin.Y.ToString("f16", CultureInfo.InvariantCulture))
                             WrfObj.Close()
                         End Using
                         WrfCnt = WrfCnt + 1
