@@ -55,6 +55,28 @@ Public Class ImgEditor
         BakCol.Clear()
     End Sub
 
+    ''' <summary>
+    ''' Shows nImg in place of the current image and disposes the one it replaces.
+    ''' </summary>
+    Private Sub SwapImage(nImg As Image)
+        Dim oImg As Image = PicBox.Image
+        PicBox.Image = nImg
+        If oImg IsNot Nothing AndAlso oImg IsNot nImg Then oImg.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Maps a picture box point to a bitmap pixel. At actual size they are the same; zoomed to fit,
+    ''' the image is scaled and centred in the box.
+    ''' </summary>
+    Private Function ToImagePoint(p As Point) As Point
+        If PicBox.Image Is Nothing OrElse PicBox.SizeMode <> PictureBoxSizeMode.Zoom Then Return p
+        Dim scl As Single = Math.Min(CSng(PicBox.ClientSize.Width) / PicBox.Image.Width, CSng(PicBox.ClientSize.Height) / PicBox.Image.Height)
+        If scl <= 0 Then Return p
+        Dim offX As Single = (PicBox.ClientSize.Width - PicBox.Image.Width * scl) / 2
+        Dim offY As Single = (PicBox.ClientSize.Height - PicBox.Image.Height * scl) / 2
+        Return New Point(CInt(Math.Floor((p.X - offX) / scl)), CInt(Math.Floor((p.Y - offY) / scl)))
+    End Function
+
     Private Sub ClpPst_Click(sender As Object, e As EventArgs) Handles ClpPst.Click
         If My.Computer.Clipboard.ContainsImage Then
             Cursor = Cursors.WaitCursor : DoEvents()
@@ -139,7 +161,7 @@ Public Class ImgEditor
                 ShowImgInfo()
                 DisMod_Click(Nothing, Nothing)
                 Cursor = Cursors.Default : DoEvents()
-                BakCol.Clear() : ImgSav.Enabled = True
+                ClearBackups() : ImgSav.Enabled = True
             End If
         End Using
     End Sub
@@ -236,7 +258,7 @@ Public Class ImgEditor
                 ' Empty corners are filled white. The result is cloned into PicBox, so disposing
                 ' nBmp here is fine.
                 Using nBmp As Bitmap = RotateCenter(DirectCast(PicBox.Image, Bitmap), CSng(retVal), Color.White)
-                    PicBox.Image = DirectCast(nBmp.Clone, Image)
+                    SwapImage(DirectCast(nBmp.Clone, Image))
                 End Using
                 ShowImgInfo()
             End If
@@ -269,7 +291,7 @@ Public Class ImgEditor
 
     Private Sub MnuFil_Click(sender As Object, e As EventArgs) Handles MnuFil.Click
         'only active inside current image dimensions
-        If CurPos.X < PicBox.Image.Width AndAlso CurPos.Y < PicBox.Image.Height Then
+        If CurPos.X >= 0 AndAlso CurPos.Y >= 0 AndAlso CurPos.X < PicBox.Image.Width AndAlso CurPos.Y < PicBox.Image.Height Then
             Using colDlg As New ColorDialog
                 colDlg.ShowHelp = False
                 colDlg.Color = Color.White
@@ -306,7 +328,7 @@ Public Class ImgEditor
             BakCol.Add(New Bitmap(PicBox.Image))
             Using nBmp As Bitmap = ScaleRelative(DirectCast(PicBox.Image, Bitmap),
                                                  CInt(nDlg.AbsWid.Text), CInt(nDlg.AbsHgt.Text))
-                PicBox.Image = DirectCast(nBmp.Clone, Image)
+                SwapImage(DirectCast(nBmp.Clone, Image))
             End Using
             ShowImgInfo()
         End If
@@ -316,14 +338,14 @@ Public Class ImgEditor
         ' The colour to replace is sampled from this copy. The undo entry is pushed only after a
         ' tolerance is entered, so cancelling leaves the stack unchanged.
         Using cBmp As New Bitmap(PicBox.Image)
-            If CurPos.X < PicBox.Image.Width AndAlso CurPos.Y < PicBox.Image.Height Then
+            If CurPos.X >= 0 AndAlso CurPos.Y >= 0 AndAlso CurPos.X < PicBox.Image.Width AndAlso CurPos.Y < PicBox.Image.Height Then
                 Dim chgCol As Color = cBmp.GetPixel(CurPos.X, CurPos.Y)
 
                 'pre-populate with default tolerance from registry
                 Dim colTol As String = CStr(RegGetValue("ToolPac", ObjKey, "ColTol", "0"))
 
                 Dim retVal As String = InputWindow("Color Tolerance Value (0-255)", "Make Transparent", colTol)
-                If SupExtStrings.IsValid(retVal) Then
+                If SupExtStrings.IsValid(retVal) AndAlso IsNumeric(retVal) Then
                     BakCol.Add(New Bitmap(PicBox.Image))
                     Dim colValue As Integer = CInt(retVal)
                     'save value to registry
@@ -382,7 +404,7 @@ Public Class ImgEditor
                     ' Point mode can only be active at actual size, so e.X and e.Y are bitmap
                     ' pixel positions here.
                     bmp.SetPixel(e.X, e.Y, CurCol)
-                    PicBox.Image = bmp.Clone
+                    SwapImage(bmp.Clone)
                 End Using
             ElseIf ModLin.Checked Then
                 LinAct = True
@@ -392,11 +414,13 @@ Public Class ImgEditor
                 BegScr = MousePosition
                 EndScr = BegScr
                 BegPic = New Point(e.Location)
+                EndPic = BegPic
             ElseIf ModRec.Checked Then
                 RecAct = True
                 BegScr = MousePosition
                 EndScr = BegScr
                 BegPic = New Point(e.Location)
+                EndPic = BegPic
             End If
         End If
     End Sub
@@ -404,7 +428,7 @@ Public Class ImgEditor
     Private Sub PicBox_MouseMove(sender As Object, e As MouseEventArgs) Handles PicBox.MouseMove
         ' Coordinates and colour under the cursor are shown only at actual size, where e.X and e.Y
         ' index the bitmap.
-        If PicBox.SizeMode = PictureBoxSizeMode.AutoSize Then
+        If PicBox.SizeMode = PictureBoxSizeMode.AutoSize AndAlso New Rectangle(0, 0, PicBox.Image.Width, PicBox.Image.Height).Contains(e.Location) Then
             StaCrd.Text = e.X.ToString & "," & e.Y.ToString
             Using MyDup As New Bitmap(PicBox.Image)
                 Dim PckCol As Color = MyDup.GetPixel(e.X, e.Y)
@@ -430,12 +454,14 @@ Public Class ImgEditor
         ElseIf ModPnt.Checked Then
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 ' A snapshot is pushed on every move event while the button is down, so undo steps
-                ' back one pixel at a time.
-                BakCol.Add(New Bitmap(PicBox.Image))
-                Using bmp As New Bitmap(PicBox.Image)
-                    bmp.SetPixel(e.X, e.Y, CurCol)
-                    PicBox.Image = bmp.Clone
-                End Using
+                ' back one pixel at a time. Drags past the picture's edge draw nothing.
+                If New Rectangle(0, 0, PicBox.Image.Width, PicBox.Image.Height).Contains(e.Location) Then
+                    BakCol.Add(New Bitmap(PicBox.Image))
+                    Using bmp As New Bitmap(PicBox.Image)
+                        bmp.SetPixel(e.X, e.Y, CurCol)
+                        SwapImage(bmp.Clone)
+                    End Using
+                End If
             End If
         ElseIf ModLin.Checked Then
             If LinAct Then
@@ -461,7 +487,7 @@ Public Class ImgEditor
         End If
         ' Kept after every move so the right-click fill and transparency actions act on the point
         ' where the menu was opened.
-        CurPos = New Point(e.Location)
+        CurPos = ToImagePoint(e.Location)
     End Sub
     Private Sub PicBox_MouseUp(sender As Object, e As MouseEventArgs) Handles PicBox.MouseUp
         If ModPan.Checked Then
@@ -565,7 +591,7 @@ Public Class ImgEditor
         If BakCol.Count > 0 Then
             ' The top backup is cloned into PicBox before it is disposed, so the displayed image
             ' never depends on the disposed entry.
-            PicBox.Image = DirectCast(BakCol.Item(BakCol.Count - 1).Clone, Image)
+            SwapImage(DirectCast(BakCol.Item(BakCol.Count - 1).Clone, Image))
             BakCol.Item(BakCol.Count - 1).Dispose()
             BakCol.RemoveAt(BakCol.Count - 1)
         Else

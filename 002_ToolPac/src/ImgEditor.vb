@@ -39,6 +39,22 @@ Public Class ImgEditor
         BakCol.Clear()
     End Sub
 
+    Private Sub SwapImage(nu As Image)
+        Dim old As Image = PicBox.Image
+        PicBox.Image = nu
+        If old IsNot Nothing AndAlso old IsNot nu Then old.Dispose()
+    End Sub
+
+    Private Function ToImagePoint(p As Point) As Point
+        If PicBox.Image Is Nothing OrElse PicBox.SizeMode <> PictureBoxSizeMode.Zoom Then Return p
+        Dim img As Image = PicBox.Image
+        Dim scl As Single = Math.Min(CSng(PicBox.ClientSize.Width) / img.Width, CSng(PicBox.ClientSize.Height) / img.Height)
+        If scl <= 0 Then Return p
+        Dim offX As Single = (PicBox.ClientSize.Width - img.Width * scl) / 2
+        Dim offY As Single = (PicBox.ClientSize.Height - img.Height * scl) / 2
+        Return New Point(CInt(Math.Floor((p.X - offX) / scl)), CInt(Math.Floor((p.Y - offY) / scl)))
+    End Function
+
     Private Sub ClpPst_Click(sender As Object, e As EventArgs) Handles ClpPst.Click
         If My.Computer.Clipboard.ContainsImage() Then
             Me.Cursor = Cursors.WaitCursor
@@ -124,14 +140,17 @@ Public Class ImgEditor
                 ' FileShare.ReadWrite lets the file be opened even while another process has it
                 ' open for writing.
                 Using strm As New IO.FileStream(FilNam, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                    PicBox.Image = Image.FromStream(strm)
+                    Dim mem As New MemoryStream()
+                    strm.CopyTo(mem)
+                    mem.Position = 0
+                    PicBox.Image = Image.FromStream(mem)
                     strm.Close()
                 End Using
                 ShowImgInfo()
                 DisMod_Click(Nothing, Nothing)
                 Me.Cursor = Cursors.Default
                 DoEvents()
-                BakCol.Clear()
+                ClearBackups()
                 ImgSav.Enabled = True
             End If
         End Using
@@ -218,7 +237,7 @@ Public Class ImgEditor
         If IsValid(hf) AndAlso Not hf = "0" AndAlso IsNumeric(hf) Then
             BakCol.Add(New Bitmap(PicBox.Image))
             Using dst As Bitmap = RotateCenter(PicBox.Image, CType(hf, Single), Color.White)
-                PicBox.Image = dst.Clone
+                SwapImage(dst.Clone)
             End Using
             ShowImgInfo()
         End If
@@ -252,7 +271,7 @@ Public Class ImgEditor
     End Sub
 
     Private Sub MnuFil_Click(sender As Object, e As EventArgs) Handles MnuFil.Click
-        If CurPos.X < PicBox.Image.Width AndAlso CurPos.Y < PicBox.Image.Height Then
+        If CurPos.X >= 0 AndAlso CurPos.Y >= 0 AndAlso CurPos.X < PicBox.Image.Width AndAlso CurPos.Y < PicBox.Image.Height Then
             Using CulDlg As New ColorDialog
                 CulDlg.ShowHelp = False
                 CulDlg.Color = Color.White
@@ -290,7 +309,7 @@ Public Class ImgEditor
         If w.DialogResult = DialogResult.OK Then
             BakCol.Add(New Bitmap(PicBox.Image))
             Using nuImg As Bitmap = ScaleRelative(PicBox.Image, CInt(w.AbsWid.Text), CInt(w.AbsHgt.Text))
-                PicBox.Image = nuImg.Clone
+                SwapImage(nuImg.Clone)
             End Using
             ShowImgInfo()
         End If
@@ -299,13 +318,13 @@ Public Class ImgEditor
     Private Sub MnuTrn_Click(sender As Object, e As EventArgs) Handles MnuTrn.Click
         ' The colour is sampled from a copy, and that copy is also the source for the replacement.
         Using MyDup As New Bitmap(PicBox.Image)
-            If CurPos.X < PicBox.Image.Width AndAlso CurPos.Y < PicBox.Image.Height Then
+            If CurPos.X >= 0 AndAlso CurPos.Y >= 0 AndAlso CurPos.X < PicBox.Image.Width AndAlso CurPos.Y < PicBox.Image.Height Then
                 Dim PckCol As Color = MyDup.GetPixel(CurPos.X, CurPos.Y)
                 ' The last tolerance used is remembered under ObjKey and offered as the default
                 ' next time, starting at "0".
                 Dim OldCol As String = CStr(RegGetValue("ToolPac", ObjKey, "ColTol", "0"))
                 Dim Swatch As String = InputWindow("Color Tolerance Value (0-255)", "Make Transparent", OldCol)
-                If IsValid(Swatch) Then
+                If IsValid(Swatch) AndAlso IsNumeric(Swatch) Then
                     BakCol.Add(New Bitmap(PicBox.Image))
                     Dim Tolerance As Integer = CInt(Swatch)
                     RegPutValue("ToolPac", ObjKey, "ColTol", Swatch)
@@ -359,7 +378,7 @@ Public Class ImgEditor
                     ' Point mode can only be active at actual size, so e.X and e.Y are bitmap
                     ' pixel positions here.
                     bmp.SetPixel(e.X, e.Y, CurCol)
-                    PicBox.Image = bmp.Clone
+                    SwapImage(bmp.Clone)
                 End Using
             ElseIf ModLin.Checked Then
                 LinAct = True
@@ -369,11 +388,13 @@ Public Class ImgEditor
                 BegScr = MousePosition
                 EndScr = BegScr
                 BegPic = New Point(e.Location)
+                EndPic = BegPic
             ElseIf ModRec.Checked Then
                 RecAct = True
                 BegScr = MousePosition
                 EndScr = BegScr
                 BegPic = New Point(e.Location)
+                EndPic = BegPic
             End If
         End If
     End Sub
@@ -381,7 +402,7 @@ Public Class ImgEditor
     Private Sub PicBox_MouseMove(sender As Object, e As MouseEventArgs) Handles PicBox.MouseMove
         ' Coordinates and colour under the cursor are shown only at actual size, where e.X and e.Y
         ' index the bitmap.
-        If PicBox.SizeMode = PictureBoxSizeMode.AutoSize Then
+        If PicBox.SizeMode = PictureBoxSizeMode.AutoSize AndAlso New Rectangle(Point.Empty, PicBox.Image.Size).Contains(e.Location) Then
             StaCrd.Text = e.X.ToString & "," & e.Y.ToString
             Using MyDup As New Bitmap(PicBox.Image)
                 Dim PckCol As Color = MyDup.GetPixel(e.X, e.Y)
@@ -408,11 +429,13 @@ Public Class ImgEditor
             If e.Button = Windows.Forms.MouseButtons.Left Then
                 ' A snapshot is pushed on every move event while the button is down, so undo steps
                 ' back one pixel at a time.
-                BakCol.Add(New Bitmap(PicBox.Image))
-                Using bmp As New Bitmap(PicBox.Image)
-                    bmp.SetPixel(e.X, e.Y, CurCol)
-                    PicBox.Image = bmp.Clone
-                End Using
+                If e.X >= 0 AndAlso e.Y >= 0 AndAlso e.X < PicBox.Image.Width AndAlso e.Y < PicBox.Image.Height Then
+                    BakCol.Add(New Bitmap(PicBox.Image))
+                    Using bmp As New Bitmap(PicBox.Image)
+                        bmp.SetPixel(e.X, e.Y, CurCol)
+                        SwapImage(bmp.Clone)
+                    End Using
+                End If
             End If
         ElseIf ModLin.Checked Then
             If LinAct Then
@@ -438,7 +461,7 @@ Public Class ImgEditor
         End If
         ' Kept after every move so the right-click fill and transparency actions act on the point
         ' where the menu was opened.
-        CurPos = New Point(e.Location)
+        CurPos = ToImagePoint(e.Location)
     End Sub
 
     Private Sub PicBox_MouseUp(sender As Object, e As MouseEventArgs) Handles PicBox.MouseUp
@@ -529,7 +552,7 @@ Public Class ImgEditor
         If BakCol.Count > 0 Then
             ' The clone goes to the picture box before the snapshot is disposed and popped, so the
             ' restored image does not depend on the disposed one.
-            PicBox.Image = BakCol(BakCol.Count - 1).Clone
+            SwapImage(BakCol(BakCol.Count - 1).Clone)
             BakCol(BakCol.Count - 1).Dispose()
             BakCol.RemoveAt(BakCol.Count - 1)
         Else
