@@ -16,8 +16,11 @@ Public Class ImgEditorScale
             If SupExtStrings.IsValid(AbsWid.Text) Then
                 If IsNumeric(AbsWid.Text) Then
                     ' Example: original width 200 and entered 150 give 150 / 200 * 100 = 75, so
-                    ' RelWid shows 75. CInt rounds halves to even.
-                    Value = CInt((CInt(AbsWid.Text) / CSng(OrgWid.Text)) * 100)
+                    ' RelWid shows 75. Math.Round and CInt round halves to even. A width too large
+                    ' for a percentage leaves RelWid as it was.
+                    Dim Pct As Double = (Math.Round(CDbl(AbsWid.Text)) / CSng(OrgWid.Text)) * 100
+                    If Math.Abs(Pct) > Integer.MaxValue Then Exit Sub
+                    Value = CInt(Pct)
                     ' Set while writing the paired field so its handler does not recompute this
                     ' one and loop back.
                     IsInit = True

@@ -12,7 +12,9 @@ Public Class ImgEditorScale
         Dim HltPct As Integer
 
         ' The percentage is rounded to a whole number. E.g. original 200, new 150 gives 75.
-        HltPct = (CInt(AbsWid.Text) / CSng(OrgWid.Text)) * 100.0
+        Dim Pct As Double = (Math.Round(CDbl(AbsWid.Text)) / CSng(OrgWid.Text)) * 100.0
+        If Math.Abs(Pct) > Integer.MaxValue Then Exit Sub
+        HltPct = Pct
         IsInit = True
         RelWid.Text = HltPct.ToString
         IsInit = False
