@@ -130,7 +130,7 @@ Public Class ImgExifEditor
     End If
 
     ' The table keeps the rows added or updated while loading. Any failure is swallowed so closing
-    ' is never blocked, including when PrpTbl is Nothing because propitems.xml was missing.
+    ' is never blocked.
     Try
 
       Call PrpTbl.WriteXml(XmlFil)
@@ -154,22 +154,23 @@ Public Class ImgExifEditor
     Text = TitTxt
     XmlFil = My.Application.Info.DirectoryPath + "/Data/propitems.xml"
 
+    PrpTbl = New DataTable
+
+    ' The columns are declared before ReadXml so the values load with these types. TableName
+    ' must match the element names in the file. Without the file the table stays empty.
+    PrpTbl.Columns.Add("NAME", GetType(String))
+    PrpTbl.Columns.Add("ID", GetType(Integer))
+    PrpTbl.Columns.Add("TYPE", GetType(Integer))
+    PrpTbl.Columns.Add("COUNT", GetType(Integer))
+    PrpTbl.Columns.Add("DEFAULT", GetType(String))
+    PrpTbl.Columns.Add("DESCRIPTION", GetType(String))
+
+    PrpTbl.TableName = "TagInfo"
+
     If (File.Exists(XmlFil)) Then
 
       Call DoEvents()
 
-      PrpTbl = New DataTable
-
-      ' The columns are declared before ReadXml so the values load with these types. TableName
-      ' must match the element names in the file.
-      PrpTbl.Columns.Add("NAME", GetType(String))
-      PrpTbl.Columns.Add("ID", GetType(Integer))
-      PrpTbl.Columns.Add("TYPE", GetType(Integer))
-      PrpTbl.Columns.Add("COUNT", GetType(Integer))
-      PrpTbl.Columns.Add("DEFAULT", GetType(String))
-      PrpTbl.Columns.Add("DESCRIPTION", GetType(String))
-
-      PrpTbl.TableName = "TagInfo"
       Call PrpTbl.ReadXml(XmlFil)
 
     End If
@@ -323,6 +324,7 @@ Public Class ImgExifEditor
         ' copy does not carry the property items, so each one is set again.
         Using OrgImg As New Bitmap(CurFil)
 
+          SngFmt.Text = OrgImg.PixelFormat.ToString
           If (WrkImg IsNot Nothing) Then WrkImg.Dispose()
           WrkImg = New Bitmap(OrgImg)
 
@@ -345,7 +347,6 @@ Public Class ImgExifEditor
         SngSiz.Text = Format(FileLen(CurFil) / 1024.0, "0kb")
 
         SngDim.Text = WrkImg.Width.ToString + "x" + WrkImg.Height.ToString
-        SngFmt.Text = WrkImg.PixelFormat.ToString
 
         PrcGrd.SuspendLayout()
         PrcGrd.Rows.Clear()

@@ -16,7 +16,7 @@ Public Class ImgExifEditor
     Private WrkImg As Bitmap = Nothing
     ''' <summary>
     ''' Tag catalog with the columns NAME, ID, TYPE, COUNT, DEFAULT and DESCRIPTION. It stays
-    ''' Nothing when the XML file is absent.
+    ''' empty when the XML file is absent.
     ''' </summary>
     Private PrpTbl As DataTable = Nothing
     Private ObjKey As String = "ImgExiEdt"
@@ -118,18 +118,18 @@ Public Class ImgExifEditor
         KeyPreview = True
         Me.Text = Me.TitTxt
         Me.XmlFil = My.Application.Info.DirectoryPath & "\Data\propitems.xml"
+        Me.PrpTbl = New DataTable
+        ' The columns are defined before ReadXml so that ID, TYPE and COUNT load as Integer.
+        ' ReadXml matches file elements to this table by TableName and column names.
+        PrpTbl.Columns.Add("NAME", GetType(String))
+        PrpTbl.Columns.Add("ID", GetType(Integer))
+        PrpTbl.Columns.Add("TYPE", GetType(Integer))
+        PrpTbl.Columns.Add("COUNT", GetType(Integer))
+        PrpTbl.Columns.Add("DEFAULT", GetType(String))
+        PrpTbl.Columns.Add("DESCRIPTION", GetType(String))
+        PrpTbl.TableName = "TagInfo"
         If IO.File.Exists(XmlFil) Then
             DoEvents()
-            Me.PrpTbl = New DataTable
-            ' The columns are defined before ReadXml so that ID, TYPE and COUNT load as Integer.
-            ' ReadXml matches file elements to this table by TableName and column names.
-            PrpTbl.Columns.Add("NAME", GetType(String))
-            PrpTbl.Columns.Add("ID", GetType(Integer))
-            PrpTbl.Columns.Add("TYPE", GetType(Integer))
-            PrpTbl.Columns.Add("COUNT", GetType(Integer))
-            PrpTbl.Columns.Add("DEFAULT", GetType(String))
-            PrpTbl.Columns.Add("DESCRIPTION", GetType(String))
-            PrpTbl.TableName = "TagInfo"
             PrpTbl.ReadXml(XmlFil)
         End If
 
@@ -225,7 +225,10 @@ Public Class ImgExifEditor
                 ' Using block, which lets Save overwrite the same path. The Bitmap(Image)
                 ' constructor does not carry property items over, so each one is copied
                 ' individually.
+                Dim SrcFmt As PixelFormat = PixelFormat.Undefined
                 Using ImgFil As New Bitmap(Me.CurFil)
+                    SrcFmt = ImgFil.PixelFormat
+                    If WrkImg IsNot Nothing Then WrkImg.Dispose()
                     WrkImg = New Bitmap(ImgFil)
                     Dim PrpVal() As PropertyItem = ImgFil.PropertyItems
                     For PrpLbl = 0 To PrpVal.Length - 1
@@ -233,13 +236,14 @@ Public Class ImgExifEditor
                     Next
                 End Using
                 ' The preview shows a clone, so WrkImg stays separate from the displayed image.
+                If Me.SngPre.Image IsNot Nothing Then Me.SngPre.Image.Dispose()
                 Me.SngPre.Image = CType(Me.WrkImg.Clone, Image)
                 DoEvents()
                 Me.SngNam.Text = IO.Path.GetFileName(Me.CurFil)
                 ' Shown in whole kilobytes, for example 153600 bytes gives "150kb".
                 Me.SngSiz.Text = Format(FileLen(Me.CurFil) / 1024, "0kb")
                 Me.SngDim.Text = Me.WrkImg.Width.ToString & "x" & Me.WrkImg.Height.ToString
-                Me.SngFmt.Text = Me.WrkImg.PixelFormat.ToString
+                Me.SngFmt.Text = SrcFmt.ToString
                 Me.PrcGrd.SuspendLayout()
                 PrcGrd.Rows.Clear()
                 FldLst.SuspendLayout()
@@ -266,11 +270,11 @@ Public Class ImgExifEditor
                         Case 2
                             NewVal = System.Text.Encoding.ASCII.GetString(pi.Value).Trim(vbNullChar)
                         Case 3
-                            Dim Val1 As Short
+                            Dim Val1 As UShort
                             ' Every 2 bytes form one value, so a Len of 6 yields three
                             ' comma-separated numbers.
                             For I1 = 0 To pi.Len - 1 Step 2
-                                Val1 = BitConverter.ToInt16(pi.Value, I1)
+                                Val1 = BitConverter.ToUInt16(pi.Value, I1)
                                 NewVal += IIf(IsValid(NewVal), ",", "")
                                 NewVal &= Val1.ToString
                             Next
@@ -396,16 +400,18 @@ Public Class ImgExifEditor
                         Dim StrFld As String = PrcGrd.Item(1, Row1).Value
                         Select Case ImgPrp.Type
                             Case 1
-                                Dim FmtStr As String = StrFld.Replace(".", "")
+                                Dim FmtStr() As String = StrFld.Split(New Char() {"."c}, StringSplitOptions.RemoveEmptyEntries)
                                 Dim ArrVal(FmtStr.Length - 1) As Byte
                                 For ChrIdx1 As Integer = 0 To FmtStr.Length - 1
-                                    ArrVal(ChrIdx1) = CByte(FmtStr.Substring(ChrIdx1, 1))
+                                    ArrVal(ChrIdx1) = CByte(FmtStr(ChrIdx1))
                                 Next
                                 ImgPrp.Value = ArrVal
+                                ImgPrp.Len = ArrVal.Length
                                 Me.WrkImg.SetPropertyItem(ImgPrp)
                             Case 2
                                 ' A trailing null terminator is appended to the ASCII value.
                                 ImgPrp.Value = System.Text.Encoding.ASCII.GetBytes(StrFld & vbNullChar)
+                                ImgPrp.Len = ImgPrp.Value.Length
                                 Me.WrkImg.SetPropertyItem(ImgPrp)
                             Case 3
                                 Dim LstPrs As New List(Of String)(StrFld.Split(","))
