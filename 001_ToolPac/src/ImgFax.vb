@@ -76,6 +76,7 @@ Public Class ImgFax
             AllNme = System.IO.Path.GetDirectoryName(FaxFil) & System.IO.Path.DirectorySeparatorChar & System.IO.Path.GetFileNameWithoutExtension(FaxFil)
             '   
             SupExtEditor.ProgressInit(SupExtEditor.ActEdt(), "Processing", PagLst.Items.Count)
+            Try
             Using Src As New Bitmap(FaxFil)
                 Dim AllFra As GenTypeDef.DsImageX = New GenTypeDef.DsImageX
                 AllFra.InsPnt.X = InsHor.Text
@@ -113,8 +114,10 @@ Public Class ImgFax
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt())
                 Next
             End Using
-            SupExtEditor.ProgressStop(SupExtEditor.ActEdt())
-            Me.Cursor = Cursors.Default
+            Finally
+                SupExtEditor.ProgressStop(SupExtEditor.ActEdt())
+                Me.Cursor = Cursors.Default
+            End Try
             SupExtEditor.EchoString(SupExtEditor.ActEdt(), "DS> Fax pages inserted, zoom extents may be necessary.", True)
         End If
         '

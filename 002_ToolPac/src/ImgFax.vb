@@ -5,6 +5,7 @@ Public Class ImgFax
     Private FaxFil As String                                            ' Fax image file name
     Private IsInit As Boolean                                           ' Initialization indicator
     Private ObjKey As String = "ImgFaxIns"
+    Private ImgTxt As String                                            ' Image frame base caption
 
     Private Sub FilLod_Click(sender As Object, e As EventArgs) Handles FilLod.Click
 
@@ -16,7 +17,8 @@ Public Class ImgFax
         If DlgOpn.ShowDialog() <> DialogResult.OK Then Exit Sub         ' Load drawing file, exit if cancel selected
         PagLst.Items.Clear()                                            ' Clear pages list
         FaxFil = DlgOpn.FileName                                        ' Get file name
-        ImgFrm.Text &= " [" & FaxFil & "]"                              ' Set image file name
+        If ImgTxt Is Nothing Then ImgTxt = ImgFrm.Text                  ' Keep base caption
+        ImgFrm.Text = ImgTxt & " [" & FaxFil & "]"                      ' Set image file name
 
         Using FaxBmp As New Bitmap(FaxFil)                              ' File bitmap
 
@@ -76,6 +78,7 @@ Public Class ImgFax
         Me.Cursor = Cursors.WaitCursor                                  ' Show wait cursor
         FaxFilNam = Path.GetDirectoryName(FaxFil) & "\" & Path.GetFileNameWithoutExtension(FaxFil) ' Build path to fax file
         ProgressInit(ActEdt(), "Processing", PagLst.Items.Count)        ' Initialize progress bar
+        Try
 
         Using FaxBmp As New Bitmap(FaxFil)                              ' File bitmap
 
@@ -120,8 +123,10 @@ Public Class ImgFax
             Next PagIdx                                                 ' Next page
 
         End Using                                                       ' Done with bitmap file
-        ProgressStop(ActEdt())                                          ' Close progress bar
-        Me.Cursor = Cursors.Default                                     ' Reset cursor
+        Finally
+            ProgressStop(ActEdt())                                      ' Close progress bar
+            Me.Cursor = Cursors.Default                                 ' Reset cursor
+        End Try
         EchoString(ActEdt, "DS> Fax pages inserted, zoom extents may be necessary.", True)
 
     End Sub
