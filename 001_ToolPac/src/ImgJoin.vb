@@ -95,7 +95,7 @@ Public Class ImgJoin
     End Sub
     Private Sub ResSav_Click(sender As Object, e As EventArgs) Handles ResSav.Click
         If TmpBmp Is Nothing Then Exit Sub
-        Dim SFD As New SaveFileDialog
+        Using SFD As New SaveFileDialog
         SFD.Filter = SupExtImage.ImageFilters
         SFD.Title = "Create Image File"
         If SFD.ShowDialog = Windows.Forms.DialogResult.OK Then
@@ -105,6 +105,7 @@ Public Class ImgJoin
             ' "out.png" gives "png".
             TmpBmp.Save(ext, SupExtImage.FormatByExt(Path.GetExtension(ext).TrimStart("."c)))
         End If
+        End Using
     End Sub
     Private Sub RotImg_Click(sender As Object, e As EventArgs) Handles RotImg.Click
         If TmpBmp Is Nothing Then Exit Sub
@@ -130,7 +131,7 @@ Public Class ImgJoin
     End Sub
     Private Sub TilAdd_Click(sender As Object, e As EventArgs) Handles TilAdd.Click
         Dim fn As String
-        Dim ofd As New OpenFileDialog
+        Using ofd As New OpenFileDialog
         ofd.Filter = SupExtImage.ImageFilters
         ofd.Title = "Select Image Files"
         ofd.Multiselect = True
@@ -145,6 +146,7 @@ Public Class ImgJoin
             Next
             SupGenSystem.DoEvents()
         End If
+        End Using
     End Sub
 
 End Class

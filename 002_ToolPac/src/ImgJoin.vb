@@ -9,9 +9,11 @@ Public Class ImgJoin
             Dia.Filter = SupExtImage.ImageFilters()
             Dia.Title = "Select Image File"
             If Dia.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                ' This needs a current cell and fails when the grid has none.
-                PrcGrd.Item(PrcGrd.CurrentCell.ColumnIndex, PrcGrd.CurrentCell.RowIndex).Value = Dia.FileName
-                PrcGrd.EndEdit()
+                ' This needs a current cell and does nothing when the grid has none.
+                If PrcGrd.CurrentCell IsNot Nothing Then
+                    PrcGrd.Item(PrcGrd.CurrentCell.ColumnIndex, PrcGrd.CurrentCell.RowIndex).Value = Dia.FileName
+                    PrcGrd.EndEdit()
+                End If
             End If
         End Using
     End Sub
@@ -76,7 +78,8 @@ Public Class ImgJoin
             Wdt = Wdt + MaxWdt(C)
         Next
 
-        ' With no existing file in the grid, Wdt and Hgt stay 0, and a zero-sized Bitmap throws.
+        ' With no existing file in the grid, Wdt and Hgt stay 0, and there is nothing to build.
+        If Wdt = 0 OrElse Hgt = 0 Then Exit Sub
         TmpBmp = New Bitmap(Wdt, Hgt)
 
         Using Gra As Graphics = Graphics.FromImage(TmpBmp)
@@ -91,6 +94,7 @@ Public Class ImgJoin
                 For C As Short = 0 To CShort(PrcGrd.ColumnCount - 1)
                     If Imgs(R, C) IsNot Nothing Then
                         Gra.DrawImage(Imgs(R, C), New Point(X, Y))
+                        Imgs(R, C).Dispose()
                     End If
                     ' X advances by the full column width even for empty cells, so tiles stay
                     ' aligned. A smaller tile sits at the top-left of its cell.
@@ -110,7 +114,7 @@ Public Class ImgJoin
     End Sub
 
     Private Sub ResSav_Click(sender As Object, e As EventArgs) Handles ResSav.Click
-        Dim Dia As New SaveFileDialog
+        Using Dia As New SaveFileDialog
         Dim Nme As String
         Dim Ext As String
 
@@ -120,11 +124,12 @@ Public Class ImgJoin
         If Dia.ShowDialog() = Windows.Forms.DialogResult.OK Then
             SupGenSystem.DoEvents()
             Nme = Dia.FileName
-            ' The format comes from the last three characters of the name, so "out.png" gives
+            ' The format comes from the extension of the name, so "out.png" gives
             ' "png".
-            Ext = Nme.Substring(Nme.Length - 3)
+            Ext = IO.Path.GetExtension(Nme).TrimStart("."c)
             TmpBmp.Save(Nme, SupExtImage.FormatByExt(Ext))
         End If
+        End Using
     End Sub
 
     Private Sub RotImg_Click(sender As Object, e As EventArgs) Handles RotImg.Click
@@ -155,7 +160,7 @@ Public Class ImgJoin
     End Sub
 
     Private Sub TilAdd_Click(sender As Object, e As EventArgs) Handles TilAdd.Click
-        Dim Dia As New OpenFileDialog
+        Using Dia As New OpenFileDialog
         Dia.Filter = SupExtImage.ImageFilters()
         Dia.Title = "Select Image Files"
         Dia.Multiselect = True
@@ -170,5 +175,6 @@ Public Class ImgJoin
             Next
             SupGenSystem.DoEvents()
         End If
+        End Using
     End Sub
 End Class
