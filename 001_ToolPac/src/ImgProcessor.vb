@@ -90,7 +90,7 @@ Partial Public Class ImgProcessor
         For ImgAdd = 0 To PrcLst.Items.Count - 1
             ' Stop is read between files and again before each file is opened. The DoEvents calls
             ' let a Stop click run StartStop_Click while this loop is still active.
-            If Not PrcAct Then Return
+            If Not PrcAct OrElse ImgAdd >= PrcLst.Items.Count Then Return
             PrcLst.SetSelected(ImgAdd, True)
             NamFrmFil = CStr(PrcLst.Items.Item(ImgAdd))
             NamToDir = Path.GetDirectoryName(NamFrmFil) + "/" + Path.GetFileNameWithoutExtension(NamFrmFil)
@@ -134,9 +134,13 @@ Partial Public Class ImgProcessor
             ' FileShare.ReadWrite lets a file be read even while another process has it open for
             ' writing.
             ImgDat = New FileStream(NamFrmFil, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            Dim ImgMem As New MemoryStream : ImgDat.CopyTo(ImgMem) : ImgOrg = CType(System.Drawing.Bitmap.FromStream(ImgMem), Bitmap)
+            Dim ImgMem As New MemoryStream : ImgDat.CopyTo(ImgMem)
             ImgDat.Close()
             ImgDat.Dispose()
+            ' A metafile loads as a Metafile, not a Bitmap, so it is drawn into a bitmap.
+            Dim ImgLod As Image = System.Drawing.Image.FromStream(ImgMem)
+            ImgOrg = TryCast(ImgLod, Bitmap)
+            If ImgOrg Is Nothing Then ImgOrg = New Bitmap(ImgLod) : ImgLod.Dispose()
             ImgTmpBmp = CType(ImgOrg.Clone, Bitmap)
             If SclApp.Checked = True Then
                 If SclRel.Checked = True Then
@@ -151,6 +155,7 @@ Partial Public Class ImgProcessor
                 ' The image is redrawn only when the size actually changes. Otherwise the unscaled
                 ' clone goes on to the next step.
                 If (ImgToWid <> ImgOrg.Width) Or (ImgToHgt <> ImgOrg.Height) Then
+                    ImgTmpBmp.Dispose()
                     ImgTmpBmp = New Bitmap(ImgToWid, ImgToHgt)
                     ImgGrf = Graphics.FromImage(ImgTmpBmp)
                     ImgGrf.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
@@ -169,9 +174,9 @@ Partial Public Class ImgProcessor
                     ' Rot0 is the image centre, which is added back so points rotated about 0,0
                     ' land in bitmap coordinates.
                     Rot0 = New Point(CInt(ImgTmpBmp.Width / 2), CInt(ImgTmpBmp.Height / 2))
-                    MapPnt1 = RotatePoint(New Point(CInt((0 - ImgTmpBmp.Width) / 2), CInt(ImgTmpBmp.Height / 2)), DegVal)
-                    MapPnt2 = RotatePoint(New Point(CInt(ImgTmpBmp.Width / 2), CInt(ImgTmpBmp.Height / 2)), DegVal)
-                    RotDst = RotatePoint(New Point(CInt((0 - ImgTmpBmp.Width) / 2), CInt((0 - ImgTmpBmp.Height) / 2)), DegVal)
+                    MapPnt1 = RotatePoint(New Point(CInt((0 - ImgTmpBmp.Width) / 2), CInt((0 - ImgTmpBmp.Height) / 2)), DegVal)
+                    MapPnt2 = RotatePoint(New Point(CInt(ImgTmpBmp.Width / 2), CInt((0 - ImgTmpBmp.Height) / 2)), DegVal)
+                    RotDst = RotatePoint(New Point(CInt((0 - ImgTmpBmp.Width) / 2), CInt(ImgTmpBmp.Height / 2)), DegVal)
                     ImgPts = New Point(2) {}
                     ImgPts(0) = MapPnt1 + CType(Rot0, Size)
                     ImgPts(1) = MapPnt2 + CType(Rot0, Size)
@@ -184,7 +189,9 @@ Partial Public Class ImgProcessor
             End If
 
             If GraScl.Checked = True Then
-                ImgTmpBmp = GrayScale(ImgTmpBmp)
+                MapBmp = GrayScale(ImgTmpBmp)
+                ImgTmpBmp.Dispose()
+                ImgTmpBmp = MapBmp
             End If
 
             ' Only these four extensions are written. A file kept in another format, such as an

@@ -95,7 +95,7 @@ Public Class ImgProcessor
         Me.Cursor = Cursors.WaitCursor                                                      'Change The Mouse Cursor To An Hour Glass
         For tx = 0 To PrcLst.Items.Count - 1
             ' Stop is seen only between files, so a file that has started runs to the end.
-            If PrcAct = False Then GoTo Terminate                                           'Check For User Abort Before Processing Each File
+            If PrcAct = False OrElse tx >= PrcLst.Items.Count Then GoTo Terminate          'Check For User Abort Before Processing Each File
             PrcLst.SetSelected(tx, True)
             Dim ImgLoc = CStr(PrcLst.Items(tx))                                             'Name Of The File Being Processed
             Dim ImgBas = Path.GetDirectoryName(ImgLoc) + "\" + Path.GetFileNameWithoutExtension(ImgLoc) 'Retrieve Just The File Name With No Path Or Extension
@@ -138,9 +138,15 @@ Public Class ImgProcessor
             If PrcAct = False Then GoTo Terminate                                           'Check For Abort
             ' Shared for read and write so a file that is open elsewhere can still be read.
             Dim fs As FileStream = New FileStream(ImgLoc, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            Dim SrcImg As Bitmap = Bitmap.FromStream(fs)
-            fs.Close()
-            fs.Dispose()
+            Dim SrcImg As Bitmap = Nothing
+            Try
+                Using LodImg As Image = Image.FromStream(fs)
+                    SrcImg = New Bitmap(LodImg)
+                End Using
+            Finally
+                fs.Close()
+                fs.Dispose()
+            End Try
             ' The copy carries on whenever scaling is off or leaves the size unchanged, so SrcImg
             ' can be disposed either way.
             Dim DstImg As Bitmap = CType(SrcImg.Clone(), Bitmap)
@@ -155,6 +161,7 @@ Public Class ImgProcessor
                 End If
                 ' Redraws only when a side really changes size.
                 If NewWid <> SrcImg.Width Or NewHgt <> SrcImg.Height Then
+                    DstImg.Dispose()
                     DstImg = New Bitmap(NewWid, NewHgt)
                     Dim objGraphics As Graphics = Graphics.FromImage(DstImg)
                     objGraphics.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
@@ -172,9 +179,9 @@ Public Class ImgProcessor
                     ' cut off.
                     Dim RotPth As New Bitmap(DstImg.Width, DstImg.Height)                   'Receives The Rotated Image
                     Dim OrgPnt As New Point(CInt(DstImg.Width / 2), CInt(DstImg.Height / 2))'Set Image Center As Rotate Point
-                    Dim PntLUC As Point = RotatePoint(New Point(CInt(-DstImg.Width / 2), CInt(DstImg.Height / 2)), NewAng)'Left Upper New
-                    Dim PntRUC As Point = RotatePoint(New Point(CInt(DstImg.Width / 2), CInt(DstImg.Height / 2)), NewAng) 'Right Upper New
-                    Dim PntLLC As Point = RotatePoint(New Point(CInt(-DstImg.Width / 2), CInt(-DstImg.Height / 2)), NewAng)'Left Lower New
+                    Dim PntLUC As Point = RotatePoint(New Point(CInt(-DstImg.Width / 2), CInt(-DstImg.Height / 2)), NewAng)'Left Upper New
+                    Dim PntRUC As Point = RotatePoint(New Point(CInt(DstImg.Width / 2), CInt(-DstImg.Height / 2)), NewAng) 'Right Upper New
+                    Dim PntLLC As Point = RotatePoint(New Point(CInt(-DstImg.Width / 2), CInt(DstImg.Height / 2)), NewAng)'Left Lower New
                     ' DrawImage with three points maps the upper-left, upper-right and lower-left
                     ' corners and works out the fourth; the corners are offsets from the center,
                     ' so the rotation is about the middle.
@@ -186,7 +193,11 @@ Public Class ImgProcessor
                     DstImg = RotPth
                 End If
             End If
-            If GraScl.Checked = True Then DstImg = GrayScale(DstImg)
+            If GraScl.Checked = True Then
+                Dim GryImg As Bitmap = GrayScale(DstImg)
+                DstImg.Dispose()
+                DstImg = GryImg
+            End If
 
             ' Only these four extensions are written; any other output extension gets no case and
             ' no file is saved.
