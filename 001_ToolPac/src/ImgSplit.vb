@@ -62,7 +62,7 @@ Public Class ImgSplit
                     Using WB As Bitmap = WrkBmp.Clone(XRect, WrkBmp.PixelFormat)
                         ' The tile is saved next to the source, e.g. "pic (R01-C02).png".
                         T = DNam + Path.DirectorySeparatorChar + FNam + " (R" + Format(J + 1, "00") + "-C" + Format(I + 1, "00") + ")" + Ext.ToLower
-                        WB.Save(T)
+                        WB.Save(T, WrkBmp.RawFormat)
                     End Using
                     ProgressBump(ActEdt)
                 Next
@@ -97,7 +97,7 @@ Public Class ImgSplit
         If TmpBmp IsNot Nothing Then
             ' The line width is 0.25% of the image width, at least 1 px; a 2000 px wide image
             ' gives 5 px.
-            Dim P As Pen = New Pen(Color.Red, CSng(Math.Max(1, WrkBmp.Width * 0.0025)))
+            Using P As Pen = New Pen(Color.Red, CSng(Math.Max(1, WrkBmp.Width * 0.0025)))
             Using G As Graphics = Graphics.FromImage(TmpBmp)
                 ' Repaints the clean source first, so old lines are erased before the current ones
                 ' are drawn.
@@ -115,6 +115,7 @@ Public Class ImgSplit
                     End If
                 Next
             End Using
+            End Using
         End If
         ' TmpBmp is changed in place, so the box must be told to repaint.
         PreImg.Refresh()
@@ -128,11 +129,14 @@ Public Class ImgSplit
             Opn.Title = "Select Image File"
             If Opn.ShowDialog() = DialogResult.OK Then
                 FilNam = Opn.FileName
+                Dim OldBmp As Bitmap = WrkBmp
                 WrkBmp = New Bitmap(FilNam)
+                If OldBmp IsNot Nothing Then OldBmp.Dispose()
                 If PreImg.Image IsNot Nothing Then
                     PreImg.Image.Dispose()
                     PreImg.Image = Nothing
                 End If
+                SplLst.Items.Clear()
                 ' Markers go on this copy, so WrkBmp stays unmarked for cutting the tiles.
                 TmpBmp = New Bitmap(WrkBmp.Width, WrkBmp.Height)
                 'create a bitmap to draw the markers on

@@ -59,7 +59,7 @@ Public Class ImgSplit
                         ' Tiles are saved beside the source as "name (R01-C02).ext"; the "00"
                         ' format widens past 99.
                         Dim SplFil As String = SplDir + "\" + BasNam + " (R" + Format(HorCt + 1, "00") + "-C" + Format(VerCt + 1, "00") + ")" + ExtNam.ToLower
-                        SplImg.Save(SplFil)
+                        SplImg.Save(SplFil, WrkBmp.RawFormat)
                     End Using
 
                     ProgressBump(ActEdt())
@@ -107,13 +107,16 @@ Public Class ImgSplit
 
             If FilDlg.ShowDialog = DialogResult.OK Then
                 FilNam = FilDlg.FileName
+                Dim OldBmp As Bitmap = WrkBmp
                 WrkBmp = New Bitmap(FilNam)
+                If OldBmp IsNot Nothing Then OldBmp.Dispose()
 
                 ' Clear the old stuff
                 If PreImg.Image IsNot Nothing Then
                     PreImg.Image.Dispose()
                     PreImg.Image = Nothing
                 End If
+                SplLst.Items.Clear()
 
                 ' Draw the work bitmap
                 TmpBmp = New Bitmap(WrkBmp.Width, WrkBmp.Height)
@@ -138,7 +141,7 @@ Public Class ImgSplit
         If TmpBmp IsNot Nothing Then
             ' Line width is 0.25% of image width, at least 1 pixel; a 2000-pixel-wide image gets
             ' 5-pixel lines.
-            Dim LinPen As New Pen(Color.Red, Math.Max(1, (WrkBmp.Width * 0.0025)))
+            Using LinPen As New Pen(Color.Red, Math.Max(1, (WrkBmp.Width * 0.0025)))
 
             Using Grf As Graphics = Graphics.FromImage(TmpBmp)
                 ' Repaint the original first so lines that were moved or deleted disappear.
@@ -153,6 +156,7 @@ Public Class ImgSplit
                         Grf.DrawLine(LinPen, LinPos, 0, LinPos, TmpBmp.Height)
                     End If
                 Next
+            End Using
             End Using
         End If
 
