@@ -33,6 +33,7 @@ Public Class ImgVecMul
                         ' Blocks until the vectorizer exits so that the temporary file is complete
                         ' before it is read.
                         prc.WaitForExit()
+                        prc.Dispose()
                         prc = Nothing
 
                         PrcGrd.Item(1, i).Value = "Complete"
