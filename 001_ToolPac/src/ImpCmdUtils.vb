@@ -164,7 +164,7 @@ Module ImpCmdUtils
             ' or a positive SCALING MODE value (418).
             Dim ChrSiz As Double = 0.01
 
-            Dim Fls As FileStream = New FileStream(FilNam, FileMode.Open, FileAccess.Read)
+            Using Fls As FileStream = New FileStream(FilNam, FileMode.Open, FileAccess.Read)
 
             Do While Fls.Position < Fls.Length
 
@@ -273,6 +273,8 @@ Module ImpCmdUtils
                                     Plne.AddVertexAt(I, FltPts(I), 0, 0, 0)
 
                                 Next
+
+                                Plne.Closed = (Cls.ElementID = 7)
 
                                 BlkSpc.AppendEntity(Plne)
 
@@ -412,8 +414,8 @@ Module ImpCmdUtils
                                 Dim Pt3X As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
                                 Dim Pt3Y As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
 
-                                ' The three points define the arc, but only its center and radius
-                                ' are copied to the Arc.
+                                ' The three points define the arc: its center, radius and end angles
+                                ' are copied to the Arc, which runs counterclockwise.
                                 Dim CrcAr2 As CircularArc2d = New CircularArc2d(New Point2d(Pt1X, Pt1Y), New Point2d(Pt2X, Pt2Y), New Point2d(Pt3X, Pt3Y))
 
                                 Dim ArcIds As Arc = New Arc
@@ -422,6 +424,13 @@ Module ImpCmdUtils
 
                                 ArcIds.Center = New Point3d(CrcAr2.Center.X, CrcAr2.Center.Y, 0)
                                 ArcIds.Radius = CrcAr2.Radius
+                                If (Pt2X - Pt1X) * (Pt3Y - Pt1Y) - (Pt2Y - Pt1Y) * (Pt3X - Pt1X) > 0 Then
+                                    ArcIds.StartAngle = Math.Atan2(Pt1Y - CrcAr2.Center.Y, Pt1X - CrcAr2.Center.X)
+                                    ArcIds.EndAngle = Math.Atan2(Pt3Y - CrcAr2.Center.Y, Pt3X - CrcAr2.Center.X)
+                                Else
+                                    ArcIds.StartAngle = Math.Atan2(Pt3Y - CrcAr2.Center.Y, Pt3X - CrcAr2.Center.X)
+                                    ArcIds.EndAngle = Math.Atan2(Pt1Y - CrcAr2.Center.Y, Pt1X - CrcAr2.Center.X)
+                                End If
 
                                 BlkSpc.AppendEntity(ArcIds)
 
@@ -484,6 +493,8 @@ Module ImpCmdUtils
             LoadFileData = True
 
             Fls.Close()
+
+            End Using
 
 #End Region
 
@@ -1191,8 +1202,8 @@ Module ImpCmdUtils
                         ' Skips "circle" and the space after it.
                         FenNod = FenNod.Substring(7)
 
-                        ' Each space-separated piece is expected as name=value. A piece without
-                        ' "=" makes SalLst(1) out of range.
+                        ' Each space-separated piece is read as name=value. A piece without "="
+                        ' is skipped.
                         Dim CspLst() As String = FenNod.Split(" ")
 
                         ' XPos, YPos and RDus have no initializer. VB keeps such locals across
@@ -1203,6 +1214,8 @@ Module ImpCmdUtils
                         Dim RDus As Double
 
                         For Each SpcVal In CspLst
+
+                            If Not SpcVal.Contains("=") Then Continue For
 
                             Dim SalLst() As String = SpcVal.Split("=")
 
@@ -1290,6 +1303,8 @@ Module ImpCmdUtils
                         Dim RdsY As Double
 
                         For Each SpcVal In CspLst
+
+                            If Not SpcVal.Contains("=") Then Continue For
 
                             Dim SalLst() As String = SpcVal.Split("=")
 
@@ -1655,7 +1670,7 @@ Module ImpCmdUtils
                                                 If CmdStr = "H" Then
                                                     CurPnt.X = CmdLst(ItxPos + 1)
                                                 Else
-                                                    CurPnt.X = CurPnt.X + -CmdLst(ItxPos + 1)
+                                                    CurPnt.X = CurPnt.X + CmdLst(ItxPos + 1)
                                                 End If
 
                                                 PntLst.Add(CurPnt)
@@ -1719,6 +1734,8 @@ Module ImpCmdUtils
                                                     PolyAddX(ActDbs, Tr, BlkSpc, DsPlm)
 
                                                     PntLst.Clear()
+
+                                                    IsClose = False
 
                                                 End If
 
@@ -1799,13 +1816,15 @@ Module ImpCmdUtils
 
                                                 ItxPos += 2
 
-                                            ' Parsing stops at Z, so any commands after it in the
-                                            ' same d string are not read.
-                                            Case "Z"
+                                            ' Z or z closes the subpath and goes back to its first
+                                            ' point; the commands after it are read on.
+                                            Case "Z", "z"
 
                                                 IsClose = True
 
-                                                Exit Do
+                                                If PntLst.Count > 0 Then CurPnt = PntLst(0)
+
+                                                ItxPos += 1
 
                                             Case Else
 
@@ -2064,7 +2083,7 @@ Module ImpCmdUtils
 
                                         If DsTxt.EndsWith(";") Then
 
-                                            DsTxt = DsTxt.Substring(1, DsTxt.Length - 1)
+                                            DsTxt = DsTxt.Substring(0, DsTxt.Length - 1)
 
                                         End If
 
@@ -2362,7 +2381,7 @@ Module ImpCmdUtils
                 Return RGB(255, 215, 0)
             Case "GOLDENROD"
                 Return RGB(218, 165, 32)
-            Case "Gray"
+            Case "GRAY"
                 Return RGB(128, 128, 128)
             Case "GREY"
                 Return RGB(128, 128, 128)

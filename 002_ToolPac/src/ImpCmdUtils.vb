@@ -103,7 +103,7 @@ Module ImpCmdUtils
                 Dim VdcPrc As Integer = 32
                 Dim TxtAtt As Integer = 1
                 Dim TxtHgt As Double = 0.01
-                Dim CgmStm As New IO.FileStream(FilNam, IO.FileMode.Open, IO.FileAccess.Read)
+                Using CgmStm As New IO.FileStream(FilNam, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim TxtX As Double
                 Dim TxtY As Double
                 While CgmStm.Position < CgmStm.Length
@@ -151,6 +151,7 @@ Module ImpCmdUtils
                                     For VtxIdx As Integer = 0 To PntLst.Count - 1
                                         PolEnt.AddVertexAt(VtxIdx, PntLst(VtxIdx), 0, 0, 0)
                                     Next
+                                    PolEnt.Closed = (CgmCmd.ElementID = 7)
                                     BlkSpc.AppendEntity(PolEnt)
                                     acTrans.AddNewlyCreatedDBObject(PolEnt, True)
                                 ' Text position and attachment persist across records. TEXT gives
@@ -221,13 +222,20 @@ Module ImpCmdUtils
                                     Dim ArcY2 As Double = CgmDriver.BinaryUtil.ReadFX(ParStm, VdcPrc)
                                     Dim ArcX3 As Double = CgmDriver.BinaryUtil.ReadFX(ParStm, VdcPrc)
                                     Dim ArcY3 As Double = CgmDriver.BinaryUtil.ReadFX(ParStm, VdcPrc)
-                                    ' The arc is defined by three points. Only its centre and
-                                    ' radius are copied to the Arc entity.
+                                    ' The arc is defined by three points. Its centre, radius and
+                                    ' end angles are copied to the Arc entity, running counterclockwise.
                                     Dim ArcGeo As New CircularArc2d(New Point2d(ArcX1, ArcY1), New Point2d(ArcX2, ArcY2), New Point2d(ArcX3, ArcY3))
                                     Dim ArcEnt As New Arc
                                     ArcEnt.SetDatabaseDefaults(ActDbs)
                                     ArcEnt.Center = New Point3d(ArcGeo.Center.X, ArcGeo.Center.Y, 0)
                                     ArcEnt.Radius = ArcGeo.Radius
+                                    If (ArcX2 - ArcX1) * (ArcY3 - ArcY1) - (ArcY2 - ArcY1) * (ArcX3 - ArcX1) > 0 Then
+                                        ArcEnt.StartAngle = Math.Atan2(ArcY1 - ArcGeo.Center.Y, ArcX1 - ArcGeo.Center.X)
+                                        ArcEnt.EndAngle = Math.Atan2(ArcY3 - ArcGeo.Center.Y, ArcX3 - ArcGeo.Center.X)
+                                    Else
+                                        ArcEnt.StartAngle = Math.Atan2(ArcY3 - ArcGeo.Center.Y, ArcX3 - ArcGeo.Center.X)
+                                        ArcEnt.EndAngle = Math.Atan2(ArcY1 - ArcGeo.Center.Y, ArcX1 - ArcGeo.Center.X)
+                                    End If
                                     BlkSpc.AppendEntity(ArcEnt)
                                     acTrans.AddNewlyCreatedDBObject(ArcEnt, True)
                                 ' Six values are read, but no entity is created.
@@ -254,6 +262,7 @@ Module ImpCmdUtils
                 End While
                 BolVal = True
                 CgmStm.Close()
+                End Using
                 '
             Case Is = ".SHP"
                 '
@@ -616,9 +625,10 @@ Module ImpCmdUtils
                         If TagStr.ToUpper.StartsWith("CIRCLE") Then
                             TagStr = TagStr.Substring(7)
                             Dim CenPnt As Point3d
-                            ' Attributes are split on single spaces and each must be name=value.
-                            ' The line, rect and g branches skip tokens without '='.
+                            ' Attributes are split on single spaces. Tokens without '=' are
+                            ' skipped, as in the line, rect and g branches.
                             For Each AttStr As String In TagStr.Split(" "c)
+                                If Not AttStr.Contains("=") Then Continue For
                                 Dim AttArr() As String = AttStr.Split("="c)
                                 AttArr(1) = AttArr(1).Replace("""", "").Trim
                                 Select Case AttArr(0).ToUpper
@@ -661,6 +671,7 @@ Module ImpCmdUtils
                             Dim CenPnt As Point3d
                             Dim MajAxs As Vector3d
                             For Each AttStr As String In TagStr.Split(" "c)
+                                If Not AttStr.Contains("=") Then Continue For
                                 Dim AttArr() As String = AttStr.Split("="c)
                                 AttArr(1) = AttArr(1).Replace("""", "").Trim
                                 Select Case UCase(AttArr(0))
@@ -847,7 +858,7 @@ Module ImpCmdUtils
                                                     If TokStr = "H" Then
                                                         CurPnt.X = CDbl(TokLst(TokIdx + 1))
                                                     Else
-                                                        CurPnt.X += -CDbl(TokLst(TokIdx + 1))
+                                                        CurPnt.X += CDbl(TokLst(TokIdx + 1))
                                                     End If
                                                     PthPts.Add(CurPnt)
                                                     TokIdx += 2
@@ -886,6 +897,7 @@ Module ImpCmdUtils
                                                         PolDat.Linetype = "Continuous"
                                                         PolDat.Width = StkWid
                                                         PthPts.Clear()
+                                                        PthCls = False
                                                     End If
                                                     ' M moves the current point and records it as the
                                                     ' first vertex of the new subpath. Points gathered
@@ -949,13 +961,14 @@ Module ImpCmdUtils
                                                     End If
                                                     PthPts.Add(CurPnt)
                                                     TokIdx += 2
-                                                ' Only an uppercase Z marks the path closed. A
-                                                ' lowercase z, an arc command or any other token
-                                                ' reaches Case Else, which stops parsing without
-                                                ' closing. Anything after Z is not read.
-                                                Case "Z"
+                                                ' Z or z marks the path closed, goes back to its
+                                                ' first point and parsing goes on. An arc command or
+                                                ' any other token reaches Case Else, which stops
+                                                ' parsing.
+                                                Case "Z", "z"
                                                     PthCls = True
-                                                    Exit While
+                                                    If PthPts.Count > 0 Then CurPnt = PthPts(0)
+                                                    TokIdx += 1
                                                 Case Else
                                                     Exit While
                                             End Select
@@ -998,6 +1011,7 @@ Module ImpCmdUtils
                         ElseIf TagStr.ToUpper.StartsWith("POLY") Then
                             ' Eight characters drop "polygon " or "polyline", and Trim removes
                             ' what is left of the name.
+                            Dim PolCls As Boolean = TagStr.ToUpper.StartsWith("POLYGON")
                             TagStr = TagStr.Substring(8).Trim
                             Dim PolDat As New GenTypeDef.DsPolylineX
                             For Each AttStr As String In SvgParse(TagStr)
@@ -1023,7 +1037,7 @@ Module ImpCmdUtils
                                         PolDat.VtxPts = VtxLst.ToArray
                                 End Select
                             Next
-                            If TagStr.ToUpper.StartsWith("POLYGON") Then
+                            If PolCls Then
                                 PolDat.Closed = True
                             End If
                         ElseIf TagStr.ToUpper.StartsWith("RECT") Then
@@ -1043,7 +1057,7 @@ Module ImpCmdUtils
                                         Case "X"
                                             RecPnt.X = CDbl(AttArr(1))
                                         Case "Y"
-                                            RecPnt.X = CDbl(AttArr(1))
+                                            RecPnt.Y = CDbl(AttArr(1))
                                         Case "WIDTH"
                                             RecWid = CDbl(AttArr(1))
                                         Case "HEIGHT"
@@ -1073,7 +1087,7 @@ Module ImpCmdUtils
                                         Case "FONT-FAMILY"
                                             FntNam = AttArr(1)
                                             If FntNam.EndsWith(";") Then
-                                                FntNam = FntNam.Substring(1, FntNam.Length - 1)
+                                                FntNam = FntNam.Substring(0, FntNam.Length - 1)
                                             End If
                                         Case "FONT-SIZE"
                                             FntSiz = CSng(AttArr(1).Replace("px", ""))
@@ -1221,7 +1235,7 @@ Module ImpCmdUtils
             Case Is = "GHOSTWHITE" : RetVal = RGB(248, 248, 255)
             Case Is = "GOLD" : RetVal = RGB(255, 215, 0)
             Case Is = "GOLDENROD" : RetVal = RGB(218, 165, 32)
-            Case Is = "Gray" : RetVal = RGB(128, 128, 128)
+            Case Is = "GRAY" : RetVal = RGB(128, 128, 128)
             Case Is = "GREY" : RetVal = RGB(128, 128, 128)
             Case Is = "GREEN" : RetVal = RGB(0, 128, 0)
             Case Is = "GREENYELLOW" : RetVal = RGB(173, 255, 47)
