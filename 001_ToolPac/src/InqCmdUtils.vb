@@ -184,8 +184,8 @@ Public Module InqCmdUtils
                         If SupExtEntity.IsLinear(m_Ent01) Then
 
                             Dim m_Curve As Teigha.DatabaseServices.Curve = m_Ent01
-                            Dim m_StrtPrm As Double = m_Curve.GetParameterAtPoint(m_Pnt1Res.Value)
-                            Dim m_FnshPrm As Double = m_Curve.GetParameterAtPoint(m_Pnt2Res.Value)
+                            Dim m_StrtPrm As Double = m_Curve.GetParameterAtPoint(m_Curve.GetClosestPointTo(m_Pnt1Res.Value, False))
+                            Dim m_FnshPrm As Double = m_Curve.GetParameterAtPoint(m_Curve.GetClosestPointTo(m_Pnt2Res.Value, False))
                             m_StrtPnt = m_Curve.GetDistanceAtParameter(m_StrtPrm)
                             m_FnshPnt = m_Curve.GetDistanceAtParameter(m_FnshPrm)
                             ' Abs makes pick order irrelevant: points 3.5 and 1.0 along the curve
@@ -292,8 +292,8 @@ Public Module InqCmdUtils
                                         If SupExtEntity.IsLinear(m_Ent01B) Then
 
                                             Dim m_CurveB As Teigha.DatabaseServices.Curve = m_Ent01B
-                                            Dim m_StrtPrmB As Double = m_CurveB.GetParameterAtPoint(m_Pnt1ResB.Value)
-                                            Dim m_FnshPrmB As Double = m_CurveB.GetParameterAtPoint(m_Pnt2ResB.Value)
+                                            Dim m_StrtPrmB As Double = m_CurveB.GetParameterAtPoint(m_CurveB.GetClosestPointTo(m_Pnt1ResB.Value, False))
+                                            Dim m_FnshPrmB As Double = m_CurveB.GetParameterAtPoint(m_CurveB.GetClosestPointTo(m_Pnt2ResB.Value, False))
 
                                             m_StrtPB = m_CurveB.GetDistanceAtParameter(m_StrtPrmB)
                                             m_FnshPB = m_CurveB.GetDistanceAtParameter(m_FnshPrmB)
@@ -327,6 +327,8 @@ Public Module InqCmdUtils
                         myCollection.Add(myTypedValue)
 
                         Dim m_EoptF As New PromptEntityOptions(vbLf & "DS> Select Polyline Segment to " & m_Curr & ":")
+                        m_EoptF.SetRejectMessage(vbCrLf & "Select only polylines !!!")
+                        m_EoptF.AddAllowedClass(GetType(Polyline), True)
                         Dim m_EresF As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(m_EoptF)
 
                         If m_EresF.Status = PromptStatus.OK Then
@@ -742,11 +744,11 @@ Public Module InqCmdUtils
                                 Dim m_Cntr1 As String = SupExtPoint3d.ToStringXYZ(m_Cntr, "0.00")
                                 Dim m_Area1 As String = m_Poly.Area.ToString("0.000")
                                 Dim m_Length As String = m_Poly.Length.ToString("0.000")
-                                ' Rotation is the angle of the first edge in degrees. Height is
-                                ' the first edge and Width the second.
+                                ' Rotation is the angle of the first edge in degrees. Width is
+                                ' the first edge and Height the second.
                                 Dim m_Theta As String = SupGenDouble.ToDegrees(m_Vex1.Angle).ToString("0.0000")
-                                Dim m_Width As String = m_Vex2.Length.ToString("0.00")
-                                Dim m_Heght As String = m_Vex1.Length.ToString("0.00")
+                                Dim m_Width As String = m_Vex1.Length.ToString("0.00")
+                                Dim m_Heght As String = m_Vex2.Length.ToString("0.00")
                                 Dim m_Closd As String = CStr(IIf(m_Poly.Closed, "Y", "N"))
 
                                 ' Row values must match the columns added above, which include ID

@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports IntelliCAD.ApplicationServices
@@ -431,7 +432,7 @@ Public Module InqCmdUtils
                 ' lower. Slope is the full 3D distance.
                 Dim VertDist As Double = Subtract(ToosRes.Value.Z, FrmRes.Value.Z)
                 Dim SlopDist As Double = FrmRes.Value.DistanceTo(ToosRes.Value)
-                Dim Convers As Double = IIf(UnitType = DistanceUnitFormat.Architectural, 12.0, 1.0)
+                Dim Convers As Double = 1.0
                 ' ==============================================================================================================
                 EchoString(ActEdt, "DS> Horz: " & Converter.DistanceToString(DivideBy(HorzDist, Convers)), True)
                 EchoString(ActEdt, "DS> Vert: " & Converter.DistanceToString(DivideBy(VertDist, Convers)), True)
@@ -512,8 +513,8 @@ Public Module InqCmdUtils
                                             ' to each pick, and the absolute difference is used.
                                             ' Pick order therefore does not matter: picks at 12.5
                                             ' and 4.0 along the object give 8.5.
-                                            Dim Param1st As Double = CrvObj.GetParameterAtPoint(PntRes1st.Value)
-                                            Dim Param2nd As Double = CrvObj.GetParameterAtPoint(PntRes2nd.Value)
+                                            Dim Param1st As Double = CrvObj.GetParameterAtPoint(CrvObj.GetClosestPointTo(PntRes1st.Value, False))
+                                            Dim Param2nd As Double = CrvObj.GetParameterAtPoint(CrvObj.GetClosestPointTo(PntRes2nd.Value, False))
                                             Dim Dist1st As Double = CrvObj.GetDistanceAtParameter(Param1st)
                                             Dim ObjDist As Double = Math.Abs(Subtract(CrvObj.GetDistanceAtParameter(Param2nd), Dist1st))
                                             '   ================================================================================ 
@@ -532,6 +533,8 @@ Public Module InqCmdUtils
                         Dim PlyOpt As New List(Of TypedValue)
                         PlyOpt.Add(New TypedValue(DxfCode.Start, "LWPOLYLINE"))
                         Dim EntOpt As New PromptEntityOptions(vbLf & "DS> Select Polyline Segment to " & ActOper & ":")
+                        EntOpt.SetRejectMessage(vbCrLf & "Select only polylines !!!")
+                        EntOpt.AddAllowedClass(GetType(Polyline), True)
                         Dim EntRes As PromptEntityResult = ActEdt.GetEntity(EntOpt)
                         '   ================================================================================ 
                         If EntRes.Status = PromptStatus.OK Then
@@ -726,8 +729,8 @@ Public Module InqCmdUtils
                         Dim ObjEnt As Entity = CType(EntRes.ObjectId.GetObject(OpenMode.ForRead), Entity)
                         If ObjEnt.IsLinear = True Then
                             Dim CrvObj As Curve = CType(ObjEnt, Curve)
-                            Dim Param1st As Double = CrvObj.GetParameterAtPoint(PntRes1st.Value)
-                            Dim Param2nd As Double = CrvObj.GetParameterAtPoint(PntRes2nd.Value)
+                            Dim Param1st As Double = CrvObj.GetParameterAtPoint(CrvObj.GetClosestPointTo(PntRes1st.Value, False))
+                            Dim Param2nd As Double = CrvObj.GetParameterAtPoint(CrvObj.GetClosestPointTo(PntRes2nd.Value, False))
                             Dim Dist1st As Double = CrvObj.GetDistanceAtParameter(Param1st)
                             Dim ObjDist As Double = Math.Abs(Subtract(CrvObj.GetDistanceAtParameter(Param2nd), Dist1st))
                             '   ================================================================================ 
@@ -851,7 +854,7 @@ Public Module InqCmdUtils
                     Dim PntRes As GenTypeDef.PointXYZ = GenMath.PntPolarX(PntList(1), Dire + 270, Offstr)
                     ' The coordinates end in a carriage return so that, sent to the command line,
                     ' they answer a pending point prompt.
-                    Dim PtStr As String = PntRes.X.ToString + "," + PntRes.Y.ToString + "," + PntRes.Z.ToString + vbCr
+                    Dim PtStr As String = PntRes.X.ToString(CultureInfo.InvariantCulture) + "," + PntRes.Y.ToString(CultureInfo.InvariantCulture) + "," + PntRes.Z.ToString(CultureInfo.InvariantCulture) + vbCr
                     '   ================================================================================ 
                     SupExtEditor.SendCommand(ActEdt, PtStr, False, True, True)
                     '   ================================================================================ 
@@ -944,13 +947,13 @@ Public Module InqCmdUtils
                                         Dim ClsStr As String = IIf(Polyl.Closed = True, "Y", "N")
                                         '   ================================================================================ 
                                         If LabelRes.StringResult = "Yes" Then
-                                            RectGrid.Rows.Add(New Object() {IdStr, CenStr, AraStr, PerStr, RotStr, HgtStr, WidStr, ClsStr})
+                                            RectGrid.Rows.Add(New Object() {IdStr, CenStr, AraStr, PerStr, RotStr, WidStr, HgtStr, ClsStr})
                                             ' The label is placed at the vertex centroid in the
                                             ' current space, inside the same transaction as the
                                             ' report.
                                             AddMtext(ActSpc, CenPnt, Vect1.Angle, AttachmentPoint.MiddleCenter, RectNumb.ToString)
                                         Else
-                                            RectGrid.Rows.Add(New Object() {CenStr, AraStr, PerStr, RotStr, HgtStr, WidStr, ClsStr})
+                                            RectGrid.Rows.Add(New Object() {CenStr, AraStr, PerStr, RotStr, WidStr, HgtStr, ClsStr})
                                         End If
                                         RectNumb += 1
                                         '   ================================================================================ 
@@ -997,7 +1000,7 @@ Public Module InqCmdUtils
                 Dim Ent As Entity = CType(Tr.GetObject(ObjectID, OpenMode.ForRead, False, True), Entity)
                 Dim Crv As Curve = TryCast(Ent, Curve)
                 If Crv IsNot Nothing Then
-                    Dim Pp As Point3d = If(e.Context.RawPoint, New Point3d())
+                    Dim Pp As Point3d = e.Context.RawPoint
                     Dim Pc As Point3d = Crv.GetClosestPointTo(Pp, False)
                     Dim Pr As Double = Crv.GetParameterAtPoint(Pc)
                     ' The Distance line is the length along the curve from its start to the point
