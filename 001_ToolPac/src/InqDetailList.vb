@@ -454,7 +454,7 @@ Public Class InqDetailList
         HtmStr.Append("<br>")
         ' The point size is read from fixed positions of the size text: "2 (10 pt)" gives "10",
         ' and "1 (8 pt)" gives "8 ", trimmed to "8". Size items must keep the "n (xx pt)" layout.
-        HtmStr.Append("<table border='0' cellpadding='0' style='border-collapse: collapse' bordercolor='#000000' style='font-family: " & HtmFnt.Text & "; font-size: " & HtmSiz.Text.Substring(3, 2).Trim & "pt'>")
+        HtmStr.Append("<table border='0' cellpadding='0' bordercolor='#000000' style='border-collapse: collapse; font-family: " & HtmFnt.Text & "; font-size: " & HtmSiz.Text.Substring(3, 2).Trim & "pt'>")
         For Each s As String In RepLst
             HtmStr.Append("<tr>")
             ' A heading row spans all three columns and uses the same grey as the table export.

@@ -213,9 +213,8 @@ Public Class InqDetailList
                                     ' fails, leaves the sentinel in place, so that property is
                                     ' skipped.
                                     Try
-                                        Using PrpObj As Object = pInfo.GetValue(CurEnt, Nothing)
-                                            PrpVal = PrpObj.ToString()
-                                        End Using
+                                        Dim PrpObj As Object = pInfo.GetValue(CurEnt, Nothing)
+                                        PrpVal = PrpObj.ToString()
                                     Catch ex As System.Exception
                                         'do nothing
                                     End Try
@@ -335,7 +334,7 @@ Public Class InqDetailList
                                 DatTbl.Add("Organization", imgDef.Organization.ToString())
                                 ' The rotation is the angle from world X to the image X axis,
                                 ' converted to degrees.
-                                DatTbl.Add("Rotation", SupGenConvert.Rad2Deg(imgNor.Orientation.Xaxis.GetAngleTo(New Teigha.Geometry.Vector3d(1, 0, 0))))
+                                DatTbl.Add("Rotation", SupGenConvert.Rad2Deg(New Teigha.Geometry.Vector3d(1, 0, 0).GetAngleTo(imgNor.Orientation.Xaxis, Teigha.Geometry.Vector3d.ZAxis)))
                                 DatTbl.Add("Pixels", imgDef.Size.X.ToString() & "x" & imgDef.Size.Y.ToString())
                                 DatTbl.Add("ResolutionUnits", imgDef.ResolutionUnits.ToString())
                                 DatTbl.Add("SourceFile", imgDef.SourceFileName)
@@ -477,7 +476,7 @@ Public Class InqDetailList
         ' This takes characters 3 and 4 of the size entry as the point size. "2 (10 pt)" gives
         ' "10", and "1 (8 pt)" gives "8 ", which trims to "8". The HtmSiz items must keep the form
         ' "n (pp pt)".
-        MemStr.Append("<table border='0' cellpadding='0' style='border-collapse: collapse' bordercolor='#000000' style='font-family: " & Global.System.Net.WebUtility.HtmlEncode(HtmFnt.Text) & "; font-size: " & Global.System.Net.WebUtility.HtmlEncode(HtmSiz.Text.Substring(3, 2).Trim) & "pt'>")
+        MemStr.Append("<table border='0' cellpadding='0' bordercolor='#000000' style='border-collapse: collapse; font-family: " & Global.System.Net.WebUtility.HtmlEncode(HtmFnt.Text) & "; font-size: " & Global.System.Net.WebUtility.HtmlEncode(HtmSiz.Text.Substring(3, 2).Trim) & "pt'>")
         For Each RepLin As String In RepLst
             MemStr.Append("<tr>")
             ' Type header rows are shaded and span all three columns.
