@@ -131,7 +131,7 @@ Public Class InqGridList
                         ' showing "*ERROR*", since the cell is assigned only after ToString
                         ' succeeds.
                         Try
-                            Using ObjVal As Object = EntPrp.GetValue(Ent, Nothing)
+                            Dim ObjVal As Object = EntPrp.GetValue(Ent, Nothing)
                                 PrpVal = ObjVal.ToString
                                 ' Removes the outer parentheses from point-like values, e.g.
                                 ' "(1,2,0)" becomes "1,2,0".
@@ -142,7 +142,6 @@ Public Class InqGridList
                                 ' assigning to a missing column throws and the empty Catch skips
                                 ' it.
                                 NewRow(PrpNam) = PrpVal
-                            End Using
                         Catch Ex As Exception
                         End Try
                     Next
