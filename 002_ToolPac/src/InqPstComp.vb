@@ -46,7 +46,9 @@ Public Class InqPstComp
     Private Sub PrcCmp_Click(sender As Object, e As EventArgs) Handles PrcCmp.Click
         ' Upper-casing makes ".CTB" and ".ctb" compare equal. Mixing a colour table with a named
         ' table is refused.
-        If Path.GetExtension(PriFil.ToUpper) = Path.GetExtension(SecFil.ToUpper) Then
+        If PriFil = "" OrElse SecFil = "" Then
+            MsgBox("Select both tables first.", MsgBoxStyle.Exclamation, Me.Text)
+        ElseIf Path.GetExtension(PriFil.ToUpper) = Path.GetExtension(SecFil.ToUpper) Then
             ProcessGrid()
         Else
             MsgBox("Table Type Mismatch!", MsgBoxStyle.Exclamation, Me.Text)
@@ -307,21 +309,23 @@ Public Class InqPstComp
         TmpOut = Path.GetTempFileName
         TmpPth = Path.GetTempFileName
 
-        ' Keeps all but the first 60 bytes, which hold no zlib data; a 1000-byte file leaves 940
-        ' bytes. A file under 60 bytes makes Resize throw.
-        Array.Reverse(FilDat)
-        Array.Resize(FilDat, FilDat.Length - 60)
-        Array.Reverse(FilDat)
+        Try
+            ' Keeps all but the first 60 bytes, which hold no zlib data; a 1000-byte file leaves 940
+            ' bytes. A file under 60 bytes makes Resize throw.
+            Array.Reverse(FilDat)
+            Array.Resize(FilDat, FilDat.Length - 60)
+            Array.Reverse(FilDat)
 
-        My.Computer.FileSystem.WriteAllBytes(TmpOut, FilDat, False)
-        AppSupport.DecompressZlib(TmpOut, TmpPth)
-        TmpDat = My.Computer.FileSystem.ReadAllText(TmpPth)
+            My.Computer.FileSystem.WriteAllBytes(TmpOut, FilDat, False)
+            AppSupport.DecompressZlib(TmpOut, TmpPth)
+            TmpDat = My.Computer.FileSystem.ReadAllText(TmpPth)
 
-        RetVal.AddRange(TmpDat.Split(ControlChars.Lf))
-
-        ' Both temporary files are removed once the text has been read.
-        System.IO.File.Delete(TmpOut)
-        System.IO.File.Delete(TmpPth)
+            RetVal.AddRange(TmpDat.Split(ControlChars.Lf))
+        Finally
+            ' Both temporary files are removed whether or not the text could be read.
+            System.IO.File.Delete(TmpOut)
+            System.IO.File.Delete(TmpPth)
+        End Try
         Return RetVal
     End Function
 
