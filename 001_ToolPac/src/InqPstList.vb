@@ -105,28 +105,30 @@ Public Class InqPstList
         Dim StrTmp As String = IO.Path.GetTempFileName
         Dim StrUnz As String = IO.Path.GetTempFileName
 
-        'Rimozione CRC-60
-        Array.Reverse(CtxByt)
-        ' Reversing, truncating and reversing back drops the first 60 bytes of the file, not the
-        ' last; a 1000-byte file leaves bytes 60 to 999, 940 in all. A file under 60 bytes makes
-        ' Array.Resize throw. This must run before DecompressZlib, which gets only the remainder.
-        Array.Resize(CtxByt, CtxByt.Length - 60)
-        Array.Reverse(CtxByt)
-        My.Computer.FileSystem.WriteAllBytes(StrTmp, CtxByt, False)
-
-        'Decompressione CTB (eseguire solo DOPO la rimozione del CRC)
-        DecompressZlib(StrTmp, StrUnz)
-
         Dim CtxInp, ctxDta, ctxBff, ctxVrs As String
         Dim ctxArr(), ctxLst() As String
         Dim ctxVal, ctxInd As Integer
         Dim ctxFnd As List(Of String)
 
-        CtxInp = My.Computer.FileSystem.ReadAllText(StrUnz)
-        ctxArr = CtxInp.Split(CType(vbLf, Char()))
+        Try
+            'Rimozione CRC-60
+            Array.Reverse(CtxByt)
+            ' Reversing, truncating and reversing back drops the first 60 bytes of the file, not the
+            ' last; a 1000-byte file leaves bytes 60 to 999, 940 in all. A file under 60 bytes makes
+            ' Array.Resize throw. This must run before DecompressZlib, which gets only the remainder.
+            Array.Resize(CtxByt, CtxByt.Length - 60)
+            Array.Reverse(CtxByt)
+            My.Computer.FileSystem.WriteAllBytes(StrTmp, CtxByt, False)
 
-        File.Delete(StrTmp)
-        File.Delete(StrUnz)
+            'Decompressione CTB (eseguire solo DOPO la rimozione del CRC)
+            DecompressZlib(StrTmp, StrUnz)
+
+            CtxInp = My.Computer.FileSystem.ReadAllText(StrUnz)
+            ctxArr = CtxInp.Split(CType(vbLf, Char()))
+        Finally
+            File.Delete(StrTmp)
+            File.Delete(StrUnz)
+        End Try
 
         If Debugger.IsAttached Then
             ' Under the debugger, the unpacked text is written next to the source file with a .txt
@@ -403,9 +405,9 @@ Public Class InqPstList
                     PrcGrd.Item(2, ctxVal).Style.ForeColor = Color.FromArgb(CInt(STR2RGB(ItmVal)))
                 End If
             Next
-        Else
+        ElseIf PrcGrd.ColumnCount > 0 Then
             ' In an STB, row order is not tied to ACI numbers, so the swatch columns are hidden
-            ' rather than colored.
+            ' rather than colored. A table with no plot_style block leaves the grid without columns.
             PrcGrd.Columns(0).Visible = False
             PrcGrd.Columns(2).Visible = False
         End If

@@ -86,6 +86,7 @@ Public Class InqPstList
 
     Dim ZipTmp As String = Path.GetTempFileName
     Dim TxtTmp As String = Path.GetTempFileName
+    Try
 
     ' Reversing, truncating and reversing again drops the first 60 bytes, not the last. The zlib
     ' stream starts after them, so a 1000-byte file passes 940 bytes on. A file shorter than 60
@@ -100,8 +101,10 @@ Public Class InqPstList
 
     TxtAry = My.Computer.FileSystem.ReadAllText(TxtTmp).Split(vbLf)
 
-    File.Delete(ZipTmp)
-    File.Delete(TxtTmp)
+    Finally
+      File.Delete(ZipTmp)
+      File.Delete(TxtTmp)
+    End Try
 
     ' Under a debugger the decoded text is written beside the source file with a .txt extension.
     If Debugger.IsAttached Then File.WriteAllLines(Path.ChangeExtension(StyFil, ".txt"), TxtAry)
@@ -349,7 +352,7 @@ Public Class InqPstList
         End If
 
       Next
-    Else
+    ElseIf PrcGrd.ColumnCount > 0 Then
       ' Named style tables are not tied to colour indexes, so the swatch columns are hidden.
       PrcGrd.Columns(0).Visible = False
       PrcGrd.Columns(2).Visible = False
