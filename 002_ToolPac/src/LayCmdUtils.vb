@@ -74,7 +74,7 @@ Public Module LayCmdUtils
                         Dim LayRec As LayerTableRecord = CType(LayId.GetObject(OpenMode.ForRead), LayerTableRecord)
                         Dim OldObjects As List(Of ObjectId) = TpSuppLay.GetObjects(LayRec)
                         For Each LObj As ObjectId In OldObjects
-                            Dim LEntity As Entity = CType(LObj.GetObject(OpenMode.ForWrite), Entity)
+                            Dim LEntity As Entity = CType(LObj.GetObject(OpenMode.ForWrite, False, True), Entity)
                             ' Picking an object on the destination layer itself reassigns its
                             ' objects to the same layer and changes nothing.
                             LEntity.LayerId = DEntity.LayerId
