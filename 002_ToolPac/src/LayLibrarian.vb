@@ -144,7 +144,7 @@ Partial Public Class LayLibrarian
       RegPutValue("ToolPac", ObjKey, "ColPlt", ColPlt.Checked)
     End If
     TrnAct.Dispose()
-    DatBas.Dispose()
+    DatBas = Nothing
   End Sub
 
   Private Sub MainForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
@@ -334,7 +334,7 @@ Partial Public Class LayLibrarian
   Private Sub RecAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RecAdd.Click
     Dim AllLay As List(Of String) = LayerListX(False)
     AllLay.Sort()
-    If AllLay.Count > 1 Then
+    If AllLay.Count > 0 Then
       ' SelectItem returns the chosen names joined by the broken bar "¦", which is split on below.
       Dim LayLst As String = SelectItem("Select Layer(s)", ToDictionary(AllLay, ""), True)
       If IsValid(LayLst) Then
@@ -391,7 +391,7 @@ Partial Public Class LayLibrarian
       ' Only the name column is searched, using a case-insensitive substring match. Matching rows
       ' are selected and every other row is deselected.
       For i As Integer = 0 To PrcGrd.RowCount - 1
-        If CStr(PrcGrd("LayNam", i).Value).ToUpper.Contains(SerTxt.ToUpper) Then
+        If Convert.ToString(PrcGrd("LayNam", i).Value).ToUpper.Contains(SerTxt.ToUpper) Then
           PrcGrd.Rows(i).Selected = True
         Else
           PrcGrd.Rows(i).Selected = False
@@ -634,12 +634,12 @@ Partial Public Class LayLibrarian
     ' "*" shows every row. Any other name shows only rows whose group matches it exactly, with
     ' case counting.
     If GrpNam = "*" Then
-      For Row As Integer = 0 To PrcGrd.RowCount - 2
+      For Row As Integer = 0 To PrcGrd.RowCount - 1
         PrcGrd.Rows(Row).Visible = True
       Next
     Else
       ProgressInit(ActEdt, "Applying Filter", PrcGrd.RowCount)
-      For Row As Integer = 0 To PrcGrd.RowCount - 2
+      For Row As Integer = 0 To PrcGrd.RowCount - 1
         GrpVis = False
         Dim ActVal As String = CStr(PrcGrd("LayGrp", Row).Value)
         If Not ActVal Is Nothing Then
@@ -647,7 +647,7 @@ Partial Public Class LayLibrarian
             If ActVal = GrpNam Then GrpVis = True
           End If
         End If
-        PrcGrd.Rows(Row).Visible = GrpVis
+        PrcGrd.Rows(Row).Visible = GrpVis OrElse PrcGrd.Rows(Row).IsNewRow
         ProgressBump(ActEdt)
       Next
       ProgressStop(ActEdt)
