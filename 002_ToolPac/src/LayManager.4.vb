@@ -258,7 +258,7 @@ Partial Public Class LayManager
             Case PrcGrd.Columns("LayNam").Index
 
                 '-Get New Name.
-                Dim CurNam As String = PrcGrd("LayNam", e.RowIndex).Value
+                Dim CurNam As String = Convert.ToString(PrcGrd("LayNam", e.RowIndex).Value)
 
                 '-Check IfChanged.
                 If Not CurNam.ToUpper = LayRec.Name.ToUpper Then
@@ -433,7 +433,6 @@ Partial Public Class LayManager
 
         '-Clear SymbolTables.
         TrnAct.Dispose()
-        DatBas.Dispose()
 
         '-Clear State Manager
         If Not StaMgr Is Nothing Then StaMgr.Dispose()
