@@ -383,8 +383,9 @@ Partial Public Class LayManager
             For Each SelRow As DataGridViewRow In PrcGrd.SelectedRows
                 Dim LaoOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
                 Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LaoOid, OpenMode.ForWrite), LayerTableRecord)
-                ' Only layers that are off get frozen. Layers that are on are left unchanged.
-                If LayRec.IsOff Then LayRec.IsFrozen = True
+                ' Only layers that are off get frozen. Layers that are on, and the current layer,
+                ' which cannot be frozen, are left unchanged.
+                If LayRec.IsOff AndAlso LayRec.ObjectId <> DatBas.Clayer Then LayRec.IsFrozen = True
                 RowUpdate(SelRow.Index, LayRec)
             Next
         Else

@@ -189,9 +189,10 @@ Partial Public Class LayManager
         For Each PrcSel As DataGridViewRow In PrcGrd.SelectedRows
             Dim RowOid As ObjectId = PrcGrd.Rows(PrcSel.Index).Tag
             Dim LayRec As LayerTableRecord = TrnAct.GetObject(RowOid, OpenMode.ForWrite)
-            ' The extents start at the origin, so the origin is always inside the view. A layer
+            ' The extents start from the first entity found on the layer. A layer
             ' with no model space entities gets a zero-size view centred at the origin.
             Dim LayExt As New Extents3d(New Point3d(0.0, 0.0, 0.0), New Point3d(0.0, 0.0, 0.0))
+            Dim ExtSet As Boolean = False
             Using BlkTbl As BlockTable = TrnAct.GetObject(DatBas.BlockTableId, OpenMode.ForRead)
                 Using BlkRec As BlockTableRecord = BlkTbl.Item(BlockTableRecord.ModelSpace).GetObject(OpenMode.ForRead)
                     For Each BlkId As ObjectId In BlkRec
@@ -199,7 +200,12 @@ Partial Public Class LayManager
                             ' Only model space entities count; paper space and block contents are
                             ' ignored.
                             If BlkEnt.LayerId = RowOid Then
-                                LayExt.AddExtents(BlkEnt.GeometricExtents)
+                                If ExtSet Then
+                                    LayExt.AddExtents(BlkEnt.GeometricExtents)
+                                Else
+                                    LayExt = BlkEnt.GeometricExtents
+                                    ExtSet = True
+                                End If
                             End If
                         End Using
                     Next
@@ -236,7 +242,8 @@ Partial Public Class LayManager
             Dim RowOid As ObjectId = PrcGrd.Rows(PrcSel.Index).Tag
             Dim LayRec As LayerTableRecord = TrnAct.GetObject(RowOid, OpenMode.ForWrite)
             ' Only layers that are already off get frozen; layers that are on stay as they are.
-            If LayRec.IsOff Then LayRec.IsFrozen = True
+            ' The current layer is skipped, because the current layer cannot be frozen.
+            If LayRec.IsOff AndAlso LayRec.ObjectId <> DatBas.Clayer Then LayRec.IsFrozen = True
             RowUpdate(PrcSel.Index, LayRec)
         Next
     End Sub
