@@ -145,7 +145,7 @@ Partial Public Class LayManager
     ProgressInit(ActEdt, "Processing: ", LayNamLst.Count)
     For Each LayNam As String In LayNamLst
       Dim Flt(1) As TypedValue
-      Flt(0) = New TypedValue(8, LayNam)
+      Flt(0) = New TypedValue(8, System.Text.RegularExpressions.Regex.Replace(LayNam, "[#@.*?~\[\]\-,`]", "`$0"))
       ' Group 8 filters on layer and 410 on layout, so only entities in the current layout are
       ' reordered.
       Flt(1) = New TypedValue(410, CurLay.LayoutName)
