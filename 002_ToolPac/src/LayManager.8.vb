@@ -408,8 +408,8 @@ Partial Public Class LayManager
         Dim MyFltTre As LayerFilterTree = DatBas.LayerFilters
         Dim MyFltCol As LayerFilterCollection = MyFltTre.Root.NestedFilters
         ' Runs backwards so removals do not shift filters still to be visited. Starting at Count -
-        ' 2 always leaves the last nested filter untouched.
-        For IntElt As Integer = MyFltCol.Count - 2 To 0 Step -1
+        ' 1 includes the last nested filter.
+        For IntElt As Integer = MyFltCol.Count - 1 To 0 Step -1
             If MyFltCol.Item(IntElt).AllowDelete Then MyFltCol.Remove(MyFltCol.Item(IntElt))
         Next
         ' The edited filter tree is assigned back to the database so the removals take effect.
