@@ -252,6 +252,8 @@ Final:
                     ' An empty or unchanged name leaves the filter untouched.
                     If Not (SupExtStrings.IsValid(NewNam) And NewNam <> myName) Then Exit Sub
                     Flt.Name = NewNam
+                    ' The edited tree is assigned back so the new name is stored in the drawing.
+                    DatBas.LayerFilters = myFilTre
                     TreVue.SelectedNode.Text = NewNam
                     TreVue.Sort()
                 Else
@@ -423,6 +425,9 @@ Final:
                 MsgBox("Feature Not Implemented Yet", MsgBoxStyle.Information, Text)
                 Continue For
             End If
+            ' A .las file whose stored state name differs from its file name makes no state of
+            ' this name, so no node is added for it.
+            If Not StaMgr.HasLayerState(myNam) Then Continue For
             StaTop.Nodes.Add(DateTimeKey(Nothing), myNam, "StaItm", "StaItm")
             myLat = myNam
         Next myFil

@@ -217,6 +217,7 @@ Partial Public Class LayManager
                     Dim NewNam As String = InputWindow("New Name:", Text, OldNam)
                     If NewNam.IsValid And NewNam <> OldNam Then
                         FltFil.Name = NewNam
+                        DatBas.LayerFilters = FltTre
                         TreVue.SelectedNode.Text = NewNam
                         TreVue.Sort()
                     End If
@@ -324,8 +325,7 @@ Partial Public Class LayManager
 
         Using OutFld As New FolderBrowserDialog
             OutFld.SelectedPath = Prefix(ActEdt())
-            OutFld.ShowDialog()
-            If OutFld.SelectedPath.IsValid Then
+            If OutFld.ShowDialog = Windows.Forms.DialogResult.OK AndAlso OutFld.SelectedPath.IsValid Then
                 Dim OutPth As String = OutFld.SelectedPath
                 For Each StaNod As TreeNode In StaTop.Nodes
                     Dim StaNam As String = StaNod.Text
@@ -378,8 +378,10 @@ Partial Public Class LayManager
                     ElseIf InpExt = ".LSF" Then
                         MsgBox("Feature Not Implemented Yet", vbOKOnly + vbInformation, Me.Text)
                     End If
-                    Dim NewNod As TreeNode = StaTop.Nodes.Add(DateTimeKey(Nothing), InpNam, "StaItm", "StaItm")
-                    NewNam = InpNam
+                    If StaMgr.HasLayerState(InpNam) Then
+                        Dim NewNod As TreeNode = StaTop.Nodes.Add(DateTimeKey(Nothing), InpNam, "StaItm", "StaItm")
+                        NewNam = InpNam
+                    End If
                 Else
                     EchoString(ActEdt(), "DS> Layer State [" + InpNam + "] Already Exists", True)
                 End If
@@ -429,7 +431,7 @@ Partial Public Class LayManager
 
     End Sub
 
-    Private Sub StaOpt_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AndOff.CheckedChanged, AndFrz.CheckedChanged, AndLok.CheckedChanged, AndPlt.CheckedChanged, AndCol.CheckedChanged, AndLtp.CheckedChanged, AndPst.CheckedChanged, AndTrn.CheckedChanged, AndNvf.CheckedChanged
+    Private Sub StaOpt_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AndOff.CheckedChanged, AndFrz.CheckedChanged, AndLok.CheckedChanged, AndPlt.CheckedChanged, AndCol.CheckedChanged, AndLtp.CheckedChanged, AndLwt.CheckedChanged, AndPst.CheckedChanged, AndTrn.CheckedChanged, AndNvf.CheckedChanged
 
         ' StaTreeInit sets the boxes from StaMsk. Rebuilding the mask during that would keep only
         ' the boxes ticked so far and drop the other bits.
