@@ -889,7 +889,7 @@ Partial Class LayManagerRepl
         '
         'ShoHlp
         '
-        Me.ShoHlp.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.ShoHlp.DialogResult = System.Windows.Forms.DialogResult.None
         Me.ShoHlp.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ShoHlp.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.ShoHlp.Location = New System.Drawing.Point(159, 3)
