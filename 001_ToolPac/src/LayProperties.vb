@@ -30,15 +30,16 @@ Public Class LayProperties
 
             LayTbr.Name = LayNam.Text
 
-            ' Colour text is either one ACI index or "r,g,b". Any other comma count leaves the
-            ' layer colour unchanged.
+            ' Colour text is either one ACI index or "r,g,b". Any other comma count, text that is
+            ' not a number or a component outside 0–255 leaves the layer colour unchanged.
             If Not LayCol.Text.Contains(",") Then
-                LayTbr.Color = Color.FromColorIndex(ColorMethod.ByAci, CShort(LayCol.Text))
+                Dim AciVal As Short
+                If Short.TryParse(LayCol.Text, AciVal) Then LayTbr.Color = Color.FromColorIndex(ColorMethod.ByAci, AciVal)
             Else
                 Dim Rgb() As String = LayCol.Text.Split(","c)
-                If Rgb.Length = 3 Then
-                    ' Each component must be 0–255, or CByte throws.
-                    LayTbr.Color = Color.FromRgb(CByte(CInt(Rgb(0))), CByte(CInt(Rgb(1))), CByte(CInt(Rgb(2))))
+                Dim RedVal, GrnVal, BluVal As Byte
+                If Rgb.Length = 3 AndAlso Byte.TryParse(Rgb(0), RedVal) AndAlso Byte.TryParse(Rgb(1), GrnVal) AndAlso Byte.TryParse(Rgb(2), BluVal) Then
+                    LayTbr.Color = Color.FromRgb(RedVal, GrnVal, BluVal)
                 End If
             End If
 
@@ -46,11 +47,14 @@ Public Class LayProperties
             LayTbr.LinetypeObjectId = Tx.GetObject(LtpTbl(LayLtp.Text), OpenMode.ForRead).ObjectId
             LayTbr.LineWeight = CType(SupGenWeights.WeightIndex(LayLwt.Text), LineWeight)
 
-            Dim AlpVal As Integer = CInt(LayTrn.Text)
+            Dim AlpVal As Integer
             ' Percent transparency becomes an alpha byte. For example, 30 gives 255*70/100 =
-            ' 178.5, truncated to 178. Load turns 178 back into 30.
-            Dim iTrn As Byte = CByte(Math.Truncate(255 * (100 - AlpVal) / 100))
-            LayTbr.Transparency = New Transparency(iTrn)
+            ' 178.5, truncated to 178. Load turns 178 back into 30. Text that is not a number from
+            ' 0 to 100 leaves the transparency unchanged.
+            If Integer.TryParse(LayTrn.Text, AlpVal) AndAlso AlpVal >= 0 AndAlso AlpVal <= 100 Then
+                Dim iTrn As Byte = CByte(Math.Truncate(255 * (100 - AlpVal) / 100))
+                LayTbr.Transparency = New Transparency(iTrn)
+            End If
 
             LayTbr.IsOff = LayOff.Checked
             ' The current layer cannot be frozen, so its freeze flag is left untouched. This
@@ -103,7 +107,13 @@ Public Class LayProperties
     Private Sub LayCol_Validating(sender As Object, e As CancelEventArgs) _
     Handles LayCol.Validating
 
-        If SupExtStrings.IsValid(LayCol.Text) Then ColSwt.BackColor = SupExtColorAcd.String2System(LayCol.Text)
+        ' Text that is no colour leaves the swatch as it is, and OK then keeps the layer's colour.
+        If SupExtStrings.IsValid(LayCol.Text) Then
+            Try
+                ColSwt.BackColor = SupExtColorAcd.String2System(LayCol.Text)
+            Catch ex As System.Exception
+            End Try
+        End If
 
     End Sub
 
@@ -234,12 +244,12 @@ Public Class LayProperties
                     Dim LtpTbr As LinetypeTableRecord = DirectCast(Tx.GetObject(LtpOid, OpenMode.ForRead, False), LinetypeTableRecord)
                     Dim Ok As Boolean = True
                     ' Xref-dependent linetypes are offered only for a dependent layer, and only
-                    ' when their name starts with the layer's xref prefix. For example, layer
-                    ' "Site|Walls" gives the prefix "Site".
+                    ' when their name starts with the layer's xref prefix and bar. For example, layer
+                    ' "Site|Walls" keeps "Site|DASHED" but not "Site2|DASHED".
                     If LtpTbr.IsDependent Then
                         If LayTbr.IsDependent Then
                             Dim BasNam As String = LayTbr.Name.Substring(0, LayTbr.Name.IndexOf("|"))
-                            If Not LtpTbr.Name.StartsWith(BasNam) Then Ok = False
+                            If Not LtpTbr.Name.StartsWith(BasNam & "|") Then Ok = False
                         Else
                             Ok = False
                         End If

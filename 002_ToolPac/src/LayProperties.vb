@@ -99,7 +99,7 @@ Public Class LayProperties
                             ' non-dependent layer gets no dependent linetypes. Example:
                             ' "Site|Walls" keeps "Site|DASHED".
                             Dim prefv As String = zLay.Name.Substring(0, zLay.Name.IndexOf("|"))
-                            If Not LtpMod.Name.StartsWith(prefv) Then
+                            If Not LtpMod.Name.StartsWith(prefv & "|") Then
                                 ShottheDog = False
                             End If
                         Else
@@ -170,11 +170,15 @@ Public Class LayProperties
                 ' Text without a comma is an ACI index. "r,g,b" is a true color. Any other number
                 ' of commas leaves the color unchanged.
                 If Not LayCol.Text.Contains(",") Then
-                    Lay.Color = Color.FromColorIndex(ColorMethod.ByAci, CShort(LayCol.Text))
+                    Dim AciVal As Short
+                    If Short.TryParse(LayCol.Text, AciVal) Then
+                        Lay.Color = Color.FromColorIndex(ColorMethod.ByAci, AciVal)
+                    End If
                 Else
                     Dim ColVal As String() = LayCol.Text.Split(CChar(","))
-                    If ColVal.Length = 3 Then
-                        Lay.Color = Color.FromRgb(CByte(CInt(ColVal(0))), CByte(CInt(ColVal(1))), CByte(CInt(ColVal(2))))
+                    Dim RedVal, GrnVal, BluVal As Byte
+                    If ColVal.Length = 3 AndAlso Byte.TryParse(ColVal(0), RedVal) AndAlso Byte.TryParse(ColVal(1), GrnVal) AndAlso Byte.TryParse(ColVal(2), BluVal) Then
+                        Lay.Color = Color.FromRgb(RedVal, GrnVal, BluVal)
                     End If
                 End If
                 Dim LtpTbl As LinetypeTable = CType(.LinetypeTableId.GetObject(OpenMode.ForRead), LinetypeTable)
@@ -182,11 +186,13 @@ Public Class LayProperties
                 Lay.LinetypeObjectId = zTrans.GetObject(LtpTbl(LayLtp.Text), OpenMode.ForRead).ObjectId
                 Lay.LineWeight = CType(WeightIndex(LayLwt.Text), LineWeight)
 
-                Dim TrnVal As Integer = CInt(LayTrn.Text)
-                ' This is the inverse of the mapping in Load. Example: 50 gives Truncate(127.5) =
-                ' 127, which Load shows as 50 again.
-                Dim TrnStn As Byte = CByte(Math.Truncate(255 * (100 - TrnVal) / 100))
-                Lay.Transparency = New Transparency(TrnStn)
+                Dim TrnVal As Integer
+                If Integer.TryParse(LayTrn.Text, TrnVal) AndAlso TrnVal >= 0 AndAlso TrnVal <= 100 Then
+                    ' This is the inverse of the mapping in Load. Example: 50 gives Truncate(127.5) =
+                    ' 127, which Load shows as 50 again.
+                    Dim TrnStn As Byte = CByte(Math.Truncate(255 * (100 - TrnVal) / 100))
+                    Lay.Transparency = New Transparency(TrnStn)
+                End If
 
                 Lay.IsOff = LayOff.Checked
                 If Lay.ObjectId <> .Clayer Then
@@ -232,9 +238,13 @@ Public Class LayProperties
 
     Private Sub LayCol_Validating(sender As Object, e As CancelEventArgs) Handles LayCol.Validating
 
-        ' Only the swatch depends on this check. Invalid text is not rejected here.
+        ' Only the swatch depends on this check. Invalid text is not rejected here: it leaves the
+        ' swatch as it is, and OK then keeps the layer's colour.
         If IsValid(CStr(LayCol.Text)) Then
-            ColSwt.BackColor = String2System(CStr(LayCol.Text))
+            Try
+                ColSwt.BackColor = String2System(CStr(LayCol.Text))
+            Catch ex As System.Exception
+            End Try
         End If
 
     End Sub
