@@ -188,7 +188,7 @@ Public Class LayReport
             Dim TmpFtr As String = "&nbsp;" & FntCmp & "</th>"
             Dim TmpImP As String = "<td align='center'>&nbsp;<img border='0' src='" &
                 "data:image/png;base64,"
-            Dim TmpImS As String = "'&nbsp;</td>"
+            Dim TmpImS As String = "'>&nbsp;</td>"
             Dim TmpStP As String = "<td align='center'>" & TmpFnt & "&nbsp;"
             Dim TmpTdP As String = "<td>" & TmpFnt & "&nbsp;"
             Dim TmpSuf As String = "&nbsp;" & FntCmp & "</td>"
@@ -235,7 +235,9 @@ Public Class LayReport
                                       TmpSuf)
                     End If
                 End If
-                HtmStr.Append(TmpTdP & View(Row)("Name") & TmpSuf)
+                If FieldStatus("Name") Then
+                    HtmStr.Append(TmpTdP & System.Net.WebUtility.HtmlEncode(View(Row)("Name").ToString()) & TmpSuf)
+                End If
                 If FieldStatus("Off") Then
                     If UseTxt.Checked = False Then
                         HtmStr.Append(TmpImP & IIf(View(Row)("Off") = True, OffTru, OffFal) & TmpImS)
@@ -295,7 +297,7 @@ Public Class LayReport
                     End If
                 End If
                 If FieldStatus("Description") Then
-                    HtmStr.Append(TmpTdP & View(Row)("Description") & TmpSuf)
+                    HtmStr.Append(TmpTdP & System.Net.WebUtility.HtmlEncode(View(Row)("Description").ToString()) & TmpSuf)
                 End If
                 HtmStr.Append("</tr>")
             Next
