@@ -140,7 +140,7 @@ Public Class LayStateComp
                                     LayerStateMasks.On Or LayerStateMasks.Frozen Or LayerStateMasks.Locked Or
                                     LayerStateMasks.Plot Or LayerStateMasks.NewViewport Or LayerStateMasks.Color Or
                                     LayerStateMasks.LineType Or LayerStateMasks.LineWeight Or LayerStateMasks.PlotStyle Or
-                                    LayerStateMasks.CurrentViewport)
+                                    LayerStateMasks.CurrentViewport Or LayerStateMasks.Transparency)
 
                                 'Build a DataTable containing the current state
                                 Dim LayTbl As LayerTable = ActDtb.LayerTableId.GetObject(OpenMode.ForRead)

@@ -87,8 +87,8 @@ Public Class LayStateComp
                             Dim LyrDctDsc As String = LyrMgr.GetLayerStateDescription(LyrDctKey)
                             StaGrd.Rows.Add(True, LyrDctKey, LyrDctDsc)
                             ' This applies the state to the layers so the records read below carry
-                            ' that state's values. Transparency is not in this mask.
-                            LyrMgr.RestoreLayerState(LyrDctKey, ObjectId.Null, 0, LayerStateMasks.On Or LayerStateMasks.Frozen Or LayerStateMasks.Locked Or LayerStateMasks.Plot Or LayerStateMasks.NewViewport Or LayerStateMasks.Color Or LayerStateMasks.LineType Or LayerStateMasks.LineWeight Or LayerStateMasks.PlotStyle Or LayerStateMasks.CurrentViewport)
+                            ' that state's values. Transparency is in this mask.
+                            LyrMgr.RestoreLayerState(LyrDctKey, ObjectId.Null, 0, LayerStateMasks.On Or LayerStateMasks.Frozen Or LayerStateMasks.Locked Or LayerStateMasks.Plot Or LayerStateMasks.NewViewport Or LayerStateMasks.Color Or LayerStateMasks.LineType Or LayerStateMasks.LineWeight Or LayerStateMasks.PlotStyle Or LayerStateMasks.CurrentViewport Or LayerStateMasks.Transparency)
                             ' The layer table is fetched again after each restore so the loop
                             ' reads the records as they now stand.
                             LyrTbl = AcTrans.GetObject(ThisDatabase.LayerTableId, OpenMode.ForRead)
@@ -172,7 +172,7 @@ Public Class LayStateComp
         HtmStbHtm.Append("</tr>")
         Dim PrvNam As String = ""
         Dim LgeNam As Boolean = True
-        For LayRow As Int16 = 0 To DatVue.Count - 1
+        For LayRow As Integer = 0 To DatVue.Count - 1
             ' Rows whose state is unticked in the grid are left out.
             If StaTag(DatVue.Item(LayRow).Item("StaNam")) Then
                 HtmStbHtm.Append("<tr>")
@@ -207,10 +207,10 @@ Public Class LayStateComp
                 If ChkPst.Checked Then HtmStbHtm.Append(HtmTabLfs & "&nbsp;" & HtmEnc(DatVue.Item(LayRow).Item("LayPst")) & "&nbsp;" & HtmTabEnd)
                 If ChkNvf.Checked Then HtmStbHtm.Append(HtmTabCts & IIf(DatVue.Item(LayRow).Item("LayNvf") = True, "Y", "") & HtmTabEnd)
                 HtmStbHtm.Append("</tr>")
+                ' PrvNam follows only the rows shown, so a hidden row neither blanks the name nor
+                ' holds back the shading of the next layer.
+                PrvNam = DatVue.Item(LayRow).Item("LayNam")
             End If
-            ' PrvNam follows every row, including skipped ones, so a hidden row of the same layer
-            ' does not flip the shading.
-            PrvNam = DatVue.Item(LayRow).Item("LayNam")
         Next
         HtmStbHtm.Append("</table>")
         HtmStbHtm.Append("</div>")
