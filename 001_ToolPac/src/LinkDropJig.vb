@@ -45,6 +45,10 @@ Public Class LinkDropJig
                     Return Nothing
                 Case PromptStatus.OK 'RTNORM
                     Return PmtRes
+                Case Else
+                    ' Enter or any other status places nothing, as Esc does; the status never
+                    ' changes inside this loop.
+                    Return Nothing
             End Select
         Loop While PmtRes.Status <> PromptStatus.Cancel 'not Cancel
         Return PmtRes

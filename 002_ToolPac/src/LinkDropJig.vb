@@ -35,8 +35,13 @@ IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocumen
 
   Public Function StartJig() As PromptPointResult
 
-    ' Tracking starts at the origin, where the rectangle's top-left corner is built.
-    BasPnt = New Point3d(0, 0, 0)
+    ' Tracking starts at the block's insert point, or at the origin, where the rectangle's
+    ' top-left corner is built.
+    If TypeOf MyBase.Entity Is BlockReference Then
+      BasPnt = DirectCast(MyBase.Entity, BlockReference).Position
+    Else
+      BasPnt = New Point3d(0, 0, 0)
+    End If
     PmtRes = DwgEdt.Drag(Me)
 
     Do
@@ -45,6 +50,9 @@ IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocumen
           Return Nothing
         Case PromptStatus.OK
           Return PmtRes
+        Case Else
+          ' Enter or any other status places nothing, as Esc does.
+          Return Nothing
       End Select
     Loop While PmtRes.Status <> PromptStatus.Cancel
 
