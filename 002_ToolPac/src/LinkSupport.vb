@@ -387,8 +387,11 @@ Public Module LinkSupport
         Select Case Path.GetExtension(FilNam).ToUpper
             Case ".DOCX", ".ODT"
                 Dim DocPac As New ZipDocRead(FilNam)
-                MtxObj.Contents = DocPac.GetMtextStr("")
-                DocPac.Dispose()
+                Try
+                    MtxObj.Contents = DocPac.GetMtextStr("")
+                Finally
+                    DocPac.Dispose()
+                End Try
             Case ".RTF"
                 ' The RichTextBox loads the file and hands back its RTF for SetContentsRtf.
                 Using TmpBox As New RichTextBox
@@ -506,7 +509,7 @@ Public Module LinkSupport
                                     TxtOfX = SizX - TxtOff
                                     TxtOfY = SizY * 0.5
                                 Case 7
-                                    TxtOfX = 0.0
+                                    TxtOfX = TxtOff
                                     TxtOfY = SizY - TxtOff
                                 Case 8
                                     TxtOfX = SizX * 0.5
@@ -623,7 +626,7 @@ Public Module LinkSupport
             TblObj.InsertColumns(CurCol - 1, 1.0, Math.Abs(DifCol))
             CurCol += Math.Abs(DifCol)
         ElseIf DifCol > 0 Then
-            TblObj.DeleteColumns(CurCol - 1, Math.Abs(DifCol))
+            TblObj.DeleteColumns(CurCol - Math.Abs(DifCol), Math.Abs(DifCol))
             CurCol -= Math.Abs(DifCol)
         End If
 
@@ -727,8 +730,11 @@ Public Module LinkSupport
         Select Case Path.GetExtension(FilNam).ToUpper
             Case ".ODS", ".XLSX"
                 Dim EvlObj As New ZipSprRead(FilNam)
-                RetDct = EvlObj.GetRangeCells(RngNam)
-                EvlObj.Dispose()
+                Try
+                    RetDct = EvlObj.GetRangeCells(RngNam)
+                Finally
+                    EvlObj.Dispose()
+                End Try
         End Select
         ' For other extensions the returned TableData still has its lists set to Nothing.
         Return RetDct
@@ -769,8 +775,11 @@ Public Module LinkSupport
             Case ".ODS", ".XLSX"
                 Dim EvlObj As New ZipSprRead(FilNam)
                 ' Tables(AreNam) returns Nothing when no table has that name.
-                RetDtb = EvlObj.GetDataSet().Tables(AreNam)
-                EvlObj.Dispose()
+                Try
+                    RetDtb = EvlObj.GetDataSet().Tables(AreNam)
+                Finally
+                    EvlObj.Dispose()
+                End Try
             Case ".XML"
                 Dim RetDst As New DataSet
                 Dim XmlNam As String = FilNam
