@@ -218,9 +218,10 @@ Public Class LyoManager
                     RepStr &= SupExtWebBrowser.WebFooter()
 
                     'Launch Browser
-                    Dim DetFrm As New GenReport
-                    DetFrm.SetContents(RepStr)
-                    DetFrm.ShowDialog()
+                    Using DetFrm As New GenReport
+                        DetFrm.SetContents(RepStr)
+                        DetFrm.ShowDialog()
+                    End Using
 
                     SupGenSystem.DoEvents()
 
@@ -524,6 +525,8 @@ Public Class LyoManager
 
         'Disable Events
         RemoveHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
+        RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+        RemoveHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
         With LayoutManager.Current
             RemoveHandler .LayoutCreated, AddressOf LyoChanged
             RemoveHandler .LayoutRenamed, AddressOf LyoRenamed
@@ -624,6 +627,9 @@ Public Class LyoManager
             ' Mono's EndEdit reads the removed current cell after this event.
             BeginInvoke(Sub()
                             RenProcess(RenNam, CType(NewNam, String))
+                            ' A rename that was refused or failed leaves the layout under its old
+                            ' name, and so does the cell.
+                            If SupExtEditor.LayoutList(SupExtEditor.ActEdt).Contains(RenNam) Then PrcGrd(2, e.RowIndex).Value = RenNam
                             SupExtEditor.ActEdt.Regen()
                         End Sub)
         End If
@@ -1085,6 +1091,8 @@ Public Class LyoManager
                     LyoObj = DbsTrn.GetObject(LyoDic(OldNam), OpenMode.ForWrite)
                     LyoObj.TabOrder = Ndx + 1
                 Next
+                SelCnt = 0
+                SetButtons()
                 IsInit = False
                 DbsTrn.Commit()
                 SupExtEditor.ActEdt.Regen()
@@ -1193,12 +1201,13 @@ Public Class LyoManager
     ''' </summary>
     Private Sub SetTabControl()
 
+        Using DocLck As DocumentLock = Application.DocumentManager.MdiActiveDocument.LockDocument()
         Using DbsTrn As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction
             Dim LyoDic As DBDictionary = SupExtDatabase.ActDbs.LayoutDictionaryId.GetObject(OpenMode.ForRead)
             For Each LyoEnt As System.Collections.DictionaryEntry In LyoDic
 
                 'Get Layout
-                Dim LyoObj As Layout = DbsTrn.GetObject(CType(LyoEnt.Value, ObjectId), OpenMode.ForRead)
+                Dim LyoObj As Layout = DbsTrn.GetObject(CType(LyoEnt.Value, ObjectId), OpenMode.ForWrite)
 
                 'Get TabSelect Status
                 If LyoObj.LayoutName.ToUpper <> "MODEL" Then
@@ -1213,6 +1222,7 @@ Public Class LyoManager
                 End If
             Next
             DbsTrn.Commit()
+        End Using
         End Using
         SupExtEditor.ActEdt.Regen()
 

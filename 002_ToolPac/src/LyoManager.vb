@@ -70,8 +70,8 @@ Public Class LyoManager
                     Using XTrn As Teigha.DatabaseServices.Transaction = ActDbs.TransactionManager.StartTransaction
                         If IsValid(XFrm.BasNam.Text) Then
                             ' The loop bounds are inclusive. BegNum 1 and MakCnt 3 give LayNum 1
-                            ' to 4, so the names run from "Sheet (2)" to "Sheet (5)".
-                            Dim LngEnd As Integer = ToInteger(XFrm.BegNum.Text) + ToInteger(XFrm.MakCnt.Text)
+                            ' to 3, so the names run from "Sheet (2)" to "Sheet (4)".
+                            Dim LngEnd As Integer = ToInteger(XFrm.BegNum.Text) + ToInteger(XFrm.MakCnt.Text) - 1
                             For LayNum As Integer = ToInteger(XFrm.BegNum.Text) To LngEnd
                                 Dim LayNam As String = XFrm.BasNam.Text & " (" & (LayNum + 1).ToString & ")"
                                 ' Names already in LayoutList are skipped without a message.
@@ -159,9 +159,10 @@ Public Class LyoManager
                     RepTxt &= "<br>"
                     RepTxt &= SupExtDataGrid.GridToHtml(RepGrd, "", 0, Nothing)
                     RepTxt &= WebFooter()
-                    Dim ShoGen As New GenReport
-                    ShoGen.SetContents(RepTxt)
-                    ShoGen.ShowDialog()
+                    Using ShoGen As New GenReport
+                        ShoGen.SetContents(RepTxt)
+                        ShoGen.ShowDialog()
+                    End Using
                     SupGenSystem.DoEvents()
                 End Using
             End Using
@@ -400,6 +401,15 @@ Public Class LyoManager
         SupExtRegistry.RegPutValue("ToolPac", ObjKey, "ShoPre", ShoPre.Checked)
         SupExtRegistry.RegPutValue("ToolPac", ObjKey, "PreScl", PreScl.Text)
         RemoveHandler _IcadApplication.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
+        RemoveHandler _IcadApplication.DocumentManager.DocumentCreated, AddressOf DocCreated
+        RemoveHandler _IcadApplication.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+        With Teigha.DatabaseServices.LayoutManager.Current
+            RemoveHandler .LayoutCreated, AddressOf LyoChanged
+            RemoveHandler .LayoutRenamed, AddressOf LyoRenamed
+            RemoveHandler .LayoutRemoved, AddressOf LyoChanged
+            RemoveHandler .LayoutSwitched, AddressOf LyoChanged
+            RemoveHandler .LayoutsReordered, AddressOf LyoChanged
+        End With
     End Sub
     Private Sub MainForm_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' Falls back to False and "1.0" when nothing is stored under ObjKey.
@@ -478,6 +488,7 @@ Public Class LyoManager
             ' CStr turns an emptied cell into an empty string, which RenProcess is given to
             ' validate.
             RenProcess(OldNam, CStr(NewNam))
+            If LayoutList(ActEdt).Contains(OldNam) Then PrcGrd(2, e.RowIndex).Value = OldNam
             ActEdt.Regen()
         End If
     End Sub
@@ -883,6 +894,8 @@ Public Class LyoManager
                     LyoObj.TabOrder = RowNum + 1
                     'at this point, the layout dictionary has been updated
                 Next
+                SelCnt = 0
+                SetButtons()
                 IsInit = False
                 XTrn.Commit()
                 ActEdt.Regen()
@@ -974,6 +987,7 @@ Public Class LyoManager
     End Sub
     Private Sub SetTabControl()
         'Use this routine to set the Tab Selection from our list
+        Using _IcadApplication.DocumentManager.MdiActiveDocument.LockDocument
         Using XTrn As Teigha.DatabaseServices.Transaction = ActDbs.TransactionManager.StartTransaction
             Dim LytDic As Teigha.DatabaseServices.DBDictionary = ActDbs.LayoutDictionaryId.GetObject(Teigha.DatabaseServices.OpenMode.ForRead)
             For Each ObjItr As System.Collections.DictionaryEntry In LytDic
@@ -991,6 +1005,7 @@ Public Class LyoManager
                 End If
             Next
             XTrn.Commit()
+        End Using
         End Using
         ActEdt.Regen()
     End Sub
