@@ -3,6 +3,7 @@ Public Class LyoMgrPlot
 #Region "Control Events"
 
   Private Sub Accept_Click(sender As System.Object, e As System.EventArgs) Handles Accept.Click
+    Me.DialogResult = Windows.Forms.DialogResult.OK
     Me.Close()
 
   End Sub
