@@ -181,9 +181,18 @@ Public Class LyoSelect
         ' With no thumbnails the previous grid is left untouched.
         If WrkDic.Count > 0 Then
 
-            'clear the datagridview
+            'clear the datagridview, then free the bitmaps it showed that WrkDic no longer holds
+            Dim OldBmp As New List(Of Bitmap)
+            For Each OldRow As DataGridViewRow In PrcGrd.Rows
+                For Each OldCel As DataGridViewCell In OldRow.Cells
+                    If TypeOf OldCel.Value Is Bitmap AndAlso Not WrkDic.ContainsValue(OldCel.Value) Then OldBmp.Add(OldCel.Value)
+                Next
+            Next
             PrcGrd.Rows.Clear()
             PrcGrd.Columns.Clear()
+            For Each ActBmp As Bitmap In OldBmp
+                ActBmp.Dispose()
+            Next
 
             'get the number of columns
             Dim MaxCol As Integer = Math.Max(1, Math.Min(Math.Floor(Width / MaxWid), WrkDic.Count))

@@ -61,6 +61,7 @@ Public Class LyoSelect
         ' still empty.
         IsInit = False
         BuildGrid()
+        BuildToolTip()
 
     End Sub
 
@@ -70,6 +71,7 @@ Public Class LyoSelect
         BuildToolTip()
     End Sub
     Private Sub PrcGrd_CellClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles PrcGrd.CellClick
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
         SelLyo.Text = CStr(PrcGrd.Item(e.ColumnIndex, e.RowIndex).Tag)
     End Sub
     Private Sub PrcGrd_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles PrcGrd.CellDoubleClick
@@ -100,7 +102,7 @@ Public Class LyoSelect
                                 Graphics.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBilinear
                                 Graphics.DrawImage(CurBmp, New Rectangle(0, 0, NewBmp.Width, NewBmp.Height), 0, 0, CurBmp.Width, CurBmp.Height, GraphicsUnit.Pixel)
                             End Using
-                            CurBmp = DirectCast(NewBmp.Clone, Bitmap)
+                            CurBmp = NewBmp
                         End If
                         MaxWid = Math.Max(MaxWid, CurBmp.Width)
                         MaxHgt = Math.Max(MaxHgt, CurBmp.Height)
@@ -121,11 +123,21 @@ Public Class LyoSelect
         ' With no thumbnails, the grid is left untouched.
         If WrkDic.Count <= 0 Then Exit Sub
 
+        Dim OldBmps As New List(Of Bitmap)
+        For Each Row As DataGridViewRow In PrcGrd.Rows
+            For Each Cell As DataGridViewCell In Row.Cells
+                Dim OldBmp As Bitmap = TryCast(Cell.Value, Bitmap)
+                If OldBmp IsNot Nothing AndAlso Not WrkDic.ContainsValue(OldBmp) Then OldBmps.Add(OldBmp)
+            Next
+        Next
         PrcGrd.Rows.Clear()
         PrcGrd.Columns.Clear()
+        For Each OldBmp As Bitmap In OldBmps
+            OldBmp.Dispose()
+        Next
 
         ' calcolo il numero di colonne
-        Dim NewCol As Integer = CInt(Math.Min(Math.Floor(Me.Width / MaxWid), WrkDic.Count))
+        Dim NewCol As Integer = CInt(Math.Max(1.0, Math.Min(Math.Floor(Me.Width / MaxWid), WrkDic.Count)))
         For I As Integer = 0 To NewCol - 1
             PrcGrd.Columns.Add(New DataGridViewImageColumn)
             PrcGrd.Columns(I).Name = "COL" & I.ToString("000")
