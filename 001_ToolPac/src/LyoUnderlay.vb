@@ -14,6 +14,12 @@ Partial Public Class LyoUnderlay
     Private Sub Accept_Click(sender As Object, e As EventArgs) Handles Accept.Click
         ' Without a file name nothing is processed and the form stays open.
         If SupExtStrings.IsValid(FilNam.Text) Then
+            ' The insertion, rotation and scale are converted to Double below, so text that isn't
+            ' numeric is refused here and the form stays open.
+            If Not (IsNumeric(InsHor.Text) AndAlso IsNumeric(InsVer.Text) AndAlso IsNumeric(InsRot.Text) AndAlso IsNumeric(InsScl.Text)) Then
+                MsgBox("Insertion, rotation and scale must be numeric.", MsgBoxStyle.Exclamation, "ToolPac")
+                Exit Sub
+            End If
             Dim doc As Document = Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
             Dim strLyo As List(Of String)
@@ -80,8 +86,8 @@ Partial Public Class LyoUnderlay
                             Using def_Sheet As New DwfReference
                                 def_Sheet.Layer = SupExtEditor.ActiveLayer
                                 def_Sheet.DefinitionId = defId
-                                ' The text boxes are converted to Double implicitly, so
-                                ' non-numeric text throws here.
+                                ' The text boxes are converted to Double implicitly; they
+                                ' were checked as numeric before the transaction started.
                                 def_Sheet.Position = New Point3d(InsHor.Text, InsVer.Text, 0)
                                 def_Sheet.Rotation = InsRot.Text
                                 def_Sheet.ScaleFactors = New Scale3d(InsScl.Text, InsScl.Text, InsScl.Text)

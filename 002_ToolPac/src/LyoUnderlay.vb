@@ -7,6 +7,10 @@ Public Class LyoUnderlay
     Private Sub Accept_Click(sender As System.Object, e As System.EventArgs) Handles Accept.Click
         ' With no file chosen, nothing happens and the dialog stays open.
         If SupExtStrings.IsValid(FilNam.Text) Then
+            If Not (IsNumeric(InsHor.Text) AndAlso IsNumeric(InsVer.Text) AndAlso IsNumeric(InsRot.Text) AndAlso IsNumeric(InsScl.Text)) Then
+                MessageBox.Show("Insertion, rotation and scale must be numeric.")
+                Exit Sub
+            End If
             Dim ActDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using LckTrs As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim BlkTbl As BlockTable = ActDbs.BlockTableId.GetObject(OpenMode.ForRead)
@@ -34,8 +38,14 @@ Public Class LyoUnderlay
                             Using DwfDef As New DwfDefinition
                                 DwfDef.SetUnderlayItem(FilNam.Text, FilNam.Text, DwgItm)
                                 ' Each definition is keyed by the sheet name inside the DWF
-                                ' definition dictionary.
-                                DefId = DefDct.SetAt(DwgItm.Name, DwfDef)
+                                ' definition dictionary, with a numeric suffix when that name is taken.
+                                Dim DefNam As String = DwgItm.Name
+                                Dim DefIdx As Int32 = 0
+                                While DefDct.Contains(DefNam)
+                                    DefIdx += 1
+                                    DefNam = DwgItm.Name & "_" & DefIdx
+                                End While
+                                DefId = DefDct.SetAt(DefNam, DwfDef)
                                 LckTrs.AddNewlyCreatedDBObject(DwfDef, True)
                             End Using
                             Dim LyoBtr As BlockTableRecord = Nothing
@@ -57,8 +67,8 @@ Public Class LyoUnderlay
                             Using RefEnt As New DwfReference
                                 RefEnt.Layer = SupExtEditor.ActiveLayer
                                 RefEnt.DefinitionId = DefId
-                                ' CDbl parses with the current culture. Text that isn't numeric
-                                ' throws before Commit, so nothing from this run is kept.
+                                ' CDbl parses with the current culture. The fields were checked
+                                ' as numeric before the transaction started.
                                 RefEnt.Position = New Point3d(CDbl(InsHor.Text), CDbl(InsVer.Text), 0)
                                 ' The rotation is passed exactly as typed, with no unit
                                 ' conversion.
