@@ -506,8 +506,9 @@ Public Module MiscCmdUtils
                                                         + CDbl(locArcEnt.Radius).ToString("F3") + " "
 
                                 ' These flags are x-axis rotation, large-arc and sweep, in
-                                ' that order.
-                                locLinHbr += "0 0 0 "
+                                ' that order. The large-arc flag is 1 when the arc spans more
+                                ' than half a circle.
+                                locLinHbr += "0 " + IIf(locArcEnt.TotalAngle > Math.PI, "1 ", "0 ") + "0 "
 
                                 locLinHbr += RelativeX(locCdbBox, locArcEnt.EndPoint, False).ToString("F3") + " " _
                                                         + RelativeY(locCdbBox, locArcEnt.EndPoint, True).ToString("F3")
@@ -530,7 +531,7 @@ Public Module MiscCmdUtils
                                 For Each locPlyEnt In locPlyLst
                                     locPntLst = SupExtCurve.Points(locPlyEnt)
 
-                                    locLinPly = IIf(SupExtEntity.IsClosed(locEntIte), "<polygon", "<polyline")
+                                    locLinPly = IIf(SupExtEntity.IsClosed(locPlyEnt), "<polygon", "<polyline")
                                     locLinPly += " points='"
                                     For locPntIdx = 0 To locPntLst.Count - 1
                                         locPntDbf = locPntLst(locPntIdx)
@@ -569,8 +570,13 @@ Public Module MiscCmdUtils
                                 locElpLin += "cx='" + locCdbBox.RelativeX(locEllEnt.Center, False).ToString("F3") + "' "
                                 locElpLin += "cy='" + locCdbBox.RelativeY(locEllEnt.Center, True).ToString("F3") + "' "
 
-                                locElpLin += "rx='" + CDbl(locEllEnt.MinorRadius).ToString("F3") + "' "
-                                locElpLin += "ry='" + CDbl(locEllEnt.MajorRadius).ToString("F3") + "' "
+                                locElpLin += "rx='" + CDbl(locEllEnt.MajorRadius).ToString("F3") + "' "
+                                locElpLin += "ry='" + CDbl(locEllEnt.MinorRadius).ToString("F3") + "' "
+                                ' rx lies along the major axis; SVG's Y points down, so the angle
+                                ' turns the other way.
+                                locElpLin += "transform='rotate(" + (-Math.Atan2(locEllEnt.MajorAxis.Y, locEllEnt.MajorAxis.X) * 180.0 / Math.PI).ToString("F3") + " " _
+                                             + locCdbBox.RelativeX(locEllEnt.Center, False).ToString("F3") + " " _
+                                             + locCdbBox.RelativeY(locEllEnt.Center, True).ToString("F3") + ")' "
 
                                 locElpLin += "stroke='" + locColSvg + "' stroke-width='1' fill='none' />"
 
@@ -638,9 +644,10 @@ Public Module MiscCmdUtils
 
                                 If Vertex3dList.HasBulges(locLstVrs) Then
 
-                                    ' Repeating the first vertex at the end lets the last
-                                    ' vertex's bulge produce the segment back to the start.
-                                    locLstVrs.Add(locLstVrs(0))
+                                    ' For a closed polyline, repeating the first vertex at the
+                                    ' end lets the last vertex's bulge produce the segment back
+                                    ' to the start.
+                                    If locLwpEnt.Closed Then locLstVrs.Add(locLstVrs(0))
 
                                     locBulPrv = 0
 
@@ -678,7 +685,9 @@ Public Module MiscCmdUtils
                                             locRadCrc = Math.Abs(locCrdSeg / 2 / Math.Sin(Math.Atan(Math.Abs(locBulPrv)) * 2))
 
                                             locVrtLin += "A " + locRadCrc.ToString("F3") + " " + locRadCrc.ToString("F3") + " "
-                                            locVrtLin &= "0 0 " & IIf(locLwpVrt.Bulge > 0, "0 ", "1 ")
+                                            ' The large-arc flag is 1 when the bulge magnitude
+                                            ' exceeds 1, an arc of more than half a circle.
+                                            locVrtLin &= "0 " & IIf(Math.Abs(locBulPrv) > 1, "1 ", "0 ") & IIf(locLwpVrt.Bulge > 0, "0 ", "1 ")
                                             locVrtLin += locCdbBox.RelativeX(locLwpVrt.Point, False).ToString("F3") + " "
                                             locVrtLin += locCdbBox.RelativeY(locLwpVrt.Point, True).ToString("F3")
 

@@ -73,6 +73,7 @@ Public Module MiscCmdUtils
                 If IsValid(SUnits) Then
                     ' For example, "6. Meters" gives 6.
                     ALT = CInt(SUnits.Substring(0, SUnits.IndexOf(".")))
+                    AltScale = SupGenUnits.UnitScale(ALT, cur)
                     SupExtEditor.EchoString(ActEdt, "DS> Current (" & SupGenUnits.UnitName(CType(cur, SupGenUnits.UnitEnum)) & "), " & _
                                       "Alternate (" & SupGenUnits.UnitName(CType(ALT, SupGenUnits.UnitEnum)) & "), " & _
                                       "Scale (" & AltScale.ToString & ")", True)
@@ -270,12 +271,12 @@ Public Module MiscCmdUtils
                                         graficExt.AddExtents(adsEnti.GeometricExtents)
                                     Next
                                 End If
-                                Dim viewBox As String = "viewbox='"
+                                Dim viewBox As String = "viewBox='"
                                 viewbounds = SupExtExtents3d.ScaledBy(graficExt, 1.0)
-                                viewBox &= viewbounds.MinPoint.X.ToString("F3") & " "
-                                viewBox &= viewbounds.MinPoint.Y.ToString("F3") & " "
-                                viewBox &= viewbounds.MaxPoint.X.ToString("F3") & " "
-                                viewBox &= viewbounds.MaxPoint.Y.ToString("F3") & "'"
+                                viewBox &= "0 "
+                                viewBox &= "0 "
+                                viewBox &= (viewbounds.MaxPoint.X - viewbounds.MinPoint.X).ToString("F3") & " "
+                                viewBox &= (viewbounds.MaxPoint.Y - viewbounds.MinPoint.Y).ToString("F3") & "'"
                                 '-------------------------------------------------------------------------------
                                 'Order the Entities List
                                 '-------------------------------------------------------------------------------
@@ -314,7 +315,7 @@ Public Module MiscCmdUtils
                                             ExportStr &= "A "
                                             ExportStr &= arcWae.Radius.ToString("F3") & " "
                                             ExportStr &= arcWae.Radius.ToString("F3") & " "
-                                            ExportStr &= "0 0 0 "
+                                            ExportStr &= "0 " & CStr(IIf(arcWae.TotalAngle > Math.PI, "1 ", "0 ")) & "0 "
                                             ExportStr &= SupExtExtents3d.RelativeX(graficExt, arcWae.EndPoint, False).ToString("F3") & " "
                                             ExportStr &= SupExtExtents3d.RelativeY(graficExt, arcWae.EndPoint, True).ToString("F3")
                                             ExportStr &= "' stroke='" & scolor & "' stroke-width='1' fill='none' />"
@@ -327,7 +328,7 @@ Public Module MiscCmdUtils
                                             File_Stream.WriteLine(Strings.StrDup(2, " ") & "<g id=""" & SupExtDateTime.DateTimeKey(Nothing) & """>")
                                             For Each CAD_Polyline As Polyline In OCSPolyline
                                                 Dim Pnt3d As List(Of Point3d) = SupExtCurve.Points(CAD_Polyline)
-                                                Dim ExportStr As String = CStr(IIf(SupExtEntity.IsClosed(adsEnti), "<polygon", "<polyline"))
+                                                Dim ExportStr As String = CStr(IIf(SupExtEntity.IsClosed(CAD_Polyline), "<polygon", "<polyline"))
                                                 ExportStr &= " points='"
                                                 For j As Integer = 0 To Pnt3d.Count - 1
                                                     Dim Pnt As Point3d = Pnt3d(j)
@@ -355,8 +356,9 @@ Public Module MiscCmdUtils
                                             Dim ExportStr As String = "<ellipse "
                                             ExportStr &= "cx='" & SupExtExtents3d.RelativeX(graficExt, elli.Center, False).ToString("F3") & "' "
                                             ExportStr &= "cy='" & SupExtExtents3d.RelativeY(graficExt, elli.Center, True).ToString("F3") & "' "
-                                            ExportStr &= "rx='" & elli.MinorRadius.ToString("F3") & "' "
-                                            ExportStr &= "ry='" & elli.MajorRadius.ToString("F3") & "' "
+                                            ExportStr &= "rx='" & elli.MajorRadius.ToString("F3") & "' "
+                                            ExportStr &= "ry='" & elli.MinorRadius.ToString("F3") & "' "
+                                            ExportStr &= "transform='rotate(" & (-Math.Atan2(elli.MajorAxis.Y, elli.MajorAxis.X) * 180.0 / Math.PI).ToString("F3") & " " & SupExtExtents3d.RelativeX(graficExt, elli.Center, False).ToString("F3") & " " & SupExtExtents3d.RelativeY(graficExt, elli.Center, True).ToString("F3") & ")' "
                                             ExportStr &= "stroke='" & scolor & "' stroke-width='1' fill='none' />"
                                             File_Stream.WriteLine(Strings.StrDup(2, " ") & ExportStr.Replace("'"c, """"c))
 
@@ -407,10 +409,10 @@ Public Module MiscCmdUtils
                                         Case "Polyline" : Dim plyl As Polyline = CType(adsEnti, Polyline)
                                             Dim VrtxArr As List(Of Vertex3d) = SupExtFigures.GetData(adsEnti)
                                             If Vertex3dList.HasBulges(VrtxArr) Then
-                                                ' The first vertex is added again at the end, so the
-                                                ' loop also draws the segment from the last vertex
-                                                ' back to the start, using the last vertex's bulge.
-                                                VrtxArr.Add(VrtxArr(0))
+                                                ' For a closed polyline the first vertex is added again
+                                                ' at the end, so the loop also draws the segment from the
+                                                ' last vertex back to the start, using the last vertex's bulge.
+                                                If plyl.Closed Then VrtxArr.Add(VrtxArr(0))
                                                 Dim PrvBlg As Double = 0
                                                 Dim ExportStr As String = "<path d='"
                                                 ' The stroke width is ConstantWidth times the scale
@@ -436,8 +438,9 @@ Public Module MiscCmdUtils
                                                         ExportStr &= "A " & Ra.ToString("F3") & " " & Ra.ToString("F3") & " "
                                                         ' The sweep flag comes from the sign of the bulge: 0
                                                         ' when it is positive and 1 when it is negative. The
-                                                        ' rotation and large-arc flags are always 0.
-                                                        ExportStr &= "0 0 " & CStr(IIf(PrvBlg > 0, "0 ", "1 "))
+                                                        ' rotation is always 0, and the large-arc flag is 1
+                                                        ' when the bulge magnitude exceeds 1.
+                                                        ExportStr &= "0 " & CStr(IIf(Math.Abs(PrvBlg) > 1.0, "1 ", "0 ")) & CStr(IIf(PrvBlg > 0, "0 ", "1 "))
                                                         ExportStr &= SupExtExtents3d.RelativeX(graficExt, Vrtx.Point, False).ToString("F3") & " "
                                                         ExportStr &= SupExtExtents3d.RelativeY(graficExt, Vrtx.Point, True).ToString("F3")
                                                     End If
