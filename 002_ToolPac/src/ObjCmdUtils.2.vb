@@ -553,9 +553,9 @@ Partial Public Module ObjCmdUtils
 
               Case "Face"
 
-                ' Only the first four points are used. With fewer than four, Exit Select skips
-                ' only the creation; the erase after the Select still runs.
-                If pPntLst.Count < 4 Then Exit Select
+                ' Only the first four points are used. With fewer than four, the polyline is left
+                ' as it is and the loop moves on to the next one.
+                If pPntLst.Count < 4 Then SupExtEditor.ProgressBump(SupExtEditor.ActEdt) : Continue For
                 Dim pFac As Teigha.DatabaseServices.Face = SupExtBlockRec.AddFace(pBlkRecp, pPntLst(0), pPntLst(1), pPntLst(2), pPntLst(3))
                 pFac.SetPropertiesFrom(pPoly)
                 pPoly.SwapIdWith(pFac.ObjectId, True, True)
@@ -570,9 +570,9 @@ Partial Public Module ObjCmdUtils
 
               Case "sOlid"
 
-                ' As with Face, fewer than four points skip the creation, but the erase below
-                ' still runs.
-                If pPntLst.Count < 4 Then Exit Select
+                ' As with Face, fewer than four points skip the creation and leave the polyline
+                ' as it is.
+                If pPntLst.Count < 4 Then SupExtEditor.ProgressBump(SupExtEditor.ActEdt) : Continue For
                 Dim psOlid As Teigha.DatabaseServices.Solid = SupExtBlockRec.AddSolid(pBlkRecp, pPntLst)
                 psOlid.SetPropertiesFrom(pPoly)
                 pPoly.SwapIdWith(psOlid.ObjectId, True, True)
