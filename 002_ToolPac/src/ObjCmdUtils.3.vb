@@ -14,7 +14,7 @@ Partial Public Module ObjCmdUtils
         Dim markForDeletion As New List(Of ObjectId)
         Dim notDuplicates As New List(Of ObjectId)
         Dim ids As New List(Of ObjectId)(ss.Value.GetObjectIds())
-        Dim includeProperties As New List(Of String)(New String() {"Handle", "ObjectId"})
+        Dim includeProperties As New List(Of String)(New String() {"Handle", "ObjectId", "Id", "UnmanagedObject"})
         Using tr As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction()
             'pre-load the reflected properties to avoid wasting tons of CPU 
             Dim entProps As New Dictionary(Of ObjectId, List(Of Reflection.PropertyInfo))
@@ -42,15 +42,23 @@ Partial Public Module ObjCmdUtils
                                     Dim thatProps As List(Of Reflection.PropertyInfo) = entProps(thatId)
                                     ' thatProps is indexed by the same position, so both lists
                                     ' must come back in the same order and at least as long.
+                                    Dim allEqual As Boolean = True
                                     For i As Integer = 0 To thisProps.Count - 1
                                         Dim thisProp As Reflection.PropertyInfo = thisProps(i)
                                         Dim thatProp As Reflection.PropertyInfo = thatProps(i)
-                                        If thisProp.Equals(thatProp) Then
-                                            markForDeletion.Add(thatId)
-                                            keepThisEntity = False
+                                        Dim thisVal As Object = thisProp.GetValue(thisEnt, Nothing)
+                                        ' Values of reference types, such as collections, are new
+                                        ' objects on every read, so only plain values are compared.
+                                        If (thisVal Is Nothing OrElse thisVal.GetType.IsValueType OrElse TypeOf thisVal Is String) AndAlso
+                                            Not Object.Equals(thisVal, thatProp.GetValue(thatEnt, Nothing)) Then
+                                            allEqual = False
                                             Exit For
                                         End If
                                     Next
+                                    If allEqual Then
+                                        markForDeletion.Add(thatId)
+                                        keepThisEntity = False
+                                    End If
                                 End If
                             End If
                         End If
@@ -194,15 +202,19 @@ Partial Public Module ObjCmdUtils
         ' One fixed temp file name is used for every object, so each export overwrites the last
         ' one.
         Dim tempFile As String = Path.GetTempPath() + "tempfile.wmf"
+        Dim doneIds As New List(Of ObjectId)
         Using tr As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction()
             For Each id As ObjectId In ids
                 ' The third argument opens objects on locked layers too; erased objects are not
                 ' opened.
                 Dim ent As Entity = CType(id.GetObject(OpenMode.ForWrite, False, True), Entity)
+                Dim oldTxt As String = Nothing
                 If TypeOf ent Is MText Then
                     Dim mTxt As MText = DirectCast(ent, MText)
                     ' Adds an MText width-factor code of 1.001 to the source contents before
-                    ' export; the source is erased at the end.
+                    ' export; the source is erased at the end if its import succeeds, else it
+                    ' gets its contents back.
+                    oldTxt = mTxt.Contents
                     mTxt.Contents = "\W1.001x;" & mTxt.Contents
                 End If
                 If GenMetafile.ExportWMF(SupExtObjectId.ToList(id), tempFile, True) Then
@@ -223,12 +235,13 @@ Partial Public Module ObjCmdUtils
                         newIns.ExplodeToOwnerSpace()
                         newIns.Erase()
                         bTr.Erase()
+                        doneIds.Add(id)
                     End If
                 End If
+                If oldTxt IsNot Nothing AndAlso Not doneIds.Contains(id) Then DirectCast(ent, MText).Contents = oldTxt
             Next
-            ' Every selected object is erased here, whether or not its export and import went
-            ' through.
-            SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs(), ids)
+            ' Only the selected objects whose export and import went through are erased here.
+            SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs(), doneIds)
             tr.Commit()
         End Using
     End Sub
@@ -285,9 +298,14 @@ Partial Public Module ObjCmdUtils
                         blkRef.UpgradeOpen()
                         If SupExtVector3d.IsInverted(blkRef.Normal) Then
                             Dim acP As Point3d = blkRef.Position
+                            Dim acR As Double = blkRef.Rotation
+                            Dim acF As Scale3d = blkRef.ScaleFactors
                             blkRef.Normal = New Vector3d(0.0, 0.0, 1.0)
                             blkRef.Position = acP
-                            blkRef.Rotation += Math.PI / 2
+                            ' The inverted normal mirrored the block: Y and Z are mirrored back
+                            ' and the X axis keeps its world direction.
+                            blkRef.ScaleFactors = New Scale3d(acF.X, -acF.Y, -acF.Z)
+                            blkRef.Rotation = Math.PI - acR
                         End If
                         counter += 1
                     End If
@@ -318,7 +336,7 @@ Partial Public Module ObjCmdUtils
                             acX.StartPoint = acS
                             acX.EndPoint = acE
                         Else
-                            pnts = SupExtCircularArc.Points(New CircularArc3d(acX.StartPoint, SupExtLine.MidPoint(acX), acX.EndPoint), 0.1)
+                            pnts = New List(Of Point3d)
                             pnts.Insert(0, acX.StartPoint)
                             pnts.Add(acX.EndPoint)
                         End If
