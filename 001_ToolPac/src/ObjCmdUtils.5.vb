@@ -282,7 +282,7 @@ Partial Public Module ObjCmdUtils
                         For Each plnId As ObjectId In p3
                             ' A 3D polyline stores a separate Z for each vertex, so every vertex
                             ' is set one by one.
-                            Dim plv As PolylineVertex3d = acTrans.GetObject(plnId, OpenMode.ForWrite)
+                            Dim plv As PolylineVertex3d = acTrans.GetObject(plnId, OpenMode.ForWrite, False, True)
                             plv.Position = New Point3d(plv.Position.X, plv.Position.Y, CDbl(pdr.Value))
                         Next
 
@@ -348,6 +348,10 @@ Partial Public Module ObjCmdUtils
                     Case = "DBText"
                         Dim txt As DBText = ent
                         txt.Position = New Point3d(txt.Position.X, txt.Position.Y, CDbl(pdr.Value))
+                        ' Justified text is placed by its alignment point, which is flattened too.
+                        If txt.HorizontalMode <> TextHorizontalMode.TextLeft OrElse txt.VerticalMode <> TextVerticalMode.TextBase Then
+                            txt.AlignmentPoint = New Point3d(txt.AlignmentPoint.X, txt.AlignmentPoint.Y, CDbl(pdr.Value))
+                        End If
 
                 End Select
             Next

@@ -57,7 +57,7 @@ Partial Public Module ObjCmdUtils
 
                     For Each entID As ObjectId In lstFlatIds
 
-                        Dim ent As Entity = entID.GetObject(OpenMode.ForWrite)
+                        Dim ent As Entity = entID.GetObject(OpenMode.ForRead)
                         ' Reflection finds a property named Normal on the runtime type. Objects
                         ' without one are never removed. Only the first property with that name is
                         ' read, because of Exit For.
@@ -117,7 +117,7 @@ Partial Public Module ObjCmdUtils
                             Case "Circle"
                                 Dim objCirc As Circle = CType(objEnt, Circle)
                                 objCirc.Center = New Point3d(objCirc.Center.X, objCirc.Center.Y, DblResFlatElev.Value)
-                            Case "Dimension", "RotatedDimension"
+                            Case "Dimension", "RotatedDimension", "AlignedDimension", "ArcDimension", "DiametricDimension", "LineAngularDimension2", "OrdinateDimension", "Point3AngularDimension", "RadialDimension", "RadialDimensionLarge"
                                 Dim objDim As Dimension = CType(objEnt, Dimension)
                                 If TypeOf objDim Is AlignedDimension Then
                                     Dim Ali As AlignedDimension = objDim
@@ -259,7 +259,7 @@ Partial Public Module ObjCmdUtils
                                 ' Each vertex of a 3D polyline carries its own Z, so every vertex
                                 ' is opened for write and set individually.
                                 For Each idVert3d As ObjectId In objPoly3d
-                                    Dim objVrtx3d As PolylineVertex3d = objTrans.GetObject(idVert3d, OpenMode.ForWrite)
+                                    Dim objVrtx3d As PolylineVertex3d = objTrans.GetObject(idVert3d, OpenMode.ForWrite, False, True)
                                     objVrtx3d.Position = New Point3d(objVrtx3d.Position.X, objVrtx3d.Position.Y, DblResFlatElev.Value)
                                 Next
                             Case "PolygonMesh"
@@ -324,6 +324,9 @@ Partial Public Module ObjCmdUtils
                             Case "DBText"
                                 Dim objText As DBText = CType(objEnt, DBText)
                                 objText.Position = New Point3d(objText.Position.X, objText.Position.Y, DblResFlatElev.Value)
+                                If objText.HorizontalMode <> TextHorizontalMode.TextLeft OrElse objText.VerticalMode <> TextVerticalMode.TextBase Then
+                                    objText.AlignmentPoint = New Point3d(objText.AlignmentPoint.X, objText.AlignmentPoint.Y, DblResFlatElev.Value)
+                                End If
                             ' Unlisted types are left unchanged and produce no message.
                             Case Else
                         End Select
