@@ -240,10 +240,10 @@ Partial Public Module ObjCmdUtils
                                                     ' Elevation instead.
                                                     plineenty.SetPointAt(dex, SupExtPoint3d.To2D(pnd))
                                                 Next
-                                                ' Elevation is multiplied by the Z factor alone,
-                                                ' independent of the base point. An elevation of 5
-                                                ' with a Z factor of 2 becomes 10.
-                                                plineenty.Elevation = plineenty.Elevation * resz.Value
+                                                ' Elevation is scaled by the Z factor about the
+                                                ' base point's Z. An elevation of 5 with base Z 1
+                                                ' and a Z factor of 2 becomes 9.
+                                                plineenty.Elevation = pnr.Value.Z + (plineenty.Elevation - pnr.Value.Z) * resz.Value
                                             Case "Polyline2d"
                                                 Dim plineenty As Polyline2d
                                                 plineenty = enty
@@ -256,7 +256,7 @@ Partial Public Module ObjCmdUtils
                                                     vert2d = trn.GetObject(verId, OpenMode.ForWrite)
                                                     vert2d.Position = SupExtPoint3d.ScaleBy(vert2d.Position, pnr.Value, sc3)
                                                 Next
-                                                plineenty.Elevation = plineenty.Elevation * resz.Value
+                                                plineenty.Elevation = pnr.Value.Z + (plineenty.Elevation - pnr.Value.Z) * resz.Value
                                             Case "Polyline3d"
                                                 Dim plineenty As Polyline3d
                                                 plineenty = enty

@@ -108,7 +108,7 @@ Partial Public Module ObjCmdUtils
                     Case "Ellipse"
                         Dim trr As Ellipse = ent
                         trr.Center = trr.Center.ScaleBy(prs.Value, bas3d)
-                        trr.RadiusRatio *= bas3d.Average2d
+                        trr.TransformBy(Matrix3d.Scaling(bas3d.Average2d, trr.Center))
 
                     Case "Face"
                         Dim trr As Face = ent
@@ -184,9 +184,9 @@ Partial Public Module ObjCmdUtils
                             Dim pt1 As Point3d = trr.GetPoint3dAt(ipp).ScaleBy(prs.Value, bas3d)
                             trr.SetPointAt(ipp, pt1.To2D)
                         Next
-                        ' The elevation is multiplied by the Z factor alone, without the base
-                        ' point. Example: elevation 10 with Z factor 2 becomes 20.
-                        trr.Elevation *= pdrZ.Value
+                        ' The elevation is scaled by the Z factor about the base point Z. Example:
+                        ' elevation 10 with base Z 0 and Z factor 2 becomes 20.
+                        trr.Elevation = prs.Value.Z + (trr.Elevation - prs.Value.Z) * pdrZ.Value
 
                     Case "Polyline2d"
                         Dim trr As Polyline2d = ent
@@ -195,7 +195,7 @@ Partial Public Module ObjCmdUtils
                             Dim ver2 As Vertex2d = tr.GetObject(obi, OpenMode.ForWrite)
                             ver2.Position = ver2.Position.ScaleBy(prs.Value, bas3d)
                         Next
-                        trr.Elevation *= pdrZ.Value
+                        trr.Elevation = prs.Value.Z + (trr.Elevation - prs.Value.Z) * pdrZ.Value
 
                     Case "Polyline3d"
                         Dim trr As Polyline3d = ent
