@@ -220,20 +220,24 @@ Partial Public Module ObjCmdUtils
 				Dim LastId As ObjectId = LastObjectId(ActDbs)
 
 				'^ run boundary over bounding limits
+				' CMDECHO is put back to the user's value afterwards, even when the command fails.
+				Dim OldEcho As Object = Application.GetSystemVariable("CMDECHO")
 				Call Application.SetSystemVariable("CMDECHO", 0)
 
-				Using ResBuf As New ResultBuffer
+				Try
+					Using ResBuf As New ResultBuffer
 
-					' 5005 passes a string and 5009 a 3D point to the command line. The empty
-					' string at the end acts as Enter to finish the command.
-					ResBuf.Add(New TypedValue(5005, "_-BOUNDARY"))
-					ResBuf.Add(New TypedValue(5009, InsPntU))
-					ResBuf.Add(New TypedValue(5005, ""))
+						' 5005 passes a string and 5009 a 3D point to the command line. The empty
+						' string at the end acts as Enter to finish the command.
+						ResBuf.Add(New TypedValue(5005, "_-BOUNDARY"))
+						ResBuf.Add(New TypedValue(5009, InsPntU))
+						ResBuf.Add(New TypedValue(5005, ""))
 
-					Call RunCommand(ResBuf)
-				End Using
-
-				Call Application.SetSystemVariable("CMDECHO", 1)
+						Call RunCommand(ResBuf)
+					End Using
+				Finally
+					Call Application.SetSystemVariable("CMDECHO", OldEcho)
+				End Try
 
 				' Only objects created after LastId are checked, which are those BOUNDARY just
 				' made.

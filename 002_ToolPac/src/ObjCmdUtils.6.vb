@@ -201,6 +201,7 @@ Partial Public Module ObjCmdUtils
         Dim psr As PromptSelectionResult = ActEdt.GetSelection()
         If psr.Status = PromptStatus.OK Then
             Dim ext As New Extents3d
+            Dim extSel As New Extents3d
             Dim plId As New ObjectId
             Dim ptTarg As Point3d
             Using tr As Transaction = ActDbs.TransactionManager.StartTransaction
@@ -213,6 +214,7 @@ Partial Public Module ObjCmdUtils
                 Next
                 ' Grow the extents by a factor of 1.1 so the temporary rectangle stays clear of
                 ' the selected objects and the boundary trace finds a gap between them.
+                extSel = ext
                 ext = SupExtExtents3d.ExpandBy(ext, 1.1) 'grow by 10% to avoid confusing _boundary command
                 Dim pnts As List(Of Point3d) = SupExtExtents3d.Points2D(ext)
                 Dim ply As Polyline = SupExtBlockRec.AddLwPolyline(curSpc, pnts, Nothing)
@@ -224,9 +226,9 @@ Partial Public Module ObjCmdUtils
             End Using
             DoEvents()
             ' The pick point must lie inside the rectangle but outside the objects, so the
-            ' boundary traced is the outer region around the selection. The (1,1) offset is in
-            ' drawing units, not a share of the extents.
-            ptTarg = SupExtExtents3d.LowerLeft(ext).Add(New Vector3d(1, 1, 0)) 'offset so _boundary doesn't get confused
+            ' boundary traced is the outer region around the selection. It is taken halfway
+            ' between the lower left corners of the grown rectangle and the selection extents.
+            ptTarg = SupExtExtents3d.LowerLeft(ext).Add(SupExtExtents3d.LowerLeft(ext).GetVectorTo(SupExtExtents3d.LowerLeft(extSel)).MultiplyBy(0.5)) 'offset so _boundary doesn't get confused
             Using tr As Transaction = ActDbs.TransactionManager.StartTransaction
                 ' Zoom out when the region is not fully on screen, with a 0.05 margin, so the
                 ' rectangle and objects are in view for the trace.
@@ -234,18 +236,22 @@ Partial Public Module ObjCmdUtils
                 ' Record the last object before the command runs so NewObjectIds returns only what
                 ' the boundary command creates.
                 Dim lastId As ObjectId = LastObjectId(ActDbs)
-                ' Silence command echo during the boundary call. It is set back to 1 afterwards,
-                ' not to its earlier value.
+                ' Silence command echo during the boundary call. It is set back to its earlier
+                ' value afterwards.
+                Dim oldEcho As Object = Core.Application.GetSystemVariable("CMDECHO")
                 Core.Application.SetSystemVariable("CMDECHO", 0)
-                Using rb As New ResultBuffer
-                    ' Code 5005 is a string and 5009 a 3D point. The empty string acts as Enter
-                    ' and ends the point picking.
-                    rb.Add(New TypedValue(5005, "_-BOUNDARY"))
-                    rb.Add(New TypedValue(5009, ptTarg))
-                    rb.Add(New TypedValue(5005, ""))
-                    RunCommand(rb)
-                End Using
-                Core.Application.SetSystemVariable("CMDECHO", 1)
+                Try
+                    Using rb As New ResultBuffer
+                        ' Code 5005 is a string and 5009 a 3D point. The empty string acts as Enter
+                        ' and ends the point picking.
+                        rb.Add(New TypedValue(5005, "_-BOUNDARY"))
+                        rb.Add(New TypedValue(5009, ptTarg))
+                        rb.Add(New TypedValue(5005, ""))
+                        RunCommand(rb)
+                    End Using
+                Finally
+                    Core.Application.SetSystemVariable("CMDECHO", oldEcho)
+                End Try
                 Dim idList As List(Of ObjectId) = NewObjectIds(ActDbs, lastId, Nothing)
                 Dim plExt As Polyline = CType(plId.GetObject(OpenMode.ForWrite), Polyline)
                 For Each pid As ObjectId In idList
@@ -379,11 +385,19 @@ Partial Public Module ObjCmdUtils
                                 Dim spl As Spline = CType(ent, Spline)
                                 If spl.Closed = False Then
                                     If SupExtPoint3d.DistanceTo(popr.Value, spl.StartPoint, False) < SupExtPoint3d.DistanceTo(popr.Value, spl.EndPoint, False) Then
-                                        ' Only the first or last fit point is replaced. Closed
-                                        ' splines are skipped.
-                                        spl.SetFitPointAt(0, popr.Value)
+                                        ' Only the first or last fit point, or control point when
+                                        ' there are no fit points, is replaced. Closed splines are skipped.
+                                        If spl.NumFitPoints > 0 Then
+                                            spl.SetFitPointAt(0, popr.Value)
+                                        Else
+                                            spl.SetControlPointAt(0, popr.Value)
+                                        End If
                                     Else
-                                        spl.SetFitPointAt(spl.NumFitPoints - 1, popr.Value)
+                                        If spl.NumFitPoints > 0 Then
+                                            spl.SetFitPointAt(spl.NumFitPoints - 1, popr.Value)
+                                        Else
+                                            spl.SetControlPointAt(spl.NumControlPoints - 1, popr.Value)
+                                        End If
                                     End If
                                 End If
                         End Select
