@@ -57,8 +57,9 @@ Partial Public Module ObjCmdUtils
             End Select
             If Break(ObjER.ObjectId.GetObject(OpenMode.ForWrite), PntLst, False).Count = 0 Then
                 EchoString(ActEdt, "DS> Error Breaking Selected Object !!!", True)
+            Else
+                ObjectErase(ActDbs, ObjER.ObjectId)
             End If
-            ObjectErase(ActDbs, ObjER.ObjectId)
             NewTrs.Commit()
         End Using
         '
