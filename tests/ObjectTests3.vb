@@ -181,13 +181,13 @@ Public Class ObjectTests3
                 Ctl(Of ToolStripButton)(c, "DatExp").PerformClick()
                 Dim sheets = Ctl(Of ComboBox)(c, "ShtSel")
                 Assert.Equal({"DBText", "Line"}, sheets.Items.Cast(Of String)())
+                Ctl(Of TabControl)(c, "TabCon").SelectedTab = Ctl(Of TabPage)(c, "TabTot")
                 sheets.SelectedIndex = 0
                 Dim grid = Ctl(Of DataGridView)(c, "ShtGrd")
                 Dim table = DirectCast(grid.DataSource, System.Data.DataTable)
                 Assert.Equal("40", table.Rows(0)("HANDLE"))
                 Assert.Equal("old", table.Rows(0)("TEXT"))
                 ' the user types into the sheet's last row and ends with Enter
-                Ctl(Of TabControl)(c, "TabCon").SelectedTab = Ctl(Of TabPage)(c, "TabTot")
                 Dim p = grid.PointToScreen(grid.GetCellDisplayRectangle(1, 0, False).Location + New Drawing.Size(5, 5))
                 Dim typing = Process.Start(New ProcessStartInfo("sh", $"-c ""xdotool mousemove --sync {p.X} {p.Y} click 1 sleep 0.5 type new; xdotool key Return; sleep 0.5; echo""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
                 Console.SetIn(typing.StandardOutput)

@@ -72,9 +72,9 @@ Public Class ObjDataEdit
         End If
     End Sub
     Private Sub DatXml_Click(sender As Object, e As EventArgs) Handles DatXml.Click
-        ' Runs only when the set has a name, which DatNew and CheckLoadData both give it. The .xsd
-        ' and .xml files are named by appending to the drawing's full name.
-        If SupExtStrings.IsValid(ActDatSet.DataSetName) = True Then
+        ' Runs only when New or Load has made the set and given it a name. The .xsd and .xml
+        ' files are named by appending to the drawing's full name.
+        If ActDatSet IsNot Nothing AndAlso SupExtStrings.IsValid(ActDatSet.DataSetName) = True Then
             ActDatSet.WriteXmlSchema(FullName(ActEdt) & ".xsd")
             ActDatSet.WriteXml(FullName(ActEdt) & ".xml")
         End If
@@ -102,9 +102,12 @@ Public Class ObjDataEdit
         RegPutValue("ToolPac", ObjKey, "PlnAre", PlnAre.Checked)
         RegPutValue("ToolPac", ObjKey, "PlnLen", PlnLen.Checked)
         RegPutValue("ToolPac", ObjKey, "TxtCon", TxtCon.Checked)
-        ' Removes the hook on new documents. The per-document selection handlers added by
-        ' AddDocEvents remain attached.
+        ' Removes the hook on new documents and the per-document selection handlers added by
+        ' AddDocEvents.
         RemoveHandler Bricscad.ApplicationServices.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+        For Each Doc As Document In Bricscad.ApplicationServices.Application.DocumentManager
+            RemoveHandler Doc.ImpliedSelectionChanged, AddressOf RecChanged
+        Next
     End Sub
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If Debugger.IsAttached = False Then Me.Text = "ToolPac " & Me.Text
@@ -127,6 +130,7 @@ Public Class ObjDataEdit
 
     'Record
     Private Sub DatExp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DatExp.Click
+        If ActDatSet Is Nothing Then Exit Sub
         ' The panel is disabled while the drawing prompts for a selection, and focus moves to the
         ' CAD window so the user can pick there.
         Me.Enabled = False
@@ -253,7 +257,7 @@ Public Class ObjDataEdit
                                         ' its uppercased name, including HANDLE. When two columns
                                         ' differ only in case, the first one wins.
                                         For Each Col As DataColumn In ActDatSet.Tables(TblKey).Columns
-                                            If Atts.ContainsKey(Col.ColumnName.ToUpper) = False Then
+                                            If Atts.ContainsKey(Col.ColumnName.ToUpper) = False AndAlso IsDBNull(ObjRow.Item(Col.ColumnName)) = False Then
                                                 Atts(Col.ColumnName.ToUpper) = ObjRow.Item(Col.ColumnName)
                                             End If
                                         Next
@@ -263,14 +267,14 @@ Public Class ObjDataEdit
                                     Dim Dim1 As Dimension = Obj
                                     If DimTxt.Checked = True Then
                                         If ActDatSet.Tables(TblKey).Columns.Contains("TEXT") Then
-                                            Dim1.DimensionText = ObjRow.Item("TEXT")
+                                            If IsDBNull(ObjRow.Item("TEXT")) = False Then Dim1.DimensionText = ObjRow.Item("TEXT")
                                         End If
                                     End If
                                 ElseIf TypeOf Obj Is Teigha.DatabaseServices.MText Then
                                     Dim Mtx As MText = Obj
                                     If MtxCon.Checked = True Then
                                         If ActDatSet.Tables(TblKey).Columns.Contains("TEXT") Then
-                                            Mtx.Contents = ObjRow.Item("TEXT")
+                                            If IsDBNull(ObjRow.Item("TEXT")) = False Then Mtx.Contents = ObjRow.Item("TEXT")
                                         End If
                                     End If
                                 ElseIf TypeOf Obj Is Teigha.DatabaseServices.Polyline Then
@@ -279,7 +283,7 @@ Public Class ObjDataEdit
                                     Dim Txt As DBText = Obj
                                     If TxtCon.Checked = True Then
                                         If ActDatSet.Tables(TblKey).Columns.Contains("TEXT") Then
-                                            Txt.TextString = ObjRow.Item("TEXT")
+                                            If IsDBNull(ObjRow.Item("TEXT")) = False Then Txt.TextString = ObjRow.Item("TEXT")
                                         End If
                                     End If
                                 End If
@@ -304,10 +308,10 @@ Public Class ObjDataEdit
     Private Sub ShoHlp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShoHlp.Click
         ShowHelp(ActEdt, ObjKey)
     End Sub
-    Private Sub TxtCon_TabIndexChanged(sender As Object, e As EventArgs) Handles TxtCon.TabIndexChanged
+    Private Sub TxtCon_TabIndexChanged(sender As Object, e As EventArgs) Handles TabCon.SelectedIndexChanged
         ' When the DataSheet tab is current, the list is refilled and the grid and selection are
         ' cleared.
-        If TabCon.SelectedIndex = 1 Then FillDropDowns() : ShtSel.SelectedIndex = -1 : ShtGrd.DataSource = Nothing
+        If TabCon.SelectedIndex = 1 AndAlso ActDatSet IsNot Nothing Then FillDropDowns() : ShtSel.SelectedIndex = -1 : ShtGrd.DataSource = Nothing
     End Sub
     Private Sub RecAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RecAdd.Click
         Dim AddTxt As String = GenInputMod.InputWindow("Field Name", "Data Connect", "")
@@ -372,6 +376,7 @@ Public Class ObjDataEdit
         End If
     End Sub
     Private Sub RecDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RecDel.Click
+        If RecGrd.CurrentCell Is Nothing Then Exit Sub
         Dim DelFld As String = RecGrd.Item(0, RecGrd.CurrentCell.RowIndex).Value
         ' HANDLE cannot be removed because every lookup between rows and drawing objects goes
         ' through it. The comparison is case-insensitive.
@@ -399,11 +404,16 @@ Public Class ObjDataEdit
             Dim ResRows As DataRow() = ActDatSet.Tables(RecLab.Text).Select("Handle = '" & ActHnd & "'")
             If ResRows.Length = 1 Then
                 ' The loop starts at 1 so the HANDLE row is never written back, and the row keeps
-                ' its link to the drawing object.
+                ' its link to the drawing object. A Double column is cleared by a blank value and
+                ' keeps its value when the text is not a number.
                 For EchRow As Integer = 1 To RecGrd.RowCount - 1
                     Dim ColNam As String = RecGrd.Item(0, EchRow).Value
                     Dim ColVal As String = CStr(RecGrd.Item(1, EchRow).Value)
-                    ResRows(0).Item(ColNam) = ColVal
+                    If ResRows(0).Table.Columns(ColNam).DataType Is GetType(Double) AndAlso IsNumeric(ColVal) = False Then
+                        If String.IsNullOrEmpty(ColVal) Then ResRows(0).Item(ColNam) = DBNull.Value
+                    Else
+                        ResRows(0).Item(ColNam) = ColVal
+                    End If
                 Next
             End If
         End If
@@ -574,7 +584,7 @@ Public Class ObjDataEdit
             Using doclock As DocumentLock = ActDoc.LockDocument()
                 ' The object shown last is unhighlighted first, so that only one object is
                 ' highlighted at a time.
-                If SupExtStrings.IsValid(LstSho) = True Then
+                If SupExtStrings.IsValid(LstSho) = True AndAlso ObjHnd2Oid(LstSho).IsErased = False Then
                     Dim StrEnt As Entity = ObjHnd2Oid(LstSho).GetObject(OpenMode.ForRead)
                     StrEnt.Unhighlight()
                 End If

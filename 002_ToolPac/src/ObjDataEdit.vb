@@ -97,14 +97,16 @@ Public Class ObjDataEdit
                     CurFil = Dlg.FileName
                 End If
             End Using
+        Else
+            CheckSaveData(CurFil)
         End If
     End Sub
 
     Private Sub DatXml_Click(sender As Object, e As EventArgs) Handles DatXml.Click
-        ' ActDatSet must already exist from New or Load, or this line fails. Files go next to the
+        ' Nothing is written until New or Load has created ActDatSet. Files go next to the
         ' drawing with the extension appended, so "Site.dwg" gives "Site.dwg.xsd" and
         ' "Site.dwg.xml".
-        If IsValid(ActDatSet.DataSetName) Then
+        If ActDatSet IsNot Nothing AndAlso IsValid(ActDatSet.DataSetName) Then
             ActDatSet.WriteXmlSchema(FullName(ActEdt) & ".xsd")
             ActDatSet.WriteXml(FullName(ActEdt) & ".xml")
         End If
@@ -137,6 +139,10 @@ Public Class ObjDataEdit
 
         ' Pairs with the AddHandler in MainForm_Load.
         RemoveHandler IntelliCAD.ApplicationServices.Core.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
+
+        For Each Doc As Document In IntelliCAD.ApplicationServices.Core.Application.DocumentManager
+            RemoveHandler Doc.ImpliedSelectionChanged, AddressOf RecChanged
+        Next
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -163,6 +169,8 @@ Public Class ObjDataEdit
 #Region "Drawing Export/Import Button Events"
 
     Private Sub DatExp_Click(sender As Object, e As EventArgs) Handles DatExp.Click
+        If ActDatSet Is Nothing Then Exit Sub
+
         ' The panel stays disabled while the editor prompt runs, so its buttons cannot start a
         ' second command.
         Me.Enabled = False
@@ -318,7 +326,7 @@ Public Class ObjDataEdit
                                         For Each Collum As DataColumn In ActDatSet.Tables(TblNam).Columns
                                             ' Column names are upper-cased and the first one wins,
                                             ' so "Tag" and "TAG" in one table give a single entry.
-                                            If AttLst.ContainsKey(Collum.ColumnName.ToUpper) = False Then
+                                            If AttLst.ContainsKey(Collum.ColumnName.ToUpper) = False AndAlso IsDBNull(Rowdr.Item(Collum.ColumnName)) = False Then
                                                 AttLst(Collum.ColumnName.ToUpper) = Rowdr.Item(Collum.ColumnName)
                                             End If
                                         Next
@@ -332,14 +340,14 @@ Public Class ObjDataEdit
                                             ' Only rows whose table has a TEXT column are written.
                                             ' Turning an option off skips that object type
                                             ' entirely.
-                                            DimEnt.DimensionText = Rowdr.Item("TEXT")
+                                            If IsDBNull(Rowdr.Item("TEXT")) = False Then DimEnt.DimensionText = Rowdr.Item("TEXT")
                                         End If
                                     End If
                                 ElseIf TypeOf CklEnt Is MText Then
                                     Dim MTxt As MText = CklEnt
                                     If MtxCon.Checked = True Then
                                         If ActDatSet.Tables(TblNam).Columns.Contains("TEXT") = True Then
-                                            MTxt.Contents = Rowdr.Item("TEXT")
+                                            If IsDBNull(Rowdr.Item("TEXT")) = False Then MTxt.Contents = Rowdr.Item("TEXT")
                                         End If
                                     End If
                                 ElseIf TypeOf CklEnt Is Polyline Then
@@ -347,7 +355,7 @@ Public Class ObjDataEdit
                                     Dim DbTxt As DBText = CklEnt
                                     If TxtCon.Checked = True Then
                                         If ActDatSet.Tables(TblNam).Columns.Contains("TEXT") = True Then
-                                            DbTxt.TextString = Rowdr.Item("TEXT")
+                                            If IsDBNull(Rowdr.Item("TEXT")) = False Then DbTxt.TextString = Rowdr.Item("TEXT")
                                         End If
                                     End If
                                 End If
@@ -379,8 +387,8 @@ Public Class ObjDataEdit
         ShowHelp(ActEdt, ObjKey)
     End Sub
 
-    Private Sub TxtCon_TabIndexChanged(sender As Object, e As EventArgs) Handles TxtCon.TabIndexChanged
-        If TabCon.SelectedIndex = 1 Then
+    Private Sub TxtCon_TabIndexChanged(sender As Object, e As EventArgs) Handles TabCon.SelectedIndexChanged
+        If TabCon.SelectedIndex = 1 AndAlso ActDatSet IsNot Nothing Then
             FillDropDowns()
             ShtSel.SelectedIndex = -1
             ShtGrd.DataSource = Nothing
@@ -470,6 +478,8 @@ Public Class ObjDataEdit
     End Sub
 
     Private Sub RecDel_Click(sender As Object, e As EventArgs) Handles RecDel.Click
+        If RecGrd.CurrentCell Is Nothing Then Exit Sub
+
         ' Column 0 holds the field name. HANDLE cannot be removed, because every lookup depends on
         ' it.
         Dim FldNam As String = RecGrd(0, RecGrd.CurrentCell.RowIndex).Value
@@ -500,12 +510,17 @@ Public Class ObjDataEdit
             Dim FndRow() As DataRow = ActDatSet.Tables(RecLab.Text).Select("Handle = '" & HndStr & "'")
 
             If FndRow.Length = 1 Then
-                ' Every grid value is written back as a string, whatever type the column has.
+                ' Grid values are written back as strings. A Double column is cleared by a blank
+                ' value and keeps its value when the text is not a number.
                 For LopC As Integer = 1 To RecGrd.RowCount - 1
                     Dim ColNam As String = RecGrd(0, LopC).Value
                     Dim FldVal As String = RecGrd(1, LopC).Value
 
-                    FndRow(0).Item(ColNam) = FldVal
+                    If FndRow(0).Table.Columns(ColNam).DataType Is GetType(Double) AndAlso IsNumeric(FldVal) = False Then
+                        If String.IsNullOrEmpty(FldVal) Then FndRow(0).Item(ColNam) = DBNull.Value
+                    Else
+                        FndRow(0).Item(ColNam) = FldVal
+                    End If
                 Next
             End If
         End If
@@ -714,7 +729,7 @@ Public Class ObjDataEdit
             Using DocLck As DocumentLock = ActDoc.LockDocument
                 ' The previously shown object is unhighlighted first, so only one object stays
                 ' highlighted.
-                If IsValid(LstSho) Then
+                If IsValid(LstSho) AndAlso ObjHnd2Oid(LstSho).IsErased = False Then
                     Dim CklMtx As Entity = ObjHnd2Oid(LstSho).GetObject(OpenMode.ForRead)
                     CklMtx.Unhighlight()
                 End If
