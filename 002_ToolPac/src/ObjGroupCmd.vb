@@ -137,6 +137,8 @@ Public Module ObjGroupCmd
                                                         OpenMode.ForWrite)
                                                     Grup.Erase()
                                                 End Using
+                                            Else
+                                                Exit Sub
                                             End If
                                         End If
                                         Dim PSO1 As New PromptStringOptions(vbLf & "DS> Description:")
@@ -260,6 +262,8 @@ Public Module ObjGroupCmd
                                                     End Using
                                                 End Using
                                             End If
+                                        Else
+                                            Exit Sub
                                         End If
                                     End Using
                                 Catch ex As Teigha.Runtime.Exception
@@ -526,8 +530,8 @@ Public Module ObjGroupCmd
                         End If
                 End Select
             End If
-            ' Commit runs on every path, including cancelled or unmatched prompts, so any change
-            ' made before a later prompt was cancelled is still saved.
+            ' Commit runs on every path except a declined redefine or cancelled description in
+            ' Create, so elsewhere any change made before a later prompt was cancelled is still saved.
             Trans.Commit()
         End Using
     End Sub
