@@ -371,6 +371,8 @@ Public Module ObjGroupCom
 
         ' Process
 
+        ' New names of the anonymous groups made below, by the name that the entities saved.
+        Dim AnoNam As New Dictionary(Of String, String)
         Using DboDik As DBDictionary = TrnAct.GetObject(DatBas.GroupDictionaryId, OpenMode.ForWrite)
             Using IdnSet As New ObjectIdCollection(ObjSst.GetObjectIds)
                 For Each ElmId As ObjectId In IdnSet
@@ -380,16 +382,18 @@ Public Module ObjGroupCom
                         For Each TypEnt As TypedValue In AppDat
                             If TypEnt.TypeCode = 1000 Then
                                 Dim GrpNam As String = CStr(TypEnt.Value)
+                                If AnoNam.ContainsKey(GrpNam) Then GrpNam = AnoNam(GrpNam)
                                 If DboDik.Contains(GrpNam) = False Then
                                     Using GrpObj As New Group("", True)
                                         ' A name starting with "*" marks an anonymous group.
                                         ' Storing under "*" lets the database assign a fresh
                                         ' anonymous name, and GrpNam takes that name so the lookup
-                                        ' below finds the new group. Each entity whose saved
-                                        ' anonymous name no longer exists therefore gets its own
-                                        ' new group.
+                                        ' below finds the new group. The new name is kept, so the
+                                        ' other entities that saved the same anonymous name join
+                                        ' that group.
                                         If GrpNam.StartsWith("*") Then
                                             DboDik.SetAt("*", GrpObj)
+                                            AnoNam(GrpNam) = GrpObj.Name
                                             GrpNam = GrpObj.Name
                                         Else
                                             DboDik.SetAt(GrpNam, GrpObj)

@@ -274,6 +274,7 @@ Public Module ObjGroupCom
         If KEY.Status <> IntelliCAD.EditorInput.PromptStatus.OK Then
             Exit Function
         End If
+        Dim AnoMap As New Dictionary(Of String, String)
         Using GrpDic As DBDictionary = TrnAct.GetObject(DatBas.GroupDictionaryId, OpenMode.ForWrite)
             Using SetObjId As New ObjectIdCollection(SelSet.GetObjectIds)
                 For Each ObjId As ObjectId In SetObjId
@@ -286,6 +287,7 @@ Public Module ObjGroupCom
                             Dim GrpExd As TypedValue = dpb
                             If GrpExd.TypeCode = DxfCode.ExtendedDataAsciiString Then
                                 Dim GrpNam As String = GrpExd.Value
+                                If AnoMap.ContainsKey(GrpNam) Then GrpNam = AnoMap(GrpNam)
                                 ' A stored group that no longer exists is recreated as an empty,
                                 ' selectable group, and the object is then appended to it.
                                 If GrpDic.Contains(GrpNam) = False Then
@@ -296,6 +298,7 @@ Public Module ObjGroupCom
                                         ' group.
                                         If GrpNam.StartsWith("*") Then
                                             GrpDic.SetAt("*", Grp)
+                                            AnoMap(GrpNam) = Grp.Name
                                             GrpNam = Grp.Name
                                         Else
                                             GrpDic.SetAt(GrpNam, Grp)
