@@ -205,6 +205,7 @@ Public Class ObjGroupDia
                      MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Me.Text)
             End Try
           Else
+            GrpGrd("ColNam", e.RowIndex).Value = strKey
             MsgBox("Group Name Already Exists", _
                    MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Me.Text)
           End If
@@ -500,7 +501,7 @@ Public Class ObjGroupDia
         End If
         ' Disposing without Commit discards every change made in the dialog.
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As Object, _
