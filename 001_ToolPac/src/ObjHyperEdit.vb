@@ -75,11 +75,11 @@ Public Class ObjHyperEdit
                     Dim CelTxt As String = PrcGrd.Item("UrlNam", CurRow).Tag
                     Using UrlLst As HyperLinkCollection = ObjBlk.Hyperlinks
                         Dim OldUrl As HyperLink = UrlLst.Item(0)
-                        ' All existing links on the entity are removed first, so after saving it
-                        ' holds exactly one link built from this grid row.
-                        Do Until UrlLst.Count = 0
-                            UrlLst.RemoveAt(0)
-                        Loop
+                        ' The link loaded for this row (found by its name as loaded) is removed and
+                        ' replaced by the link built from this grid row; the entity's other links stay.
+                        For UrlIdx As Integer = 0 To UrlLst.Count - 1
+                            If UrlLst.Item(UrlIdx).Name = CelTxt Then UrlLst.RemoveAt(UrlIdx) : Exit For
+                        Next
                         Using LnkPnt As New Teigha.DatabaseServices.HyperLink
                             LnkPnt.Name = CType(PrcGrd("UrlNam", CurRow).Value, String)
                             LnkPnt.SubLocation = CType(PrcGrd.Item("UrlLoc", CurRow).Value, String)

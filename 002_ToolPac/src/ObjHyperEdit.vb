@@ -28,11 +28,16 @@ Public Class ObjHyperEdit
                     Dim UrlTag As String = PrcGrd.Item("UrlNam", Idx).Tag
                     Using TmpLst As HyperLinkCollection = TmpEnt.Hyperlinks
                         Dim TmpLnk As HyperLink = TmpLst.Item(0)
-                        ' Every link on the entity is removed and replaced by the single link
-                        ' built from this row.
-                        While TmpLst.Count > 0
-                            TmpLst.RemoveAt(0)
-                        End While
+                        ' The link loaded for this row (matched by its name as loaded) is removed
+                        ' and replaced by the link built from this row.
+                        Dim LnkIdx As Integer = -1
+                        For Pos As Integer = 0 To TmpLst.Count - 1
+                            If TmpLst.Item(Pos).Name = UrlTag Then
+                                LnkIdx = Pos
+                                Exit For
+                            End If
+                        Next
+                        If LnkIdx > -1 Then TmpLst.RemoveAt(LnkIdx)
                         Using NewUrl As HyperLink = New HyperLink()
                             NewUrl.Name = CStr(PrcGrd.Item("UrlNam", Idx).Value)
                             NewUrl.SubLocation = CStr(PrcGrd.Item("UrlLoc", Idx).Value)
