@@ -134,12 +134,11 @@ Partial Public Class ObjManager
         End If
         MsgBox("Can't Delete Layer", MsgBoxStyle.Exclamation, Me.Text) ' Can't Delete Layer
     End Sub
-    ' Dispose Of Transaction And Database 
+    ' Dispose Of Transaction
     Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' This ends the transaction opened in MainForm_Load. Objects obtained through TrnAct must
         ' not be used after this.
         TrnAct.Dispose()
-        DatBas.Dispose()
         ' Preserve Settings
         If DialogResult = DialogResult.OK Then
             RegPutValue("ToolPac", ObjKey, "PurLvl", PurLvl.SelectedIndex)
@@ -224,10 +223,14 @@ Partial Public Class ObjManager
                         Dim StrLst As New List(Of String)(FldVal.Split(CType(",", Char)))
                         Dim PntBas As New Point2d(CDbl(StrLst(0)), CDbl(StrLst(1)))
                         CallByName(ObjBas, FldNme, CallType.Set, PntBas)
-                    Case "Point3d", "Vector3d"
+                    Case "Point3d"
                         Dim StrLst As New List(Of String)(FldVal.Split(CType(",", Char)))
                         Dim PntBas As New Point3d(CDbl(StrLst(0)), CDbl(StrLst(1)), CDbl(StrLst(2)))
                         CallByName(ObjBas, FldNme, CallType.Set, PntBas)
+                    Case "Vector3d"
+                        Dim StrLst As New List(Of String)(FldVal.Split(CType(",", Char)))
+                        Dim VecBas As New Vector3d(CDbl(StrLst(0)), CDbl(StrLst(1)), CDbl(StrLst(2)))
+                        CallByName(ObjBas, FldNme, CallType.Set, VecBas)
                     Case "String"
                         CallByName(ObjBas, FldNme, CallType.Set, FldVal)
                         ' A changed xref path is reloaded at once so the drawing reads the new
@@ -245,10 +248,12 @@ Partial Public Class ObjManager
                         CallByName(ObjBas, FldNme, CallType.Set, UniVal)
                     Case Else
                         ' Other types rely on CallByName's late-bound conversion from text. A
-                        ' failed conversion is ignored and the old value stays.
+                        ' failed conversion is reported and the cell shows the old value again.
                         Try
                             CallByName(ObjBas, FldNme, CallType.Set, FldVal)
                         Catch ex As Exception
+                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
+                            PrcGrd("ValCol", e.RowIndex).Value = ObjPin.GetValue(ObjBas, Nothing).ToString
                         End Try
                 End Select
                 ' A rename is mirrored in the tree and the tree is re-sorted to keep name order.
