@@ -117,6 +117,10 @@ Partial Public Class ObjManager
 
     Private Sub TreVue_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TreVue.MouseClick
         If e.Button = MouseButtons.Right Then
+            ' The node under the pointer is selected first, and the menu is picked from it.
+            Dim ClkNod As TreeNode = TreVue.GetNodeAt(e.X, e.Y)
+            If ClkNod Is Nothing Then Exit Sub
+            TreVue.SelectedNode = ClkNod
             Select Case TreVue.SelectedNode.SelectedImageKey
                 ' The image, layer and reference kinds are left out here because each has its own
                 ' menu below.

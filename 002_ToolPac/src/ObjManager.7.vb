@@ -175,8 +175,10 @@ Partial Public Class ObjManager
 
         If e.Button = MouseButtons.Right Then
 
-            ' The menu is picked from the selected node, not from the node under the pointer, so
-            ' SelectedNode must be set when the right click happens.
+            ' The node under the pointer is selected first, and the menu is picked from it.
+            Dim nod = TreVue.GetNodeAt(e.X, e.Y)
+            If nod Is Nothing Then Exit Sub
+            TreVue.SelectedNode = nod
             Select Case TreVue.SelectedNode.SelectedImageKey
                 ' Image, layer and xref keys are left out here because each has its own menus
                 ' below.
