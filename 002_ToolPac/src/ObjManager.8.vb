@@ -25,9 +25,10 @@ Partial Public Class ObjManager
             If XrfDlg.ShowDialog <> DialogResult.OK Then Exit Sub
             ' If the path prompt is cancelled or invalid, the routine ends before anything is
             ' attached.
-            If Not SupExtStrings.IsValid(AcdApp.PmtGetKeyWord("DS> Set Paths to ",
+            Dim PthOpt As String = AcdApp.PmtGetKeyWord("DS> Set Paths to ",
                                                               "Absolute Relative",
-                                                              "Relative", False)) Then Exit Sub
+                                                              "Relative", False)
+            If Not SupExtStrings.IsValid(PthOpt) Then Exit Sub
             Dim PrsTrg = New GenTypeDef.PointXYZ
             Dim NewScl As Double = 1
             Dim NewRot As Double = 0
@@ -75,6 +76,14 @@ Partial Public Class ObjManager
                 Else
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Xref (" & XrfNam & ") Skipped, Name Already Exists !!!", True)
                 End If
+            Next
+            Dim CurPth As String = SupExtEditor.FullName(SupExtEditor.ActEdt)
+            For Each XrfId As ObjectId In XrfAry
+                Dim XrfBtr As BlockTableRecord = TrnAct.GetObject(XrfId, OpenMode.ForWrite)
+                Select Case PthOpt
+                    Case "Absolute" : If SupGenSystem.IsRelativeName(XrfBtr.PathName) Then XrfBtr.PathName = SupGenSystem.GetRelativeRev(CurPth, XrfBtr.PathName)
+                    Case "Relative" : If Not SupGenSystem.IsRelativeName(XrfBtr.PathName) Then XrfBtr.PathName = SupGenSystem.GetRelativePath(CurPth, XrfBtr.PathName)
+                End Select
             Next
             ' Resolves the new xrefs before any block reference to them is created below.
             DatBas.ResolveXrefs(False, True)
