@@ -9,47 +9,56 @@ Public Class ObjNudge
   Dim ObjKey As String = "ObjNudMov"
 
   Private Sub BUL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUL.Click
-    ' Unary minus converts the RelDis text to Double, so text that does not convert raises an
-    ' exception before any object moves.
+    ' Text that does not convert to a number moves nothing.
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     OfsVec.X = -RelDis.Text : OfsVec.Y = +RelDis.Text : OfsVec.Z = 0
     Call Process()
   End Sub
   Private Sub BUP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUP.Click
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     OfsVec.X = 0 : OfsVec.Y = +RelDis.Text : OfsVec.Z = 0
     Call Process()
   End Sub
   Private Sub BUR_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUR.Click
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     ' Diagonals shift X and Y by the full distance each, so a distance of 0.1 moves about 0.141
     ' along the diagonal.
     OfsVec.X = +RelDis.Text : OfsVec.Y = +RelDis.Text : OfsVec.Z = 0
     Call Process()
   End Sub
   Private Sub BLT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BLT.Click
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     OfsVec.X = -RelDis.Text : OfsVec.Y = 0 : OfsVec.Z = 0
     Call Process()
   End Sub
   Private Sub BRT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BRT.Click
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     OfsVec.X = +RelDis.Text : OfsVec.Y = 0 : OfsVec.Z = 0
     Call Process()
   End Sub
   Private Sub BDL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BDL.Click
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     OfsVec.X = -RelDis.Text : OfsVec.Y = -RelDis.Text : OfsVec.Z = 0
     Call Process()
   End Sub
   Private Sub BDN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BDN.Click
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     OfsVec.X = 0 : OfsVec.Y = -RelDis.Text : OfsVec.Z = 0
     Call Process()
   End Sub
   Private Sub BDR_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BDR.Click
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     OfsVec.X = +RelDis.Text : OfsVec.Y = -RelDis.Text : OfsVec.Z = 0
     Call Process()
   End Sub
 
   Private Sub BZU_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BZU.Click
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     OfsVec.X = 0 : OfsVec.Y = 0 : OfsVec.Z = +RelDis.Text
     Call Process()
   End Sub
   Private Sub BZD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BZD.Click
+    If Not IsNumeric(RelDis.Text) Then Exit Sub
     OfsVec.X = 0 : OfsVec.Y = 0 : OfsVec.Z = -RelDis.Text
     Call Process()
   End Sub
@@ -129,6 +138,7 @@ Public Class ObjNudge
   End Sub
 
   Private Sub RotClk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RotClk.Click
+    If Not IsNumeric(RotAng.Text) Then Exit Sub
     If Not ExtVal Then CalcCenter()
     For Each TmpHnd As Long In HndCol
       ' The negated angle turns clockwise; RotCtr passes the same text unnegated.
@@ -137,6 +147,7 @@ Public Class ObjNudge
     Call Redraw(ActEdt, Nothing, 1)
   End Sub
   Private Sub RotCtr_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RotCtr.Click
+    If Not IsNumeric(RotAng.Text) Then Exit Sub
     If Not ExtVal Then CalcCenter()
     For Each TmpHnd As Long In HndCol
       Call ObjRotateX(TmpHnd, SelCen, +RotAng.Text)

@@ -11,9 +11,10 @@ Public Class ObjNudge
     Dim ObjKey As String = "ObjNudMov"
 
     Private Sub BUL_Click(sender As Object, e As EventArgs) Handles BUL.Click
-        ' Unary minus converts the text to Double by late binding, so non-numeric text throws
-        ' InvalidCastException. Diagonals move the full distance on both axes, so 0.1 gives a step
+        ' Unary minus converts the text to Double by late binding, so non-numeric text is
+        ' rejected first. Diagonals move the full distance on both axes, so 0.1 gives a step
         ' of about 0.141.
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = -(Me.RelDis.Text)
         OfsVec.Y = (Me.RelDis.Text)
         OfsVec.Z = 0.0
@@ -21,6 +22,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub BUP_Click(sender As Object, e As EventArgs) Handles BUP.Click
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = 0.0
         OfsVec.Y = (Me.RelDis.Text)
         OfsVec.Z = 0.0
@@ -28,6 +30,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub BUR_Click(sender As Object, e As EventArgs) Handles BUR.Click
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = (Me.RelDis.Text)
         OfsVec.Y = (Me.RelDis.Text)
         OfsVec.Z = 0.0
@@ -35,6 +38,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub BLT_Click(sender As Object, e As EventArgs) Handles BLT.Click
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = -(Me.RelDis.Text)
         OfsVec.Y = 0.0
         OfsVec.Z = 0.0
@@ -42,6 +46,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub BRT_Click(sender As Object, e As EventArgs) Handles BRT.Click
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = (Me.RelDis.Text)
         OfsVec.Y = 0.0
         OfsVec.Z = 0.0
@@ -49,6 +54,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub BDL_Click(sender As Object, e As EventArgs) Handles BDL.Click
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = -(Me.RelDis.Text)
         OfsVec.Y = -(Me.RelDis.Text)
         OfsVec.Z = 0.0
@@ -56,6 +62,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub BDN_Click(sender As Object, e As EventArgs) Handles BDN.Click
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = 0.0
         OfsVec.Y = -(Me.RelDis.Text)
         OfsVec.Z = 0.0
@@ -63,6 +70,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub BDR_Click(sender As Object, e As EventArgs) Handles BDR.Click
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = (Me.RelDis.Text)
         OfsVec.Y = -(Me.RelDis.Text)
         OfsVec.Z = 0.0
@@ -70,6 +78,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub BZU_Click(sender As Object, e As EventArgs) Handles BZU.Click
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = 0.0
         OfsVec.Y = 0.0
         OfsVec.Z = (Me.RelDis.Text)
@@ -77,6 +86,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub BZD_Click(sender As Object, e As EventArgs) Handles BZD.Click
+        If Not IsNumeric(Me.RelDis.Text) Then Return
         OfsVec.X = 0.0
         OfsVec.Y = 0.0
         OfsVec.Z = -(Me.RelDis.Text)
@@ -191,6 +201,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub RotClk_Click(sender As Object, e As EventArgs) Handles RotClk.Click
+        If Not IsNumeric(Me.RotAng.Text) Then Return
 
         ' ExtVal is reset on each selection and not set elsewhere here, so the centre is
         ' recomputed from current extents on every click.
@@ -208,6 +219,7 @@ Public Class ObjNudge
     End Sub
 
     Private Sub RotCtr_Click(sender As Object, e As EventArgs) Handles RotCtr.Click
+        If Not IsNumeric(Me.RotAng.Text) Then Return
 
         If Not Me.ExtVal Then
             CalcCenter()
