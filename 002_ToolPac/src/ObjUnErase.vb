@@ -28,7 +28,11 @@ Public Class ObjUnErase
                                         Dim CurHan As Long = .Handle.Value.ToString
                                         Dim CurLay As String = .Layer
                                         Dim CurClr As String = .Color.ColorNameForDisplay
-                                        Dim CurBnd As String = .GeometricExtents.MinPoint.ToString + " " + .GeometricExtents.MaxPoint.ToString
+                                        Dim CurBnd As String = ""
+                                        Try
+                                            CurBnd = .GeometricExtents.MinPoint.ToString + " " + .GeometricExtents.MaxPoint.ToString
+                                        Catch ex As Exception
+                                        End Try
                                         ' Values follow column order; column 0 starts ticked, so
                                         ' UnErase restores everything unless cleared, and column 1
                                         ' is read back as the handle.
