@@ -234,6 +234,7 @@ Public Module PathCmdUtils
                             Dim edbEnt As Ent = thsId.GetObject(OpenMode.ForRead)
                             Dim thsVtx3dList As List(Of Vertex3d) = SupExtFigures.GetData(edbEnt)
                             Dim thsPnt3dLst As List(Of Point3d) = Vertex3dList.Points(thsVtx3dList)
+                            brkPnt3dLst = New List(Of Point3d)
                             For varInt As Integer = 0 To thsPnt3dLst.Count - 2
                                 Dim pntBeg0 As Point3d = thsPnt3dLst(varInt + 0)
                                 Dim pntEnd0 As Point3d = thsPnt3dLst(varInt + 1)
@@ -694,15 +695,15 @@ Public Module PathCmdUtils
                                         Dim endElvRes As PromptDoubleResult = ActEdt.GetDouble(endElvOpt)
                                         If endElvRes.Status = PromptStatus.OK Then
 
-                                            ' A result of -1 is treated as not found by the check
-                                            ' below.
+                                            ' A result of -1 is not found; both picks must be
+                                            ' vertices.
                                             Dim begVtxInx As Integer = Vertex3dList.IndexOf(varVtx3dList, pnt0)
                                             Dim endVtxInx As Integer = Vertex3dList.IndexOf(varVtx3dList, pnt1)
 
                                             Dim elvDif As Double
                                             Dim segLen As Double
                                             Dim begLen As Double
-                                            If begVtxInx > -1 Or endVtxInx > -1 Then
+                                            If begVtxInx > -1 AndAlso endVtxInx > -1 Then
                                                 ' Entered elevations go onto the picked points
                                                 ' before any swap, so each value stays with its own
                                                 ' pick.
@@ -786,7 +787,7 @@ Public Module PathCmdUtils
                                             Dim begVtxInx As Integer = Vertex3dList.IndexOf(varVtx3dList, pnt0)
                                             Dim endVtxInx As Integer = Vertex3dList.IndexOf(varVtx3dList, pnt1)
 
-                                            If begVtxInx > -1 Or endVtxInx > -1 Then
+                                            If begVtxInx > -1 AndAlso endVtxInx > -1 Then
                                                 Dim segElv As Double = begElvRes.Value
                                                 If begVtxInx < endVtxInx Then 'Figure beginning is first picked point
                                                     ' The walk runs from the first pick toward the
@@ -873,23 +874,27 @@ Public Module PathCmdUtils
                                                 Dim begPntInx As Integer = Vertex3dList.IndexOf(varVtx3dList, pnt0)
                                                 Dim endPntInx As Integer = Vertex3dList.IndexOf(varVtx3dList, pnt1)
 
-                                                If begPntInx > endPntInx Then 'Look to make sure we proceed in increasing vertex index direction
-                                                    AppSupport.SwapWith(pnt0, pnt1)
-                                                    AppSupport.SwapWith(begPntInx, endPntInx)
-                                                End If
+                                                If begPntInx > -1 AndAlso endPntInx > -1 Then
+                                                    If begPntInx > endPntInx Then 'Look to make sure we proceed in increasing vertex index direction
+                                                        AppSupport.SwapWith(pnt0, pnt1)
+                                                        AppSupport.SwapWith(begPntInx, endPntInx)
+                                                    End If
 
-                                                For inxInt As Integer = begPntInx To endPntInx
-                                                    Dim chkPnt As Point3d = varVtx3dList(inxInt).Point
-                                                    ' Both ray points share the vertex's X and Y, so the
-                                                    ' ray is vertical. Only their Z difference sets the
-                                                    ' direction, and the intersection gives the plane's
-                                                    ' Z at that vertex.
-                                                    Dim ray1Pnt As Point3d = New Point3d(chkPnt.X, chkPnt.Y, 32000)
-                                                    Dim ray2Pnt As Point3d = New Point3d(chkPnt.X, chkPnt.Y, 30000)
-                                                    SupGenMath.RayPlaneIntersect(ray1Pnt, ray2Pnt, begPnt, pln1Pnt, pln2Pnt, chkPnt)
-                                                    SetElevAbsolute(varVtx3dList(inxInt).Point, chkPnt.Z)
-                                                Next
-                                                SupExtFigures.SetElevList(selEnt, Vertex3dList.Elevations(varVtx3dList))
+                                                    For inxInt As Integer = begPntInx To endPntInx
+                                                        Dim chkPnt As Point3d = varVtx3dList(inxInt).Point
+                                                        ' Both ray points share the vertex's X and Y, so the
+                                                        ' ray is vertical. Only their Z difference sets the
+                                                        ' direction, and the intersection gives the plane's
+                                                        ' Z at that vertex.
+                                                        Dim ray1Pnt As Point3d = New Point3d(chkPnt.X, chkPnt.Y, 32000)
+                                                        Dim ray2Pnt As Point3d = New Point3d(chkPnt.X, chkPnt.Y, 30000)
+                                                        SupGenMath.RayPlaneIntersect(ray1Pnt, ray2Pnt, begPnt, pln1Pnt, pln2Pnt, chkPnt)
+                                                        SetElevAbsolute(varVtx3dList(inxInt).Point, chkPnt.Z)
+                                                    Next
+                                                    SupExtFigures.SetElevList(selEnt, Vertex3dList.Elevations(varVtx3dList))
+                                                Else
+                                                    EchoString(ActEdt, "DS> One or more picks were not on figure vertices !!!", True)
+                                                End If
                                             End If
                                         End If
                                     End If
@@ -2167,9 +2172,9 @@ Public Module PathCmdUtils
             For Each varOid In selRes.Value.GetObjectIds
                 Dim varEnt As Ent = traVar.GetObject(varOid, OpenMode.ForWrite)
                 pnt3dLst = Vertex3dList.Points(SupExtFigures.GetData(varEnt))
-                oldCnt += pnt3dLst.Count
-                ' Only figures for which MultiPoint holds are rewritten and counted in newCnt.
+                ' Only figures for which MultiPoint holds are rewritten and counted.
                 If SupExtEntity.MultiPoint(varEnt) Then
+                    oldCnt += pnt3dLst.Count
                     Dim varVtz As New List(Of Vertex3d)
                     ' Weed receives the point list and the entered limits, and the list is read
                     ' back afterward. Rebuilding from points alone drops bulges, as the warning
@@ -2290,7 +2295,7 @@ Public Module PathCmdUtils
             For varInt As Integer = begInx To varVtz.Count - 1
                 newVtx3lst.Add(varVtz(varInt))
             Next
-            For varInt As Integer = 0 To begInx
+            For varInt As Integer = 0 To begInx - 1
                 newVtx3lst.Add(varVtz(varInt))
             Next
             SupExtFigures.SetData(thsEnt, newVtx3lst)

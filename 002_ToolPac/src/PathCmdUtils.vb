@@ -199,6 +199,7 @@ Public Module PathCmdUtils
                         For Each ID As ObjectId In SSPrompt.Value.GetObjectIds
                             Dim Fig As Entity = ID.GetObject(OpenMode.ForRead)
                             Dim Vtxs As List(Of Point3d) = Vertex3dList.Points(GetData(Fig))
+                            Points = New List(Of Point3d)
                             For L0 As Integer = 0 To Vtxs.Count - 2
                                 Dim P1 As Point3d = Vtxs(L0 + 0)
                                 Dim P2 As Point3d = Vtxs(L0 + 1)
@@ -544,7 +545,7 @@ Public Module PathCmdUtils
                                     If ElvRes2.Status <> PromptStatus.OK Then Exit Select
                                     Dim FigBeg As Integer = Vertex3dList.IndexOf(FigVtxs, Pnt1)
                                     Dim FigEnd As Integer = Vertex3dList.IndexOf(FigVtxs, Pnt2)
-                                    If FigBeg > -1 Or FigEnd > -1 Then
+                                    If FigBeg > -1 AndAlso FigEnd > -1 Then
                                         ' From here on, the entered elevations are read back
                                         ' through Pnt1.Z and Pnt2.Z.
                                         SupExtPoint3d.SetElevAbsolute(Pnt1, ElvRes1.Value)
@@ -618,7 +619,7 @@ Public Module PathCmdUtils
                                     Dim FigDst1 As Double = DstRes1.Value
                                     Dim FigBeg As Integer = Vertex3dList.IndexOf(FigVtxs, Pnt1)
                                     Dim FigEnd As Integer = Vertex3dList.IndexOf(FigVtxs, Pnt2)
-                                    If FigBeg > -1 Or FigEnd > -1 Then
+                                    If FigBeg > -1 AndAlso FigEnd > -1 Then
                                         Dim FigElv As Double = ElvRes.Value
                                         ' The starting elevation applies at the first pick,
                                         ' whichever end of the list that is, and the slope
@@ -694,6 +695,7 @@ Public Module PathCmdUtils
                                                 Dim FigCns2 As Point3d = PntPolar(VtxPnt2, FigDir + 90, FigDst * 0.5, VtxPnt2.Z)
                                                 Dim FigBeg As Integer = Vertex3dList.IndexOf(FigVtxs, Pnt1)
                                                 Dim FigEnd As Integer = Vertex3dList.IndexOf(FigVtxs, Pnt2)
+                                                If FigBeg > -1 AndAlso FigEnd > -1 Then
                                                 ' Picks made end-to-start are swapped so the loop
                                                 ' runs up the vertex list.
                                                 If FigBeg > FigEnd Then
@@ -713,6 +715,9 @@ Public Module PathCmdUtils
                                                     SupExtPoint3d.SetElevAbsolute(VtxPts.Point, FigPnt.Z)
                                                 Next
                                                 SetElevList(FigEnt, Vertex3dList.Elevations(FigVtxs))
+                                                Else
+                                                    EchoString(ActEdt, "DS> One or more picks were not on figure vertices !!!", True)
+                                                End If
                                             End If
                                         End If
                                     End If
@@ -773,7 +778,7 @@ Public Module PathCmdUtils
                             FigDGV.Rows.Add("", "", FLGrde, FLSlpe, FLRtio, FLHdis, FLVdis, FLSdis, "")
                             FigDGV(0, FigDGV.Rows.Count - 1).Style.BackColor = Color.Gainsboro
                             FigDGV(1, FigDGV.Rows.Count - 1).Style.BackColor = Color.Gainsboro
-                            FigDGV(8, FigDGV.Rows.Count - 1).Style.BackColor = Color.Gainsboro
+                            If FigDGV.ColumnCount > 8 Then FigDGV(8, FigDGV.Rows.Count - 1).Style.BackColor = Color.Gainsboro
                         End If
                         Dim FLData1 As String = Format(FigDst, "0.00")
                         Dim FLElev1 As String = Format(VtxElv, "##,###.000")
@@ -880,6 +885,7 @@ Public Module PathCmdUtils
                                 DupPnts = 0
                             End If
                         Next
+                        If DupPnts > 0 Then MrkPnts.Add(Pnts(LastPnt))
                     Case "Elevation"
                         Dim PrmDst As New PromptDoubleOptions(vbCrLf & "DS> Elevation:")
                         Dim DstRes As PromptDoubleResult = ActEdt.GetDouble(PrmDst)
@@ -1128,10 +1134,10 @@ Public Module PathCmdUtils
                     Dim PrmBas1 As New PromptPointOptions(vbCrLf & "DS> Base Point:")
                     Dim ResBas1 As PromptPointResult = ActEdt.GetPoint(PrmBas1)
                     If ResBas1.Status = PromptStatus.OK Then
-                        Using Line1 As New Line
-                            Line1.StartPoint = ResBas1.Value
-                            Line1.EndPoint = ResBas1.Value
-                        End Using
+                        Dim Line1 As New Line
+                        Line1.StartPoint = ResBas1.Value
+                        Line1.EndPoint = ResBas1.Value
+                        CrvBas = Line1
                     End If
                 End If
                 ' Nothing is projected unless a base curve was picked.
@@ -1832,10 +1838,10 @@ Public Module PathCmdUtils
             For Each FigOid As ObjectId In SSPrompt.Value.GetObjectIds
                 Dim FigEnt As Entity = Trans.GetObject(FigOid, OpenMode.ForWrite)
                 Dim VtxPts As List(Of Point3d) = Vertex3dList.Points(GetData(FigEnt))
-                VtxTtl = VtxTtl + VtxPts.Count
                 ' Only figures that MultiPoint accepts are weeded. They are rebuilt from points
                 ' alone, which drops arcs.
                 If SupExtEntity.MultiPoint(FigEnt) Then
+                    VtxTtl = VtxTtl + VtxPts.Count
                     Dim WeedPts As New List(Of Vertex3d)
                     SupExtPoint3d.Weed(VtxPts, AngRes.Value, MinRes.Value, MaxRes.Value)
                     For Each VtxPt As Point3d In VtxPts
@@ -1936,7 +1942,7 @@ Public Module PathCmdUtils
             For L0 As Integer = NewIdx To FigVtxs.Count - 1
                 NewVtxs.Add(FigVtxs(L0))
             Next
-            For L0 As Integer = 0 To NewIdx
+            For L0 As Integer = 0 To NewIdx - 1
                 NewVtxs.Add(FigVtxs(L0))
             Next
             SetData(FigEnt, NewVtxs)
@@ -1964,9 +1970,9 @@ Public Module PathCmdUtils
             End If
         Next
         SetData(FigEnt, FigVtxs2)
-        ' After reversal the original start point sits last, and FigOrigin moves it back to the
-        ' front.
-        FigOrigin(FigOid, FigVtxs1(0).Point)
+        ' After reversal the original start point sits last, and for a closed figure FigOrigin
+        ' moves it back to the front.
+        If SupExtEntity.IsClosed(FigEnt) Then FigOrigin(FigOid, FigVtxs1(0).Point)
     End Sub
     ''' <summary>
     ''' Removes the vertices lying between two vertices of a figure.
