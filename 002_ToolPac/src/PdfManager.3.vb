@@ -128,7 +128,13 @@ AllDon:
             StrBeg = Now()
             Call EchoString(ActEdt(), "DS> Downloading OCR Support ... ", False)
             DoEvents()
-            My.Computer.Network.DownloadFile(UrlAdd, FilDat)
+            Try
+                My.Computer.Network.DownloadFile(UrlAdd, FilDat)
+            Catch ERR As Exception
+                Call EchoString(ActEdt(), "DS> Downloading OCR Support ... failed", True)
+                MsgBox(ERR.Message, MsgBoxStyle.Exclamation, "Download OCR Support")
+                Exit Sub
+            End Try
             Call EchoString(ActEdt(), "DS> Downloading OCR Support ... " & Now().Subtract(StrBeg).TotalSeconds.ToString("0.000 Seconds"), True)
             DoEvents()
             If File.Exists(FilDat) Then
@@ -167,6 +173,7 @@ AllDon:
                 Me.Text = "ToolPac PDF Import [" & PdfFil & "]"
                 Process.Enabled = True
             Catch ERR As Exception
+                PdfFil = ""
                 MsgBox(ERR.ToString)
             Finally
                 ZomPer.Text = CInt(VueWin.Zoom)
@@ -175,7 +182,7 @@ AllDon:
             DoEvents()
             Me.Cursor = Cursors.Default
             DoEvents()
-            Process.Enabled = True
+            Process.Enabled = (PdfFil <> "")
         End If
     End Sub
     Private Sub PagLst_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PagLst.SelectedIndexChanged
