@@ -209,7 +209,7 @@ Partial Public Class PdfManager
             Next
             Cursor = Cursors.Default
             DoEvents()
-            If ZomExt.Checked Then ZoomWindow(ActEdt, XYZ2P3D(ptMni), XYZ2P3D(ptMxi), 0.05F)
+            If ZomExt.Checked AndAlso ptMni.X <= ptMxi.X AndAlso ptMni.Y <= ptMxi.Y Then ZoomWindow(ActEdt, XYZ2P3D(ptMni), XYZ2P3D(ptMxi), 0.05F)
             If ClsCom.Checked Then Close()
         Else
             MsgBox("No File Loaded", MsgBoxStyle.Exclamation, Me.Text)

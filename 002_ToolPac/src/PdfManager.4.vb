@@ -118,7 +118,7 @@ Partial Public Class PdfManager
             DoEvents()
 
             'Zoom to extents
-            If ZomExt.Checked Then
+            If ZomExt.Checked AndAlso ump.X <= lmp.X AndAlso ump.Y <= lmp.Y Then
                 ZoomWindow(ActEdt, XYZ2P3D(ump), XYZ2P3D(lmp), 0.05F)
             End If
 
