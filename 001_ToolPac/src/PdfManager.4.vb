@@ -396,22 +396,23 @@ Partial Public Class PdfManager
                         PdfPth = PdfNod.Tag
                         FilNam = PdfPth & "/" & PdfNam & ".pdf"
                         NewFil = PDFFile.PDFFile.FromFile(FilNam)
-                        For Each PagNod As TreeNode In PdfNod.Nodes
-                            If PagNod.ImageKey = "PagAdd" Then
-                                PagNod.ImageKey = "PagCog"
-                                ' DoEvents lets the tree repaint the busy icon before the page is
-                                ' copied.
-                                DoEvents()
-                                ' The page is taken by the node's current position among its
-                                ' siblings (zero-based), not by its "Page nnn" name, so pages are
-                                ' appended in the order the tree shows them.
-                                PdfDoc.Pages.Add(NewFil.ExtractPage(PagNod.Index))
-                                PagNod.ImageKey = "PagStd"
-                                PagNod.SelectedImageKey = "PagStd"
-                                DoEvents()
-                            End If
-                        Next
-                        NewFil.Dispose()
+                        Using NewFil
+                            For Each PagNod As TreeNode In PdfNod.Nodes
+                                If PagNod.ImageKey = "PagAdd" Then
+                                    PagNod.ImageKey = "PagCog"
+                                    ' DoEvents lets the tree repaint the busy icon before the page is
+                                    ' copied.
+                                    DoEvents()
+                                    ' The page is taken by the node's current position among its
+                                    ' siblings (zero-based), not by its "Page nnn" name, so pages are
+                                    ' appended in the order the tree shows them.
+                                    PdfDoc.Pages.Add(NewFil.ExtractPage(PagNod.Index))
+                                    PagNod.ImageKey = "PagStd"
+                                    PagNod.SelectedImageKey = "PagStd"
+                                    DoEvents()
+                                End If
+                            Next
+                        End Using
                     End If
 
                     FilIdx += 1
@@ -561,24 +562,26 @@ Partial Public Class PdfManager
         FilNam = PdfNod.Tag
         FilPth = FilNam & "/" & PdfNam & ".pdf"
         PdfFil = O2S.Components.PDFRender4NET.PDFFile.Open(FilPth)
-        PdfFil.SerialNumber = My.Resources.PdfNetSer
-        For Each PagNod As TreeNode In PdfNod.Nodes
-            If PagNod.ImageKey = "PagAdd" Then
-                PagNod.ImageKey = "PagCog"
-                DoEvents()
-                ' ImgFmt serves both as the lowercase file extension and as the key passed to
-                ' FormatByExt.
-                FilImg = FilNam & "/" & PdfNam & " (" & Format(PagNod.Index + 1, "000") & ")." & ImgFmt.ToLower
-                ImgBmp = PdfFil.GetPageImage(PagNod.Index, ImgRes)
-                ImgBmp.Save(FilImg, FormatByExt(ImgFmt))
-                PagNod.ImageKey = "PagStd"
-                PagNod.SelectedImageKey = "PagStd"
-                DoEvents()
-            End If
-            FilIdx += 1
-            ProBar.Value = FilIdx / PdfNod.Nodes.Count * 100
-        Next
-        If PdfFil IsNot Nothing Then PdfFil.Dispose()
+        Using PdfFil
+            PdfFil.SerialNumber = My.Resources.PdfNetSer
+            For Each PagNod As TreeNode In PdfNod.Nodes
+                If PagNod.ImageKey = "PagAdd" Then
+                    PagNod.ImageKey = "PagCog"
+                    DoEvents()
+                    ' ImgFmt serves both as the lowercase file extension and as the key passed to
+                    ' FormatByExt.
+                    FilImg = FilNam & "/" & PdfNam & " (" & Format(PagNod.Index + 1, "000") & ")." & ImgFmt.ToLower
+                    ImgBmp = PdfFil.GetPageImage(PagNod.Index, ImgRes)
+                    ImgBmp.Save(FilImg, FormatByExt(ImgFmt))
+                    ImgBmp.Dispose()
+                    PagNod.ImageKey = "PagStd"
+                    PagNod.SelectedImageKey = "PagStd"
+                    DoEvents()
+                End If
+                FilIdx += 1
+                ProBar.Value = FilIdx / PdfNod.Nodes.Count * 100
+            Next
+        End Using
 
         Cursor = Cursors.Default
         DoEvents()
@@ -613,6 +616,7 @@ Partial Public Class PdfManager
                         ImgNam = ImgNam & (" (" & Format(PagNod.Index + 1, "000") & "-" & ImgBmp.Tag.Replace("/", "") & ")")
                         ImgNam = ImgNam & "." & ImgFmt.ToLower
                         ImgBmp.Save(ImgNam, FormatByExt(ImgFmt))
+                        ImgBmp.Dispose()
                     Next
                     PagNod.ImageKey = "PagStd"
                     PagNod.SelectedImageKey = "PagStd"
@@ -660,10 +664,10 @@ Partial Public Class PdfManager
                     End Using
                     PagNod.ImageKey = "PagStd"
                     PagNod.SelectedImageKey = "PagStd"
-                    FilIdx += 1
-                    ProBar.Value = FilIdx / PdfNod.Nodes.Count * 100
                     DoEvents()
                 End If
+                FilIdx += 1
+                ProBar.Value = FilIdx / PdfNod.Nodes.Count * 100
             Next
             RdrFil.Dispose()
         End Using

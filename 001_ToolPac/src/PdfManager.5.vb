@@ -232,9 +232,9 @@ Partial Public Class PdfManager
     End Sub
 
     Private Sub ZomPer_Click(sender As Object, e As EventArgs)
-        ' Single.Parse uses the current culture and throws a FormatException on text that is not a
-        ' number.
-        If SupExtStrings.IsValid(ZomPer.Text) Then VueWin.Zoom = Single.Parse(ZomPer.Text)
+        ' Text that is not a number in the current culture is ignored.
+        Dim ZomVal As Single
+        If SupExtStrings.IsValid(ZomPer.Text) AndAlso Single.TryParse(ZomPer.Text, ZomVal) Then VueWin.Zoom = ZomVal
     End Sub
 
     Private Sub ZomInn_Click(sender As Object, e As EventArgs)

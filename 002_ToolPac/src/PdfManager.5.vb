@@ -109,7 +109,7 @@ Partial Public Class PdfManager
                     ' skipped but still counted for progress.
                     If DocNod.Nodes.Count > 0 Then
                         Dim DocNam = DocNod.Name
-                        Dim DocInp = O2S.Components.PDF4NET.PDFFile.PDFFile.FromFile(CStr(DocNod.Tag) + "\" + DocNam + ".pdf")
+                        Using DocInp = O2S.Components.PDF4NET.PDFFile.PDFFile.FromFile(CStr(DocNod.Tag) + "\" + DocNam + ".pdf")
                         For Each PagNod As TreeNode In DocNod.Nodes
                             ' The page icon key doubles as the page's state: "PagAdd" is marked
                             ' for the next action, "PagCog" is being processed, "PagStd" is plain
@@ -124,7 +124,7 @@ Partial Public Class PdfManager
                                 DoEvents()
                             End If
                         Next
-                        DocInp.Dispose()
+                        End Using
                     End If
 
                     Cnt += 1S
@@ -261,7 +261,7 @@ Partial Public Class PdfManager
         Dim Cnt As Int16 = 0
         Dim PdfNam = PdfNod.Name
         Dim PdfDir = CStr(PdfNod.Tag)
-        Dim PdfOut = O2S.Components.PDFRender4NET.PDFFile.Open(PdfDir + "\" + PdfNam + ".pdf")
+        Using PdfOut = O2S.Components.PDFRender4NET.PDFFile.Open(PdfDir + "\" + PdfNam + ".pdf")
         PdfOut.SerialNumber = My.Resources.PdfNetSer
 
         For Each PagNod As TreeNode In PdfNod.Nodes
@@ -271,7 +271,9 @@ Partial Public Class PdfManager
                 Dim ImgOut = PdfDir + "\" + PdfNam +
                              " (" + Format(PagNod.Index + 1, "000") + ")." + ImgFmt.ToLower
                 ' GetPageImage takes the zero-based node index directly.
-                PdfOut.GetPageImage(PagNod.Index, ImgRes).Save(ImgOut, FormatByExt(ImgFmt))
+                Using PagImg = PdfOut.GetPageImage(PagNod.Index, ImgRes)
+                    PagImg.Save(ImgOut, FormatByExt(ImgFmt))
+                End Using
 
                 PagNod.ImageKey = "PagStd"
                 PagNod.SelectedImageKey = "PagStd"
@@ -282,7 +284,7 @@ Partial Public Class PdfManager
             ProBar.Value = Cnt / PdfNod.Nodes.Count * 100
         Next
 
-        If PdfOut IsNot Nothing Then PdfOut.Dispose()
+        End Using
         Cursor = Cursors.Default
         DoEvents()
     End Sub
@@ -312,6 +314,7 @@ Partial Public Class PdfManager
                         ImgOut &= " (" + Format(PagNod.Index + 1, "000") + "-" & ImgBmp.Tag.Replace("/", "") & ")"
                         ImgOut &= "." + ImgFmt.ToLower
                         ImgBmp.Save(ImgOut, FormatByExt(ImgFmt))
+                        ImgBmp.Dispose()
                     Next
 
                     PagNod.ImageKey = "PagStd"
@@ -356,11 +359,11 @@ Partial Public Class PdfManager
                     End Using
                     PagNod.ImageKey = "PagStd"
                     PagNod.SelectedImageKey = "PagStd"
-
-                    Cnt += 1S
-                    ProBar.Value = Cnt / PdfNod.Nodes.Count * 100
                     DoEvents()
                 End If
+
+                Cnt += 1S
+                ProBar.Value = Cnt / PdfNod.Nodes.Count * 100
             Next
             PdfDoc.Dispose()
         End Using
@@ -555,8 +558,9 @@ Partial Public Class PdfManager
 
     Private Sub ZomPer_Click(sender As Object, e As EventArgs)
         ' The text is a zoom percentage, where 100 is actual size as in ZomAct_Click; text that is
-        ' not a number makes Single.Parse throw.
-        If ZomPer.Text.IsValid Then VueWin.Zoom = Single.Parse(ZomPer.Text)
+        ' not a number is ignored.
+        Dim ZomVal As Single
+        If ZomPer.Text.IsValid AndAlso Single.TryParse(ZomPer.Text, ZomVal) Then VueWin.Zoom = ZomVal
     End Sub
 
     Private Sub ZomInn_Click(sender As Object, e As EventArgs)
