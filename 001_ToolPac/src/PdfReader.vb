@@ -456,15 +456,15 @@ Partial Public Module PdfReader
 
                             '* add a rectangle
                         Case PDFPathPageObjectOperatorType.Rectangle
-                            If PthEnts Is Nothing Then
+                            If PthList.Count = 0 Then
                                 PthList.Add(New List(Of Point3d))
                                 PthEnts = PthList.Item(PthList.Count - 1)
                             End If
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(0).X, pdfPathObj.PathPoints(i)(0).Y, 0))
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(0).X, (pdfPathObj.PathPoints(i)(1).Y), 0))
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(1).X, pdfPathObj.PathPoints(i)(1).Y, 0))
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(1).X, pdfPathObj.PathPoints(i)(0).Y, 0))
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(0).X, pdfPathObj.PathPoints(i)(0).Y, 0))
+                            PthEnts.Add(Pdf2Pnt(pdfPathObj.PathPoints(i)(0)))
+                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(0).X, 0 - pdfPathObj.PathPoints(i)(1).Y, 0))
+                            PthEnts.Add(Pdf2Pnt(pdfPathObj.PathPoints(i)(1)))
+                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(1).X, 0 - pdfPathObj.PathPoints(i)(0).Y, 0))
+                            PthEnts.Add(Pdf2Pnt(pdfPathObj.PathPoints(i)(0)))
 
                             '* most likely a bulged polyline, following is third point in the series
                         Case PDFPathPageObjectOperatorType.V
@@ -722,11 +722,13 @@ Partial Public Module PdfReader
 
                     Dim ImgFrm As GenTypeDef.DsImageX = ObjAry(ImgCol(IntFrm).ArrInd)
                     Dim ImgTo As GenTypeDef.DsImageX = ObjAry(ImgCol(IntTo).ArrInd)
-                    ' Tiles join only if their drawing heights are exactly equal and their bottom
-                    ' edges lie within HgtTol (0.1) of each other. The pixel heights must also
-                    ' match before the bitmaps are pasted side by side.
+                    ' Tiles join only if their drawing heights are exactly equal, their bottom
+                    ' edges lie within HgtTol (0.1) of each other and the candidate starts where
+                    ' the anchor ends. The pixel heights must also match before the bitmaps are
+                    ' pasted side by side.
                     If ImgFrm.Height = ImgTo.Height AndAlso
-                        SupGenDouble.FuzzEqual(ImgFrm.InsPnt.Y, ImgTo.InsPnt.Y, HgtTol) Then
+                        SupGenDouble.FuzzEqual(ImgFrm.InsPnt.Y, ImgTo.InsPnt.Y, HgtTol) AndAlso
+                        SupGenDouble.FuzzEqual(ImgFrm.InsPnt.X + ImgFrm.Width, ImgTo.InsPnt.X, HgtTol) Then
                         Using bitFrm As System.Drawing.Bitmap = SupExtImage.LoadByStream(ImgFrm.ImgFil),
                           bitTo As Bitmap = SupExtImage.LoadByStream(ImgTo.ImgFil)
                             If bitFrm.Height = bitTo.Height Then
@@ -969,11 +971,11 @@ Partial Public Module PdfReader
                                     BndLst.AddRange(BndTxt.Split(" "c)) ' left, top, right, bottom, text
 
                                     '* translate to drawing coords
-                                    TxtElm.TopLft = New Point3d(0 + (CType(BndLst(0), Double) * WidFac),
-                                                                0 - (CType(BndLst(1), Double) * HgtFac),
+                                    TxtElm.TopLft = New Point3d(DsImg.InsPnt.X + (CType(BndLst(0), Double) * WidFac),
+                                                                DsImg.InsPnt.Y + DsImg.Height - (CType(BndLst(1), Double) * HgtFac),
                                                                 0)
-                                    TxtElm.BotRgt = New Point3d(0 + (CType(BndLst(2), Double) * WidFac),
-                                                                0 - (CType(BndLst(3), Double) * HgtFac),
+                                    TxtElm.BotRgt = New Point3d(DsImg.InsPnt.X + (CType(BndLst(2), Double) * WidFac),
+                                                                DsImg.InsPnt.Y + DsImg.Height - (CType(BndLst(3), Double) * HgtFac),
                                                                 0)
                                     TxtElm.BoxHgt = (CType(BndLst(3), Double) * HgtFac) - (CType(BndLst(1), Double) * HgtFac) ' bottom/top delta
                                     TxtElm.BoxWid = (CType(BndLst(2), Double) * WidFac) - (CType(BndLst(0), Double) * WidFac) ' right/left delta
@@ -1007,9 +1009,9 @@ Partial Public Module PdfReader
 
                                 Dim NewWid As Double = 0.0
                                 NewWid = TxtObj.Item(0).BoxWid
-                                ' The join distance is 1.75 times the first word's average
-                                ' character width. For example, a 20-unit box holding 4 characters
-                                ' gives 8.75.
+                                ' The join distance is 1.75 times the average character width of
+                                ' the text's first word. For example, a 20-unit box holding 4
+                                ' characters gives 8.75.
                                 WrdSpc = NewWid / TxtObj.Item(0).TxtStr.Length * 1.75
 
                                 For LinCnt = 1 To TxtObj.Count - 1
@@ -1033,6 +1035,8 @@ Partial Public Module PdfReader
                                             DsText.InsPnt = GenTypeDef.P3D2XYZ(TxtObj.Item(LinCnt).TopLft)
                                             DsText.Text = TxtObj.Item(LinCnt).TxtStr
                                             NewWid = TxtObj.Item(LinCnt).BoxWid
+                                            DsText.Height = TxtObj.Item(LinCnt).BoxHgt
+                                            WrdSpc = NewWid / TxtObj.Item(LinCnt).TxtStr.Length * 1.75
                                         End If
 
                                     Else
@@ -1041,6 +1045,8 @@ Partial Public Module PdfReader
                                         DsText.InsPnt = GenTypeDef.P3D2XYZ(TxtObj.Item(LinCnt).TopLft)
                                         DsText.Text = TxtObj.Item(LinCnt).TxtStr
                                         NewWid = TxtObj.Item(LinCnt).BoxWid
+                                        DsText.Height = TxtObj.Item(LinCnt).BoxHgt
+                                        WrdSpc = NewWid / TxtObj.Item(LinCnt).TxtStr.Length * 1.75
 
                                     End If
                                 Next
@@ -1127,9 +1133,9 @@ Partial Public Module PdfReader
                         DsIns.Scale.Z = (DsIns.Scale.X + DsIns.Scale.Y) / 2
                         '  replace the image with the block insert
                         ObjLst(NxtImg.ArrInd) = DsIns
+                        SupExtStrings.CheckAdd(FilLst, DsImg.ImgFil)
                     End If
 
-                    SupExtStrings.CheckAdd(FilLst, DsImg.ImgFil)
                     File.Delete(SvgFil)
 
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)

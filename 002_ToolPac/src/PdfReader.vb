@@ -235,15 +235,15 @@ Public Module PdfReader
 
                             '* add a rectangle
                         Case PDFPathPageObjectOperatorType.Rectangle
-                            If PthEnts Is Nothing Then
+                            If PthList.Count = 0 Then
                                 PthList.Add(New List(Of Point3d))
                                 PthEnts = PthList.Item(PthList.Count - 1)
                             End If
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(0).X, pdfPathObj.PathPoints(i)(0).Y, 0))
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(0).X, (pdfPathObj.PathPoints(i)(1).Y), 0))
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(1).X, pdfPathObj.PathPoints(i)(1).Y, 0))
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(1).X, pdfPathObj.PathPoints(i)(0).Y, 0))
-                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(0).X, pdfPathObj.PathPoints(i)(0).Y, 0))
+                            PthEnts.Add(Pdf2Pnt(pdfPathObj.PathPoints(i)(0)))
+                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(0).X, 0 - pdfPathObj.PathPoints(i)(1).Y, 0))
+                            PthEnts.Add(Pdf2Pnt(pdfPathObj.PathPoints(i)(1)))
+                            PthEnts.Add(New Point3d(pdfPathObj.PathPoints(i)(1).X, 0 - pdfPathObj.PathPoints(i)(0).Y, 0))
+                            PthEnts.Add(Pdf2Pnt(pdfPathObj.PathPoints(i)(0)))
 
                             '* most likely a bulged polyline, following is third point in the series
                         Case PDFPathPageObjectOperatorType.V
@@ -501,11 +501,13 @@ Public Module PdfReader
 
                     Dim ImgFrm As GenTypeDef.DsImageX = ObjAry(ImgCol(IntFrm).ArrInd)
                     Dim ImgTo As GenTypeDef.DsImageX = ObjAry(ImgCol(IntTo).ArrInd)
-                    ' Tiles join only if their drawing heights are exactly equal and their bottom
-                    ' edges lie within HgtTol (0.1) of each other. The pixel heights must also
+                    ' Tiles join only if their drawing heights are exactly equal, their bottom
+                    ' edges lie within HgtTol (0.1) of each other and the candidate starts where
+                    ' the anchor ends. The pixel heights must also
                     ' match before the bitmaps are pasted side by side.
                     If ImgFrm.Height = ImgTo.Height AndAlso
-                        SupGenDouble.FuzzEqual(ImgFrm.InsPnt.Y, ImgTo.InsPnt.Y, HgtTol) Then
+                        SupGenDouble.FuzzEqual(ImgFrm.InsPnt.Y, ImgTo.InsPnt.Y, HgtTol) AndAlso
+                        SupGenDouble.FuzzEqual(ImgFrm.InsPnt.X + ImgFrm.Width, ImgTo.InsPnt.X, HgtTol) Then
                         Using bitFrm As System.Drawing.Bitmap = SupExtImage.LoadByStream(ImgFrm.ImgFil),
                           bitTo As Bitmap = SupExtImage.LoadByStream(ImgTo.ImgFil)
                             If bitFrm.Height = bitTo.Height Then
@@ -748,11 +750,11 @@ Public Module PdfReader
                                     BndLst.AddRange(BndTxt.Split(" "c)) ' left, top, right, bottom, text
 
                                     '* translate to drawing coords
-                                    TxtElm.TopLft = New Point3d(0 + (CType(BndLst(0), Double) * WidFac),
-                                                                0 - (CType(BndLst(1), Double) * HgtFac),
+                                    TxtElm.TopLft = New Point3d(DsImg.InsPnt.X + (CType(BndLst(0), Double) * WidFac),
+                                                                DsImg.InsPnt.Y + DsImg.Height - (CType(BndLst(1), Double) * HgtFac),
                                                                 0)
-                                    TxtElm.BotRgt = New Point3d(0 + (CType(BndLst(2), Double) * WidFac),
-                                                                0 - (CType(BndLst(3), Double) * HgtFac),
+                                    TxtElm.BotRgt = New Point3d(DsImg.InsPnt.X + (CType(BndLst(2), Double) * WidFac),
+                                                                DsImg.InsPnt.Y + DsImg.Height - (CType(BndLst(3), Double) * HgtFac),
                                                                 0)
                                     TxtElm.BoxHgt = (CType(BndLst(3), Double) * HgtFac) - (CType(BndLst(1), Double) * HgtFac) ' bottom/top delta
                                     TxtElm.BoxWid = (CType(BndLst(2), Double) * WidFac) - (CType(BndLst(0), Double) * WidFac) ' right/left delta
@@ -812,6 +814,8 @@ Public Module PdfReader
                                             DsText.InsPnt = GenTypeDef.P3D2XYZ(TxtObj.Item(LinCnt).TopLft)
                                             DsText.Text = TxtObj.Item(LinCnt).TxtStr
                                             NewWid = TxtObj.Item(LinCnt).BoxWid
+                                            DsText.Height = TxtObj.Item(LinCnt).BoxHgt
+                                            WrdSpc = NewWid / TxtObj.Item(LinCnt).TxtStr.Length * 1.75
                                         End If
 
                                     Else
@@ -820,6 +824,8 @@ Public Module PdfReader
                                         DsText.InsPnt = GenTypeDef.P3D2XYZ(TxtObj.Item(LinCnt).TopLft)
                                         DsText.Text = TxtObj.Item(LinCnt).TxtStr
                                         NewWid = TxtObj.Item(LinCnt).BoxWid
+                                        DsText.Height = TxtObj.Item(LinCnt).BoxHgt
+                                        WrdSpc = NewWid / TxtObj.Item(LinCnt).TxtStr.Length * 1.75
 
                                     End If
                                 Next
@@ -905,9 +911,9 @@ Public Module PdfReader
                         DsIns.Scale.Z = (DsIns.Scale.X + DsIns.Scale.Y) / 2
                         '  replace the image with the block insert
                         ObjLst(NxtImg.ArrInd) = DsIns
+                        SupExtStrings.CheckAdd(FilLst, DsImg.ImgFil)
                     End If
 
-                    SupExtStrings.CheckAdd(FilLst, DsImg.ImgFil)
                     File.Delete(SvgFil)
 
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
