@@ -1119,6 +1119,7 @@ Public Module PolyCmdUtils
                 'Ask user for step point
                 Dim ExiPnt As Boolean = False
                 Dim PntLst As New List(Of Point3d)
+                PntLst.Add(New Point3d(StrTmp.Value.X, StrTmp.Value.Y, ElvXyz.Value))
 
                 Dim NodOpt As New PromptPointOptions(vbCrLf & "DS> Next Location:")
                 With NodOpt
@@ -1349,6 +1350,7 @@ Public Module PolyCmdUtils
                                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Error Modifying Polyline!", True)
                                 End If
                             End If
+                            DruItm.Dispose()
                             DruItm = Nothing
 
                         End If

@@ -371,8 +371,8 @@ Public Module PolyCmdUtils
                     dst1.Add(0.0)
                     ' Stations are spaced by length over divisions, plus both ends; length 100
                     ' with 4 divisions gives 0, 25, 50, 75, 100.
-                    For sd1 As Double = iSp1 To len1 - iSp1 Step iSp1
-                        dst1.Add(sd1)
+                    For sd1 As Integer = 1 To nSets - 1 Step 1
+                        dst1.Add(sd1 * iSp1)
                     Next
                     dst1.Add(len1)
                     Dim pnt1 As List(Of PointXYZ) = ObjPointsAtDistX(selPly(0), dst1)
@@ -381,8 +381,8 @@ Public Module PolyCmdUtils
                     Dim iSp2 As Double = len2 / nSets
                     Dim dst2 As New List(Of Double)
                     dst2.Add(0.0)
-                    For sd2 As Double = iSp2 To len2 - iSp2 Step iSp2
-                        dst2.Add(sd2)
+                    For sd2 As Integer = 1 To nSets - 1 Step 1
+                        dst2.Add(sd2 * iSp2)
                     Next
                     dst2.Add(len2)
                     Dim pnt2 As List(Of PointXYZ) = ObjPointsAtDistX(selPly(1), dst2)
@@ -628,9 +628,9 @@ Public Module PolyCmdUtils
                         Dim minPnts As New List(Of Point3d)
                         Dim ofsBul As New List(Of Double)()
                         Dim oPly As Polyline = CType(enx.GetObject(OpenMode.ForWrite), Polyline)
-                        ' As written, the increment reduces to the ending width divided by the
-                        ' vertex count; 10 over 5 vertices gives 2.
-                        Dim pInc As Double = (eWidth.Value - bWidth.Value + bWidth.Value) / oPly.NumberOfVertices
+                        ' The increment spreads the width change over the spans between
+                        ' vertices; 5 to 10 over 5 vertices gives 1.25.
+                        Dim pInc As Double = (eWidth.Value - bWidth.Value) / (oPly.NumberOfVertices - 1)
                         Dim nWid As Double = bWidth.Value
                         For idx As Integer = 0 To oPly.NumberOfVertices() - 1 Step 1
                             Const eps As Double = 0.01
@@ -665,7 +665,7 @@ Public Module PolyCmdUtils
                 Using trans As Transaction = ActDbs.TransactionManager.StartTransaction()
                     For Each enx As ObjectId In pymSets
                         Dim oPly As Polyline = CType(enx.GetObject(OpenMode.ForWrite), Polyline)
-                        Dim pInc As Double = (eWidth.Value - bWidth.Value + bWidth.Value) / oPly.NumberOfVertices
+                        Dim pInc As Double = (eWidth.Value - bWidth.Value) / (oPly.NumberOfVertices - 1)
                         ' Widths belong to the segment starting at a vertex, so the last vertex is
                         ' not visited. A closing segment keeps its widths.
                         For idx As Integer = 0 To oPly.NumberOfVertices() - 2 Step 1
@@ -740,6 +740,7 @@ Public Module PolyCmdUtils
         If Not pymEslt.Status = PromptStatus.OK Then Exit Sub
 
         Dim pntStk As New List(Of Point3d)
+        pntStk.Add(New Point3d(pymRslt.Value.X, pymRslt.Value.Y, pymEslt.Value))
 
         Dim nxtOptn As New PromptPointOptions(vbCrLf & "DS> Next Location:")
         nxtOptn.AllowNone = True
@@ -906,6 +907,7 @@ Public Module PolyCmdUtils
                                     EchoString(ActEdt, "DS> Error Modifying Polyline!", True)
                                 End If
                             End If
+                            dlgVtx.Dispose()
                             dlgVtx = Nothing
                         End If
                     Else
