@@ -29,9 +29,16 @@ Public Class PolyEditElev
     End Sub
 
     Private Sub TbrPrc_Click(sender As Object, e As EventArgs) Handles TbrPrc.Click
-        ' The command applies to every selected cell, whatever its column, so only Elevation cells
-        ' should be selected.
+        Dim FcVal As Double
+        If Not Double.TryParse(TbrVal.Text, FcVal) Then
+            MsgBox("Enter a numeric value!", MsgBoxStyle.Exclamation, Text)
+            Exit Sub
+        End If
+
+        ' The command applies to every selected cell except the handle column, so only Elevation
+        ' cells should be selected.
         For Each FcCel As DataGridViewCell In PrcGrd.SelectedCells
+            If FcCel.ColumnIndex = 0 Then Continue For
             Select Case TbrCmd.Text
                 Case "Add"
                     ' CDbl throws if the value box is empty or not numeric.
