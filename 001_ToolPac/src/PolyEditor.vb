@@ -99,6 +99,10 @@ Public Class PolyEditor
     ' RowCount includes the trailing new-row placeholder, so more than 2 means at least two real
     ' vertices. For example, 4 rows give 3 vertices at indices 0 to 2.
     If PrcGrd.RowCount > 2 Then
+      If Me.ElvFld.Enabled AndAlso Not IsNumeric(Me.ElvFld.Text) Then
+        Call MsgBox("Invalid Elevation", vbExclamation, Me.Text)
+        Exit Sub
+      End If
       Call GenPolyline.PolylineResizeX(PlnObj, PrcGrd.RowCount - 1, False)
       For Indx = 0 To PrcGrd.RowCount - 2
         PlnObj.VtxPts(Indx).X = CDbl(PrcGrd("VtxHor", Indx).Value)

@@ -149,6 +149,11 @@ Public Class PolyEditor
         ' RowCount includes the blank new-row line, so this needs at least two real vertices.
         ' Example: 3 rows is 2 vertices plus the blank line.
         If PrcGrd.RowCount > 2 Then
+            Dim Elv As Double = 0
+            If ElvFld.Enabled AndAlso Not Double.TryParse(ElvFld.Text, Elv) Then
+                MsgBox("Invalid Elevation", MsgBoxStyle.Exclamation, Text)
+                Exit Sub
+            End If
             GenPolyline.PolylineResizeX(PlnObj, PrcGrd.RowCount - 1, False)
             ' The loop stops at RowCount - 2 so the blank new-row line is skipped.
             For Row As Integer = 0 To PrcGrd.RowCount - 2
@@ -157,7 +162,7 @@ Public Class PolyEditor
                 ' ElvFld is enabled only in 2D mode, so every vertex gets the one elevation. In 3D
                 ' each row keeps its own Z.
                 If ElvFld.Enabled Then
-                    PlnObj.VtxPts(Row).Z = ElvFld.Text
+                    PlnObj.VtxPts(Row).Z = Elv
                 Else
                     PlnObj.VtxPts(Row).Z = PrcGrd("VtxElv", Row).Value
                 End If
