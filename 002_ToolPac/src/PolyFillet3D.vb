@@ -47,11 +47,12 @@ Public Class PolyFillet3D
                             OrgCol.Add(LineAddX("Model", CrLnDs))
                         Next
 
-                        ' Handle of the newest entity before any fillet. A fillet that returns
+                        ' Handle of the newest entity before each fillet. A fillet that returns
                         ' this same handle created nothing, so it is skipped.
                         Dim LasHnd As Long = LastHandleX()
                         ' Command echo is off while FILLET runs once per corner, and is set back
                         ' to 1 afterwards.
+                        IntelliCAD.ApplicationServices.Core.Application.SetSystemVariable("FILLETRAD", FilVal)
                         IntelliCAD.ApplicationServices.Core.Application.SetSystemVariable("CMDECHO", 0)
                         For Ndx = 0 To OrgCol.Count - 2
                             Dim Ln1Oid As Teigha.DatabaseServices.ObjectId = ActDts.GetObjectId(False, New Teigha.DatabaseServices.Handle(OrgCol.Item(Ndx)), 0)
@@ -64,6 +65,7 @@ Public Class PolyFillet3D
                                     LinCol.Add(CrvLng)
                                 End If
                             End If
+                            LasHnd = CrvLng
                         Next
 
                         ' Closed polylines also fillet the last line with the first. For example,
