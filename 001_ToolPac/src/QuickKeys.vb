@@ -70,12 +70,12 @@ Public Class QuickKeys
             Dsc = PrcGrd.Item(2, idx).Value
             Mld = SplitFirst(cmdStr, " ")
 
-            ' If Mld is not a command of this assembly, the entry is wrapped as a call to the LISP
-            ' function c:<command>. The wrapped text then starts with "(" and takes the defun
-            ' branch below.
+            ' If Mld is not a command of this assembly and the entry is not already a LISP
+            ' expression, it is wrapped as a call to the LISP function c:<command>. The text then
+            ' starts with "(" and takes the defun branch below.
             If SupExtStrings.Contains(comList, Mld, True) Then
                 'Nothing
-            Else
+            ElseIf Mid(cmdStr, 1, 1) <> "(" Then
                 cmdStr = "(c:" & cmdStr & ")"
             End If
 
@@ -141,7 +141,7 @@ Public Class QuickKeys
         If SupExtStrings.IsValid(KeyFil) Then
             FileOpen(1, KeyFil, Microsoft.VisualBasic.OpenMode.Input)
             Dim Cnt As Short = CInt(LineInput(1))
-            PrcGrd.Rows.Add(Cnt)
+            If Cnt > 0 Then PrcGrd.Rows.Add(Cnt)
             For idx As Short = 1 To Cnt
                 PrcGrd.Item(0, idx - 1).Value = LineInput(1)
                 PrcGrd.Item(1, idx - 1).Value = LineInput(1)
@@ -267,6 +267,7 @@ Public Class QuickKeys
             impFil = fileDlg.FileName
 
             FileOpen(1, impFil, Microsoft.VisualBasic.OpenMode.Input)
+            Try
             ' Header: file ID, two lines that are read and discarded, then the entry count. Only
             ' "QK2" files carry a third line per entry; otherwise column 2 is left blank.
             OptStr = LineInput(1)   'File ID
@@ -306,7 +307,9 @@ Public Class QuickKeys
                     PrcGrd.Rows.Add(New Object() {[Alias], Dsc, Mld})
                 End If
             Next
+            Finally
             FileClose(1)
+            End Try
         End If
         Accept.Focus()
     End Sub

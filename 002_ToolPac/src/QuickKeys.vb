@@ -58,7 +58,7 @@ Public Class QuickKeys
          ' Example: with ZOOMX registered, alias ZE and command "ZOOMX E" give (command "ZOOMX"
          ' "E"). An unregistered FOO gives (c:FOO).
          Dim FstWrd As String = SplitFirst(Cmd, " ")
-         If Not SupExtStrings.Contains(CstCmd, FstWrd, True) Then
+         If Not SupExtStrings.Contains(CstCmd, FstWrd, True) AndAlso Mid(Cmd, 1, 1) <> "(" Then
             Cmd = "(c:" & Cmd & ")"
          End If
          If Mid(Cmd, 1, 1) = "(" Then
@@ -111,7 +111,7 @@ Public Class QuickKeys
          ' The first line is the row count. A non-numeric line throws here, and CShort caps the
          ' count at 32767.
          Dim RcdCnt As Short = CShort(CInt(LineInput(1)))
-         PrcGrd.Rows.Add(CInt(RcdCnt))
+         If RcdCnt > 0 Then PrcGrd.Rows.Add(CInt(RcdCnt))
          For Rcd As Short = 1 To RcdCnt
             PrcGrd.Item(0, Rcd - 1).Value = CStr(LineInput(1))
             PrcGrd.Item(1, Rcd - 1).Value = CStr(LineInput(1))
@@ -227,6 +227,7 @@ Public Class QuickKeys
       If OpnFle.ShowDialog = DialogResult.OK Then
          Dim FleNam As String = OpnFle.FileName
          FileOpen(1, FleNam, OpenMode.Input)
+         Try
          ' The header has four lines: a format code, two lines not used here, and the row count.
          ' Only "QK2" files carry a description line per row.
          Dim AppCod As String = LineInput(1)
@@ -259,7 +260,9 @@ Public Class QuickKeys
             Next
             If Not Chg Then : PrcGrd.Rows.Add(New Object() {NewKey, NewCmd, NewDes}) : End If
          Next
+         Finally
          FileClose(1)
+         End Try
       End If
       Accept.Focus()
    End Sub
