@@ -15,8 +15,12 @@ Public Class SprMakeNew
             If Dlg.ShowDialog() = DialogResult.OK Then
                 ActFil.Text = Dlg.FileName
                 Dim ZpaSpr As New ZipSprRead(ActFil.Text)
-                Dim AreLst As List(Of String) = ZpaSpr.GetRangeList
-                ZpaSpr.Dispose()
+                Dim AreLst As List(Of String)
+                Try
+                    AreLst = ZpaSpr.GetRangeList
+                Finally
+                    ZpaSpr.Dispose()
+                End Try
                 AreNam.Items.Clear()
                 For Each AreStr As String In AreLst
                     AreNam.Items.Add(AreStr)
