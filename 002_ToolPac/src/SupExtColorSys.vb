@@ -20,9 +20,9 @@ Public Module SupExtColorSys
             If AdjFac > 1 Then
                 If rd = 0 AndAlso gr = 0 AndAlso bl = 0 Then
                     ' Scaling black would leave it black, so black is lifted to an even grey
-                    ' instead: 1.2 gives 51,51,51. CByte throws once (AdjFac - 1) * 255 rounds
-                    ' above 255, so AdjFac must stay at about 2 or below for black.
-                    Dim fakt As Byte = CByte((AdjFac - 1) * 255)
+                    ' instead: 1.2 gives 51,51,51. The grey is limited to 255, so factors of
+                    ' 2 or more give white.
+                    Dim fakt As Byte = CByte(Math.Min((AdjFac - 1) * 255, 255))
                     rd = fakt : gr = fakt : bl = fakt
                 Else
                     rd = CInt(rd * AdjFac)
