@@ -46,11 +46,10 @@ Public Module SupExtDataGrid
 		For Each OrgCol As DataGridViewColumn In OrgGrd.Columns
 			GrdNew.Columns.Add(OrgCol.Clone())
 		Next
-		' The source must have at least one row, since Rows.Add rejects a count below one. Any
-		' placeholder row of the source is copied as an ordinary row.
-		GrdNew.Rows.Add(OrgGrd.RowCount)
+		' Only the data rows are copied; a placeholder row of the source is not.
+		If OrgGrd.ActualRows > 0 Then GrdNew.Rows.Add(OrgGrd.ActualRows)
 		'
-		For RowInd As Integer = 0 To OrgGrd.RowCount - 1
+		For RowInd As Integer = 0 To OrgGrd.ActualRows - 1
 			For ColInd As Integer = 0 To OrgGrd.ColumnCount - 1
 				'   Copy values and colors only at this time
 				GrdNew(ColInd, RowInd).Value = OrgGrd(ColInd, RowInd).Value
@@ -124,7 +123,7 @@ Public Module SupExtDataGrid
 	<Extension()> _
 	Public Sub ColumnInsert(ByVal WrkGrd As DataGridView)
 		If WrkGrd.ColumnCount > 0 Then
-			Dim NewCol As New DataGridViewColumn
+			Dim NewCol As New DataGridViewTextBoxColumn
 			NewCol.Name = DateTimeKey(Nothing)
 			' The new column takes the current column's index, pushing the current column one
 			' place right.
@@ -227,9 +226,7 @@ Public Module SupExtDataGrid
 					For Each ColNam As String In ColNsl
 						If Not WrkGrd.Columns.Contains(ColNam) Then WrkGrd.Columns.Add(ColNam, ColNam)
 					Next
-					' The file's row count must be at least one, since Rows.Add rejects a count
-					' below one.
-					WrkGrd.Rows.Add(RowCnt)
+					If RowCnt > 0 Then WrkGrd.Rows.Add(RowCnt)
 					For RowInd As Integer = 0 To RowCnt - 1
 						Dim RowStr As String = FilDat.ReadLine
 						Dim ColVal As String()
@@ -300,7 +297,7 @@ Public Module SupExtDataGrid
 					'   Insert data to array
 					OutStr = ""
 					For ColInd As Integer = 0 To WrkGrd.ColumnCount - 1
-						OutStr &= IIf(SupExtStrings.IsValid(OutStr), "¦", "")
+						OutStr &= IIf(ColInd > 0, "¦", "")
 						OutStr &= WrkGrd(ColInd, RowInd).Value
 					Next
 					FilDat.WriteLine(OutStr)
@@ -445,7 +442,7 @@ Public Module SupExtDataGrid
 			If BeadSet.Count > 0 Then
 				' Only the first line that produces output becomes the header, and only while the
 				' grid has no rows yet. Clearing HasHdr makes every later line a data row.
-				If HasHdr And TarGrd.RowCount = 0 Then
+				If HasHdr And TarGrd.ActualRows = 0 Then
 					Dim ColCnt As Integer = 0
 					For Each Pair As KeyValuePair(Of Double, String) In BeadSet
 						TarGrd.Columns(ColCnt).HeaderText = Pair.Value
@@ -592,7 +589,7 @@ Public Module SupExtDataGrid
 			If WrkGrd.SelectedRows.Count = 0 Then
 				' This path runs when cells rather than whole rows are selected, and moves only
 				' the current cell's row.
-				If (WrkGrd.CurrentCell.RowIndex < WrkGrd.RowCount - 1) Then
+				If (WrkGrd.CurrentCell.RowIndex < WrkGrd.ActualRows - 1) Then
 					'
 					'   Store the index of the current row
 					Dim CurRow As Integer = WrkGrd.CurrentCell.RowIndex
@@ -670,9 +667,9 @@ Public Module SupExtDataGrid
 				' DoEvents lets the grid process the removal before the row is inserted at the new
 				' end.
 				DoEvents()
-				WrkGrd.Rows.Insert(WrkGrd.RowCount, TarRow)
+				WrkGrd.Rows.Insert(WrkGrd.ActualRows, TarRow)
 				DoEvents()
-				WrkGrd.Rows(WrkGrd.RowCount - 1).Selected = True
+				WrkGrd.Rows(WrkGrd.ActualRows - 1).Selected = True
 			End If
 		End If
 	End Sub
@@ -1063,6 +1060,7 @@ Public Module SupExtDataGrid
 			Dim HasMul As Boolean = WrkGrd.MultiSelect
 			Dim ModSel As DataGridViewSelectionMode
 			Dim HasRow As Boolean = WrkGrd.RowHeadersVisible
+			Dim CpyMod As DataGridViewClipboardCopyMode = WrkGrd.ClipboardCopyMode
 			Dim CopRow As Integer
 			'
 			'   Reset values to capture all data as rows
@@ -1087,6 +1085,8 @@ Public Module SupExtDataGrid
 			'   Restores initial values
 			WrkGrd.RowHeadersVisible = HasRow
 			WrkGrd.MultiSelect = HasMul
+			WrkGrd.SelectionMode = ModSel
+			WrkGrd.ClipboardCopyMode = CpyMod
 			WrkGrd.ClearSelection()
 		End If
 	End Sub
@@ -1380,16 +1380,16 @@ Public Module SupExtDataGrid
 			If WrkGrd.Tag IsNot Nothing Then
 				CelVal &= WrkGrd.Tag & "\P"
 			End If
-			For RowInd As Integer = 0 To WrkGrd.RowCount - 1
+			For RowInd As Integer = 0 To WrkGrd.ActualRows - 1
 				Dim CelTmp As String = ""
 				For ColInd As Integer = 0 To WrkGrd.ColumnCount - 1
 					CelTmp &= IIf(ColInd > 0, vbTab, "")
-					CelTmp &= WrkGrd(ColInd, RowInd).Value.ToString
+					CelTmp &= System.Convert.ToString(WrkGrd(ColInd, RowInd).Value)
 				Next
 				CelVal &= CelTmp
 				' Rows are joined with "\P", the MText paragraph break, and cells with tabs. Any
 				' Tag text goes first as its own paragraph.
-				CelVal &= IIf(RowInd < WrkGrd.RowCount - 1, "\P", "")
+				CelVal &= IIf(RowInd < WrkGrd.ActualRows - 1, "\P", "")
 			Next
 			'
 			'   Now ask for an insertion point
@@ -1506,7 +1506,7 @@ Public Module SupExtDataGrid
 						If Not TblSty.IsHeaderSuppressed And WrkGrd.ColumnHeadersVisible Then
 							For ColInd As Integer = 0 To ValCol - 1
 								Dim HdrCur As String = WrkGrd.Columns(ColInd).HeaderText
-								TrdTab.Cells(1, ColInd).TextString = HdrCur
+								TrdTab.Cells(HeaSiz - 1, ColInd).TextString = HdrCur
 								DgvCol(ColInd) = HdrCur.Length
 							Next
 						End If
@@ -1865,7 +1865,7 @@ Public Module SupExtDataGrid
 		Dim OutCur As String = ""
 		Dim OutTxt As New StringBuilder()
 		For ColInd As Integer = 0 To WrkGrd.Columns.Count - 1
-			OutCur &= IIf(SupExtStrings.IsValid(OutCur), ",", "")
+			OutCur &= IIf(ColInd > 0, ",", "")
 			OutCur &= WrkGrd.Columns(ColInd).HeaderText
 		Next
 		OutTxt.AppendLine(OutCur)

@@ -28,8 +28,9 @@ Public Module SupExtDataGrid
         Next
         ' All rows are added in one call before the cells are filled, so index R matches the
         ' source.
-        ClnGrd.Rows.Add(OrgGrd.RowCount)
-        For R As Integer = 0 To OrgGrd.RowCount - 1
+        Dim RowCou As Integer = ActualRows(OrgGrd)
+        If RowCou > 0 Then ClnGrd.Rows.Add(RowCou)
+        For R As Integer = 0 To RowCou - 1
             For C As Integer = 0 To OrgGrd.ColumnCount - 1
                 ClnGrd(C, R).Value = OrgGrd(C, R).Value
                 ClnGrd(C, R).Style.ForeColor = OrgGrd(C, R).Style.ForeColor
@@ -86,7 +87,7 @@ Public Module SupExtDataGrid
     Public Sub ColumnInsert(ByVal WrkGrd As DataGridView)
 
         If WrkGrd.ColumnCount > 0 Then
-            Dim NewCol As New DataGridViewColumn
+            Dim NewCol As DataGridViewColumn = New DataGridViewTextBoxColumn
             NewCol.Name = SupExtDateTime.DateTimeKey(Nothing)
             WrkGrd.Columns.Insert(WrkGrd.CurrentCell.ColumnIndex, NewCol)
         End If
@@ -164,7 +165,7 @@ Public Module SupExtDataGrid
                     ' The first line must be an integer, or CInt throws.
                     Dim RowCou As Integer = CInt(SR.ReadLine)
                     WrkGrd.Rows.Clear()
-                    WrkGrd.Rows.Add(RowCou)
+                    If RowCou > 0 Then WrkGrd.Rows.Add(RowCou)
                     Dim Columns() As String = SR.ReadLine.Split("¦"c)
                     For RowNum As Integer = 0 To RowCou - 1
                         Dim ColValue() As String = SR.ReadLine.Split("¦"c)
@@ -233,7 +234,7 @@ Public Module SupExtDataGrid
                 For Coln As Integer = 0 To WrkGrd.ColumnCount - 1
                     ' Values are written in their default string form, and FileLoad turns them
                     ' back into Long, Double or text.
-                    RowDat &= If(SupExtStrings.IsValid(RowDat), "¦", "") & WrkGrd(Coln, Rown).Value
+                    RowDat &= If(Coln > 0, "¦", "") & WrkGrd(Coln, Rown).Value
                 Next
                 SW.WriteLine(RowDat)
             Next
@@ -366,7 +367,7 @@ Public Module SupExtDataGrid
             If ColDat.Count > 0 Then
                 ' Only the first row can become the header. HasHdr is cleared so later rows
                 ' are stored as data.
-                If HasHdr And TarGrd.RowCount = 0 Then
+                If HasHdr And ActualRows(TarGrd) = 0 Then
                     Dim ColCnt As Integer = 0
                     For Each Cel As KeyValuePair(Of Double, String) In ColDat
                         TarGrd.Columns(ColCnt).HeaderText = Cel.Value
@@ -478,7 +479,7 @@ Public Module SupExtDataGrid
 
         If WrkGrd.CurrentCell IsNot Nothing Then
             If WrkGrd.SelectedRows.Count = 0 Then
-                If WrkGrd.CurrentCell.RowIndex < WrkGrd.RowCount - 1 Then
+                If WrkGrd.CurrentCell.RowIndex < ActualRows(WrkGrd) - 1 Then
                     Dim CelInd As Integer = WrkGrd.CurrentCell.RowIndex
                     Dim Gr0 As DataGridViewRow = WrkGrd.Rows(CelInd)
                     WrkGrd.Rows.Remove(Gr0)
@@ -536,9 +537,9 @@ Public Module SupExtDataGrid
                 Dim DatGrw As DataGridViewRow = WrkGrd.SelectedRows(0)
                 WrkGrd.Rows.Remove(DatGrw)
                 SupGenSystem.DoEvents()
-                WrkGrd.Rows.Insert(WrkGrd.RowCount, DatGrw)
+                WrkGrd.Rows.Insert(ActualRows(WrkGrd), DatGrw)
                 SupGenSystem.DoEvents()
-                WrkGrd.Rows(WrkGrd.RowCount - 1).Selected = True
+                WrkGrd.Rows(ActualRows(WrkGrd) - 1).Selected = True
             End If
         End If
 
@@ -872,6 +873,7 @@ Public Module SupExtDataGrid
             Dim MltSel As Boolean = WrkGrd.MultiSelect
             Dim CurHdr As Boolean = WrkGrd.RowHeadersVisible
             Dim CurSel As DataGridViewSelectionMode = WrkGrd.SelectionMode
+            Dim CurCpy As DataGridViewClipboardCopyMode = WrkGrd.ClipboardCopyMode
 
             WrkGrd.RowHeadersVisible = False
             WrkGrd.MultiSelect = True
@@ -889,6 +891,8 @@ Public Module SupExtDataGrid
 
             WrkGrd.RowHeadersVisible = CurHdr
             WrkGrd.MultiSelect = MltSel
+            WrkGrd.SelectionMode = CurSel
+            WrkGrd.ClipboardCopyMode = CurCpy
             WrkGrd.ClearSelection()
 
         End If
@@ -1161,14 +1165,14 @@ Public Module SupExtDataGrid
             ' Tag comes first. Columns are separated by tabs and rows by the \P paragraph
             ' code.
             If WrkGrd.Tag IsNot Nothing Then MtxStr &= WrkGrd.Tag & "\P"
-            For Rown As Integer = 0 To WrkGrd.RowCount - 1
+            For Rown As Integer = 0 To ActualRows(WrkGrd) - 1
                 Dim OutLin As String = ""
                 For Coln As Integer = 0 To WrkGrd.ColumnCount - 1
                     OutLin &= IIf(Coln > 0, vbTab, "")
-                    OutLin &= WrkGrd(Coln, Rown).Value.ToString
+                    OutLin &= Convert.ToString(WrkGrd(Coln, Rown).Value)
                 Next
                 MtxStr &= OutLin
-                MtxStr &= IIf(Rown < WrkGrd.RowCount - 1, "\P", "")
+                MtxStr &= IIf(Rown < ActualRows(WrkGrd) - 1, "\P", "")
             Next
 
             Dim UprLft As New PromptPointOptions(vbCrLf & "DS> Upper Left Corner:")
@@ -1271,7 +1275,7 @@ Public Module SupExtDataGrid
                         If Not DxfTab.IsHeaderSuppressed And WrkGrd.ColumnHeadersVisible Then
                             For Coln As Integer = 0 To ColCou - 1
                                 Dim ColNam As String = WrkGrd.Columns(Coln).HeaderText
-                                Tbl.Cells(1, Coln).TextString = ColNam
+                                Tbl.Cells(HedOfs - 1, Coln).TextString = ColNam
                                 ColMax(Coln) = ColNam.Length
                             Next
                         End If
@@ -1399,7 +1403,7 @@ Public Module SupExtDataGrid
 
                     ' add the contents of the grid to the table
                     SupExtEditor.ProgressInit(SupExtEditor.ActEdt(), "Processing: ", RowCou)
-                    For Rown As Integer = 0 To RowCou - 1
+                    For Rown As Integer = 0 To ActualRows(WrkGrd) - 1
                         ' Hidden rows and columns are skipped, and RowNum and ColNum count
                         ' only written cells.
                         If WrkGrd.Rows(Rown).Visible Then
@@ -1622,7 +1626,7 @@ Public Module SupExtDataGrid
         Dim StrBld As New System.Text.StringBuilder
         ' add columns
         For Col As Integer = 0 To WrkGrd.Columns.Count - 1
-            ColNam &= IIf(SupExtStrings.IsValid(ColNam), ",", "")
+            ColNam &= IIf(Col > 0, ",", "")
             ColNam &= WrkGrd.Columns(Col).HeaderText
         Next
         StrBld.AppendLine(ColNam)
