@@ -239,6 +239,10 @@ Public Module SupExtDataTable
                 DatTbl.Columns.Add(ColVal, GetType(String))
 
             Next
+            ' Rows wider than the header get unnamed columns up to the widest row.
+            Do While DatTbl.Columns.Count < MaxCol
+                DatTbl.Columns.Add()
+            Loop
             'Run thru the other rows
             For RowNbr = 1 To LimVal - 1
                 'Source array
@@ -334,6 +338,7 @@ Public Module SupExtDataTable
             TmpFol = Path.GetTempPath & DateTimeKey(Nothing)
             Directory.CreateDirectory(TmpFol)
 
+            Try
             'Unpack the zip folder in the temp folder
             GenCompression.DecompressZip(FilNam, TmpFol)
 
@@ -348,13 +353,14 @@ Public Module SupExtDataTable
                     DatTbl.ReadXmlSchema(XsdPth)
                     DatTbl.ReadXml(DatPth)
 
-                    Directory.Delete(TmpFol, True)
-
                     DatFlg = True
 
                 End If
 
             End If
+            Finally
+                Directory.Delete(TmpFol, True)
+            End Try
 
         End If
 
@@ -474,7 +480,7 @@ Public Module SupExtDataTable
                         FldVal = FldVal.Replace(ControlChars.NullChar, " ").Replace(ControlChars.Lf, " ").Trim
                         ' Blank fields stay DBNull. Numeric columns receive the string and the
                         ' DataRow converts it to the column type.
-                        If SupExtStrings.IsValid(FldVal) Then
+                        If SupExtStrings.IsValid(FldVal) AndAlso CurFld IsNot Nothing Then
                             If CurFld.DataType Is GetType(Boolean) Then
                                 NewDbf.Item(FldKvp.Key) = SupExtStrings.ToBoolean(FldVal)
 
@@ -502,6 +508,7 @@ Public Module SupExtDataTable
             End Using
 
             DatTbl.TableName = Path.GetFileNameWithoutExtension(FilNam)
+            DatFlg = True
 
         End If
 
@@ -549,8 +556,8 @@ Public Module SupExtDataTable
                 DblFlg = False
 
                 ' Empty cells are ignored. A non-empty non-numeric cell makes the column String. A
-                ' numeric cell with a period makes it Double. Otherwise the column is Long, which
-                ' also covers a column with every cell empty.
+                ' numeric cell with a decimal separator makes it Double. Otherwise the column is
+                ' Long, which also covers a column with every cell empty.
                 For RowNbr As Integer = 0 To ColChk - 1
                     'Assume the string value
                     CelStr = ""
@@ -561,8 +568,7 @@ Public Module SupExtDataTable
                     End If
                     'There must be one numeric value to evaluate the column
                     If IsNumeric(CelStr) Then
-                        ' The test is on a literal period.
-                        If CelStr.Contains(".") Then
+                        If CelStr.Contains(SupGenSystem.DecimalCharacter) Then
                             DblFlg = True
 
                         End If
@@ -668,6 +674,7 @@ Public Module SupExtDataTable
                 'Read in the data
                 DatTbl.ReadXmlSchema(XsdNam)
                 DatTbl.ReadXml(FilNam)
+                DatFlg = True
 
             End If
 
@@ -801,9 +808,8 @@ Public Module SupExtDataTable
             SupExtBinary.WriteByte(BinWrt, 0, 20)
 
             For Each Fld As DataField In DbfFld
-                ' Names are NUL-padded to 11 bytes. StrDup rejects a negative count, so a name
-                ' over 11 characters stops the write.
-                SupExtBinary.WriteString(BinWrt, Fld.FldNam + StrDup(11 - Fld.FldNam.Length, ControlChars.NullChar), 0, False)
+                ' Names are NUL-padded or cut to 11 bytes.
+                SupExtBinary.WriteString(BinWrt, Fld.FldNam.PadRight(11, ControlChars.NullChar).Substring(0, 11), 0, False)
                 SupExtBinary.WriteString(BinWrt, Fld.FldTyp.Substring(0, 1), 0, False)
                 SupExtBinary.WriteByte(BinWrt, 0, 4)
                 SupExtBinary.WriteByte(BinWrt, Fld.FldLen, 1)
@@ -824,9 +830,9 @@ Public Module SupExtDataTable
                             Dim FmtStr As String = CStr(FormatStr(Fld.FldDec, False))
                             Select Case Fld.FldTyp
                                 Case "C"
-                                    RowVal = CStr(DbfRow(iCol.ColumnName).Trim)
+                                    RowVal = DbfRow(iCol.ColumnName).ToString.Trim
                                 Case "N", "F"
-                                    If Fld.FldDec = 0 Then
+                                    If Fld.FldDec = 0 OrElse IsDBNull(DbfRow(iCol.ColumnName)) Then
                                         RowVal = DbfRow(iCol.ColumnName).ToString
 
                                     Else
@@ -875,8 +881,8 @@ Public Module SupExtDataTable
 
     End Function
     ''' <summary>
-    ''' Writes a bare table fragment in the system default encoding. Values are trimmed and written
-    ''' as they are.
+    ''' Writes a bare table fragment in the system default encoding. Values are trimmed and
+    ''' HTML-encoded.
     ''' </summary>
     Public Function SaveHTML(DatTbl As DataTable, FilNam As String) As Boolean
         'Open the text file to receive the data
@@ -885,14 +891,14 @@ Public Module SupExtDataTable
             HtmWrt.Write("<table>")
             'Establish the header
             For ColNbr As Integer = 0 To DatTbl.Columns.Count - 1
-                HtmWrt.Write("<th>" & DatTbl.Columns(ColNbr).ColumnName & "</th>")
+                HtmWrt.Write("<th>" & System.Net.WebUtility.HtmlEncode(DatTbl.Columns(ColNbr).ColumnName) & "</th>")
 
             Next
             'Output the datalines
             For Each itmVal As DataRow In DatTbl.Rows
                 HtmWrt.Write("<tr>")
                 For ColNbr As Integer = 0 To DatTbl.Columns.Count - 1
-                    HtmWrt.Write("<td>" & itmVal(ColNbr).ToString.Trim & "</td>")
+                    HtmWrt.Write("<td>" & System.Net.WebUtility.HtmlEncode(itmVal(ColNbr).ToString.Trim) & "</td>")
 
                 Next
                 HtmWrt.Write("</tr>")
@@ -963,7 +969,7 @@ Public Module SupExtDataTable
     End Sub
     ''' <summary>
     ''' FldLen is the longest string form in the column. A table with no rows, or a column of
-    ''' another type, leaves FldTyp as Nothing.
+    ''' another type, gets FldTyp "C".
     ''' </summary>
     Public Function ColumnData(ByRef DatTbl As DataTable) As List(Of DataField)
         Dim curRow As DataRow
@@ -978,11 +984,11 @@ Public Module SupExtDataTable
 
             For Each curRow In DatTbl.Rows
                 'Must be processed a string
-                SrcStr = CStr(curRow(dc))
+                SrcStr = curRow(dc).ToString
                 Fld.FldLen = Math.Max(Fld.FldLen, SrcStr.Length)
                 If ReferenceEquals(dc.DataType, GetType(Double)) Then
                     If SrcStr.Contains(SupGenSystem.DecimalCharacter) Then
-                        Digits = SrcStr.Substring(SrcStr.IndexOf(SupGenSystem.DecimalCharacter))
+                        Digits = SrcStr.Substring(SrcStr.IndexOf(SupGenSystem.DecimalCharacter) + 1)
                         Fld.FldDec = Math.Max(Fld.FldDec, Digits.Length)
 
                     End If
@@ -1001,6 +1007,7 @@ Public Module SupExtDataTable
                 End If
 
             Next
+            If Fld.FldTyp Is Nothing Then Fld.FldTyp = "C"
 
             Flds.Add(Fld)
 

@@ -109,6 +109,9 @@ Public Module SupExtDataTable
                 Next
                 DatTbl.Columns.Add(TitTxt, GetType(String))
             Next
+            Do While DatTbl.Columns.Count < NumCol
+                DatTbl.Columns.Add()
+            Loop
             For CurRow As Integer = 1 To NumRow - 1
                 Dim NxtRow() As String = TxtRow(CurRow).Split(New Char() {vbTab})
                 Dim DatRow As DataRow = DatTbl.Rows.Add()
@@ -160,16 +163,19 @@ Public Module SupExtDataTable
             ' into the zip.
             Dim TmpDir As String = Path.GetTempPath() & DateTimeKey(Nothing)
             Directory.CreateDirectory(TmpDir)
-            GenCompression.DecompressZip(FilNam, TmpDir)
-            Dim XsdFil As String = TmpDir & "\datafile.xsd"
-            Dim XmlFil As String = TmpDir & "\datafile.xml"
-            If File.Exists(XsdFil) AndAlso File.Exists(XmlFil) Then
-                ' The schema is read first so columns get their saved types before the data loads.
-                DatTbl.ReadXmlSchema(XsdFil)
-                DatTbl.ReadXml(XmlFil)
+            Try
+                GenCompression.DecompressZip(FilNam, TmpDir)
+                Dim XsdFil As String = TmpDir & "\datafile.xsd"
+                Dim XmlFil As String = TmpDir & "\datafile.xml"
+                If File.Exists(XsdFil) AndAlso File.Exists(XmlFil) Then
+                    ' The schema is read first so columns get their saved types before the data loads.
+                    DatTbl.ReadXmlSchema(XsdFil)
+                    DatTbl.ReadXml(XmlFil)
+                    Flag = True
+                End If
+            Finally
                 Directory.Delete(TmpDir, True)
-                Flag = True
-            End If
+            End Try
         End If
         Return Flag
     End Function
@@ -227,7 +233,7 @@ Public Module SupExtDataTable
                         ' Null padding and line feeds become spaces before trimming; empty fields
                         ' stay DBNull.
                         Data = Data.Replace(vbNullChar, " ").Replace(vbLf, " ").Trim
-                        If Data.IsValid Then
+                        If Data.IsValid AndAlso Col IsNot Nothing Then
                             If Col.DataType Is GetType(Boolean) Then
                                 Row(Kvp.Key) = Data.ToBoolean
                             ElseIf Col.DataType Is GetType(Date) Then
@@ -242,6 +248,7 @@ Public Module SupExtDataTable
                 ByrObj.Close()
             End Using
             DatTbl.TableName = Path.GetFileNameWithoutExtension(FilNam)
+            Flag = True
         End If
         Return Flag
     End Function
@@ -254,7 +261,7 @@ Public Module SupExtDataTable
             Dim Typ As String = ""
             ' A column Tag naming one of these four types overrides inference.
             If Clm.Tag IsNot Nothing AndAlso Assign.Contains(Clm.Tag.ToString) Then Typ = CStr(Clm.Tag)
-            ' Any non-empty non-numeric cell makes the column String, a "." makes it Double, and
+            ' Any non-empty non-numeric cell makes the column String, a decimal separator makes it Double, and
             ' otherwise it is Long, including all-empty columns.
             If Typ = "" Then
                 Dim Flag As Boolean = True
@@ -264,7 +271,7 @@ Public Module SupExtDataTable
                     Dim Val As Object = SrcGrd(Clm.Name, CurRow).Value
                     If Val IsNot Nothing Then If Not IsDBNull(Val) Then Str = CStr(Val)
                     If IsNumeric(Str) Then
-                        If Str.Contains(".") Then Decmal = True
+                        If Str.Contains(DecimalCharacter) Then Decmal = True
                     Else
                         If Str.IsValid Then Flag = False : Exit For
                     End If
@@ -321,6 +328,7 @@ Public Module SupExtDataTable
             If File.Exists(XsdFil) Then
                 DatTbl.ReadXmlSchema(XsdFil)
                 DatTbl.ReadXml(FilNam)
+                Flag = True
             End If
         End If
         Return Flag
@@ -406,7 +414,7 @@ Public Module SupExtDataTable
             ' Column Information
             For Each Fld As DataField In FldLst
                 ' Column Name
-                WriteString(BwrObj, Fld.FldNam & StrDup(11 - Fld.FldNam.Length, Chr(0)), 0, False)
+                WriteString(BwrObj, Fld.FldNam.PadRight(11, Chr(0)).Substring(0, 11), 0, False)
                 ' Column Type
                 WriteString(BwrObj, Fld.FldTyp.Substring(0, 1), 0, False)
                 ' 4 Reserved Bytes
@@ -431,9 +439,9 @@ Public Module SupExtDataTable
                             Dim Vlu As String = ""
                             Dim Fmt As String = CStr(FormatStr(Fld.FldDec, False))
                             Select Case Fld.FldTyp
-                                Case "C" : Vlu = CStr(Row.Item(Col.ColumnName).Trim)
+                                Case "C" : Vlu = Row.Item(Col.ColumnName).ToString.Trim
                                 Case "N", "F"
-                                    If Fld.FldDec = 0 Then
+                                    If Fld.FldDec = 0 OrElse IsDBNull(Row.Item(Col.ColumnName)) Then
                                         Vlu = Row.Item(Col.ColumnName).ToString
                                     Else
                                         Vlu = CDbl(Row.Item(Col.ColumnName)).ToString(Fmt)
@@ -469,13 +477,13 @@ Public Module SupExtDataTable
             StmWrt.Write("<table>")
             StmWrt.Write("<tr>")
             For ColCnt As Integer = 0 To DatTbl.Columns.Count - 1
-                StmWrt.Write("<th>" & DatTbl.Columns(ColCnt).ColumnName & "</th>")
+                StmWrt.Write("<th>" & System.Net.WebUtility.HtmlEncode(DatTbl.Columns(ColCnt).ColumnName) & "</th>")
             Next
             StmWrt.WriteLine("</tr>")
             For Each Row As DataRow In DatTbl.Rows
                 StmWrt.Write("<tr>")
                 For ColCnt As Integer = 0 To DatTbl.Columns.Count - 1
-                    StmWrt.Write("<td>" & Row.Item(ColCnt).ToString.Trim & "</td>")
+                    StmWrt.Write("<td>" & System.Net.WebUtility.HtmlEncode(Row.Item(ColCnt).ToString.Trim) & "</td>")
                 Next
                 StmWrt.Write("</tr>")
                 StmWrt.WriteLine()
@@ -518,13 +526,13 @@ Public Module SupExtDataTable
             Dim Fld As New DataField
             Fld.FldNam = Clm.ColumnName
             For Each Row As DataRow In DatTbl.Rows
-                ' Every cell must hold a value, as CStr throws on DBNull.
-                Dim Str As String = CStr(Row.Item(Clm))
+                ' Null cells count as empty text.
+                Dim Str As String = Row.Item(Clm).ToString
                 Fld.FldLen = Math.Max(Fld.FldLen, Str.Length)
                 If Clm.DataType Is GetType(Double) Then
                     If Str.Contains(DecimalCharacter) Then
-                        ' The kept part includes the separator, so "12.345" gives FldDec 4.
-                        Dim Sub2 As String = Str.Substring(Str.IndexOf(DecimalCharacter))
+                        ' The kept part excludes the separator, so "12.345" gives FldDec 3.
+                        Dim Sub2 As String = Str.Substring(Str.IndexOf(DecimalCharacter) + 1)
                         Fld.FldDec = Math.Max(Fld.FldDec, Sub2.Length)
                     End If
                     Fld.FldTyp = "F"
@@ -536,6 +544,7 @@ Public Module SupExtDataTable
                     Fld.FldTyp = "C"
                 End If
             Next
+            If Fld.FldTyp Is Nothing Then Fld.FldTyp = "C"
             FldLst.Add(Fld)
         Next
         Return FldLst
