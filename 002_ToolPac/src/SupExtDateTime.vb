@@ -19,11 +19,15 @@ Public Module SupExtDateTime
             ' Get the stream associated with the response.
             DatReq.Timeout = DatReq.Timeout * 5
 
-            Dim DatRes As HttpWebResponse = DatReq.GetResponse
-            Dim ReceiveStream As Stream = DatRes.GetResponseStream
+            Dim StrRes As String
+            Using DatRes As HttpWebResponse = DatReq.GetResponse
+                Using ReceiveStream As Stream = DatRes.GetResponseStream
 
-            Dim sr As New StreamReader(ReceiveStream, System.Text.Encoding.ASCII)
-            Dim StrRes As String = sr.ReadToEnd()
+                    Using sr As New StreamReader(ReceiveStream, System.Text.Encoding.ASCII)
+                        StrRes = sr.ReadToEnd()
+                    End Using
+                End Using
+            End Using
 
             Dim IdxBeg As Integer = StrRes.IndexOf("<body>")                   'MARKS THE OPENING OF A SECTION 6 CHARACTERS LONG
             Dim IdxEnd As Integer = StrRes.IndexOf("</body>")                  'MARKS THE CLOSING OF A SECTION 7 CHARACTERS LONG
