@@ -62,7 +62,7 @@ Public Module SupExtDictionary
                     '
                     Dim PrcArr As New List(Of String)(SrmRdr.ReadLine.Split(","c))
                     '
-                    If Not PrcDic.ContainsKey(PrcArr(0)) Then
+                    If PrcArr.Count > 1 AndAlso Not PrcDic.ContainsKey(PrcArr(0)) Then
                         ' Field 0 is the key and field 1 the value, so a value containing a comma
                         ' is cut short. Keys already present keep their value, so the first line
                         ' for a key wins.
@@ -86,14 +86,14 @@ Public Module SupExtDictionary
             Using SrmRdr As StreamReader = New StreamReader(FilNam, System.Text.Encoding.Default)
                 '
                 If SrmRdr.ReadLine.ToUpper.Equals(ReqHdr.ToUpper) Then
-                    Do
+                    Do Until SrmRdr.EndOfStream
                         '
                         Dim KeyVal As String = SrmRdr.ReadLine
                         Dim DatVal As String = SrmRdr.ReadLine
                         '
                         If Not PrcDic.ContainsKey(KeyVal) Then PrcDic.Add(KeyVal, DatVal)
                         '
-                    Loop Until SrmRdr.EndOfStream
+                    Loop
                     '
                 End If
                 '
