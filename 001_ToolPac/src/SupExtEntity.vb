@@ -295,7 +295,7 @@ Public Module SupExtEntity
                 Points.Add(PrcLin.StartPoint)
                 If TarSeg > 0 Then
                     Dim ChkDst = PrcLin.Length / CInt(PrcLin.Length / TarSeg)
-                    For PosNum As Double = ChkDst To PrcLin.Length Step ChkDst
+                    For PosNum As Double = ChkDst To PrcLin.Length - ChkDst / 2 Step ChkDst
                         Points.Add(PrcLin.GetPointAtDist(PosNum))
                     Next
                 End If
@@ -332,7 +332,7 @@ Public Module SupExtEntity
                             End If
                             TotDst = NxtDst - StrDst
                             ChkVtx = TotDst / CInt(TotDst / TarSeg)
-                            For ActDst As Double = StrDst + ChkVtx To StrDst + TotDst Step ChkVtx
+                            For ActDst As Double = StrDst + ChkVtx To StrDst + TotDst - ChkVtx / 2 Step ChkVtx
                                 Points.Add(PrcPly.GetPointAtDist(ActDst))
                             Next
                         End If
@@ -418,12 +418,12 @@ Public Module SupExtEntity
                     Dim ActInc, TotDst As Double
                     TotDst = PrcSpl.GetDistanceAtParameter(PrcSpl.EndParam)
                     ' By default the length is cut into 100 steps, and a positive TarSeg replaces
-                    ' that step. The loop stops one step short, and the end point is added
-                    ' separately.
+                    ' that step. The start and end points are added outside the loop, which runs
+                    ' from one step in to one step short.
                     ActInc = TotDst / 100
                     If TarSeg > 0 Then ActInc = TarSeg
                     Points.Add(PrcSpl.StartPoint)
-                    For ActPos As Double = 0 To TotDst - ActInc Step ActInc
+                    For ActPos As Double = ActInc To TotDst - ActInc Step ActInc
                         Dim NewPnt As Point3d = PrcSpl.GetPointAtDist(ActPos)
                         Points.Add(New Point3d(NewPnt.X, NewPnt.Y, NewPnt.Z))
                     Next
@@ -493,8 +493,8 @@ Public Module SupExtEntity
         If ChkEnt.ColorIndex = 256 Then
             Dim LayTblRcd As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             NewCol = LayTblRcd.Color.ColorValue
-            ' Alpha is applied only when the entity's transparency is set by alpha.
-            If ChkEnt.Transparency.IsByAlpha Then
+            ' Alpha is applied only when the layer's transparency is set by alpha.
+            If LayTblRcd.Transparency.IsByAlpha Then
                 NewCol = Color.FromArgb(LayTblRcd.Transparency.Alpha, NewCol.R, NewCol.G, NewCol.B)
             End If
         Else
@@ -898,8 +898,8 @@ Public Module SupExtEntity
                         Finally
                             If NewVtx IsNot Nothing Then NewVtx.Dispose()
                         End Try
+                        NewInt += 1
                     End If
-                    NewInt += 1
                 Next
                 NewPly.ConstantWidth *= AvgScl
                 SetPoints = True
@@ -914,8 +914,8 @@ Public Module SupExtEntity
                         Finally
                             If NewVtx IsNot Nothing Then NewVtx.Dispose()
                         End Try
+                        TmpInt += 1
                     End If
-                    TmpInt += 1
                 Next
                 SetPoints = True
             Case "RasterImage"

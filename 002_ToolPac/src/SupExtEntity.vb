@@ -35,6 +35,7 @@ Public Module SupExtEntity
                 FldObj.Evaluate()
                 ' If Contents is not numeric after evaluation, the result stays -1.
                 If IsNumeric(AreObj.Contents) Then Area2D = CDbl(AreObj.Contents)
+                AreObj.Erase()
             End Using
         ElseIf TypeOf ChkEnt Is Region Then
             Area2D = CType(ChkEnt, Region).Area
@@ -357,7 +358,7 @@ Public Module SupExtEntity
                 Points.Add(ActLine.StartPoint)
                 If TarSeg > 0 Then
                     Dim SegLen As Double = ActLine.Length / CInt(ActLine.Length / TarSeg)
-                    For Dst As Double = SegLen To ActLine.Length Step SegLen
+                    For Dst As Double = SegLen To ActLine.Length - SegLen / 2 Step SegLen
                         Points.Add(ActLine.GetPointAtDist(Dst))
                     Next
                 End If
@@ -399,7 +400,7 @@ Public Module SupExtEntity
                             Dim SegLen As Double = SegTotLen / CInt(SegTotLen / TarSeg)
                             ' Starts one piece past the vertex, because the vertex itself was
                             ' already added above.
-                            For IncDst As Double = VtxStrDst + SegLen To VtxEndDst Step SegLen
+                            For IncDst As Double = VtxStrDst + SegLen To VtxEndDst - SegLen / 2 Step SegLen
                                 Points.Add(ActPline.GetPointAtDist(IncDst))
                             Next
                         End If
@@ -491,13 +492,13 @@ Public Module SupExtEntity
                     Dim CrvInc As Double = CrvLen / 100
                     If TarSeg > 0 Then CrvInc = TarSeg
                     Points.Add(ActSpline.StartPoint)
-                    For IncDst As Double = 0 To CrvLen - CrvInc Step CrvInc
+                    For IncDst As Double = CrvInc To CrvLen - CrvInc Step CrvInc
                         Dim ActPnt As Point3d = ActSpline.GetPointAtDist(IncDst)
                         Points.Add(New Point3d(ActPnt.X, ActPnt.Y, ActPnt.Z))
                     Next
                     Points.Add(ActSpline.EndPoint)
                 End If
-                If ActSpline.Closed Then Points.Add(Points.Item(0))
+                If ActSpline.Closed AndAlso Points.Count > 0 Then Points.Add(Points.Item(0))
             Case "DBText"
                 Dim ActTxt As DBText = ChkEnt
                 Points.Add(ActTxt.Position)
@@ -569,6 +570,8 @@ Public Module SupExtEntity
                 ' to an ACI index computed from the layer's red, green and blue.
                 ColorShown = Teigha.Colors.EntityColor.LookUpAci(ActLay.Color.Red, ActLay.Color.Green, ActLay.Color.Blue)
             End If
+        Else
+            ColorShown = ChkEnt.Color.ColorIndex
         End If
 
     End Function
@@ -583,7 +586,7 @@ Public Module SupExtEntity
         If ChkEnt.ColorIndex = 256 Then
             Dim ActLay As LayerTableRecord = ChkEnt.LayerId.GetObject(OpenMode.ForRead)
             TrueColor = ActLay.Color.ColorValue
-            If ChkEnt.Transparency.IsByAlpha Then
+            If ActLay.Transparency.IsByAlpha Then
                 TrueColor = System.Drawing.Color.FromArgb(ActLay.Transparency.Alpha, TrueColor.R, TrueColor.G, TrueColor.B)
             End If
         Else
@@ -1000,6 +1003,7 @@ Public Module SupExtEntity
                         VtxCnt += 1
                     End If
                 Next
+                SetPoints = True
             Case "Polyline"
                 Dim ActPline As Polyline = ChkEnt
                 For VtxInd As Integer = 0 To PntLst.Count - 1
@@ -1019,8 +1023,8 @@ Public Module SupExtEntity
                         Using ActVert As Vertex2d = EntId.GetObject(OpenMode.ForWrite)
                             ActVert.Position = PntLst(VtxCnt)
                         End Using
+                        VtxCnt += 1
                     End If
-                    VtxCnt += 1
                 Next
                 ActPline.ConstantWidth *= AvgScl
                 SetPoints = True
@@ -1032,8 +1036,8 @@ Public Module SupExtEntity
                         Using ActVert As PolylineVertex3d = EntId.GetObject(OpenMode.ForWrite)
                             ActVert.Position = PntLst(VtxCnt)
                         End Using
+                        VtxCnt += 1
                     End If
-                    VtxCnt += 1
                 Next
                 SetPoints = True
             Case "RasterImage"
@@ -1303,6 +1307,7 @@ Public Module SupExtEntity
                 Dim NewRst As New Xrecord
                 NewRst.Data = ResBuf
                 ActDic.SetAt(DicKey, NewRst)
+                PrcEnt.Database.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(NewRst, True)
             End If
             XRecordSet = True
         End If
