@@ -22,12 +22,11 @@ Public Module SupExtImage
 
         'load the bytes into a stream
         '-------------------------------
-        Using ImgStm As New IO.MemoryStream(ImgDat)
+        Dim ImgStm As New IO.MemoryStream(ImgDat)
 
-            'convert the stream to a bitmap
-            '-----------------------------------
-            LoadByStream = Bitmap.FromStream(ImgStm)
-        End Using
+        'convert the stream to a bitmap
+        '-----------------------------------
+        LoadByStream = Bitmap.FromStream(ImgStm)
     End Function
 #End Region
 
@@ -130,11 +129,13 @@ Public Module SupExtImage
 
         'declare the web client
         '---------------------------
-        Dim WebClt As New System.Net.WebClient
+        Dim ImgDat() As Byte
+        Using WebClt As New System.Net.WebClient
 
-        'declare and load downloaded bytes into the array
-        '--------------------------------------------------
-        Dim ImgDat() As Byte = WebClt.DownloadData(ImgUrl)
+            'declare and load downloaded bytes into the array
+            '--------------------------------------------------
+            ImgDat = WebClt.DownloadData(ImgUrl)
+        End Using
 
         'read bytes into a stream
         '---------------------------
@@ -199,11 +200,12 @@ Public Module SupExtImage
 
             'convert the stream to a bitmap
             '-----------------------------------
-            Dim tmpImg As Bitmap = Bitmap.FromStream(ImgStm)
+            Using tmpImg As Bitmap = Bitmap.FromStream(ImgStm)
 
-            'assign the width and height
-            '--------------------------
-            ImageSize = New Size(tmpImg.Width, tmpImg.Height)
+                'assign the width and height
+                '--------------------------
+                ImageSize = New Size(tmpImg.Width, tmpImg.Height)
+            End Using
         End Using
     End Function
 #End Region
@@ -320,12 +322,11 @@ Public Module SupExtImage
                 NumVal = SrcDbl * DenVal
             ' With 3 or more digits, the denominator is as large as fits: for 3.14159 it is about
             ' 683.5 million, which keeps the numerator near Integer.MaxValue. If the multiply
-            ' overflows, for example for -5.123, the exception is swallowed and the numerator
-            ' stays 0.
+            ' overflows, the exception is swallowed and the numerator stays 0.
             Case Else
                 Try
-                    If SrcDbl > 1 Then
-                        DenVal = ((Integer.MaxValue / SrcDbl) - 1)
+                    If Math.Abs(SrcDbl) > 1 Then
+                        DenVal = ((Integer.MaxValue / Math.Abs(SrcDbl)) - 1)
                     Else
                         DenVal = Integer.MaxValue
                     End If
