@@ -138,7 +138,7 @@ Public Module SupExtLayer
         Dim LayLck As New List(Of Teigha.DatabaseServices.ObjectId)
         For Each LayOid In LayTbl
             Dim LayHnd As Teigha.DatabaseServices.LayerTableRecord = LayOid.GetObject(Teigha.DatabaseServices.OpenMode.ForWrite, False)
-            If OidLst.Contains(LayHnd.ObjectId) Then
+            If OidLst.Contains(LayHnd.ObjectId) AndAlso LayHnd.IsLocked Then
                 LayLck.Add(LayHnd.ObjectId)
                 LayHnd.IsLocked = False
             End If
