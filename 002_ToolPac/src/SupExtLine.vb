@@ -49,10 +49,12 @@ Public Module SupExtLine
         ' as that of the line from the start point to the project point to be applied to the
         ' end point z ordinate difference from the start point
         '---------------------------------------------------
-        Dim TmpSec As Double = Distance(LinObj.StartPoint,
+        Dim TmpSec As Double = Math.Sign((tmpX - LinObj.StartPoint.X) * (LinObj.EndPoint.X - LinObj.StartPoint.X) +
+                                         (tmpY - LinObj.StartPoint.Y) * (LinObj.EndPoint.Y - LinObj.StartPoint.Y)) *
+                               Distance(LinObj.StartPoint,
                                         New Point3d(tmpX, tmpY, 0), False)
         Dim TmpPrm As Double = Distance(LinObj.StartPoint, LinObj.EndPoint, False)
-        ' Z is interpolated from the start Z by the ratio of the two Distance results. For
+        ' Z is interpolated from the start Z by the signed ratio of the two distances. For
         ' example, with a ratio of 0.3, a start Z of 0 and an end Z of 5, Z is 1.5.
         Dim tmpZ = LinObj.StartPoint.Z + (TmpSec / TmpPrm) * (LinObj.EndPoint.Z - LinObj.StartPoint.Z)
 
