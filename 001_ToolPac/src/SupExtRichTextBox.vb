@@ -140,9 +140,6 @@ Public Module SupExtRichTextBox
             HtmTxt = HtmTxt & IIf(SelItl, "</i>", "")
             HtmTxt = HtmTxt & "</font></html>"
             RtfBox.Enabled = True
-            ' Runs after the restore above, so the caret always ends at the start with nothing
-            ' selected.
-            RtfBox.Select(0, 0)
         End If
         Return HtmTxt
     End Function

@@ -22,7 +22,7 @@ Public Module SupExtRichTextBox
             Dim ReturnVal As Integer
             ' InStr returns a 1-based position, or 0 when not found; CompareMethod.Text makes the
             ' match ignore case.
-            ReturnVal = InStr(RtfBox.SelectionStart, RtfBox.Text, FindWhatStr, CompareMethod.Text)
+            ReturnVal = InStr(RtfBox.SelectionStart + 1, RtfBox.Text, FindWhatStr, CompareMethod.Text)
 
             If ReturnVal > 0 Then
                 ' Subtract 1 to turn the 1-based InStr result into the 0-based index Select
@@ -56,6 +56,7 @@ Public Module SupExtRichTextBox
             StoredCaretLength = RtfBox.SelectionLength
 
             Dim HtmlStr As String = "<html>"
+            RtfBox.Select(0, 1)
             Dim formatBold As Boolean = RtfBox.SelectionFont.Bold
             Dim formatItalic As Boolean = RtfBox.SelectionFont.Italic
             Dim formatName As String = RtfBox.SelectionFont.FontFamily.Name
@@ -122,7 +123,7 @@ Public Module SupExtRichTextBox
             HtmlStr &= IIf(formatItalic, "</i>", "")
             HtmlStr &= "</font></html>"
             RtfBox.Enabled = True
-            RtfBox.Select(0, 0)
+            RtfBox.Select(StoredCaretStart, StoredCaretLength)
             GetHtml = HtmlStr
         End If
     End Function
@@ -268,6 +269,9 @@ Public Module SupExtRichTextBox
                 st = HtmTxt.IndexOf(">", firstOpen)
                 If st > -1 Then
                     collection.Add(HtmTxt.Substring(firstOpen, st - firstOpen + 1))
+                Else
+                    collection.Add(HtmTxt.Substring(firstOpen))
+                    Exit Do
                 End If
                 firstOpen = st
                 ft = HtmTxt.IndexOf("<", firstOpen)
@@ -284,6 +288,7 @@ Public Module SupExtRichTextBox
             If collection.Count > 0 Then
                 Dim RtfStr As String = ""
                 Dim BoldStart As Integer    'Start Position of the Bold String
+                Dim ItalicStart As Integer  'Start Position of the Italic String
                 Dim AliLen As Integer       'Size of the effective aligned string
                 Dim CenterPos As New List(Of Integer)
 
@@ -308,18 +313,18 @@ Public Module SupExtRichTextBox
                                         CenterPos.Add(tmpLen)
                                     End If
                                 End If
-                            ' Bold and italic share one start marker, so an <I> inside a bold span
-                            ' moves the start that the later </B> measures from.
+                            ' Bold and italic keep separate start markers, so an <I> inside a bold
+                            ' span leaves the start that the later </B> measures from.
                             Case "<B>"
                                 BoldStart = RtfStr.Length
                             Case "</B>"
                                 AliLen = RtfStr.Length - BoldStart
                                 FmtsCol.Add("Bold," & BoldStart.ToString & "," & AliLen.ToString)
                             Case "<I>"
-                                BoldStart = RtfStr.Length
+                                ItalicStart = RtfStr.Length
                             Case "</I>"
-                                AliLen = RtfStr.Length - BoldStart
-                                FmtsCol.Add("Italic," & BoldStart.ToString & "," & AliLen.ToString)
+                                AliLen = RtfStr.Length - ItalicStart
+                                FmtsCol.Add("Italic," & ItalicStart.ToString & "," & AliLen.ToString)
                         End Select
                     Else
                         RtfStr &= s
@@ -394,15 +399,16 @@ Public Module SupExtRichTextBox
             Else
                 BlnEnd = True
             End If
-            ' While a tag is found this equals nf < st - 1: text is kept only when at least one
-            ' character lies between the previous '>' and this '<'. Example: nf = 3, st = 5 keeps
-            ' the character at index 4.
-            If nf + ctxt.Length < ft Then
-                tmpSTr = HtmTxt.Substring(nf + 1, st - nf - 1)
-                collection.Add(tmpSTr)
+            ' nf is the index just after the previous '>': the text from there up to this '<', or
+            ' to the end when no tag remains, is kept. Example: nf = 4, st = 5 keeps the
+            ' character at index 4.
+            If BlnEnd Then
+                collection.Add(HtmTxt.Substring(nf))
+            Else
+                If st > nf Then collection.Add(HtmTxt.Substring(nf, st - nf))
+                collection.Add(ctxt)
+                nf = ft + 1
             End If
-            collection.Add(ctxt)
-            nf = ft
 
         Loop Until BlnEnd
         If collection.Count > 0 Then
@@ -442,7 +448,7 @@ Public Module SupExtRichTextBox
                     RtfStr &= tmpSTr
                 End If
             Next
-            Dim tmpRtb As New RichTextBox
+            Using tmpRtb As New RichTextBox
             ' Every span inherits this name and size; bold and italic are applied over it.
             tmpRtb.Font = New Font(FntNam, FntSiz, FontStyle.Regular)
             tmpRtb.SuspendLayout() 'caution this may prevent the Form from updating if not properly resumed. Right after the Call
@@ -468,6 +474,7 @@ Public Module SupExtRichTextBox
             Next
             tmpRtb.ResumeLayout() 'DO NOT REMOVE USED TO RESUME -SuspendLayout();- STATEMENT
             Htm2Rtf = tmpRtb.Rtf
+            End Using
         End If
     End Function
     ''' <summary>
@@ -506,7 +513,7 @@ Public Module SupExtRichTextBox
         Rtf2Htm = ""
         ' Empty RTF, or RTF holding no text, returns "".
         If RtfTxt.Length > 0 Then
-            Dim myRtfBox As New RichTextBox
+            Using myRtfBox As New RichTextBox
             myRtfBox.Rtf = RtfTxt
             If myRtfBox.Text.Length > 0 Then
                 myRtfBox.Select(0, 1)
@@ -524,7 +531,7 @@ Public Module SupExtRichTextBox
                 If formatItalic Then
                     Rtf2Htm &= "<i>"
                 End If
-                Rtf2Htm &= myRtfBox.Text.Substring(0, 1)
+                Rtf2Htm &= myRtfBox.Text.Substring(0, 1).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
                 For i As Integer = 2 To myRtfBox.Text.Length
                     myRtfBox.Select(i - 1, 1)
                     ' A line feed is written as "<br>" and then also appended itself by the Mid
@@ -554,7 +561,7 @@ Public Module SupExtRichTextBox
 
                     End If
                     ' Mid is 1-based, so position i is the same character selected at index i - 1.
-                    Rtf2Htm &= Mid(myRtfBox.Text, i, 1)
+                    Rtf2Htm &= Mid(myRtfBox.Text, i, 1).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;")
                     formatBold = myRtfBox.SelectionFont.Bold
                     formatItalic = myRtfBox.SelectionFont.Italic
                     formatName = myRtfBox.SelectionFont.FontFamily.Name
@@ -568,6 +575,7 @@ Public Module SupExtRichTextBox
                 End If
                 Rtf2Htm &= "</font></html>"
             End If
+            End Using
         End If
     End Function
     ''' <summary>
