@@ -26,9 +26,9 @@ Public Module SupExtScale3d
         If SclFac.Z.Equals(0.0) Then
             Return (SclFac.X + SclFac.Y) * 0.5   'Returns the Average of the X and Y scale only
         Else
-            ' Multiplies by the truncated constant 0.33333333 instead of dividing by 3, so (3, 3,
-            ' 3) gives 2.99999997, not exactly 3.
-            Return (SclFac.X + SclFac.Y + SclFac.Z) * 0.33333333   'Returns the Average of All three scales (X, Y, and Z)
+            ' Divides the sum by 3, so (3, 3,
+            ' 3) gives exactly 3.
+            Return (SclFac.X + SclFac.Y + SclFac.Z) / 3.0   'Returns the Average of All three scales (X, Y, and Z)
         End If
     End Function
     ''' <summary>
