@@ -139,7 +139,7 @@ Public Class BlkSelectAtt
                             If Member(BlkNam, BlkNams) Then
                                 TagNams2 = Tag.Split(CChar(","))
                                 If Member(TagNam, TagNams2) Then
-                                    If CompareAt(Val, TagVal, Opp) Then MatchAll = True
+                                    If CompareAt(TagVal, Val, Opp) Then MatchAll = True
                                 End If
                             End If
                         Next

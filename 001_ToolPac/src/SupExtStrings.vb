@@ -111,7 +111,8 @@ Public Module SupExtStrings
 			While InStr(PrcStr, BegStr)
 				StrBeg = InStr(PrcStr, BegStr)
 				StrEnd = InStr(StrBeg, PrcStr, EndStr)
-				PrcStr = Mid(PrcStr, 1, StrBeg - 1) & Mid(PrcStr, StrBeg + (2 + 1), StrEnd - StrBeg - (2 + 1)) & Mid(PrcStr, StrEnd + 1, Len(PrcStr) - StrEnd + 1)
+				If StrEnd = 0 Then Exit While
+				PrcStr = Mid(PrcStr, 1, StrBeg - 1) & Mid(PrcStr, StrBeg + Len(BegStr), StrEnd - StrBeg - Len(BegStr)) & Mid(PrcStr, StrEnd + 1, Len(PrcStr) - StrEnd + 1)
 			End While
 		End If
 
@@ -195,7 +196,7 @@ Public Module SupExtStrings
 			Dim IniByt As Byte()
 			Dim SrcStr As String = TxtStr.Replace(ChrW(0), "")
 
-			SrcByt = Text.Encoding.UTF8.GetBytes(TxtStr)
+			SrcByt = Text.Encoding.UTF8.GetBytes(SrcStr)
 			KeyByt = Text.Encoding.UTF8.GetBytes(GetHash(KeyStr))
 			IniByt = New Byte() {&H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0}
 
@@ -965,13 +966,13 @@ Public Module SupExtStrings
 				Case "="									' exact
 					If DifVal > 0.00000001 Then ValTmp = False
 				Case "<"									' strictly less
-					If SecVal >= PriVal Then ValTmp = False
+					If PriVal >= SecVal Then ValTmp = False
 				Case "<="									' less or equal than
-					If SecVal > PriVal Then ValTmp = False
+					If PriVal > SecVal Then ValTmp = False
 				Case ">"									' strictly great
-					If SecVal <= PriVal Then ValTmp = False
+					If PriVal <= SecVal Then ValTmp = False
 				Case ">="									' greater or equal than
-					If SecVal < PriVal Then ValTmp = False
+					If PriVal < SecVal Then ValTmp = False
 				Case "<>"									' different
 					If DifVal < 0.00000001 Then ValTmp = False
 				Case "*"									' matching
@@ -1132,9 +1133,14 @@ Public Module SupExtStrings
 		Dim SrcChr As String
 		Dim CnvNum As String
 		Dim NumInt As Integer
+		Dim PadLen As Integer = 8
 
 		If WrkLst.Count > 1 Then
 
+			' Every number is padded to the longest item's length, so no digit is cut off.
+			For Each SrcStr In WrkLst
+				PadLen = Math.Max(PadLen, SrcStr.Length)
+			Next
 			DctStr = New SortedDictionary(Of String, Integer)
 			For TmpSng = 0 To WrkLst.Count - 1
 				AlpStr = ""
@@ -1148,8 +1154,8 @@ Public Module SupExtStrings
 						InNum = True
 					Else
 						If InNum Then
-							CnvNum = StrDup(10, "0") + NumStr
-							AlpStr += CnvNum.Substring(CnvNum.Length - 8)
+							CnvNum = StrDup(PadLen, "0") + NumStr
+							AlpStr += CnvNum.Substring(CnvNum.Length - PadLen)
 							InNum = False
 							NumStr = ""
 						End If

@@ -157,7 +157,7 @@ Partial Public Class BlkSelectAtt
                                         If Member(k, tg.Split(CChar(","))) Then
                                             ' Later rows are still checked after a match; ok only
                                             ' ever turns True.
-                                            If CompareAt(f1, v, op) Then
+                                            If CompareAt(v, f1, op) Then
                                                 ok = True
                                             End If
                                         End If

@@ -100,13 +100,13 @@ Public Module SupExtStrings
                 Case "="
                     If DifVal > 0.00000001 Then CompareAt = False
                 Case "<"
-                    If SecVal >= PriVal Then CompareAt = False
+                    If PriVal >= SecVal Then CompareAt = False
                 Case "<="
-                    If SecVal > PriVal Then CompareAt = False
+                    If PriVal > SecVal Then CompareAt = False
                 Case ">"
-                    If SecVal <= PriVal Then CompareAt = False
+                    If PriVal <= SecVal Then CompareAt = False
                 Case ">="
-                    If SecVal < PriVal Then CompareAt = False
+                    If PriVal < SecVal Then CompareAt = False
                 Case "<>"
                     If DifVal < 0.00000001 Then CompareAt = False
                 Case "*"
@@ -175,7 +175,12 @@ Public Module SupExtStrings
             Dim ZipBytes(StrLen - 1) As Byte
             MemStr.Position = 0
             Using GZ As New System.IO.Compression.GZipStream(MemStr, IO.Compression.CompressionMode.Decompress)
-                GZ.Read(ZipBytes, 0, ZipBytes.Length)
+                Dim ReaTot As Integer = 0
+                Dim ReaCnt As Integer = GZ.Read(ZipBytes, 0, ZipBytes.Length)
+                Do While ReaCnt > 0
+                    ReaTot += ReaCnt
+                    ReaCnt = GZ.Read(ZipBytes, ReaTot, ZipBytes.Length - ReaTot)
+                Loop
             End Using
             Decompressed = System.Text.Encoding.Unicode.GetString(ZipBytes, 0, ZipBytes.Length)
         End Using
@@ -194,7 +199,12 @@ Public Module SupExtStrings
             Dim MemStr As New System.IO.MemoryStream(ToDeByt)
             Dim DeTrn As ICryptoTransform = CryMan.CreateDecryptor(HasByt, ArrayIV)
             Dim CryStr As New CryptoStream(MemStr, DeTrn, CryptoStreamMode.Read)
-            CryStr.Read(BufByt, 0, BufByt.Length)
+            Dim ReaTot As Integer = 0
+            Dim ReaCnt As Integer = CryStr.Read(BufByt, 0, BufByt.Length)
+            Do While ReaCnt > 0
+                ReaTot += ReaCnt
+                ReaCnt = CryStr.Read(BufByt, ReaTot, BufByt.Length - ReaTot)
+            Loop
             MemStr.Close()
             CryStr.Close()
             Decrypted = Text.Encoding.UTF8.GetString(BufByt).Replace(vbNullChar, "")
@@ -229,7 +239,7 @@ Public Module SupExtStrings
     Public Function Encrypted(TxtStr As String, KeyStr As String) As String
 
         Try
-            TxtStr.Replace(vbNullChar, "")
+            TxtStr = TxtStr.Replace(vbNullChar, "")
             Dim ToEnByt() As Byte = Text.Encoding.UTF8.GetBytes(TxtStr)
             Dim HasByt() As Byte = Text.Encoding.UTF8.GetBytes(GetHash(KeyStr))
             Dim ArrayIV() As Byte = {50, 199, 10, 159, 132, 55, 236, 189, 51, 243, 244, 91, 17, 136, 39, 230}
@@ -380,9 +390,10 @@ Public Module SupExtStrings
                     Dim SrtInd As Integer = IIf(RemPrm, BegInd, BegInd + BegStr.Length)
                     Dim TglInd As Integer = IIf(RemPrm, EndInd + EndStr.Length, EndInd)
                     Remove = Remove.Substring(0, SrtInd) & Remove.Substring(TglInd)
+                    EndInd = IIf(RemPrm, SrtInd, SrtInd + EndStr.Length)
                 End If
 
-                If Remove.Length > EndInd Then
+                If EndInd > -1 AndAlso Remove.Length > EndInd Then
                     BegInd = Remove.IndexOf(BegStr, EndInd)
                 Else
                     BegInd = -1
@@ -428,6 +439,8 @@ Public Module SupExtStrings
                     PrcStr = Mid(PrcStr, 1, IniPos - 1) & _
                              Mid(PrcStr, MidPos + 1, EndPos - MidPos - 1) & _
                              Mid(PrcStr, EndPos + 1, Len(PrcStr) - EndPos + 1)
+                Else
+                    Exit Do
                 End If
             Loop
 
@@ -440,9 +453,10 @@ Public Module SupExtStrings
 
                 IniPos = InStr(PrcStr, BegStr)
                 EndPos = InStr(IniPos, PrcStr, EndStr)
+                If EndPos = 0 Then Exit Do
 
                 PrcStr = Mid(PrcStr, 1, IniPos - 1) & _
-                         Mid(PrcStr, IniPos + 3, EndPos - IniPos - 3) & _
+                         Mid(PrcStr, IniPos + Len(BegStr), EndPos - IniPos - Len(BegStr)) & _
                          Mid(PrcStr, EndPos + 1, Len(PrcStr) - EndPos + 1)
 
             Loop
@@ -455,6 +469,7 @@ Public Module SupExtStrings
     Public Function ReplaceAll(OrgStr As String, FndStr As String, RepStr As String) As String
 
         ReplaceAll = OrgStr.Clone()
+        If RepStr.Contains(FndStr) Then Return ReplaceAll.Replace(FndStr, RepStr)
         Do While ReplaceAll.Contains(FndStr)
             ReplaceAll = ReplaceAll.Replace(FndStr, RepStr)
         Loop
@@ -526,7 +541,7 @@ Public Module SupExtStrings
 
         SplitLength = New List(Of String)
         Dim SrcLen As Integer = SrcStr.Length
-        For StrInd As Integer = 0 To SrcLen Step SplLen
+        For StrInd As Integer = 0 To SrcLen - 1 Step SplLen
             Dim PrtStr As String = ""
             If SrcStr.Length >= StrInd + SplLen Then
                 PrtStr = SrcStr.Substring(StrInd, SplLen)
@@ -843,7 +858,11 @@ Public Module SupExtStrings
     Public Sub SortNumericAlpha(ByRef WrkLst As List(Of String))
 
         If WrkLst.Count > 1 Then
-            Dim SrtDic As New SortedDictionary(Of String, Integer)
+            Dim PadLen As Integer = 8
+            For Each WrkStr As String In WrkLst
+                PadLen = Math.Max(PadLen, WrkStr.Length)
+            Next
+            Dim SrtDic As New SortedDictionary(Of String, List(Of Integer))
             For Idx As Integer = 0 To WrkLst.Count - 1
                 Dim NewKey As String = ""
                 Dim NumStr As String = ""
@@ -854,8 +873,8 @@ Public Module SupExtStrings
                         NumFnd = True
                     Else
                         If NumFnd Then
-                            Dim PadStr As String = StrDup(10, "0") & NumStr
-                            NewKey &= PadStr.Substring(PadStr.Length - 8)
+                            Dim PadStr As String = StrDup(PadLen, "0") & NumStr
+                            NewKey &= PadStr.Substring(PadStr.Length - PadLen)
                             NumFnd = False
                             NumStr = ""
                         End If
@@ -863,11 +882,14 @@ Public Module SupExtStrings
                     End If
                 Next
                 NewKey = NewKey.Trim
-                If Not SrtDic.ContainsKey(NewKey) Then SrtDic.Add(NewKey, Idx)
+                If Not SrtDic.ContainsKey(NewKey) Then SrtDic.Add(NewKey, New List(Of Integer))
+                SrtDic(NewKey).Add(Idx)
             Next
             Dim SrtLst As New List(Of String)
             For Each SrtKvp In SrtDic
-                SrtLst.Add(WrkLst(SrtKvp.Value))
+                For Each SrtIdx As Integer In SrtKvp.Value
+                    SrtLst.Add(WrkLst(SrtIdx))
+                Next
             Next
             WrkLst = SrtLst
         End If
