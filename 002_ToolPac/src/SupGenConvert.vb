@@ -179,8 +179,9 @@ Public Module SupGenConvert
             End If
 
         Else 'for decimal seconds
-            ' SecInt only flags the carry here; the printed seconds come from SecVal.
-            If SecInt = 60 And MInt < 60 Then
+            ' The carry is taken only when the seconds round to 60 at NumDec places; the printed
+            ' seconds come from SecVal.
+            If Math.Round(SecVal, NumDec, MidpointRounding.AwayFromZero) >= 60 And MInt < 60 Then
                 MInt += 1
                 SecInt = 0 : SecVal = 0
             End If
@@ -312,8 +313,8 @@ Public Module SupGenConvert
                      (SupExtStrings.ToDouble(SecStr) / 3600)
         End If
 
-        ' This tests the original text; a positive result turns negative when W or S is present.
-        If DegMinSec.Contains("W") Or DegMinSec.Contains("S") Then 'west or south
+        ' This tests the original text, uppercased; a positive result turns negative when W or S is present.
+        If DegMinSec.ToUpper.Contains("W") Or DegMinSec.ToUpper.Contains("S") Then 'west or south
             If Dms2DD > 0 Then Dms2DD = -Dms2DD
         End If
 
@@ -323,12 +324,12 @@ Public Module SupGenConvert
         Dim BytAry As Byte() = BitConverter.GetBytes(CnvDbl)
         Dim RevAry(BytAry.Length - 1) As Byte
 
-        ' This mirrors the bit order inside each byte as well as reversing the byte order.
+        ' This reverses the byte order and keeps the bit order inside each byte.
         For i As Integer = 0 To BytAry.Length - 1
             For j As Integer = 0 To 7
 
                 RevAry(BytAry.Length - i - 1) +=
-                        (BytAry(i) >> j And &H1) * (&H80 >> j)
+                        (BytAry(i) >> j And &H1) * (&H1 << j)
 
             Next
         Next
