@@ -216,9 +216,11 @@ Public Module SupGenDatabase
 			.StartInfo.Arguments = "/GetFields " & InQuotes(FilNam, """") & " " & InQuotes(TblNam, """")
 			.StartInfo.FileName = My.Application.Info.DirectoryPath & "/dsdbsjet.exe"
 			.Start()
-			.WaitForExit()
 		End With
+		' The output is read before the wait, so a helper with more to write than the pipe holds still ends.
 		Dim AppRes As String = appPrc.StandardOutput.ReadToEnd
+		appPrc.WaitForExit()
+		appPrc.Dispose()
 		If SupExtStrings.IsValid(AppRes) = True Then
 			AppRes = AppRes.Substring(0, AppRes.Length - 2) 'strip off terminating chr(13) & chr(10)
 			Dim SpaArr() As String = AppRes.Split(ChrW(13))
@@ -239,9 +241,10 @@ Public Module SupGenDatabase
 			.StartInfo.Arguments = "/GetTables " & InQuotes(FilNam, """")
 			.StartInfo.FileName = My.Application.Info.DirectoryPath & "/dsdbsjet.exe"
 			.Start()
-			.WaitForExit()
 		End With
 		Dim AppRes As String = AppPrc.StandardOutput.ReadToEnd
+		AppPrc.WaitForExit()
+		AppPrc.Dispose()
 		If SupExtStrings.IsValid(AppRes) = True Then
 			AppRes = AppRes.Substring(0, AppRes.Length - 2) 'strip off terminating chr(13) & chr(10)
 			Dim SpaArr() As String = AppRes.Split(ChrW(13))
@@ -286,19 +289,22 @@ Public Module SupGenDatabase
 			Dim ColLst As New List(Of String)
 			Dim RstLst As New List(Of String)({"NAME", "SOURCE", "NATURAL"})
 			For Each DatCol As DataColumn In DatTbl.Columns
-				DatCol.ColumnName = StripSpecial(DatCol.ColumnName, "")
+				Dim ColNam As String = StripSpecial(DatCol.ColumnName, "")
 				ColDon = False
-				If DatCol.ColumnName.Length > 10 Then
+				If ColNam.Length > 10 Then
 					ColDon = True
-				ElseIf ColLst.Contains(DatCol.ColumnName) Then
+				ElseIf ColLst.Contains(ColNam) Then
 					ColDon = True
-				ElseIf RstLst.Contains(DatCol.ColumnName) Then
+				ElseIf RstLst.Contains(ColNam) Then
+					ColDon = True
+				ElseIf DatTbl.Columns.Contains(ColNam) AndAlso DatTbl.Columns(ColNam) IsNot DatCol Then
 					ColDon = True
 				End If
 				If ColDon = True Then
-					DatCol.ColumnName = "SUBST" & Format(ColCnt, "00000")
+					ColNam = "SUBST" & Format(ColCnt, "00000")
 					ColCnt += 1
 				End If
+				DatCol.ColumnName = ColNam
 				ColLst.Add(DatCol.ColumnName)
 			Next
 			ColLst.Clear()

@@ -196,19 +196,21 @@ Public Module SupGenDatabase
     End Function
     Public Function DbGetFieldList(FilNam As String, TblNam As String) As List(Of String)
         DbGetFieldList = New List(Of String)
-        Dim ActPrc As New System.Diagnostics.Process
-        With ActPrc
-            .StartInfo.UseShellExecute = False
-            .StartInfo.RedirectStandardOutput = True
-            .StartInfo.CreateNoWindow = True
-            .StartInfo.Arguments = "/GetFields" & " " & SupExtStrings.InQuotes(FilNam, """") & " " & SupExtStrings.InQuotes(TblNam, """")
-            .StartInfo.FileName = My.Application.Info.DirectoryPath & "\dsdbsjet.exe"
-            .Start()
-            .WaitForExit() ' Waits here for the process to exit.
-        End With
+        Dim TxtOut As String
+        Using ActPrc As New System.Diagnostics.Process
+            With ActPrc
+                .StartInfo.UseShellExecute = False
+                .StartInfo.RedirectStandardOutput = True
+                .StartInfo.CreateNoWindow = True
+                .StartInfo.Arguments = "/GetFields" & " " & SupExtStrings.InQuotes(FilNam, """") & " " & SupExtStrings.InQuotes(TblNam, """")
+                .StartInfo.FileName = My.Application.Info.DirectoryPath & "\dsdbsjet.exe"
+                .Start()
+                TxtOut = .StandardOutput.ReadToEnd
+                .WaitForExit() ' Waits here for the process to exit.
+            End With
+        End Using
         ' Expects one name per line, each ended by CR LF. Example: "A" CR LF "B" CR LF is cut to
         ' "A" CR LF "B", split at CR, then the LF is removed, giving A and B.
-        Dim TxtOut As String = ActPrc.StandardOutput.ReadToEnd
         If SupExtStrings.IsValid(TxtOut) = True Then
             TxtOut = TxtOut.Substring(0, TxtOut.Length - 2) 'to strip cr/lf at end
             For Each ChkVal As String In TxtOut.Split(vbCr)
@@ -218,17 +220,19 @@ Public Module SupGenDatabase
     End Function
     Public Function DbGetTableList(FilNam As String) As List(Of String)
         DbGetTableList = New List(Of String)
-        Dim ActPrc As New System.Diagnostics.Process
-        With ActPrc
-            .StartInfo.UseShellExecute = False
-            .StartInfo.RedirectStandardOutput = True
-            .StartInfo.CreateNoWindow = True
-            .StartInfo.Arguments = "/GetTables" & " " & SupExtStrings.InQuotes(FilNam, """")
-            .StartInfo.FileName = My.Application.Info.DirectoryPath & "\dsdbsjet.exe"
-            .Start()
-            .WaitForExit() ' Waits here for the process to exit.
-        End With
-        Dim TxtOut As String = ActPrc.StandardOutput.ReadToEnd
+        Dim TxtOut As String
+        Using ActPrc As New System.Diagnostics.Process
+            With ActPrc
+                .StartInfo.UseShellExecute = False
+                .StartInfo.RedirectStandardOutput = True
+                .StartInfo.CreateNoWindow = True
+                .StartInfo.Arguments = "/GetTables" & " " & SupExtStrings.InQuotes(FilNam, """")
+                .StartInfo.FileName = My.Application.Info.DirectoryPath & "\dsdbsjet.exe"
+                .Start()
+                TxtOut = .StandardOutput.ReadToEnd
+                .WaitForExit() ' Waits here for the process to exit.
+            End With
+        End Using
         If SupExtStrings.IsValid(TxtOut) = True Then
             TxtOut = TxtOut.Substring(0, TxtOut.Length - 2) 'to strip cr/lf at end
             For Each ChkVal As String In TxtOut.Split(vbCr)
@@ -269,23 +273,26 @@ Public Module SupGenDatabase
             Dim ColLst As New List(Of String)
             Dim NatLst As New List(Of String)({"NAME", "SOURCE", "NATURAL"}) 'strictly you can use them but it ensures select queries need brackets
             For Each ChkCol As System.Data.DataColumn In DatTbl.Columns
-                ChkCol.ColumnName = SupExtStrings.StripSpecial(ChkCol.ColumnName, "")
+                Dim NewNam As String = SupExtStrings.StripSpecial(ChkCol.ColumnName, "")
                 Dim DoSub As Boolean = False
                 ' A dBase field name holds at most 10 characters plus a terminator, matching the
                 ' 11-byte FldNam.
-                If ChkCol.ColumnName.Length > 10 Then
+                If NewNam.Length > 10 Then
                     DoSub = True
-                ElseIf ColLst.Contains(ChkCol.ColumnName) Then 'no duplicates
+                ElseIf ColLst.Contains(NewNam) Then 'no duplicates
                     DoSub = True
-                ElseIf NatLst.Contains(ChkCol.ColumnName) Then
+                ElseIf NatLst.Contains(NewNam) Then
+                    DoSub = True
+                ElseIf DatTbl.Columns.Contains(NewNam) AndAlso DatTbl.Columns(NewNam) IsNot ChkCol Then
                     DoSub = True
                 End If
                 If DoSub = True Then
                     ' Example: the first replaced column becomes SUBST00001, exactly 10
                     ' characters.
-                    ChkCol.ColumnName = "SUBST" & Format(NumSub, "00000")
+                    NewNam = "SUBST" & Format(NumSub, "00000")
                     NumSub = NumSub + 1 'to guarantee uniqueness
                 End If
+                ChkCol.ColumnName = NewNam
                 ColLst.Add(ChkCol.ColumnName)
             Next ChkCol
             ColLst.Clear()
