@@ -189,11 +189,17 @@ Public Module SupGenDouble
 #Region "List Routines........."
     <Runtime.CompilerServices.Extension()> _
     Public Sub AddRange(ByRef ChkLst As List(Of Double), ByVal BegVal As Double, ByVal EndVal As Double, ByVal IncVal As Double)
-        ' EndVal is included when the running value lands on it, so 0 to 2 step 0.5 adds 0, 0.5,
-        ' 1, 1.5 and 2. A negative IncVal counts down.
-        For CurVal As Double = BegVal To EndVal Step IncVal
+        ' Each value is counted from BegVal, so no rounding builds up, and EndVal is included within
+        ' the fuzz: 0 to 0.3 step 0.1 adds 0, 0.1, 0.2 and 0.3. A negative IncVal counts down, and
+        ' a zero IncVal adds BegVal once.
+        Dim CurVal As Double = BegVal
+        Dim StpCnt As Long = 0
+        Do Until (If(IncVal < 0, CurVal < EndVal, CurVal > EndVal) AndAlso Not FuzzEqual(CurVal, EndVal))
             ChkLst.Add(CurVal)
-        Next
+            If IncVal = 0 Then Exit Do
+            StpCnt += 1
+            CurVal = BegVal + StpCnt * IncVal
+        Loop
     End Sub
     <Runtime.CompilerServices.Extension()> _
     Public Sub AddValues(ByRef PrcLst As List(Of Double), ByVal AddCnt As Integer, Optional ByVal AddVal As Double = 0.0)

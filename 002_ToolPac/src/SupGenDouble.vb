@@ -165,15 +165,20 @@ Public Module SupGenDouble
         '
         If LcInc >= 0 Then
             Dim RndVal As Double = LcBeg
-            Do Until (RndVal > LcEnd)
+            Dim StpCnt As Long = 0
+            Do Until (RndVal > LcEnd AndAlso Not FuzzEqual(RndVal, LcEnd))
                 ChkLst.Add(RndVal)
-                RndVal += LcInc
+                If LcInc = 0 Then Exit Do
+                StpCnt += 1
+                RndVal = LcBeg + StpCnt * LcInc
             Loop
         Else
             Dim RndVal As Double = LcBeg
-            Do Until (RndVal < LcEnd)
+            Dim StpCnt As Long = 0
+            Do Until (RndVal < LcEnd AndAlso Not FuzzEqual(RndVal, LcEnd))
                 ChkLst.Add(RndVal)
-                RndVal += LcInc
+                StpCnt += 1
+                RndVal = LcBeg + StpCnt * LcInc
             Loop
         End If
         '
