@@ -13,10 +13,15 @@ Public Module SupGenFormat
             Dim MinVal As Integer = CInt(Fix(MinDbl))
             Dim SecDbl As Double = (MinDbl - MinVal) * 60
             Dim SecVal As Integer = CInt(Fix(SecDbl))
-            ' Seconds are rounded half up and then carried. Example: 10.9999 gives 59' 59.64",
+            ' Seconds are rounded half up to UsePre decimals and then carried. Example: 10.9999 gives 59' 59.64",
             ' which rounds to 60" and carries to 11°00'00".
-            If SecDbl - SecVal >= 0.5 Then
-                SecVal = SecVal + 1
+            If UsePre = 0 Then
+                If SecDbl - SecVal >= 0.5 Then
+                    SecVal = SecVal + 1
+                End If
+            Else
+                SecDbl = Math.Round(SecDbl, Math.Min(UsePre, 15), MidpointRounding.AwayFromZero)
+                SecVal = CInt(Fix(SecDbl))
             End If
             If SecVal = 60 Then
                 SecVal = 0
