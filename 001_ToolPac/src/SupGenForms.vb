@@ -375,6 +375,7 @@ Public Module SupGenForms
 			End If
 
 		Next
+		CtrCol.Clear()
 
 	End Sub
 

@@ -4,8 +4,8 @@ Imports System.Reflection
 Public Module SupGenForms
 
     ''' <summary>
-    ''' GetControls fills this list and nothing clears it, so controls from every earlier
-    ''' SetDark call are recoloured again.
+    ''' GetControls fills this list for one SetDark call, which clears it before and after
+    ''' use.
     ''' </summary>
     Private CtrCol As New List(Of Windows.Forms.Control)
 
@@ -114,6 +114,7 @@ Public Module SupGenForms
 
         PrcFrm.BackColor = DrkGrd
         PrcFrm.ForeColor = LghTxt
+        CtrCol.Clear()
         GetControls(PrcFrm.Controls)
 
         ' TypeOf also matches subclasses, and the first matching branch wins. So StatusStrip
@@ -231,6 +232,7 @@ Public Module SupGenForms
 
             End If
         Next
+        CtrCol.Clear()
 
     End Sub
 
