@@ -177,6 +177,10 @@ Public Module SupGenUnits
                 Return 0.999998000004
             ElseIf SrcUni = 21 And TarUni = 2 Then 'US survey feet to feet
                 Return 1.000002
+            ElseIf SrcUni < -1 And TarUni <> 2 Then 'Local unit to other units, through feet
+                Return UnitScale(SrcUni, 2) * UnitScale(2, TarUni)
+            ElseIf TarUni < -1 Then 'Other units to local unit
+                Return 1 / UnitScale(TarUni, SrcUni)
             End If
             '--- Return the standard scale factor conversion
             Return Teigha.DatabaseServices.UnitsConverter.GetConversionFactor(CType(SrcUni, Teigha.DatabaseServices.UnitsValue), CType(TarUni, Teigha.DatabaseServices.UnitsValue))

@@ -48,7 +48,7 @@ Public Module SupGenUnits
         Return UnitEnum.Degrees
     End Function
     Public Function UnitMax() As Integer
-        Return UnitEnum.Parsecs
+        Return UnitEnum.SurveyFeetUS
     End Function
     ''' <summary>
     ''' Any value without a matching case returns "Other".
@@ -111,13 +111,16 @@ Public Module SupGenUnits
         If (SrcUni = -4) And (TarUni = 1) Then UnitScale = 7.92 : Exit Function
         If (SrcUni = -4) And (TarUni = 2) Then UnitScale = 0.66 : Exit Function
         If (SrcUni = -4) And (TarUni = 6) Then UnitScale = 0.201168 : Exit Function
-        If (SrcUni = -5) And (TarUni = 1) Then UnitScale = 198.00039370079 : Exit Function
+        If (SrcUni = -5) And (TarUni = 1) Then UnitScale = 198.0 : Exit Function
         If (SrcUni = -5) And (TarUni = 2) Then UnitScale = 16.5 : Exit Function
         If (SrcUni = -5) And (TarUni = 6) Then UnitScale = 5.0292 : Exit Function
         If (SrcUni = 2) And (TarUni = 21) Then UnitScale = 0.999998000004 : Exit Function
         If (SrcUni = 21) And (TarUni = 2) Then UnitScale = 1.000002 : Exit Function
-        ' Every other pair goes to UnitsConverter, including negative units paired with targets
-        ' not listed above.
+        ' Other pairs with a local unit are routed through feet, or inverted when the local unit is
+        ' the target.
+        If (SrcUni < -1) And (TarUni <> 2) Then UnitScale = UnitScale(SrcUni, 2) * UnitScale(2, TarUni) : Exit Function
+        If TarUni < -1 Then UnitScale = 1 / UnitScale(TarUni, SrcUni) : Exit Function
+        ' Every other pair goes to UnitsConverter.
         UnitScale = UnitsConverter.GetConversionFactor(SrcUni, TarUni)
         Exit Function
     End Function
