@@ -79,7 +79,7 @@ Module SurCmdUtils
 
         Dim ti As Date = Now
         Dim msSub As New SubDMesh
-        Dim sfSur As New Surface
+        Dim sfSur As Surface = Nothing
 
         Using tr As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
             Dim btr As BlockTableRecord = ToolPac.SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)
@@ -153,7 +153,7 @@ Module SurCmdUtils
         End Using
 
         msSub.Dispose()
-        sfSur.Dispose()
+        If sfSur IsNot Nothing Then sfSur.Dispose()
         ' The elapsed time is measured from just after the selection, for example "2.5000
         ' Seconds".
         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Evaluating, Triangulating, Creating, Committing ... " & Now.Subtract(ti).TotalSeconds.ToString("0.0000 Seconds"), True)

@@ -26,6 +26,7 @@ Module SurCmdUtils
             For Each mId As Teigha.DatabaseServices.ObjectId In mPSR.Value.GetObjectIds
                 Dim mEnt As Teigha.DatabaseServices.Entity = mId.GetObject(Teigha.DatabaseServices.OpenMode.ForRead)
                 Dim mPt3ls As List(Of Teigha.Geometry.Point3d) = Vertex3dList.Points(SupExtFigures.GetData(mEnt))
+                mPt3s.Clear()
                 ' Each pair of consecutive vertices is one segment; with fewer than two vertices
                 ' the loop does not run.
                 For mInx As Integer = 0 To mPt3ls.Count - 2
@@ -53,7 +54,7 @@ Module SurCmdUtils
         Dim mTm0 As DateTime = Now()
 
         Dim mMsh As New Teigha.DatabaseServices.SubDMesh
-        Dim mSur As New Teigha.DatabaseServices.Surface
+        Dim mSur As Teigha.DatabaseServices.Surface = Nothing
         Using mTrn As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
             Dim mBlr As Teigha.DatabaseServices.BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, Teigha.DatabaseServices.OpenMode.ForWrite)
 
@@ -122,9 +123,8 @@ Module SurCmdUtils
             mTrn.Commit()
         End Using
         mMsh.Dispose()
-        ' mSur starts as a new Surface, so this call has an object even when no conversion
-        ' happened.
-        mSur.Dispose()
+        ' mSur stays Nothing when no conversion happened, so it is disposed only when set.
+        If mSur IsNot Nothing Then mSur.Dispose()
         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Evaluating, Triangulating, Creating, Committing ... " & Now.Subtract(mTm0).TotalSeconds.ToString("0.0000 Seconds"), True)
         SupGenSystem.DoEvents()
     End Sub
