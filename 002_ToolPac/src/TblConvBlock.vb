@@ -12,13 +12,13 @@ Public Class TblConvBlock
   Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
     Dim InseDef As New GenTypeDef.DsInsertX, AtrCol As New Dictionary(Of String, String)
     If SrtSet.Checked Then 'sort in descending Y coordinates
-      Dim SrtCol As New SortedDictionary(Of Double, Long)
+      Dim SrtCol As New List(Of KeyValuePair(Of Double, Long))
       For Each Hnd As Long In HndCol
-        GenOther.InsertGetX(Hnd, InseDef, Nothing) : SrtCol.Add(InseDef.InsPnt.Y, Hnd)
+        GenOther.InsertGetX(Hnd, InseDef, Nothing) : SrtCol.Add(New KeyValuePair(Of Double, Long)(InseDef.InsPnt.Y, Hnd))
       Next
-      HndCol.Clear()
+      SrtCol.Sort(Function(A, B) A.Key.CompareTo(B.Key)) : HndCol.Clear()
       For Each Pnt As KeyValuePair(Of Double, Long) In SrtCol : HndCol.Add(Pnt.Value) : Next
-      ' SortedDictionary runs in ascending Y, so reversing puts the highest insert in the first
+      ' The sort runs in ascending Y, so reversing puts the highest insert in the first
       ' row.
       HndCol.Reverse()
     End If
