@@ -34,7 +34,7 @@ Public Class TblConvMtext
 
                 ' Get Mtext Rows .. Repair Values on Mtext Split Line Start ..
 
-                Dim LinLst As New List(Of String)(TxtBox.Text.Split(vbCrLf))
+                Dim LinLst As New List(Of String)(TxtBox.Text.Split(New String() {vbCrLf}, StringSplitOptions.None))
                 For ix As Integer = 0 To LinLst.Count - 1
                     If Not LinLst(ix).Contains(CStr(SplChr.Tag)) Then
                         ' A line with no delimiter gets only its first ". " turned into "." plus
@@ -134,7 +134,7 @@ Public Class TblConvMtext
             ' With no "\P", or one at position 0, both boxes keep their previous text.
             If ix > 0 Then
                 TblTit.Text = TotStr.Substring(0, ix).Trim
-                TxtBox.Text = TotStr.Substring(ix).Trim.Replace("\P", vbNewLine)
+                TxtBox.Text = TotStr.Substring(ix + 2).Trim.Replace("\P", vbNewLine)
             End If
         Else
             TblTit.Text = "Table Title"
