@@ -22,8 +22,12 @@ Public Class TblMakeNew
                 Select Case Path.GetExtension(ActFil.Text).ToUpper
                     Case ".ODS", ".XLSX"
                         Dim SprObj As New ZipSprRead(ActFil.Text)
-                        Dim SprLst As List(Of String) = SprObj.GetRangeList
-                        SprObj.Dispose()
+                        Dim SprLst As List(Of String) = Nothing
+                        Try
+                            SprLst = SprObj.GetRangeList
+                        Finally
+                            SprObj.Dispose()
+                        End Try
                         For Each SprNam As String In SprLst
                             AreNam.Items.Add(SprNam)
                         Next
