@@ -147,6 +147,9 @@ Public Class TblSortRows
                     MsgBox("Table Header Suppressed", MsgBoxStyle.Exclamation, Text)
                     Accept.Enabled = False
                 Else
+                    Sp1Val.Items.Clear()
+                    Sp2Val.Items.Clear()
+                    Sp3Val.Items.Clear()
                     For ColIdx As Long = 0 To MyTbl.Columns.Count - 1
                         ' Row 1 is read as the header, the same row the sort uses for column
                         ' names.
