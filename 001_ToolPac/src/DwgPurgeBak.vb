@@ -111,13 +111,14 @@ Public Class DwgPurgeBak
         For I = 0 To DwgFls.Count - 1
             Dwd = DwgFls.Item(I)
             ' Swaps the last three characters for "bak", so "C:\A\plan.dwg" pairs with
-            ' "C:\A\plan.bak". The Contains check below is case-sensitive, so "PLAN.DWG" only
-            ' pairs with "PLAN.bak".
+            ' "C:\A\plan.bak". The lookup ignores case and takes the backup's name as found.
             Bck = Dwd.Substring(0, Dwd.Length - 3) & "bak"
+            Dim BakIdx As Integer = BakFls.FindIndex(Function(F) String.Equals(F, Bck, StringComparison.OrdinalIgnoreCase))
             '
             ' If there are 2 (two) files add them to the Grid.
             '
-            If BakFls.Contains(Bck) = True Then
+            If BakIdx >= 0 Then
+                Bck = BakFls(BakIdx)
                 FilGrd.Rows.Add()
                 Dim DwgInf = New FileInfo(Dwd)
                 FilGrd("_Purge", R).Value = False

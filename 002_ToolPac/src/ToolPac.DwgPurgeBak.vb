@@ -112,10 +112,11 @@ Public Class DwgPurgeBak
         For F0 = 0 To DwgStr.Count - 1
             Dim DwgFil As String = DwgStr(F0)
             ' Swaps the last three characters, so "C:\A\x.dwg" pairs with "C:\A\x.bak".
-            ' List.Contains compares case-sensitively, so the backup's name must match the
-            ' drawing's exactly in case.
+            ' The lookup ignores case, and the backup's name is taken as found on disk.
             Dim BakFil As String = DwgFil.Substring(0, DwgFil.Length - 3) & "bak"
-            If FldStr.Contains(BakFil) Then
+            Dim BakIdx As Integer = FldStr.FindIndex(Function(s) String.Equals(s, BakFil, System.StringComparison.OrdinalIgnoreCase))
+            If BakIdx >= 0 Then
+                BakFil = FldStr(BakIdx)
                 ' Each pair adds three rows in a fixed order: drawing, backup, then a difference
                 ' row. RowCnt relies on the grid having been cleared and each Add appending one
                 ' row.
