@@ -19,6 +19,7 @@ Public Module Triangulation
       Dim CmpLen As Integer = PntLst.Count
       Dim NewLst As New List(Of Point3d)(PntLst.ToArray)
       PurgeDups(NewLst, False)
+      CmpLen = NewLst.Count
 
       Dim nv As UInt32 = CType(NewLst.Count, UInt32)
       Dim nt, j, complete As UInt32
@@ -174,9 +175,11 @@ Public Module Triangulation
             yc = m1z * (xc - MidX1) + MidY1
          End If
       End If
-      Dim DiffX As Double = P2.X - xc
-      Dim DiffY As Double = P2.Y - yc
-      r = DiffX * DiffX + DiffY * DiffY
+      If IsVld Then
+         Dim DiffX As Double = P2.X - xc
+         Dim DiffY As Double = P2.Y - yc
+         r = DiffX * DiffX + DiffY * DiffY
+      End If
       Return IsVld
    End Function
 #End Region
