@@ -228,12 +228,12 @@ Public Module Vertex3dList
 
     ''' <summary>
     ''' Measures an open length, so the last vertex's bulge and the closing segment are not counted,
-    ''' unlike in Area. Needs at least two vertices, otherwise CUInt of a negative bound overflows.
+    ''' unlike in Area. Fewer than two vertices give 0.
     ''' </summary>
     Public Function Length(ByVal VtxLst As List(Of Vertex3d)) As Double
 
         Dim Dist As Double = 0
-        For J As UInteger = 0 To CUInt(VtxLst.Count - 2)
+        For J As Integer = 0 To VtxLst.Count - 2
             'Add the length
             Dim ActDis = SupGenMath.Distance(VtxLst(J).Point, VtxLst(J + 1).Point, False)
             If VtxLst(J).Bulge = 0 Then

@@ -216,7 +216,7 @@ Public Module Vertex3dList
         Dim RetVal As Double = 0.0
         ' There is no edge from the last vertex back to the first, and the last vertex's bulge is
         ' never used.
-        For Itm As UInteger = 0 To VtxLst.Count - 2
+        For Itm As Integer = 0 To VtxLst.Count - 2
             Dim ChdLen As Double = Distance(VtxLst(Itm).Point, VtxLst(Itm + 1).Point, False)
             If VtxLst(Itm).Bulge = 0.0 Then
                 RetVal += ChdLen
