@@ -55,7 +55,7 @@ Public Class XrefAttach
                                                 ' the Name column.
                                                 Dim BlkNam As String = System.IO.Path.GetFileNameWithoutExtension(XrfFul)
                                                 Using BlkDtb As New Database(False, False)
-                                                    BlkDtb.ReadDwgFile(XrfFul, System.IO.FileShare.Read, True, "")
+                                                    BlkDtb.ReadDwgFile(CStr(AttGrd.Item(8, AttIdx).Value), System.IO.FileShare.Read, True, "")
                                                     Xbd = SorDtb.Insert(BlkNam, BlkDtb, False)
                                                 End Using
                                         End Select

@@ -54,7 +54,7 @@ Public Class XrefAttach
                                                 ' up the Name column.
                                                 Dim strBlk As String = IO.Path.GetFileNameWithoutExtension(fnme)
                                                 Using acInsDB As New Database(False, False)
-                                                    acInsDB.ReadDwgFile(fnme, IO.FileShare.Read, True, "")
+                                                    acInsDB.ReadDwgFile(CStr(Me.AttGrd.Item(8, i2).Value), IO.FileShare.Read, True, "")
                                                     acObjId = acDB.Insert(strBlk, acInsDB, False)
                                                 End Using
                                         End Select
@@ -155,6 +155,7 @@ Public Class XrefAttach
                             Dim newFile As String = Path.GetDirectoryName(fn) & "\" & Path.GetFileNameWithoutExtension(fn) & ".tmp"
                             ' Saves in the current DWG format whatever format the file was read
                             ' in.
+                            acDB.CloseInput(True)
                             acDB.SaveAs(newFile, DwgVersion.Current)
                             IO.File.Delete(fn)
                             IO.File.Move(newFile, fn)
