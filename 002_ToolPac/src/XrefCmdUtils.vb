@@ -32,7 +32,7 @@ Public Module XrefCmdUtils
                 Dim _fileUpdated As Boolean = False
                 ' The database is built without default objects and tied to no open document, so a
                 ' drawing can be edited without being opened in the editor.
-                Dim _xrdb As New Database(False, True)
+                Using _xrdb As New Database(False, True)
                 _xrdb.ReadDwgFile(_fileName, IO.FileShare.ReadWrite, False, Nothing)
                 Using _xTrans As Transaction = _xrdb.TransactionManager.StartTransaction
                     Dim _xBlkTbl As BlockTable = _xrdb.BlockTableId.GetObject(OpenMode.ForRead)
@@ -85,6 +85,7 @@ Public Module XrefCmdUtils
                         IO.File.Delete(_fileName)
                         IO.File.Move(_tmpFile, _fileName)
                     End If
+                End Using
                 End Using
             Catch ex As Exception
                 ' Eat any exceptions and continue with next drawing.
@@ -177,7 +178,7 @@ Public Module XrefCmdUtils
                             Dim _nodict As DBDictionary = _nodictId.GetObject(OpenMode.ForRead)
                             If _nodict.Contains(_xRecordUid) Then
                                 Dim _xRecordId As ObjectId = _nodict.GetAt(_xRecordUid)
-                                Dim _xRecord As Xrecord = CType(_xRecordId.GetObject(OpenMode.ForRead), Xrecord)
+                                Dim _xRecord As Xrecord = CType(_xRecordId.GetObject(OpenMode.ForWrite), Xrecord)
                                 _xRecord.Erase()
                             End If
                             _trans.Commit()
@@ -186,7 +187,7 @@ Public Module XrefCmdUtils
                     Case "Save"
                         Using _trans As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
                             Dim _nodictId As ObjectId = SupExtDatabase.ActDbs.NamedObjectsDictionaryId
-                            Dim _nodict As DBDictionary = _nodictId.GetObject(OpenMode.ForRead)
+                            Dim _nodict As DBDictionary = _nodictId.GetObject(OpenMode.ForWrite)
                             ' Save replaces the whole stored list and does not merge it with the
                             ' previous one.
                             Using _data As ResultBuffer = New ResultBuffer
