@@ -97,6 +97,7 @@ Public Class XrefDetach
 								File.Delete(OldFil)
 								File.Copy(TmpFil, OldFil)
 								TmpDwg.RetainOriginalThumbnailBitmap = True
+								TmpDwg.CloseInput(True)
 								Dim NewFil As String = Path.GetDirectoryName(TmpFil) + "\" + Path.GetFileNameWithoutExtension(TmpFil) + ".tmp"
 								TmpDwg.SaveAs(NewFil, DwgVersion.Current)
 								File.Delete(TmpFil)
