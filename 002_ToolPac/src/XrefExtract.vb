@@ -52,6 +52,10 @@ Partial Public Class XrefExtract
                                                 Dim DBPnt As DBPoint = CType(AcObj, DBPoint)
                                                 Pt01 = P3D2XYZ(DBPnt.Position)
                                                 Pt02 = P3D2XYZ(DBPnt.Position)
+                                            Else
+                                                ' Without a box the object passes only when no
+                                                ' boundary or elevation limit needs one.
+                                                ChkPnts = Not BndAct AndAlso Not IsValid(ElvMin.Text) AndAlso Not IsValid(ElvMax.Text)
                                             End If
                                         End Try
 
@@ -312,7 +316,7 @@ Partial Public Class XrefExtract
 
                     ' Only references not yet checked are changed, so layer choices already made
                     ' for checked references are kept.
-                    If Not XrfLst.CheckedItems.Contains(XrfBtr.Name) Then
+                    If Not XrfLst.CheckedItems.Contains(XrfBtr.Name) AndAlso XrfLst.Items.Contains(XrfBtr.Name) Then
                         Dim XrfIdx As Integer = XrfLst.Items.IndexOf(XrfBtr.Name)
                         XrfLst.SetItemChecked(XrfIdx, True)
 
