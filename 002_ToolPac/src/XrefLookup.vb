@@ -70,7 +70,7 @@ Partial Public Class XrefLookup
                         ResGrd.Rows.Add({"Path+File", nam1, loc})
                       ElseIf Path.GetFileName(loc1).ToUpper = Path.GetFileName(loc2).ToUpper Then
                         ResGrd.Rows.Add({"Name=Name", nam1, loc})
-                      ElseIf Path.GetFileName(loc1).ToUpper = rcd.Name.ToUpper Then
+                      ElseIf nam1.ToUpper = rcd.Name.ToUpper Then
                         ResGrd.Rows.Add({"Name=Block", nam1, loc})
                       End If
 
@@ -123,7 +123,7 @@ Partial Public Class XrefLookup
         Dim fil As String = Path.GetFileName(itm)
         FndGrd.Rows.Add({fil, fol})
       Next
-      ResGrd.AutoResizeColumns()
+      FndGrd.AutoResizeColumns()
 
     End If
 
