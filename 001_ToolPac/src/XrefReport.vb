@@ -146,7 +146,7 @@ Public Class XrefReport
                 ' ***********************************************
                 '
                 SB.Append("</ul>")
-                SB.Append("</ul>")
+                SB.Append(Space(XrfLev).Replace(" ", "</ul>"))
                 SB.Append("</font>")
                 '
             End If

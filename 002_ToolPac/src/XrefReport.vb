@@ -112,7 +112,7 @@ Public Class XrefReport
                     LstLvl = CurLvl
                 Next
                 TxtStr.Append("</ul>")
-                TxtStr.Append("</ul>")
+                TxtStr.Append(StrDup(LstLvl, "</ul>"))
                 TxtStr.Append(EndTxt)
             End If
 
