@@ -36,13 +36,23 @@ Public Class ZipDocRead
         XmlNsm.AddNamespace("office", "urn:oasis:names:tc:opendocument:xmlns:office:1.0")
         XmlNsm.AddNamespace("text", "urn:oasis:names:tc:opendocument:xmlns:text:1.0")
         Dim DicLstStl As New Dictionary(Of String, OdtListStyle)
-        Dim ElmLstLst As XmlNodeList = XmlDoc.DocumentElement.GetElementsByTagName("text:list-style")
+        Dim ElmLstLst As New List(Of XmlNode)(XmlDoc.DocumentElement.GetElementsByTagName("text:list-style").Cast(Of XmlNode))
+        ' Named list styles are kept in styles.xml, beside the automatic ones of content.xml.
+        Dim StlEnt As Ionic.Zip.ZipEntry = CurZip("styles.xml")
+        If StlEnt IsNot Nothing Then
+          Dim StlDoc As New XmlDocument
+          Using StlStrm As Stream = StlEnt.OpenReader()
+            StlDoc.Load(StlStrm)
+          End Using
+          For Each StlNod As XmlElement In StlDoc.DocumentElement.GetElementsByTagName("office:styles")
+            ElmLstLst.AddRange(StlNod.GetElementsByTagName("text:list-style").Cast(Of XmlNode))
+          Next
+        End If
         For Each LstNod As XmlNode In ElmLstLst
-          ' One value is reused for all levels of a style, so a level without a format or suffix
-          ' keeps the previous level's values. Add stores a copy of the structure each time.
-          Dim OdtFmt As New OdtListStyle With {.FmtChr = "", .SufStr = ""}
           Dim LstStlNam As String = LstNod.Attributes("style:name").InnerText
           For Each LvlNod As XmlNode In LstNod
+            ' Each level starts empty, so a level without a format or suffix shows none.
+            Dim OdtFmt As New OdtListStyle With {.FmtChr = "", .SufStr = ""}
             Dim StrLvlNo As String = LvlNod.Attributes("text:level").InnerText
             Dim FmtAtt As XmlAttribute = LvlNod.Attributes("style:num-format")
             If FmtAtt IsNot Nothing Then OdtFmt.FmtChr = FmtAtt.InnerText

@@ -38,20 +38,35 @@ Public Class ZipDocRead
         XmlNsm.AddNamespace("text", "urn:oasis:names:tc:opendocument:xmlns:text:1.0")
         Dim LstDic As New Dictionary(Of String, OdtListStyle)
         ' Matches the literal qualified name, so this relies on the "text:" prefix.
-        Dim LstStyLst As XmlNodeList = XmlDoc.DocumentElement.GetElementsByTagName("text:list-style")
+        Dim LstStyLst As New List(Of XmlNode)
+        For Each LstStyNod As XmlNode In XmlDoc.DocumentElement.GetElementsByTagName("text:list-style")
+          LstStyLst.Add(LstStyNod)
+        Next
+        ' Named list styles live in styles.xml rather than among the automatic styles.
+        Dim StyEnt As Ionic.Zip.ZipEntry = CurZip("styles.xml")
+        If StyEnt IsNot Nothing Then
+          Dim StyStm As New MemoryStream()
+          StyEnt.Extract(StyStm)
+          StyStm.Seek(0, SeekOrigin.Begin)
+          Dim StyDoc As New System.Xml.XmlDocument
+          StyDoc.Load(StyStm)
+          For Each LstStyNod As XmlNode In StyDoc.DocumentElement.GetElementsByTagName("text:list-style")
+            LstStyLst.Add(LstStyNod)
+          Next
+        End If
         For Each LstStyNod As XmlNode In LstStyLst
           Dim LvlSty As OdtListStyle
-          LvlSty.FmtChr = ""
-          LvlSty.SufStr = ""
           Dim StyNam As String = LstStyNod.Attributes("style:name").InnerText
           For Each LvlNod As XmlNode In LstStyNod
+            LvlSty.FmtChr = ""
+            LvlSty.SufStr = ""
             Dim LvlNum As String = LvlNod.Attributes("text:level").InnerText
             Dim FmtAtt As XmlAttribute = LvlNod.Attributes("style:num-format")
             If FmtAtt IsNot Nothing Then LvlSty.FmtChr = FmtAtt.InnerText
             Dim SufAtt As XmlAttribute = LvlNod.Attributes("style:num-suffix")
             If SufAtt IsNot Nothing Then LvlSty.SufStr = SufAtt.InnerText
-            ' LvlSty is reset only per style, so a level without num-format or num-suffix keeps
-            ' the previous level's values. A repeated style name and level throws.
+            ' LvlSty is reset per level, so a level without num-format or num-suffix gets empty
+            ' values. A repeated style name and level throws.
             LstDic.Add(StyNam + ":" + LvlNum, LvlSty)
           Next
         Next
@@ -67,6 +82,10 @@ Public Class ZipDocRead
             Dim AscLvl As Integer = 1
             Do
               PrtTag = PrtTag.ParentNode
+              If PrtTag Is Nothing Then
+                sListNam = ""
+                Exit Do
+              End If
               If PrtTag.LocalName = "list" Then
                 If PrtTag.Attributes("text:style-name") Is Nothing Then Continue Do
                 sListNam = PrtTag.Attributes("text:style-name").InnerText
@@ -75,8 +94,9 @@ Public Class ZipDocRead
               AscLvl += 1
             Loop
             If node.InnerText.Length > 0 Then
-              ' Throws KeyNotFoundException unless that style and level were collected above.
-              Dim LstLvlDat As OdtListStyle = LstDic.Item(sListNam + ":" + CStr(AscLvl))
+              ' For a named list, throws KeyNotFoundException unless that style and level were collected above.
+              Dim LstLvlDat As New OdtListStyle
+              If sListNam <> "" Then LstLvlDat = LstDic.Item(sListNam + ":" + CStr(AscLvl))
               ' For level 2 with format "1" and suffix ".", this appends a tab, "1.", a tab, the
               ' text and "\P".
               RetStr += StrDup(AscLvl - 1, vbTab) + LstLvlDat.FmtChr + LstLvlDat.SufStr + vbTab + node.InnerText + "\P"
@@ -97,20 +117,26 @@ Public Class ZipDocRead
   Public Sub New(ByVal FilNam As String)
     CurFil = FilNam
     CurZip = Ionic.Zip.ZipFile.Read(FilNam)
-    Dim EntNam As String = ""
-    Dim curStream As Stream
-    Select Case Path.GetExtension(FilNam).ToUpper()
-      Case ".DOCX"
-        EntNam = "\word\document.xml"
-      Case ".ODT"
-        EntNam = "content.xml"
-    End Select
-    Dim entry As Ionic.Zip.ZipEntry = CurZip(EntNam)
-    curStream = New MemoryStream()
-    entry.Extract(curStream)
-    ' Extract leaves the stream at its end, so it is rewound first or Load would find no XML.
-    curStream.Seek(0, SeekOrigin.Begin)
-    XmlDoc.Load(curStream)
+    Try
+      Dim EntNam As String = ""
+      Dim curStream As Stream
+      Select Case Path.GetExtension(FilNam).ToUpper()
+        Case ".DOCX"
+          EntNam = "\word\document.xml"
+        Case ".ODT"
+          EntNam = "content.xml"
+      End Select
+      Dim entry As Ionic.Zip.ZipEntry = CurZip(EntNam)
+      curStream = New MemoryStream()
+      entry.Extract(curStream)
+      ' Extract leaves the stream at its end, so it is rewound first or Load would find no XML.
+      curStream.Seek(0, SeekOrigin.Begin)
+      XmlDoc.Load(curStream)
+    Catch
+      CurZip.Dispose()
+      CurZip = Nothing
+      Throw
+    End Try
   End Sub
 
 End Class
