@@ -190,11 +190,13 @@ Public Class ZipSprRead
                         End If
                     Next
                 Next SubNod
-                For ColPos = 0 To WrkTab.Columns.Count - 1
-                    CelStr = WrkTab.Rows(0).Item(ColPos).ToString
-                    If CelStr.Length > 0 AndAlso Not WrkTab.Columns.Contains(CelStr) Then WrkTab.Columns(ColPos).ColumnName = CelStr
-                Next
-                WrkTab.Rows(0).Delete()
+                If WrkTab.Rows.Count > 0 Then
+                    For ColPos = 0 To WrkTab.Columns.Count - 1
+                        CelStr = WrkTab.Rows(0).Item(ColPos).ToString
+                        If CelStr.Length > 0 AndAlso Not WrkTab.Columns.Contains(CelStr) Then WrkTab.Columns(ColPos).ColumnName = CelStr
+                    Next
+                    WrkTab.Rows(0).Delete()
+                End If
                 NewSet.Tables.Add(WrkTab)
             Next SheNam
 
@@ -350,7 +352,8 @@ Public Class ZipSprRead
                 NodLst = SheNod.SelectNodes("table:table-column", XmlNsm)
                 For Each SutNod In NodLst
                     StyNam = SutNod.Attributes("table:style-name").Value
-                    ColSty = SutNod.Attributes("table:default-cell-style-name").Value : RepStr = OdtAttString(SutNod, "table:number-columns-repeated", "")
+                    ColSty = "" : If SutNod.Attributes("table:default-cell-style-name") IsNot Nothing Then ColSty = SutNod.Attributes("table:default-cell-style-name").Value
+                    RepStr = OdtAttString(SutNod, "table:number-columns-repeated", "")
                     For ItmCol = 1 To Math.Max(CInt(Val(RepStr)), 1)
                         ColLnk.Add(BadSdx, ColSty)
                         RngDat.ColWid.Add(ColLst(StyNam))
@@ -688,6 +691,7 @@ Public Class ZipSprRead
     Private Sub LoadXmlFile(ByVal SubFil As String)
         Dim ChnStr As IO.Stream
         Dim ZipFil As IoniCompress.ZipEntry = CurZip.Item(SubFil)
+        If ZipFil Is Nothing Then XmlDoc.LoadXml("<root/>") : Exit Sub
         ChnStr = New IO.MemoryStream : ZipFil.Extract(ChnStr) : ChnStr.Seek(0, IO.SeekOrigin.Begin) : XmlDoc.Load(ChnStr)
     End Sub
     Private Function CellAlign(ByVal VerStr As String, ByVal HorStr As String) As Integer

@@ -59,7 +59,7 @@ Public Class ZipSprRead
                             Else
                                 CelVal = CelAtt.Value
                             End If
-                            For ColCnt = 1 To MaxCnt + 1
+                            For ColCnt = 1 To Math.Max(MaxCnt, 1)
                                 DatRowLst.Add(CelVal)
                             Next
                             If CelVal.Length > 0 Then IsEmpRow = False
@@ -72,9 +72,9 @@ Public Class ZipSprRead
                                     DatSprTbl.Columns.Add()
                                 Next
                             End If
-                            SprRow2 = DatSprTbl.NewRow
-                            SprRow2.ItemArray = DatRowLst.ToArray
-                            For ColCnt = 1 To SprRpt + 1
+                            For ColCnt = 1 To Math.Max(SprRpt, 1)
+                                SprRow2 = DatSprTbl.NewRow
+                                SprRow2.ItemArray = DatRowLst.ToArray
                                 DatSprTbl.Rows.Add(SprRow2)
                             Next
                         End If
@@ -96,10 +96,12 @@ Public Class ZipSprRead
                         End If
                     Next
 
-                    For ColCnt = 0 To DatSprTbl.Columns.Count - 1
-                        DatSprTbl.Columns(ColCnt).ColumnName = CStr(DatSprTbl.Rows(0)(ColCnt))
-                    Next
-                    DatSprTbl.Rows(0).Delete()
+                    If DatSprTbl.Rows.Count > 0 Then
+                        For ColCnt = 0 To DatSprTbl.Columns.Count - 1
+                            If Not IsDBNull(DatSprTbl.Rows(0)(ColCnt)) Then DatSprTbl.Columns(ColCnt).ColumnName = CStr(DatSprTbl.Rows(0)(ColCnt))
+                        Next
+                        DatSprTbl.Rows(0).Delete()
+                    End If
                     NewDat.Tables.Add(DatSprTbl)
                 Next
             Case ".XLSX"
@@ -121,14 +123,16 @@ Public Class ZipSprRead
                 Next
                 For Each CurSht In SprSitLst
                     Dim NewTbl As New DataTable(CurSht)
-                    LoadXmlFile("\xl\worksheets\" & CurSht & ".xml")
+                    LoadXmlFile(XlsSheetPart(CurSht))
                     Dim NewCol = XmlDoc.DocumentElement.GetElementsByTagName("col")
                     Dim NamStr As String
                     For Each ColNod As XmlNode In NewCol
                         Dim ColMax = ColNod.Attributes("max").InnerText
                         If CInt(ColMax) < 1024 Then
-                            NamStr = SupExtDateTime.DateTimeKey(Nothing) & "_" & ColMax
-                            NewTbl.Columns.Add(NamStr)
+                            While NewTbl.Columns.Count < CInt(ColMax)
+                                NamStr = SupExtDateTime.DateTimeKey(Nothing) & "_" & (NewTbl.Columns.Count + 1).ToString
+                                NewTbl.Columns.Add(NamStr)
+                            End While
                         End If
                     Next
                     Dim TmpRow = XmlDoc.DocumentElement.GetElementsByTagName("row")
@@ -150,11 +154,19 @@ Public Class ZipSprRead
                             Else
                                 NodTxt = TmpNod.InnerText
                             End If
-                            NewRow(ColCnt) = NodTxt
+                            Dim CelPos As Integer = ColCnt + 1
+                            Dim RefRow As Integer
+                            Dim RefAtt As XmlAttribute = TmpNod.Attributes("r")
+                            If (RefAtt IsNot Nothing) Then XlsRowCol(RefAtt.InnerText, RefRow, CelPos)
+                            While NewTbl.Columns.Count < CelPos
+                                NamStr = SupExtDateTime.DateTimeKey(Nothing) & "_" & (NewTbl.Columns.Count + 1).ToString
+                                NewTbl.Columns.Add(NamStr)
+                            End While
+                            NewRow(CelPos - 1) = NodTxt
                         Next
                     Next
                     For ColCnt = 0 To NewTbl.Columns.Count - 1
-                        NewTbl.Columns(ColCnt).ColumnName = CStr(NewTbl.Rows(0)(ColCnt))
+                        If Not IsDBNull(NewTbl.Rows(0)(ColCnt)) Then NewTbl.Columns(ColCnt).ColumnName = CStr(NewTbl.Rows(0)(ColCnt))
                     Next
                     NewTbl.Rows(0).Delete()
                     NewDat.Tables.Add(NewTbl)
@@ -239,9 +251,9 @@ Public Class ZipSprRead
                                     End If
                                 Next
                                 CelSty.BakCol = OdtAttColor(ChdStl, "fo:background-color", 16777215)
-                                CelSty.VerAli = OdtAttString(ChdStl, "style:vertical-align", "MIDDLE").ToUpper
-                                CelSty.HorAli = OdtAttString(ChdSty, "fo:text-align", "LEFT").ToUpper
                             End If
+                            CelSty.VerAli = OdtAttString(ChdStl, "style:vertical-align", "MIDDLE").ToUpper
+                            CelSty.HorAli = OdtAttString(ChdSty, "fo:text-align", "LEFT").ToUpper
                             CelSty.FntNam = OdtAttString(ChdTxt, "style:font-name", "Arial")
                             CelSty.FntSiz = CDbl(OdtAttString(ChdTxt, "fo:font-size", "10pt").Replace("pt", ""))
                             CelSty.FntCol = OdtAttColor(ChdTxt, "fo:color", 0)
@@ -272,11 +284,13 @@ Public Class ZipSprRead
                         Dim DefCelSty As String
                         For Each CurCol In ColNodLst
                             ColNam = CurCol.Attributes("table:style-name").Value
-                            DefCelSty = CurCol.Attributes("table:default-cell-style-name").Value
-                            OdtAttString(CurCol, "table:number-columns-repeated", "")
-                            CelStlRpt.Add(ColCnt, DefCelSty)
-                            Erg.ColWid.Add(WidHgt(ColNam))
-                            ColCnt += 1
+                            DefCelSty = OdtAttString(CurCol, "table:default-cell-style-name", "")
+                            Dim ColRpt As Integer = Math.Max(OdtAttToInt(CurCol.Attributes("table:number-columns-repeated")), 1)
+                            For ColIdx As Integer = 1 To ColRpt
+                                CelStlRpt.Add(ColCnt, DefCelSty)
+                                Erg.ColWid.Add(WidHgt(ColNam))
+                                ColCnt += 1
+                            Next
                         Next
                         ' CelLst, RowHgt
                         Dim RowNodLst As XmlNodeList = SprShtEnt.SelectNodes("table:table-row", XmlNsm)
@@ -348,6 +362,8 @@ Public Class ZipSprRead
                                             Erg.CelLst.Add(NewCel)
                                             ColCnt += NewCel.ColSpn
                                         Next
+                                    ElseIf RptCnt > 1 Then
+                                        ColCnt += (RptCnt - 1) * NewCel.ColSpn
                                     End If
                                     If (Diagnostics.Debugger.IsAttached) Then
                                         SupExtEditor.EchoString(SupExtEditor.ActEdt(), "R:" & RowCnt.ToString & "  C:" & ColCnt.ToString & "  S:" & NewCel.TxtStr, True)
@@ -383,7 +399,7 @@ Public Class ZipSprRead
                             Case "i"
                                 TmpFnt.FntIta = True
                             Case "color"
-                                TmpFnt.FntCol = XlsColor(TstNod.Attributes("rgb").InnerText)
+                                If (TstNod.Attributes("rgb") IsNot Nothing) Then TmpFnt.FntCol = XlsColor(TstNod.Attributes("rgb").InnerText)
                             Case "name"
                                 TmpFnt.FntNam = TstNod.Attributes("val").InnerText
                             Case "sz"
@@ -464,7 +480,7 @@ Public Class ZipSprRead
 
                 Dim ColMax As New List(Of Integer)
                 Dim HidCol As New List(Of Integer)
-                LoadXmlFile("\xl\worksheets\" & ShtNam & ".xml")
+                LoadXmlFile(XlsSheetPart(ShtNam))
                 ' ColWid, 
                 Dim WidLst = XmlDoc.DocumentElement.GetElementsByTagName("col")
                 For Each WidNod As XmlNode In WidLst
@@ -473,8 +489,12 @@ Public Class ZipSprRead
                     Dim WidVal As Double = CDbl(WidNod.Attributes("width").InnerText)
                     Dim HidVal = WidNod.Attributes("hidden")
                     For ColNum As Integer = ColMin To MaxVal
-                        If (Erg.ColWid.Count < ColNum) Then Erg.ColWid.Add(0.0)
-                        If (ColMax.Count < ColNum) Then ColMax.Add(0)
+                        While (Erg.ColWid.Count < ColNum)
+                            Erg.ColWid.Add(0.0)
+                        End While
+                        While (ColMax.Count < ColNum)
+                            ColMax.Add(0)
+                        End While
                         Erg.ColWid(ColNum - 1) = WidVal / 12.0
                         If (HidVal IsNot Nothing) Then
                             HidCol.Add(ColNum)
@@ -577,6 +597,9 @@ Public Class ZipSprRead
                                             NewCel.TxtStr = XlsFormat(NewCel.TxtStr, XlsSty.FmtNum)
                                         End If
                                     End If
+                                    While (ColMax.Count < NewCel.ColPos)
+                                        ColMax.Add(0)
+                                    End While
                                     If (RGPos > ColMax(NewCel.ColPos - 1)) Then
                                         ColMax(NewCel.ColPos - 1) = RGPos
                                         NewCel.BrdCol = XlsSty.BrdLst
@@ -634,12 +657,38 @@ Public Class ZipSprRead
 
     Private Sub LoadXmlFile(SubFil As String)
         Dim DatEnt As ZipEntry = CurZip(SubFil)
+        If DatEnt Is Nothing Then
+            XmlDoc.LoadXml("<root/>")
+            Return
+        End If
         Dim ZipStr As System.IO.Stream = New System.IO.MemoryStream
         DatEnt.Extract(ZipStr)
         ZipStr.Seek(0, System.IO.SeekOrigin.Begin)
         XmlDoc.XmlResolver = Nothing
         XmlDoc.Load(ZipStr)
     End Sub
+    Private Function XlsSheetPart(ShtNam As String) As String
+        Dim RelId As String = ""
+        LoadXmlFile("/xl/workbook.xml")
+        For Each She As XmlNode In XmlDoc.DocumentElement.GetElementsByTagName("sheet")
+            If (String.Compare(OdtAttString(She, "name", ""), ShtNam, True) = 0) Then
+                For Each SheAtt As XmlAttribute In She.Attributes
+                    If (SheAtt.LocalName = "id") Then RelId = SheAtt.Value
+                Next
+            End If
+        Next
+        If (RelId.Length > 0) Then
+            LoadXmlFile("/xl/_rels/workbook.xml.rels")
+            For Each RelNod As XmlNode In XmlDoc.DocumentElement.GetElementsByTagName("Relationship")
+                If (OdtAttString(RelNod, "Id", "") = RelId) Then
+                    Dim TgtStr As String = OdtAttString(RelNod, "Target", "")
+                    If (TgtStr.StartsWith("/")) Then Return TgtStr
+                    Return "/xl/" & TgtStr
+                End If
+            Next
+        End If
+        Return "\xl\worksheets\" & ShtNam & ".xml"
+    End Function
     Private Function CellAlign(VerStr As String, HorStr As String) As Integer
         Dim IntSta As Integer = 4
         Select Case VerStr.ToUpper
@@ -843,23 +892,23 @@ Public Class ZipSprRead
             Case 13
                 TmpFmt = "# ??/??"
             Case 14
-                TmpFmt = "m/d/yyyy"
+                TmpFmt = "M/d/yyyy"
             Case 15
-                TmpFmt = "d-mmm-yy"
+                TmpFmt = "d-MMM-yy"
             Case 16
-                TmpFmt = "d-mmm"
+                TmpFmt = "d-MMM"
             Case 17
-                TmpFmt = "mmm-yy"
+                TmpFmt = "MMM-yy"
             Case 18
-                TmpFmt = "h:mm AM/PM"
+                TmpFmt = "h:mm tt"
             Case 19
-                TmpFmt = "h:mm:ss AM/PM"
+                TmpFmt = "h:mm:ss tt"
             Case 20
-                TmpFmt = "h:mm"
+                TmpFmt = "H:mm"
             Case 21
-                TmpFmt = "h:mm:ss"
+                TmpFmt = "H:mm:ss"
             Case 22
-                TmpFmt = "m/d/yyyy h:mm"
+                TmpFmt = "M/d/yyyy H:mm"
             Case 37
                 TmpFmt = "#,##0_);(#,##0)"
             Case 38
@@ -873,13 +922,23 @@ Public Class ZipSprRead
             Case 46
                 TmpFmt = "[h]:mm:ss"
             Case 47
-                TmpFmt = "mm:ss.0"
+                TmpFmt = "mm:ss.f"
             Case 48
                 TmpFmt = "##0.0E+0"
             Case 49
                 TmpFmt = "@"
         End Select
-        If IsNumeric(StrVal) Then TmpVal = Format(Val(StrVal), TmpFmt)
+        If IsNumeric(StrVal) Then
+            Select Case FmtNum
+                Case 14 To 22, 45, 47
+                    TmpVal = DateTime.FromOADate(Val(StrVal)).ToString(TmpFmt)
+                Case 46
+                    Dim ElpTim As TimeSpan = TimeSpan.FromDays(Val(StrVal))
+                    TmpVal = Math.Floor(ElpTim.TotalHours).ToString & ElpTim.ToString("\:mm\:ss")
+                Case Else
+                    TmpVal = Format(Val(StrVal), TmpFmt)
+            End Select
+        End If
         Return TmpVal
     End Function
     Private Sub XlsRowCol(StrVal As String, ByRef RowVal As Integer, ByRef ColVal As Integer)
