@@ -353,8 +353,8 @@ Module MesCmdUtils
                     End If
                 Next
                 ' The source is erased after its faces are added, in the same transaction, so a
-                ' failure leaves it in place.
-                If (TypeOf objEnt Is PolyFaceMesh) OrElse (TypeOf objEnt Is SubDMesh) Then
+                ' failure leaves it in place. A mesh that gives no triangles is kept.
+                If vecTri.Count > 0 Then
                     objEnt.Erase()
                 End If
             Next

@@ -96,6 +96,7 @@ Public Sub ConvertFile()
             oMshFil.Export(oSavDlg.FileName, iOp)              '---- Export Mesh file
           End If                                                        '---- End if Mesh File is valid
           oMshFil = Nothing                                             '---- Destroy Mesh File Object
+          System.IO.File.Delete(sTempFile)                              '---- Remove the Temporary File
           ' Elapsed seconds are shown with four decimals. For example, 2.5 seconds prints as
           ' "2.5000 Seconds".
           EchoString(ActEdt, "DS> Converting Mesh Object File ... " & Now.Subtract(dStartTime).TotalSeconds.ToString("0.0000 Seconds"),True) '---- Echo to user
@@ -250,7 +251,7 @@ Public Sub ExplodeMesh()
       Next
       ' The source is erased inside the same transaction as its outlines. Nothing changes unless
       ' the transaction commits.
-      oMsh.Erase
+      If aTris.Count > 0 Then oMsh.Erase
     Next
     oTrn.Commit
   End Using
