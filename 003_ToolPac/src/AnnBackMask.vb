@@ -446,11 +446,11 @@ Public Class AnnBackMask
         If IsInit Then Exit Sub
         '
         ' set enabled status
-        BakCol.Enabled = Not UseBak.Checked
-        BakSwt.Enabled = Not UseBak.Checked
-        BakSel.Enabled = Not UseBak.Checked
+        BakCol.Enabled = BakMsk.Checked AndAlso Not UseBak.Checked
+        BakSwt.Enabled = BakMsk.Checked AndAlso Not UseBak.Checked
+        BakSel.Enabled = BakMsk.Checked AndAlso Not UseBak.Checked
         '
-        BakSwt.BackColor = IIf(Not UseBak.Checked, BakSwt.Tag, BackColor)
+        BakSwt.BackColor = IIf(BakMsk.Checked AndAlso Not UseBak.Checked, BakSwt.Tag, BackColor)
         '
     End Sub
 
