@@ -152,7 +152,7 @@ Public Class AnnEditMulti
 
                             For Each BCId As ObjectId In BC
 
-                                Dim ARf As AttributeReference = CType(BCId.GetObject(OpenMode.ForWrite), AttributeReference)
+                                Dim ARf As AttributeReference = CType(BCId.GetObject(OpenMode.ForRead), AttributeReference)
 
                                 ' Each attribute of a block reference gets its own row, tagged
                                 ' with the attribute's handle rather than the block's. This is why

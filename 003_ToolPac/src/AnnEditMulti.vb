@@ -170,7 +170,7 @@ Partial Public Class AnnEditMulti
                                 Dim Bref As BlockReference = Ent
                                 Dim Attc As AttributeCollection = Bref.AttributeCollection
                                 For Each aID As ObjectId In Attc
-                                    Dim Att As AttributeReference = aID.GetObject(OpenMode.ForWrite)
+                                    Dim Att As AttributeReference = aID.GetObject(OpenMode.ForRead)
                                     PrcGrd.Rows.Add("", Att.TextString)
                                     PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = Att.ObjectId.Handle.Value
                                 Next aID
