@@ -210,7 +210,7 @@ Public Class AnnEncrypt
         ' afterwards.
         Me.Hide()
         Dim FltVal(0) As TypedValue
-        FltVal(0) = New TypedValue(DxfCode.Start, "DIMENSION,MTEXT,TEXT")
+        FltVal(0) = New TypedValue(DxfCode.Start, "MTEXT,TEXT")
         Dim FltTyp As New SelectionFilter(FltVal)
         Dim AcDoc As Document = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim AcEd As Editor = AcDoc.Editor

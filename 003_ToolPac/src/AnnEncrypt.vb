@@ -53,7 +53,7 @@ Public Class AnnEncrypt
                                     Next
                                 End If
                                 If HavDat Then
-                                    Using ExsRbf As ResultBuffer = CurEnt.XData
+                                    Using ExsRbf As ResultBuffer = CurEnt.GetXDataForApplication(Me.AppNam)
                                         Dim TmpLst As Long = 0
                                         Dim TmpTrk As Integer = 0
                                         Dim TmpDst() As Byte = Nothing
@@ -83,7 +83,7 @@ Public Class AnnEncrypt
                                         Next
 
                                         Dim DstStr As String = System.Text.Encoding.Unicode.GetString(TmpDst)
-                                        Dim DecCon As String = CStr(SupExtStrings.Decompressed(DstStr)(KeyTxt.Text))
+                                        Dim DecCon As String = CStr(SupExtStrings.Decrypted(DstStr, KeyTxt.Text))
                                         ' A result that fails IsValid is reported as a key
                                         ' mismatch, and the entity's text and xdata stay as they
                                         ' were.
@@ -135,7 +135,7 @@ Public Class AnnEncrypt
                                     Using NewXdt As New ResultBuffer
                                         Try
                                             NewXdt.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, Me.AppNam))
-                                            NewXdt.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, System.Text.Encoding.Unicode.GetBytes(SupExtStrings.Encrypted(KeyTxt.Text, TmpEnc))))
+                                            NewXdt.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, System.Text.Encoding.Unicode.GetBytes(SupExtStrings.Encrypted(TmpEnc, KeyTxt.Text))))
                                             NewXdt.Add(New TypedValue(DxfCode.ExtendedDataInteger32, TxtByt.Length))
                                             For Each CpyBt As Byte() In PrtLst
                                                 NewXdt.Add(New TypedValue(DxfCode.ExtendedDataBinaryChunk, CpyBt))
@@ -222,7 +222,7 @@ Public Class AnnEncrypt
         Me.Hide()
 
         Dim FltArg(0) As TypedValue
-        FltArg.SetValue(New TypedValue(CInt(DxfCode.Start), "DIMENSION,MTEXT,TEXT"), 0)
+        FltArg.SetValue(New TypedValue(CInt(DxfCode.Start), "MTEXT,TEXT"), 0)
         Dim ObjFlt As New SelectionFilter(FltArg)
 
         Dim CurEdt As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
