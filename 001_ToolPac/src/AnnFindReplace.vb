@@ -127,10 +127,9 @@ Public Class AnnFindReplace
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
                 Next
                 SupExtEditor.ProgressStop(SupExtEditor.ActEdt)
-                If OutExtLst.Count > 0 Then
-                    ' Whenever anything changed, DEFPOINTS is made red and visible: it is created
-                    ' if missing, otherwise thawed, unlocked and turned on. This happens even when
-                    ' Outline Changes is off.
+                If OutExtLst.Count > 0 AndAlso OutChg.Checked Then
+                    ' When anything changed and Outline Changes is on, DEFPOINTS is made red and
+                    ' visible: it is created if missing, otherwise thawed, unlocked and turned on.
                     Dim LayCur As String = "DEFPOINTS"
                     Dim LayTbl As TDB.LayerTable = DbMod.LayerTableId.GetObject(TDB.OpenMode.ForRead)
                     If Not LayTbl.Has(LayCur) Then

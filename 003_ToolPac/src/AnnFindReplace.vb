@@ -37,12 +37,20 @@ Public Class AnnFindReplace
                 ' An empty grid has RowCount 1, which runs no iterations and leaves FrL empty.
                 For Rec As Integer = 0 To MulGrd.RowCount - 2
                     Fra.PatStr = MulGrd(0, Rec).Value
-                    Fra.RepStr = MulGrd(1, Rec).Value
+                    Fra.RepStr = Convert.ToString(MulGrd(1, Rec).Value)
                     ' FndRep is a structure, so each Add stores its own copy. Reusing Fra for
                     ' every row does not overwrite earlier entries.
                     FrL.Add(Fra)
                 Next
             End If
+            Try
+                For Each Fra In FrL
+                    Dim Tst As New Regex(Fra.PatStr, RxO)
+                Next
+            Catch ex As ArgumentException
+                MsgBox("Invalid Find Pattern !", MsgBoxStyle.Exclamation, Me.Text)
+                Exit Sub
+            End Try
             Dim Dot As Database = Application.DocumentManager.MdiActiveDocument.Database
 
             ''Start the transaction
@@ -109,7 +117,7 @@ Public Class AnnFindReplace
                                 CrL.Add(Txt.GeometricExtents)
                             End If
                             ''Process an Mleader
-                        ElseIf TypeOf Obj Is MLeader Then
+                        ElseIf TypeOf Obj Is MLeader AndAlso DirectCast(Obj, MLeader).MText IsNot Nothing Then
                             Dim LdrT As MLeader = Obj
                             Dim Ldr As MText = LdrT.MText
                             Dim Lst As String = Ldr.Contents
@@ -129,7 +137,7 @@ Public Class AnnFindReplace
                 ProgressStop(ActEdt)
 
                 ''Output the OutLine if requested
-                If CrL.Count > 0 Then
+                If CrL.Count > 0 AndAlso OutChg.Checked Then
                     Dim LayNam As String = "DEFPOINTS"
                     Dim LayTbl As LayerTable = Dot.LayerTableId.GetObject(OpenMode.ForRead)
                     If Not LayTbl.Has(LayNam) Then
@@ -176,7 +184,7 @@ Public Class AnnFindReplace
             End Using
 
             ''Write the MultiFind/Replace File
-            If MulGrd.RowCount > 1 Then
+            If MulGrd.RowCount > 1 OrElse File.Exists(My.Application.Info.DirectoryPath & "\Data\MtxReplace.dat") Then
                 ' Each line holds one grid row as find¦replace, in the system ANSI encoding. The
                 ' reader splits on the same character, so neither cell may contain it.
                 Dim PatFil As String = My.Application.Info.DirectoryPath & "\Data\MtxReplace.dat"
@@ -250,7 +258,7 @@ Public Class AnnFindReplace
                             Dim Ref As BlockReference = Obj
                             Dim Atts As AttributeCollection = Ref.AttributeCollection
                             For Each AttId As ObjectId In Atts
-                                Dim AttRef As AttributeReference = AttId.GetObject(OpenMode.ForWrite)
+                                Dim AttRef As AttributeReference = AttId.GetObject(OpenMode.ForRead)
                                 ' Each tag is listed once even if many blocks carry it. The list
                                 ' sorts itself.
                                 If Not TagLst.Items.Contains(AttRef.Tag) Then
@@ -284,8 +292,8 @@ Public Class AnnFindReplace
     End Sub
     Private Sub TesRep_Click(sender As Object, e As EventArgs) Handles TesRep.Click
         Try
-            ' The test always ignores case, whatever IgnCas is set to.
-            TesRes.Text = Regex.Replace(TesSrc.Text, SngPat.Text, SngRep.Text, RegexOptions.IgnoreCase)
+            ' The test ignores case only when IgnCas is checked.
+            TesRes.Text = Regex.Replace(TesSrc.Text, SngPat.Text, SngRep.Text, If(IgnCas.Checked, RegexOptions.IgnoreCase, RegexOptions.None))
         Catch ex As Exception
             ' An invalid pattern or replacement raises an exception. Here it is shown as this text
             ' instead of propagating.
