@@ -19,7 +19,7 @@ Partial Public Class AnnKeyNotes
 #End Region
 
     Private Sub BlkLst_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BlkLst.SelectedIndexChanged
-        If CmdOpt.Text.Contains("Block") Then CmdOpt.Text = "Mtext"
+        If CmdOpt.Text.Contains("Block") AndAlso BlkLst.SelectedIndex < 0 Then CmdOpt.Text = "Mtext"
     End Sub
 
     Private Sub BlkRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BlkRef.Click
@@ -138,6 +138,7 @@ Partial Public Class AnnKeyNotes
                 Case "Mtext"
                     Dim OrtMde As Integer
                     OrtMde = CInt(Application.GetSystemVariable("ORTHOMODE"))
+                    Dim EchMde As Integer = CInt(Application.GetSystemVariable("CMDECHO"))
                     ' ORTHOMODE is saved and forced on so the second pick stays orthogonal to the
                     ' first. It is restored after placement.
                     Application.SetSystemVariable("CMDECHO", 0)
@@ -170,7 +171,7 @@ Partial Public Class AnnKeyNotes
                         End If
                     End If
                     Application.SetSystemVariable("ORTHOMODE", OrtMde)
-                    Application.SetSystemVariable("CMDECHO", 1)
+                    Application.SetSystemVariable("CMDECHO", EchMde)
             End Select
             ActEdt.ShowPrompt()
         End Using
@@ -302,7 +303,7 @@ Partial Public Class AnnKeyNotes
                                                 KeyGrp = NewSyn
                                             End If
                                         End If
-                                    Else
+                                    ElseIf KeyNew IsNot Nothing Then
                                         Dim NewDes As Object = KeyNew("DESCRIPTION")
                                         ' The space is added only when the description already has
                                         ' text. So "" plus "Paint" gives "Paint", and "Paint" plus
@@ -345,7 +346,7 @@ Partial Public Class AnnKeyNotes
         Else
             For j = 0 To DatGrd.RowCount - 1
                 ' Group match is exact. With "*" selected, every row is shown.
-                DatGrd.Rows.Item(j).Visible = CBool(IIf(DatGrp.Text = DatGrd.Item("GROUP", j).Value, True, False))
+                DatGrd.Rows.Item(j).Visible = CBool(IIf(DatGrp.Text = System.Convert.ToString(DatGrd.Item("GROUP", j).Value), True, False))
             Next j
         End If
         DatGrd.AllowUserToAddRows = True
@@ -501,6 +502,7 @@ Partial Public Class AnnKeyNotes
             Dim KeyCod As String
             TblFill()
             For Each KeyNew As DataRow In WrkTbl.Rows
+                If IsDBNull(KeyNew("CODE")) Then Continue For
                 KeyCod = CStr(KeyNew("CODE"))
                 KeyDes = ""
                 ' A DBNull description becomes "" so the hidden PrcDes column always holds text.
@@ -704,8 +706,6 @@ Partial Public Class AnnKeyNotes
                     ' stays empty.
                     If SupExtStrings.IsValid(BlkDef) Then WrkGrd.Item("SymCol", j).Value = "<<" & BlkDef & ">>"
                 Next j
-            Else
-                WrkGrd.SendToTable
             End If
             ' The panel is disabled while the table is placed in the drawing, so it gets no input
             ' during the picks.

@@ -42,7 +42,7 @@ Public Class AnnKeyNotes
 #Region "Procedures"
 
     Private Sub BlkLst_SelectedIndexChanged(sender As Object, e As EventArgs) Handles BlkLst.SelectedIndexChanged
-        If CmdOpt.Text.Contains("Block") Then
+        If CmdOpt.Text.Contains("Block") AndAlso BlkLst.SelectedIndex < 0 Then
             CmdOpt.Text = "Mtext"
         End If
     End Sub
@@ -169,6 +169,7 @@ Public Class AnnKeyNotes
 
                     Case "Mtext"
                         Dim PrvOrt As Integer = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("ORTHOMODE")
+                        Dim PrvEch As Integer = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("CMDECHO")
                         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CMDECHO", 0)
                         ' Ortho is forced on for the second pick and then reset to the value saved
                         ' before.
@@ -202,7 +203,7 @@ Public Class AnnKeyNotes
                             End If
                         End If
                         Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("ORTHOMODE", PrvOrt)
-                        Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CMDECHO", 1)
+                        Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CMDECHO", PrvEch)
                 End Select
             SupExtEditor.ShowPrompt(SupExtEditor.ActEdt)
             End Using
@@ -342,10 +343,12 @@ Public Class AnnKeyNotes
                                         ' "**101", "Paint", "finish" gives code 101 in group Walls
                                         ' with the description "Paint finish". A text line before
                                         ' any code line leaves DatRow as Nothing.
-                                        Dim RowTxt As Object = DatRow.Item("DESCRIPTION")
-                                        RowTxt &= IIf(SupExtStrings.IsValid(RowTxt), " ", "")
-                                        RowTxt &= RawTxt
-                                        DatRow.Item("DESCRIPTION") = RowTxt
+                                        If DatRow IsNot Nothing Then
+                                            Dim RowTxt As Object = DatRow.Item("DESCRIPTION")
+                                            RowTxt &= IIf(SupExtStrings.IsValid(RowTxt), " ", "")
+                                            RowTxt &= RawTxt
+                                            DatRow.Item("DESCRIPTION") = RowTxt
+                                        End If
                                     End If
                                 End If
                             End While
@@ -387,7 +390,7 @@ Public Class AnnKeyNotes
                 Next
             Else
                 For RowIdx As Integer = 0 To DatGrd.RowCount - 1
-                    DatGrd.Rows(RowIdx).Visible = IIf(DatGrp.Text = DatGrd.Item("GROUP", RowIdx).Value, True, False)
+                    DatGrd.Rows(RowIdx).Visible = IIf(DatGrp.Text = Convert.ToString(DatGrd.Item("GROUP", RowIdx).Value), True, False)
                 Next
             End If
             DatGrd.AllowUserToAddRows = True
@@ -553,6 +556,7 @@ Public Class AnnKeyNotes
             ' the result.
             Dim KeyWrd As SortedDictionary(Of String, String) = New SortedDictionary(Of String, String)
             For Each DatRow As DataRow In WrkTbl.Rows
+                If IsDBNull(DatRow.Item("CODE")) Then Continue For
                 Dim KeyAbr As String = DatRow.Item("CODE")
                 Dim KeyDes As String = ""
                 If Not IsDBNull(DatRow.Item("DESCRIPTION")) Then
@@ -754,13 +758,16 @@ Public Class AnnKeyNotes
                 ' angle brackets.
                 WrkGrd.Columns.Insert(0, SymCol)
                 For RowIdx As Integer = 0 To WrkGrd.RowCount - 1
-                    Dim BlkNam As String = PrcGrd.Item("PrcBlk", RowIdx).Value
+                    Dim BlkNam As String = ""
+                    For Each PrcRow As DataGridViewRow In PrcGrd.Rows
+                        If Convert.ToString(PrcRow.Cells(1).Value) = Convert.ToString(WrkGrd("KeyCol", RowIdx).Value) Then
+                            BlkNam = Convert.ToString(PrcRow.Cells("PrcBlk").Value)
+                        End If
+                    Next
                     If SupExtStrings.IsValid(BlkNam) Then
                         WrkGrd("SymCol", RowIdx).Value = "<<" + BlkNam + ">>"
                     End If
                 Next
-            Else
-                SupExtDataGrid.SendToTable(WrkGrd)
             End If
 
             ' The panel is disabled during placement so it cannot be used while the drawing
