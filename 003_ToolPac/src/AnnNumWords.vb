@@ -29,7 +29,7 @@ Public Class AnnNumWords
             Select Case GenOther.ObjTypeX(ObjHnd)
                 Case "MText"
                     If GenOther.MtextGetX(ObjHnd, MTxtWrk) Then
-                        If IsNumeric(MTxtWrk.Text) Then
+                        If IsNumeric(MTxtWrk.Text) AndAlso Not NumberAsText(MTxtWrk.Text, "").StartsWith("Error - ") Then
                             ' With no option given, fractions are read as "Point" and digits, not
                             ' as money or check text.
                             MTxtWrk.Text = NumberAsText(MTxtWrk.Text, "")
@@ -40,7 +40,7 @@ Public Class AnnNumWords
 
                 Case "DBText"
                     If TextGetX(ObjHnd, TxtWrk) Then
-                        If IsNumeric(TxtWrk.Text) Then
+                        If IsNumeric(TxtWrk.Text) AndAlso Not NumberAsText(TxtWrk.Text, "").StartsWith("Error - ") Then
                             TxtWrk.Text = NumberAsText(TxtWrk.Text, "")
                             TxtWrk.Text = SupExtStrings.ToCase(TxtWrk.Text, CasOvr)
                             ' StrOnl is True, so only the string changes. Position, height, layer
@@ -221,7 +221,7 @@ Public Class AnnNumWords
         If ValWrk > 0 Then
             SndPart = SndPart & HundredsTensUnits(ValWrk) & "Billion "
         End If
-        ValWrk = CLng(NumberWrk)
+        ValWrk = CLng("0" & NumberWrk)
         ' "Zero" appears only when both blocks are zero.
         If ValWrk = 0 And NumberOnl = "" Then SndPart = "Zero "
         If ValWrk > 999999 Then
