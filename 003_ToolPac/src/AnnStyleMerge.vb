@@ -15,6 +15,12 @@ Public Class AnnStyleMerge
         ' depend on it.
         Dim StyFld As String = IIf(Application.Version.Major = 17, "TextStyle", "TextStyleId")
 
+        If String.IsNullOrEmpty(TarLst.Text) Then
+            MsgBox("No Target Style Selected",
+                   MsgBoxStyle.Exclamation, FindForm.Text)
+            Exit Sub
+        End If
+
         ' The target must not also be a source, or it would be repointed to itself and, with purge
         ' checked, erased.
         If SrcLst.SelectedItems.Contains(TarLst.Text) Then
