@@ -2,6 +2,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports System.Linq
 
 
 Public Class AppIdRename
@@ -11,10 +12,12 @@ Public Class AppIdRename
     Private Sub Accept_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Accept.Click
 
         If Not IsValid(Me.NewNam.Text) Then Exit Sub
+        If Not OldNam.Items.Contains(Me.OldNam.Text) Then Exit Sub
 
         Dim acCurDb As Autodesk.AutoCAD.DatabaseServices.Database
-        ' Duplicates are checked only against the listed names, by exact case-sensitive match.
-        If Not OldNam.Items.Contains(Me.NewNam.Text) Then
+        ' Duplicates are checked against the other listed names and the reserved name, ignoring
+        ' case; the unedited old name is refused too, a change of its case is not.
+        If Not OldNam.Items.Contains(Me.NewNam.Text) AndAlso Not OldNam.Items.Cast(Of String)().Any(Function(s) s <> Me.OldNam.Text AndAlso String.Equals(s, Me.NewNam.Text, StringComparison.OrdinalIgnoreCase)) AndAlso Not String.Equals(Me.NewNam.Text, "ACAD", StringComparison.OrdinalIgnoreCase) Then
             acCurDb = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using acLyrTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
 
