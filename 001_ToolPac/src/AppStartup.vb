@@ -41,6 +41,7 @@ Public Class AppStartup
 
     Private LogMod As Boolean = False                     'LOG USER MODIFIED DRAWING REACTOR
     Private LogLst As New List(Of String)                 'LOG MODIFIED DRAWING GUID LIST
+    Private LogKey As New Dictionary(Of String, String)   'LOG PROPERTY NAME OF THIS SESSION PER DRAWING GUID
 
     Private SavDwg As Boolean = False                     'AUTO COMMAND COUNT SAVE DRAWING REACTOR
     Private SavCnt As Integer = 50                        'SAVE DRAWING AT 'X' COMMANDS AMOUNT
@@ -392,14 +393,11 @@ Public Class AppStartup
                         Dim CurGuid As String = ActDbs.FingerprintGuid
                         Dim ActSum As New Teigha.DatabaseServices.DatabaseSummaryInfoBuilder(ActDbs.SummaryInfo)
                         If Not LogLst.Contains(CurGuid) Then
-                            ActSum.CustomPropertyTable.Add(LogUsr & " (" & SupExtDateTime.DateTimeKey & ")", LogDat)
+                            LogKey(CurGuid) = LogUsr & " (" & SupExtDateTime.DateTimeKey & ")"
+                            ActSum.CustomPropertyTable.Add(LogKey(CurGuid), LogDat)
                             LogLst.Add(CurGuid)
                         Else
-                            Dim CusKey As String = ""
-                            For Each ActEnt As DictionaryEntry In ActSum.CustomPropertyTable
-                                CusKey = CType(ActEnt.Key, String)
-                            Next
-                            ActSum.CustomPropertyTable(CusKey) = LogDat
+                            ActSum.CustomPropertyTable(LogKey(CurGuid)) = LogDat
                         End If
                         ActDbs.SummaryInfo = ActSum.ToDatabaseSummaryInfo
                         ActTra.Commit()
@@ -410,7 +408,7 @@ Public Class AppStartup
         End If
 
         '   CHECK AND PURGE LOOP THREE TIME (PASS 1: FIRST LEVEL, PASS 2:SECOND LEVEL, PASS 3: SAFE MARGIN)
-        If SavPur Then
+        If SavPur AndAlso sender Is Application.DocumentManager.MdiActiveDocument.Database Then
             For Loo As Int16 = 1 To 3
                 SupExtEditor.PurgeAll(SupExtEditor.ActEdt)
             Next
@@ -458,7 +456,10 @@ Public Class AppStartup
                         While FilStr.Peek >= 0
                             RowTmp = FilStr.ReadLine
                             RowCol = RowTmp.Split(ChrW(166))
-                            Application.SetSystemVariable(RowCol(0), RowCol(1))
+                            If RowCol.Length > 1 Then
+                                Dim CurVal As Object = Application.GetSystemVariable(RowCol(0))
+                                Application.SetSystemVariable(RowCol(0), If(CurVal Is Nothing, RowCol(1), System.Convert.ChangeType(RowCol(1), CurVal.GetType())))
+                            End If
                         End While
                         FilStr.Close()
                     End Using

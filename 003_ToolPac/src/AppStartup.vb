@@ -23,6 +23,7 @@ Public Class AppStartup
 
     Dim LayOut As Boolean = False, LyoBeg As Boolean = False, LyoEnd As Boolean = False, LyoOld As String = ""
     Dim LogMod As Boolean = False, LogLst As New List(Of String)
+    Dim LogKey As New Dictionary(Of String, String)
     Dim SavDwg As Boolean = False, SavCnt As Integer = 50, SavCol As New Dictionary(Of String, Long), SavPur As Boolean = False
     Dim LodVar As Boolean = False
 
@@ -51,6 +52,7 @@ Public Class AppStartup
             RegSet.SetValue("LOADER", DllPth, Microsoft.Win32.RegistryValueKind.String)
             RegSet.SetValue("LOADCTRLS", 2, Microsoft.Win32.RegistryValueKind.DWord)
             RegSet.SetValue("MANAGED", 1, Microsoft.Win32.RegistryValueKind.DWord)
+            RegSet.Close()
 
             Dim RegMsg As String = vbCr + "*** ToolPac Registered for Autoloading ***" + vbCrLf
 
@@ -65,6 +67,7 @@ Public Class AppStartup
 
                 Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(RegMsg)
             End If
+            RegSet.Close()
         End If
 
 
@@ -123,7 +126,7 @@ Public Class AppStartup
 
                         Dim CmdLay As String() = DatLin.Split(ChrW(166))
 
-                        If CmdDic.ContainsKey(CmdLay(0)) = False Then
+                        If CmdLay.Length > 1 AndAlso CmdDic.ContainsKey(CmdLay(0)) = False Then
                             CmdDic.Add(CmdLay(0), CmdLay(1))
                         End If
                     End While
@@ -328,6 +331,12 @@ Public Class AppStartup
             End If
         End If
     End Sub
+    Private Sub AppCommandCancelled(ByVal sender As Object, ByVal e As CommandEventArgs)
+        If AppSupport.CmdLay = True AndAlso CmdAct = True Then
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.Clayer = CmdOid
+            CmdAct = False
+        End If
+    End Sub
     Private Sub AppLspEnded(ByVal sender As Object, ByVal e As System.EventArgs)
         LspAct = False
     End Sub
@@ -339,6 +348,8 @@ Public Class AppStartup
 
         AddHandler PrcDoc.CommandWillStart, AddressOf AppCommandStarted
         AddHandler PrcDoc.CommandEnded, AddressOf AppCommandEnded
+        AddHandler PrcDoc.CommandCancelled, AddressOf AppCommandCancelled
+        AddHandler PrcDoc.CommandFailed, AddressOf AppCommandCancelled
         AddHandler PrcDoc.LispWillStart, AddressOf AppLspStarted
         AddHandler PrcDoc.LispEnded, AddressOf AppLspEnded
 
@@ -394,15 +405,12 @@ Public Class AppStartup
                         Dim DwgDSI As DatabaseSummaryInfoBuilder = New DatabaseSummaryInfoBuilder(ActDbs.SummaryInfo)
 
                         If LogLst.Contains(DwgGui) = False Then
-                            DwgDSI.CustomPropertyTable.Add(RegLog & " (" & DateTimeKey(Nothing) & ")", RegDat)
+                            Dim LogNam As String = RegLog & " (" & DateTimeKey(Nothing) & ")"
+                            DwgDSI.CustomPropertyTable.Add(LogNam, RegDat)
                             LogLst.Add(DwgGui)
+                            LogKey(DwgGui) = LogNam
                         Else
-                            Dim DwgEnd As String = ""
-
-
-                            For Each Entry As DictionaryEntry In DwgDSI.CustomPropertyTable
-                                DwgEnd = CStr(Entry.Key)
-                            Next
+                            Dim DwgEnd As String = LogKey(DwgGui)
 
                             DwgDSI.CustomPropertyTable(DwgEnd) = RegDat
                         End If
@@ -418,7 +426,7 @@ Public Class AppStartup
             Next
         End If
 
-        If SavPur = True Then
+        If SavPur = True AndAlso sender Is ActEdt().Document.Database Then
             For PurCnt As Short = 1 To 3
                 PurgeAll(ActEdt())
             Next
@@ -469,7 +477,10 @@ Public Class AppStartup
 
                             Dim VsfVar As String() = DatLin.Split(ChrW(166))
 
-                            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable(VsfVar(0), VsfVar(1))
+                            If VsfVar.Length > 1 Then
+                                Dim VsfCur As Object = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable(VsfVar(0))
+                                Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable(VsfVar(0), System.Convert.ChangeType(VsfVar(1), VsfCur.GetType()))
+                            End If
 
                         End While
 
