@@ -76,7 +76,7 @@ Public Module AppSupport
 
     Public HovLwp As String = RegGetValue(AppKey, "Hover", "LwpStr", "T: <ObjType>" & vbCrLf & "V: <NumVertices>" & vbCrLf & "A: <Area>" & vbCrLf & "L: <Length2D>")
 
-    Public HovMln As String = RegGetValue(AppKey, "Hover", "MtxStr", "T: <ObjType>" & vbCrLf & "V: <NumVertices>")
+    Public HovMln As String = RegGetValue(AppKey, "Hover", "MlnStr", "T: <ObjType>" & vbCrLf & "V: <NumVertices>")
 
     Public HovMtx As String = RegGetValue(AppKey, "Hover", "MtxStr", "T: <ObjType>" & vbCrLf & "T: <Text>")
 
