@@ -105,7 +105,7 @@ Public Module AttCmdUtils
 											' so selection order decides which insert gets a
 											' contested text.
 											If AtrObjOut.Contains(AtrObjIde) Then Continue For
-											Dim AtrObjOne As Entity = CType(AtrObjIde.GetObject(OpenMode.ForWrite), Entity)
+											Dim AtrObjOne As Entity = CType(AtrObjIde.GetObject(OpenMode.ForRead), Entity)
 											Dim AtrObjPnt As Point3d = New Point3d
 
 											If TypeOf AtrObjOne Is DBText Then

@@ -81,7 +81,7 @@ Public Module AttCmdUtils
                                         ' so an earlier insert can claim text that lies closer to
                                         ' a later one.
                                         If Not AquTxt.Contains(AcqOid) Then
-                                            Dim AcqEnt = CType(AcqOid.GetObject(AD.OpenMode.ForWrite), AD.Entity)
+                                            Dim AcqEnt = CType(AcqOid.GetObject(AD.OpenMode.ForRead), AD.Entity)
                                             Dim AcqLoc As AG.Point3d = Nothing
                                             ' The filter admits only TEXT and MTEXT, so one of
                                             ' these two branches always sets the location.
@@ -178,7 +178,8 @@ Public Module AttCmdUtils
         Dim AttVar = ActEdt.GetNestedEntity(AttOpt)
         If AttVar.Status = AE.PromptStatus.OK Then
             Using TrsCsc = ActDbs.TransactionManager.StartTransaction
-                Dim AttRef = CType(AttVar.ObjectId.GetObject(AD.OpenMode.ForWrite), AD.AttributeReference)
+                Dim AttRef = TryCast(AttVar.ObjectId.GetObject(AD.OpenMode.ForWrite), AD.AttributeReference)
+                If AttRef Is Nothing Then Return
 
                 ' The temporary text takes the attribute's properties, position, height, string
                 ' and style, so the drag shows what is being moved.
