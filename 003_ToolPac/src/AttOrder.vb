@@ -119,6 +119,7 @@ Public Class AttOrder
             Next
             Trn.Commit()
         End Using
+        OidLst.Clear()
         WasChg = False
     End Sub
 
