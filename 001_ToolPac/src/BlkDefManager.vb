@@ -129,9 +129,12 @@ Public Class BlkDefManager
             Try
                 ' A missing icon, or one that cannot be read, hides the preview instead of showing
                 ' a stale image.
-                If BlkLay.PreviewIcon IsNot Nothing Then
+                Dim NewImg As Bitmap = BlkLay.PreviewIcon
+                If NewImg IsNot Nothing Then
+                    Dim OldImg As Image = PrvImg.Image
                     PrvImg.Visible = True
-                    PrvImg.Image = BlkLay.PreviewIcon
+                    PrvImg.Image = NewImg
+                    If OldImg IsNot Nothing Then OldImg.Dispose()
                 Else
                     PrvImg.Visible = False
                 End If

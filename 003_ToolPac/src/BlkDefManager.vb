@@ -45,7 +45,7 @@ Public Class BlkDefManager
         ' Disposing a transaction that was never committed aborts it, so closing from the title
         ' bar discards the edits like Cancel does.
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
     End Sub
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         If Diagnostics.Debugger.IsAttached = False Then : Me.Text = My.Application.Info.ProductName & " " & Me.Text : End If
@@ -71,10 +71,11 @@ Public Class BlkDefManager
         Select Case ObjCol.Name
             Case "BlkNam"
                 Dim BlkNam As String = PrcGrd(e.ColumnIndex, e.RowIndex).Value
-                If Not BlkTbl.Has(BlkNam) Then
-                    ObjBlk.Name = BlkNam
+                If String.Equals(BlkNam, ObjBlk.Name, StringComparison.OrdinalIgnoreCase) OrElse Not BlkTbl.Has(BlkNam) Then
+                    If BlkNam <> ObjBlk.Name Then ObjBlk.Name = BlkNam
                 Else
                     MsgBox("Error Renaming Block", MsgBoxStyle.Exclamation, Me.Text)
+                    PrcGrd(e.ColumnIndex, e.RowIndex).Value = ObjBlk.Name
                 End If
             Case "BlkOrg"
                 Dim BlkOrg As String = PrcGrd(e.ColumnIndex, e.RowIndex).Value
@@ -114,7 +115,15 @@ Public Class BlkDefManager
         Try
             ' Reading PreviewIcon can throw, so the preview is hidden in that case as well as when
             ' there is no icon.
-            If ObjBlk.PreviewIcon IsNot Nothing Then : PrvImg.Visible = True : PrvImg.Image = ObjBlk.PreviewIcon : Else : PrvImg.Visible = False : End If
+            Dim NewImg As Bitmap = ObjBlk.PreviewIcon
+            If NewImg IsNot Nothing Then
+                Dim OldImg As Image = PrvImg.Image
+                PrvImg.Visible = True
+                PrvImg.Image = NewImg
+                If OldImg IsNot Nothing Then OldImg.Dispose()
+            Else
+                PrvImg.Visible = False
+            End If
         Catch p As Exception : PrvImg.Visible = False
         End Try
 
@@ -354,6 +363,7 @@ Public Class BlkDefManager
                         ' Each line holds the name in the first field and the description in the
                         ' second. Export strips commas from descriptions so this split holds.
                         Dim LinArr() As String = LinStr.Split(","c)
+                        If LinArr.Length < 2 Then Continue While
                         Dim BlkNam As String = LinArr(0)
                         Dim BlkDes As String = LinArr(1)
                         If PrcGrd.Rows.Count > 0 Then
