@@ -61,10 +61,10 @@ Public Module Conversions
                 Dim tmplIds As New List(Of ObjectId)(New ObjectId() {led.ObjectId})
                 Dim mText As New MText
                 mText.SetDatabaseDefaults()
-                ' "\A1;" acts as a marker. If the contents still equal it below, no annotation was
+                ' "\A1;" acts as a marker. If the contents still equal it below, no MTEXT annotation was
                 ' attached and a nearby MTEXT must be searched for.
                 mText.Contents = "\A1;"
-                If led.Annotation.IsValid Then
+                If led.Annotation.IsValid AndAlso led.Annotation.ObjectClass.DxfName = "MTEXT" Then
                     ' Opened even on a locked layer, because it is erased later.
                     mText = ta.GetObject(led.Annotation, OpenMode.ForWrite, False, True)
                     ' Removed from the candidates so no later leader can claim the same text.

@@ -127,7 +127,7 @@ Public Module Conversions
                 Dim Text As MText = New MText
                 Text.SetDatabaseDefaults()
                 Text.Contents = "\A1;"
-                If Ldr.Annotation.IsValid Then
+                If Ldr.Annotation.IsValid AndAlso Ldr.Annotation.ObjectClass.DxfName = "MTEXT" Then
                     ' This opens the annotation even on a locked layer so it can be moved into the
                     ' multileader and erased.
                     Text = AcTrans.GetObject(Ldr.Annotation, OpenMode.ForWrite, False, True)
@@ -137,7 +137,7 @@ Public Module Conversions
                     ColObjIds.Add(Ldr.Annotation)
                 End If
                 ' The placeholder "\A1;" set above survives only when the leader has no valid
-                ' annotation, so it marks that a nearby MText must be searched for. An annotation
+                ' MText annotation, so it marks that a nearby MText must be searched for. An annotation
                 ' whose contents are exactly "\A1;" also takes this path.
                 If Text.Contents = "\A1;" Then
                     Dim TextId As ObjectId = ObjectId.Null, TextDist As Double = Double.MaxValue
@@ -192,7 +192,7 @@ Public Module Conversions
                         MLdr.SetDogleg(IndexLeader, Vector3d.XAxis)
                     Else
                         PntXYZc = P3D2XYZ(HalfWayTo(XYZ2P3D(ColPoints(2)), XYZ2P3D(ColPoints(3))))
-                        PntXYZb = GenMath.PntPolarX(PntXYZc, GenMath.AzimuthX(ColPoints(1), ColPoints(1)), Dist)
+                        PntXYZb = GenMath.PntPolarX(PntXYZc, GenMath.AzimuthX(ColPoints(1), ColPoints(2)), Dist)
                         MLdr.SetDogleg(IndexLeader, Vector3d.XAxis.MultiplyBy(-1))
                     End If
                     Dim PB As Point3d = XYZ2P3D(PntXYZb)
@@ -260,7 +260,7 @@ Public Module Conversions
                 NewEnt.SetDogleg(IndexLeader, Vector3d.XAxis)
             Else
                 PntXYZc = P3D2XYZ(HalfWayTo(XYZ2P3D(ColPoints(2)), XYZ2P3D(ColPoints(3))))
-                PntXYZb = GenMath.PntPolarX(PntXYZc, GenMath.AzimuthX(ColPoints(1), ColPoints(1)), Dist)
+                PntXYZb = GenMath.PntPolarX(PntXYZc, GenMath.AzimuthX(ColPoints(1), ColPoints(2)), Dist)
                 NewEnt.SetDogleg(IndexLeader, Vector3d.XAxis.MultiplyBy(-1))
             End If
             Dim PntEnd As Point3d = XYZ2P3D(PntXYZb)
@@ -311,7 +311,7 @@ Public Module Conversions
                 MTxt.Location = SupGenMath.PntPolar(PntB, 0, MTxt.TextHeight * 0.5, Double.MinValue)
             Else
                 MTxt.Attachment = AttachmentPoint.MiddleRight
-                MTxt.Location = SupGenMath.PntPolar(PntB, PI / 2, MTxt.TextHeight * 0.5, Double.MinValue)
+                MTxt.Location = SupGenMath.PntPolar(PntB, 270, MTxt.TextHeight * 0.5, Double.MinValue)
             End If
             MTxt.SetContents(PromptText.StringResult)
             ' A width of zero keeps the leader text on one unwrapped line.
