@@ -87,7 +87,7 @@ Public Class DisFltDwgStrip
         ' The name changed during the command, so the old tab is replaced by one for the new path.
         If DwgNme <> OldDwg Then
             Dim OldTag As String = IO.Path.GetFileNameWithoutExtension(OldDwg)
-            TabStr.TabPages.Remove(TabStr.TabPages.Item(OldTag))
+            If TabStr.TabPages.ContainsKey(OldTag) Then TabStr.TabPages.Remove(TabStr.TabPages.Item(OldTag))
             Dim DwgPrf As String = Bricscad.ApplicationServices.Application.GetSystemVariable("DWGPREFIX")
             Dim DwgPth As String = DwgPrf & DwgNme
             Dim FilNme As String = IO.Path.GetFileNameWithoutExtension(DwgPth)

@@ -72,7 +72,7 @@ Public Class DisFltDwgStrip
         ' When DWGNAME has changed, the tab keyed by the old name is replaced by one for the new
         ' name, with the full path as tooltip.
         If Dwg = OldDwg Then GoTo CHGHTA
-        TabStr.TabPages.Remove(TabStr.TabPages(Path.GetFileNameWithoutExtension(OldDwg)))
+        If TabStr.TabPages.ContainsKey(Path.GetFileNameWithoutExtension(OldDwg)) Then TabStr.TabPages.Remove(TabStr.TabPages(Path.GetFileNameWithoutExtension(OldDwg)))
         Dim Pre$, Str$, Tit$
         Dim Ral As Int16
         Pre = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("DWGPREFIX")
@@ -116,12 +116,23 @@ CHGHTA:
         Ral = IIf(AcdApp.GetVariableX(Pat, "DBMOD") > 0, 1, 0)
         TabStr.TabPages.Add(Tit, Tit, Ral)
         TabStr.TabPages(Tit).ToolTipText = Pat
-        AddDocEvents()
+        AddHandler e.Document.CommandWillStart, AddressOf AppCommandStarted
+        AddHandler e.Document.CommandEnded, AddressOf AppCommandEnded
+        AddHandler e.Document.LispWillStart, AddressOf LspStarted
+        AddHandler e.Document.LispCancelled, AddressOf LspEnded
+        AddHandler e.Document.LispEnded, AddressOf LspEnded
     End Sub
     Private Sub MainForm_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
         RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
         RemoveHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+        For Each Doc As Document In Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
+            RemoveHandler Doc.CommandWillStart, AddressOf AppCommandStarted
+            RemoveHandler Doc.CommandEnded, AddressOf AppCommandEnded
+            RemoveHandler Doc.LispWillStart, AddressOf LspStarted
+            RemoveHandler Doc.LispCancelled, AddressOf LspEnded
+            RemoveHandler Doc.LispEnded, AddressOf LspEnded
+        Next
     End Sub
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
