@@ -165,7 +165,9 @@ Public Class DisFltPickList
                         ' The view is looked up by the name shown in the list. The name must still
                         ' exist in the view table.
                         Dim VTRNew As ViewTableRecord = TRCUR.GetObject(VTR(LstBox.Text), OpenMode.ForRead)
-                        Application.DocumentManager.MdiActiveDocument.Editor().SetCurrentView(VTRNew)
+                        Using Application.DocumentManager.MdiActiveDocument.LockDocument()
+                            Application.DocumentManager.MdiActiveDocument.Editor().SetCurrentView(VTRNew)
+                        End Using
                     End Using
                 End Using
             Case "UCS List"
@@ -222,17 +224,16 @@ Public Class DisFltPickList
                                     Else
                                         LyTabRec.IsFrozen = False
                                     End If
-                                    ' Regen makes the freeze change show in the drawing.
-                                    SupExtEditor.ActEdt().Regen()
                                 Case "Layer On/Off"
                                     LyTabRec.IsOff = Not NewState
-                                    SupExtEditor.ActEdt().Regen()
                             End Select
 
                         End Using
                     End Using
                     ' Without Commit the transaction is aborted when disposed, and the change is lost.
                     AcTrans.Commit()
+                    ' Regen makes the change show in the drawing.
+                    SupExtEditor.ActEdt().Regen()
                 End Using
             End Using
         End If

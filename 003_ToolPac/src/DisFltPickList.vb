@@ -63,27 +63,32 @@ Public Class DisFltPickList
                                     Select Case OptPop.Text
                                         Case "Layer Freeze"
                                             If Not LayCol Then
-                                                LT.IsFrozen = True
+                                                ' The current layer cannot be frozen, so the tick
+                                                ' is kept.
+                                                If LT.ObjectId = .Clayer Then
+                                                    e.NewValue = e.CurrentValue
+                                                Else
+                                                    LT.IsFrozen = True
+                                                End If
                                             Else
                                                 LT.IsFrozen = False
                                             End If
-                                            ' Regen makes the freeze change visible in the drawing
-                                            ' at once.
-                                            ActEdt.Regen()
 
                                         Case "Layer On/Off"
                                             LT.IsOff = Not LayCol
-                                            ActEdt.Regen()
 
                                         Case Else
 
                                     End Select
                                 End Using
+                                ' Commit runs after the record is disposed and while the document
+                                ' is locked; a transaction disposed without commit would discard
+                                ' the change.
+                                TR.Commit()
+                                ' Regen makes the change visible in the drawing at once.
+                                ActEdt.Regen()
                             End Using
                         End Using
-                        ' Commit runs after the record and table are disposed; a transaction
-                        ' disposed without commit would discard the change.
-                        TR.Commit()
                     End Using
 
                 End With
@@ -101,8 +106,11 @@ Public Class DisFltPickList
 
     Private Sub DocCreated(sender As Object, e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
         ListFill()
-        ' Handlers go on whichever document is MdiActiveDocument when this event runs.
-        AddDocEvents()
+        ' Handlers go on the document that was just created.
+        AddHandler e.Document.CommandEnded, AddressOf AppCommandEnded
+        AddHandler e.Document.LispWillStart, AddressOf LspStarted
+        AddHandler e.Document.LispCancelled, AddressOf LspEnded
+        AddHandler e.Document.LispEnded, AddressOf LspEnded
     End Sub
 
     ''' <summary>
@@ -112,6 +120,7 @@ Public Class DisFltPickList
         RemoveHandler AcadApp.DocumentManager.DocumentCreated, AddressOf DocCreated
         RemoveHandler AcadApp.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
         RemoveHandler AcadApp.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+        RemoveHandler AcadApp.SystemVariableChanged, AddressOf SysVarChanged
     End Sub
 
 
@@ -120,6 +129,7 @@ Public Class DisFltPickList
         AddHandler AcadApp.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
         AddHandler AcadApp.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
         AddHandler AcadApp.SystemVariableChanged, AddressOf SysVarChanged
+        AddDocEvents()
         OptPop.Items.Add("Layer States")
         OptPop.Items.Add("Layer Freeze")
         OptPop.Items.Add("Layer On/Off")
@@ -154,8 +164,10 @@ Public Class DisFltPickList
                     End Using
                 End Using
             Case "Layout List"
-                Using LM As LayoutManager = LayoutManager.Current
-                    LM.CurrentLayout = LstBox.Text
+                Using DL As DocumentLock = AcadApp.DocumentManager.MdiActiveDocument.LockDocument
+                    Using LM As LayoutManager = LayoutManager.Current
+                        LM.CurrentLayout = LstBox.Text
+                    End Using
                 End Using
             Case "Named Views"
 
@@ -163,7 +175,9 @@ Public Class DisFltPickList
                     Using TR As Transaction = .TransactionManager.StartTransaction
                         Using ViewTbl As ViewTable = TR.GetObject(.ViewTableId, OpenMode.ForRead)
                             Dim ViewRec As ViewTableRecord = TR.GetObject(ViewTbl.Item(LstBox.Text), OpenMode.ForRead)
-                            AcadApp.DocumentManager.MdiActiveDocument.Editor.SetCurrentView(ViewRec)
+                            Using DL As DocumentLock = AcadApp.DocumentManager.MdiActiveDocument.LockDocument
+                                AcadApp.DocumentManager.MdiActiveDocument.Editor.SetCurrentView(ViewRec)
+                            End Using
                         End Using
                     End Using
                 End With
