@@ -101,7 +101,7 @@ Public Module DrawCmdUtils
                         AcBlkTblRec.AppendEntity(AcPlnRes)
                         AcTrans.AddNewlyCreatedDBObject(AcPlnRes, True)
 
-                        If AcPmtKeywordsRes.StringResult = "Cube" Then
+                        If AcPmtKeywordsRes.StringResult = "Cube" AndAlso SupExtExtents3d.Thickness(AcExts) <> 0 Then
                             ' Cube mode turns the rectangle into a region and extrudes it. Both
                             ' the region and the rectangle are then erased, so only the solid
                             ' remains.

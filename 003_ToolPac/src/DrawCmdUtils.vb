@@ -103,7 +103,7 @@ Public Module DrawCmdUtils
                     trans.AddNewlyCreatedDBObject(NewPlin, True)
                     '
                     '
-                    If CrnRslt.StringResult = "Cube" Then
+                    If CrnRslt.StringResult = "Cube" AndAlso GeoExts.Thickness <> 0 Then
                         Dim LstPrf3 As List(Of ObjectId) = NewPlin.ObjectId.ToList
                         Dim NewRegn As Region = AcSpace.AddRegion(LstPrf3)
                         Dim NewSld3 As New Solid3d
@@ -483,7 +483,7 @@ Public Module DrawCmdUtils
                     ' Passing True extends the curve, so the closest point may lie on the
                     ' extension beyond the curve's ends.
                     PikPnt = MyCurv.GetClosestPointTo(PntRslt.Value, True)
-                    Dim DisAtP As Double = MyCurv.GetDistAtPoint(PikPnt)
+                    Dim DisAtP As Double = MyCurv.GetDistAtPoint(MyCurv.GetClosestPointTo(PikPnt, False))
                     ' "D:" is the distance along the curve to the foot point. In "O:<>" the
                     ' dimension fills in its own measured length, which is the offset from the
                     ' picked point.
@@ -540,7 +540,7 @@ Public Module DrawCmdUtils
                     If Not IsValid(InsPnt) Then Continue For
                     '
                     Dim PikPnt As Point3d = MyCurv.GetClosestPointTo(InsPnt, True)
-                    Dim DisAtP As Double = MyCurv.GetDistAtPoint(PikPnt)
+                    Dim DisAtP As Double = MyCurv.GetDistAtPoint(MyCurv.GetClosestPointTo(PikPnt, False))
                     Dim TxtLab As String = "D:" & DisAtP.ToString("N3") & "\P" & "O:<>"
                     Dim LinDim As Dimension = AddDimAli(ActSpc, InsPnt, PikPnt, TxtLab)
                     LinDim.Dimse1 = True : LinDim.Dimse2 = True
@@ -928,7 +928,7 @@ Public Module DrawCmdUtils
                             AziRslt = ActEdt.GetAngle(AziOpts)
                             ' The picked or typed angle arrives as a math angle and is converted
                             ' to an azimuth to match the keyword directions.
-                            RotDir = Math2Azimuth(AziRslt.Value)
+                            If AziRslt.Status = PromptStatus.OK Then RotDir = Math2Azimuth(AziRslt.Value)
                         Case "CLOSE"
                             LoopExt = True : LoopSts = 1
                         Case "EAST" : RotDir = 90
