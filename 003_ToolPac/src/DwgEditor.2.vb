@@ -100,6 +100,7 @@ Partial Public Class DwgEditor
                                         Dim splitPropPairs As String() = PrpGrd(9, J).Value.Split(ControlChars.CrLf)
                                         For Each propPair As String In splitPropPairs
                                             Dim indEnd As Integer = propPair.IndexOf("=")
+                                            If indEnd < 0 Then Continue For
                                             Dim propName As String = propPair.Substring(0, indEnd).Trim()
                                             Dim propValue As String = propPair.Substring(indEnd + 1).Trim()
                                             If Not propPairs.Contains(propName) Then
