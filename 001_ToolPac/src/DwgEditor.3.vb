@@ -286,6 +286,8 @@ Partial Public Class DwgEditor
                             End Using
                         End Using
                         Catch ex As Exception
+                            ' A drawing that gave no row gives its number back, so the save does not read it again.
+                            If PrpGrd.RowCount < DwgCol.Count Then DwgCol.RemoveAt(DwgCol.Count - 1)
                             Call SupExtEditor.EchoString(SupExtEditor.ActEdt, "File: [" & sDwgName & "] Load Failed! " & ex.Message, True)
                         End Try
 

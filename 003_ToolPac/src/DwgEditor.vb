@@ -73,6 +73,7 @@ Partial Public Class DwgEditor
                     DwgCol.Add(DwgFil)
                     ' With the first argument False, the database starts empty and ReadDwgFile
                     ' fills it from the file.
+                    Try
                     Using DwgDbs As New Database(False, False)
                         ' FileShare.ReadWrite lets other processes keep the file open while it is
                         ' read here.
@@ -162,7 +163,7 @@ Partial Public Class DwgEditor
                                                             If InsGeo.AttributeCollection.Count > 0 Then
                                                                 Dim AtrStr As String = ""
                                                                 For Each attId As ObjectId In InsGeo.AttributeCollection
-                                                                    Dim acAtt As AttributeReference = attId.GetObject(OpenMode.ForWrite)
+                                                                    Dim acAtt As AttributeReference = attId.GetObject(OpenMode.ForRead)
                                                                     ' Attributes are listed as Tag=Value, with a line
                                                                     ' break before each pair when IsValid accepts the
                                                                     ' text built so far.
@@ -263,6 +264,11 @@ Partial Public Class DwgEditor
                             End Using
                         End Using
                     End Using
+                    Catch ex As Exception
+                        ' A file that gave no row takes no number and is logged like a skipped one.
+                        If PrpGrd.RowCount < DwgCol.Count Then DwgCol.RemoveAt(DwgCol.Count - 1)
+                        EchoString(ActEdt, "File: [" & DwgFil & "] Skipped, " & ex.Message, True)
+                    End Try
                 Else
                     ' Skipped files are only logged. They are never opened or added to DwgCol, so
                     ' they leave no rows in the grids.
