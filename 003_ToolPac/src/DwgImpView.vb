@@ -14,6 +14,10 @@ Public Class DwgImpView
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
         'copy view names to views array
 
+        If DatBas Is Nothing Then
+            Me.Close()
+            Return
+        End If
         Using ActTrx As Autodesk.AutoCAD.DatabaseServices.Transaction = DatBas.TransactionManager.StartTransaction
 
             'link to views table of drawing
@@ -81,7 +85,7 @@ Public Class DwgImpView
             Next
 
             'copy out drawing
-            ActDbs.WblockCloneObjects(RecId, ActDbs.ViewTableId, VueMap, _
+            DatBas.WblockCloneObjects(RecId, ActDbs.ViewTableId, VueMap, _
                                         Autodesk.AutoCAD.DatabaseServices.DuplicateRecordCloning.Replace, False)
 
             ' The commit closes the source-side transaction; the clone into the active drawing
@@ -128,9 +132,10 @@ Public Class DwgImpView
                 End Using
 
                 'open drawing to look for view names
+                If DatBas IsNot Nothing Then DatBas.Dispose()
                 DatBas = New Autodesk.AutoCAD.DatabaseServices.Database(False, False)
                 ' DatBas stays open after this handler because selection and OK both read from it;
-                ' it is disposed only when the form closes.
+                ' it is disposed when another file is picked or when the form closes.
                 DatBas.ReadDwgFile(OpenDwgDia.FileName, System.IO.FileShare.ReadWrite, False, Nothing)
 
                 Using ActTrx As Autodesk.AutoCAD.DatabaseServices.Transaction = DatBas.TransactionManager.StartTransaction
