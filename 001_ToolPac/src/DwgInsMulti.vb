@@ -31,6 +31,7 @@ Public Class DwgInsMulti
         Dim SclAxy As Double = (CType(SclHor.Text, Double) + CType(SclVer.Text, Double)) * 0.500
         Dim InsRot As Double = CType(RotAng.Text, Double) * Math.PI / 180.0
         ProgressInit(ActEdt, "Processing: ", PrcGrd.RowCount)
+        Try
         Dim Dbs As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
         Using Tsc As Transaction = Dbs.TransactionManager.StartTransaction
             Dim DbDic As DBDictionary = Tsc.GetObject(Dbs.NamedObjectsDictionaryId, OpenMode.ForWrite)
@@ -136,9 +137,9 @@ Public Class DwgInsMulti
                         Dim DefId As ObjectId
                         Using SrcDef As New DgnDefinition
                             SrcDef.SourceFileName = FlPt2
-                            ' Definitions are keyed by the base file name, so files that share one
-                            ' share the key.
-                            DefId = OsDic.SetAt(Path.GetFileNameWithoutExtension(FlPt2), SrcDef)
+                            ' Definitions are keyed by the base file name; a name already taken
+                            ' gets a numbered suffix, so earlier underlays keep their definition.
+                            DefId = OsDic.SetAt(DefKey(OsDic, FlPt2), SrcDef)
                             Tsc.AddNewlyCreatedDBObject(SrcDef, True)
                         End Using
                         Using OsRef As New DgnReference
@@ -161,7 +162,7 @@ Public Class DwgInsMulti
                         Dim DefId As ObjectId
                         Using SrcDef As New DwfDefinition
                             SrcDef.SourceFileName = FlPt2
-                            DefId = OsDic.SetAt(Path.GetFileNameWithoutExtension(FlPt2), SrcDef)
+                            DefId = OsDic.SetAt(DefKey(OsDic, FlPt2), SrcDef)
                             Tsc.AddNewlyCreatedDBObject(SrcDef, True)
                         End Using
                         Using OsRef As New DwfReference
@@ -182,7 +183,7 @@ Public Class DwgInsMulti
                         Dim DefId As ObjectId
                         Using SrcDef As New PdfDefinition
                             SrcDef.SourceFileName = FlPt2
-                            DefId = OsDic.SetAt(Path.GetFileNameWithoutExtension(FlPt2), SrcDef)
+                            DefId = OsDic.SetAt(DefKey(OsDic, FlPt2), SrcDef)
                             Tsc.AddNewlyCreatedDBObject(SrcDef, True)
                         End Using
                         Using OsRef As New PdfReference
@@ -215,9 +216,22 @@ Public Class DwgInsMulti
             ' The layout that was current before the loop is restored only after the commit.
             If LoMgr.CurrentLayout <> CurLyo Then LoMgr.CurrentLayout = CurLyo
         End Using
+        Finally
         ProgressStop(ActEdt)
+        End Try
         Me.Close()
     End Sub
+    ''' <summary>
+    ''' The file's base name, or with "-1", "-2"... when the dictionary already holds that key.
+    ''' </summary>
+    Private Shared Function DefKey(OsDic As DBDictionary, FlPt2 As String) As String
+        DefKey = Path.GetFileNameWithoutExtension(FlPt2)
+        Dim DefIdx As Integer = 1
+        Do While OsDic.Contains(DefKey)
+            DefKey = Path.GetFileNameWithoutExtension(FlPt2) & "-" & CStr(DefIdx)
+            DefIdx += 1
+        Loop
+    End Function
     Private Sub Cancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cancel.Click
         Me.Close()
     End Sub

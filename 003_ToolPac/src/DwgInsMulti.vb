@@ -21,6 +21,7 @@ Public Class DwgInsMulti
             InsPnt.Y = InsVer.Text
 
             SupExtEditor.ProgressInit(SupExtEditor.ActEdt, "Processing: ", PrcGrd.RowCount)
+            Try
 
             ' The Z scale is the mean of the X and Y scales, e.g. X 2.0 and Y 1.0 give Z 1.5.
             ArrVal = (CDbl(SclHor.Text) + CDbl(SclVer.Text)) * 0.5
@@ -76,7 +77,7 @@ Public Class DwgInsMulti
 
                         ' The new layout copies the layout chosen in SrcLyo and takes the file's
                         ' base name, e.g. "A-101.dwg" gives layout "A-101".
-                        LayMgr.CopyLayout(SrcLyo.Text, LylNam)
+                        If Not LayMgr.LayoutExists(LylNam) Then LayMgr.CopyLayout(SrcLyo.Text, LylNam)
 
                         '' Get layout object
                         Dim PplObj As Autodesk.AutoCAD.DatabaseServices.ObjectId
@@ -154,6 +155,7 @@ Public Class DwgInsMulti
 
                                     BlkRef.SetDatabaseDefaults(ActDwg)
                                     BlkRef.ScaleFactors = New Autodesk.AutoCAD.Geometry.Scale3d(SclHor.Text, SclVer.Text, ArrVal)
+                                    BlkRef.Rotation = CDbl(RotAng.Text) * Math.PI / 180.0
                                     TgtLyo.AppendEntity(BlkRef)
                                     tr.AddNewlyCreatedDBObject(BlkRef, True)
                                     Tgt_Ids = BlkRef.ObjectId
@@ -296,7 +298,13 @@ Public Class DwgInsMulti
                             Using PdfDfn As New Autodesk.AutoCAD.DatabaseServices.PdfDefinition
 
                                 PdfDfn.SourceFileName = DrwSza
-                                EntIDs = PdfDct.SetAt(System.IO.Path.GetFileNameWithoutExtension(DrwSza), PdfDfn)
+                                Dim PdfNam As String = System.IO.Path.GetFileNameWithoutExtension(DrwSza)
+                                Dim PdfIdx As Integer = 0
+                                Do While PdfDct.Contains(PdfNam)
+                                    PdfIdx += 1
+                                    PdfNam = System.IO.Path.GetFileNameWithoutExtension(DrwSza) & "-" & CStr(PdfIdx)
+                                Loop
+                                EntIDs = PdfDct.SetAt(PdfNam, PdfDfn)
                                 tr.AddNewlyCreatedDBObject(PdfDfn, True)
 
                             End Using
@@ -367,7 +375,9 @@ Public Class DwgInsMulti
 
             End Using
 
-            SupExtEditor.ProgressStop(SupExtEditor.ActEdt) '' destroy progressbox
+            Finally
+                SupExtEditor.ProgressStop(SupExtEditor.ActEdt) '' destroy progressbox
+            End Try
 
             Me.Close()
 
