@@ -26,7 +26,8 @@ Partial Public Class DwgProcess
                             DwgFil = CStr(DwgLst.PrcLst.Rows(I).Cells(0).Value)
                             ' The database is built empty so that ReadDwgFile can fill it.
                             ' FileShare.ReadWrite lets drawings that are open elsewhere still be
-                            ' read.
+                            ' read. A drawing that can't be read is skipped and the scan goes on.
+                            Try
                             Using Db As New Database(False, False)
                                 Using Trans As Transaction = Db.TransactionManager.StartTransaction
                                     Db.ReadDwgFile(DwgFil, FileShare.ReadWrite, False, Nothing)
@@ -41,6 +42,8 @@ Partial Public Class DwgProcess
                                     End Using
                                 End Using
                             End Using
+                            Catch ex As System.Exception
+                            End Try
                             ProgressBump(ActEdt)
                         Next
                         ProgressStop(ActEdt)

@@ -55,6 +55,7 @@ Partial Public Class DwgProcess
                             ' Sets the form-level DwgFil as a side effect, and PrpGetString uses
                             ' that field to find the drawing's row.
                             DwgFil = DwgLst.PrcLst.Rows(RwIdx).Cells(0).Value
+                            Try
                             Using LayerDwgDb As New Database(False, False)
                                 Using DwgTrx As Autodesk.AutoCAD.DatabaseServices.Transaction = LayerDwgDb.TransactionManager.StartTransaction
                                     ' FileShare.ReadWrite lets a drawing be read even while
@@ -74,6 +75,9 @@ Partial Public Class DwgProcess
                                     End Using
                                 End Using
                             End Using
+                            Catch DwgExc As Autodesk.AutoCAD.Runtime.Exception
+                                ' A drawing that cannot be read is skipped and the scan goes on.
+                            End Try
                             Call ProgressBump(ActEdt)
                         Next RwIdx
                         Call ProgressStop(ActEdt)
@@ -142,7 +146,7 @@ Partial Public Class DwgProcess
             For RowIdx = 0 To CShort(LayerPrcGrd.RowCount - 1)
                 DatStr = ""
                 For ColIdx = 0 To CShort(LayerPrcGrd.ColumnCount - 1)
-                    DatStr &= IIf(IsValid(DatStr), "¦", "")
+                    DatStr &= IIf(ColIdx > 0, "¦", "")
                     DatStr &= LayerPrcGrd(ColIdx, RowIdx).Value
                 Next ColIdx
                 PrintLine(1, DatStr)
