@@ -164,6 +164,7 @@ Partial Public Class DwgProcess
                 RenObj = RenameVueLst
         End Select
         ' The shared list is sorted in place, so the order stays for later calls.
+        If RenObj Is Nothing Then Exit Sub
         RenObj.Sort()
         RenNewNam = GenSelectMod.SelectItem("Select", SupExtStrings.ToDictionary(RenObj, ""), False)
         If SupExtStrings.IsValid(RenNewNam) Then
@@ -181,13 +182,14 @@ Partial Public Class DwgProcess
             ' File number 1 is used by every load and save handler, so each closes it before
             ' returning.
             FileOpen(1, RenOpnDlg.FileName, Microsoft.VisualBasic.OpenMode.Input)
+            Try
             ' The first line is the row count, then one line per row with three fields split by
             ' "¦". A file of "2", "Layer¦A¦B" and "Block¦C¦D" gives two rows. Every row line must
             ' hold at least three fields.
             Cnt = CShort(LineInput(1))
             RenGrd.Rows.Clear()
             ' Rows are created up front so that cells can be set by index.
-            RenGrd.Rows.Add(Cnt)
+            If Cnt > 0 Then RenGrd.Rows.Add(Cnt)
             ' Int16 counters limit a file to 32767 rows.
             For CntR = 0 To CShort(Cnt - 1)
                 Lst = LineInput(1)
@@ -196,7 +198,9 @@ Partial Public Class DwgProcess
                     RenGrd(CntC, CntR).Value = Lyn(CntC)
                 Next
             Next
-            FileClose(1)
+            Finally
+                FileClose(1)
+            End Try
             ReplaceListUpdate()
         End If
     End Sub
@@ -237,7 +241,7 @@ Partial Public Class DwgProcess
             ' as when the file was saved.
             Cnt = CShort(LineInput(1))
             RepathPrcGrd.Rows.Clear()
-            RepathPrcGrd.Rows.Add(Cnt)
+            If Cnt > 0 Then RepathPrcGrd.Rows.Add(Cnt)
             For CntR = 0 To CShort(Cnt - 1)
                 For CntC = 0 To CShort(RepathPrcGrd.ColumnCount - 1)
                     RepathPrcGrd(CntC, CntR).Value = LineInput(1)
@@ -293,9 +297,10 @@ Partial Public Class DwgProcess
         RepObjTyp.Text = "*"
         ReplaceFndGrd.Rows.Clear()
         ReplaceRepGrd.Rows.Clear()
+        ReplaceListUpdate()
     End Sub
     Private Sub ReplaceDelete_Click(sender As Object, e As EventArgs)
-        If ReplacePrcLst.Items.Count > 0 Then
+        If ReplacePrcLst.SelectedIndex >= 0 Then
             ' The list box index is used as the ReplaceData index, so the two must stay in the
             ' same order.
             ReplaceData.RemoveAt(ReplacePrcLst.SelectedIndex)
