@@ -57,7 +57,7 @@ Partial Public Class DwgProcess
                     End Using
                 End If
             Else
-                FndVal = CallByName(PrcObj, PrcTyp(0), CallType.Get)
+                FndVal = ReplaceGet(PrcObj, PrcTyp(0))
             End If
 
             ' When no value was read, IsFnd keeps its starting value, so the entry fails unless it
@@ -131,13 +131,13 @@ Partial Public Class DwgProcess
                         ' Prefix: the replace text goes before the current value, so "N-" and "12"
                         ' give "N-12".
                         If RepTyp(1) = "SP" Then    'Surround Prefix
-                            RepTyp(2) &= CallByName(PrcObj, RepTyp(0), CallType.Get)
+                            RepTyp(2) &= ReplaceGet(PrcObj, RepTyp(0))
                         Else
                             ' The replace text is "old|new" and is applied inside the current
                             ' value. Without "|", the text is set literally.
                             If RepTyp(1) = "SR" Then    'Surround Replace
                                 If RepTyp(2).Contains("|") Then
-                                    RepStr = CallByName(PrcObj, RepTyp(0), CallType.Get)
+                                    RepStr = ReplaceGet(PrcObj, RepTyp(0))
                                     ' Reassigning RepDat does not disturb the loop, because For
                                     ' Each took the original array once.
                                     RepDat = RepTyp(2).Split(CType("|", Char))
@@ -146,7 +146,7 @@ Partial Public Class DwgProcess
                             Else
                                 ' Suffix: the current value is followed by the replace text.
                                 If RepTyp(1) = "SS" Then    'Surround Suffix
-                                    RepTyp(2) = CallByName(PrcObj, RepTyp(0), CallType.Get) & RepTyp(2)
+                                    RepTyp(2) = ReplaceGet(PrcObj, RepTyp(0)) & RepTyp(2)
                                 End If
                             End If
                         End If
@@ -184,7 +184,7 @@ Partial Public Class DwgProcess
 
                 ' A property that cannot be set does not stop the remaining replace entries.
                 Try
-                    CallByName(PrcObj, RepTyp(0), CallType.Set, RepTyp(2))
+                    ReplaceSet(PrcObj, RepTyp(0), RepTyp(2))
 
                 Catch ex As System.Exception
                     IsRep2Chk = False
@@ -200,6 +200,31 @@ Partial Public Class DwgProcess
         End If
 
     End Function
+
+    ''' <summary>
+    ''' Reads a property by name; a dotted name such as "MText.Contents" is read one step at a time.
+    ''' </summary>
+    Private Function ReplaceGet(ByVal PrcObj As Object, ByVal PrpNam As String) As Object
+        For Each PrpStp As String In PrpNam.Split("."c)
+            PrcObj = CallByName(PrcObj, PrpStp, CallType.Get)
+        Next
+        Return PrcObj
+    End Function
+
+    ''' <summary>
+    ''' Sets a property by name. For a dotted name the inner object is read, set and assigned back,
+    ''' since a property such as MLeader.MText hands out a copy.
+    ''' </summary>
+    Private Sub ReplaceSet(ByVal PrcObj As Object, ByVal PrpNam As String, ByVal PrpVal As Object)
+        Dim PrpDot As Integer = PrpNam.IndexOf(".")
+        If PrpDot < 0 Then
+            CallByName(PrcObj, PrpNam, CallType.Set, PrpVal)
+        Else
+            Dim PrpSub As Object = CallByName(PrcObj, PrpNam.Substring(0, PrpDot), CallType.Get)
+            ReplaceSet(PrpSub, PrpNam.Substring(PrpDot + 1), PrpVal)
+            CallByName(PrcObj, PrpNam.Substring(0, PrpDot), CallType.Set, PrpSub)
+        End If
+    End Sub
 
     ''' <summary>
     ''' Marks the grids as changed so the next list selection saves them back instead of loading.

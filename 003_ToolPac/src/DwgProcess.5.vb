@@ -31,21 +31,23 @@ Partial Public Class DwgProcess
             If PrcFndPrs(0) = "BlockName" Then
                 PrcEvl = True
             ElseIf PrcFndPrs(0) = "Hyperlink" Then
-                ' Only the first hyperlink's Name is compared. With no hyperlinks, PrcObjVal keeps
-                ' the value read by the previous condition.
+                ' Only the first hyperlink's Name is compared. With no hyperlinks, the condition
+                ' is not met.
                 If PrcObj.HyperLinks.Count > 0 Then
                     Using PrcHypCol As HyperLinkCollection = PrcObj.Hyperlinks
                         With PrcHypCol.Item(0)
                             PrcObjVal = .Name
                         End With
                     End Using
+                Else
+                    PrcObjVal = Nothing
                 End If
             Else
                 ' Any other property is read by name through late binding, so the name must match
                 ' a readable public property of the object.
-                PrcObjVal = CallByName(PrcObj, PrcFndPrs(0), CallType.Get)
+                PrcObjVal = PrcGet(PrcObj, PrcFndPrs(0))
             End If
-            If PrcObjVal IsNot Nothing Then
+            If PrcFndPrs(0) <> "BlockName" AndAlso PrcObjVal IsNot Nothing Then
                 Select Case PrcFndPrs(1)
                     Case "="
                         PrcEvl = IIf(PrcObjVal = PrcFndPrs(2), True, False)
@@ -96,23 +98,24 @@ Partial Public Class DwgProcess
                     ' SP puts the action text in front of the current value, and SS puts it after.
                     ' Example: current "A1" with text "X" gives "XA1" for SP and "A1X" for SS.
                     Case "SP"
-                        PrcRepPrs(2) = PrcRepPrs(2) & CallByName(PrcObj, PrcRepPrs(0), CallType.Get)
+                        PrcRepPrs(2) = PrcRepPrs(2) & PrcGet(PrcObj, PrcRepPrs(0))
                     Case "SR"
                         ' SR expects "old|new" and replaces every occurrence in the current value.
                         ' Without a "|" the text is written as entered.
                         If PrcRepPrs(2).Contains("|") Then
-                            Dim PrcObjStr As String = CallByName(PrcObj, PrcRepPrs(0), CallType.Get)
+                            Dim PrcObjStr As String = PrcGet(PrcObj, PrcRepPrs(0))
                             Dim PrcRepStr As String() = PrcRepPrs(2).Split("|")
                             PrcRepPrs(2) = PrcObjStr.Replace(PrcRepStr(0), PrcRepStr(1))
                         End If
                     Case "SS"
-                        PrcRepPrs(2) = CallByName(PrcObj, PrcRepPrs(0), CallType.Get) & PrcRepPrs(2)
+                        PrcRepPrs(2) = PrcGet(PrcObj, PrcRepPrs(0)) & PrcRepPrs(2)
                 End Select
                 ' Every existing hyperlink is removed and a single new one is added with the new
                 ' name. Description and SubLocation come from the link that was first before
-                ' clearing.
+                ' clearing, and are empty when there was none.
                 If PrcRepPrs(0) = "Hyperlink" Then
                     Using PrcHypCol As HyperLinkCollection = PrcObj.Hyperlinks
+                        If PrcHypCol.Count = 0 Then PrcHypCol.Add(New HyperLink)
                         With PrcHypCol.Item(0)
                             While PrcHypCol.Count > 0
                                 PrcHypCol.RemoveAt(0)
@@ -133,7 +136,7 @@ Partial Public Class DwgProcess
                     ' A failed write does not stop the remaining actions. Failures are reported
                     ' once per object, with the drawing file and handle.
                     Try
-                        CallByName(PrcObj, PrcRepPrs(0), CallType.Set, PrcRepPrs(2))
+                        PrcSet(PrcObj, PrcRepPrs(0), PrcRepPrs(2))
                     Catch ex As System.Exception
                         WriteAll = False
                     End Try
@@ -147,6 +150,22 @@ Partial Public Class DwgProcess
         End If
         Return PrcRes
     End Function
+    Private Function PrcGet(ByVal PrcObj As Object, ByVal PrcPth As String) As Object
+        For Each PrcNam As String In PrcPth.Split(".")
+            PrcObj = CallByName(PrcObj, PrcNam, CallType.Get)
+        Next
+        Return PrcObj
+    End Function
+    Private Sub PrcSet(ByVal PrcObj As Object, ByVal PrcPth As String, ByVal PrcVal As Object)
+        Dim PrcDot As Integer = PrcPth.IndexOf(".")
+        If PrcDot < 0 Then
+            CallByName(PrcObj, PrcPth, CallType.Set, PrcVal)
+        Else
+            Dim PrcSub As Object = CallByName(PrcObj, PrcPth.Substring(0, PrcDot), CallType.Get)
+            PrcSet(PrcSub, PrcPth.Substring(PrcDot + 1), PrcVal)
+            CallByName(PrcObj, PrcPth.Substring(0, PrcDot), CallType.Set, PrcSub)
+        End If
+    End Sub
 #End Region 'ReplaceEval
 #Region "ReplaceFndGrd"
     Private Sub ReplaceFndGrd_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
@@ -159,7 +178,7 @@ Partial Public Class DwgProcess
         ' Stops one row short of RowCount so the grid's blank new-row entry is not read. Rows with
         ' an empty property cell are dropped.
         For PrcRow As Int16 = 0 To CShort(GrdObj.RowCount - 2)
-            If (GrdObj.Item(0, PrcRow).Value.ToString).IsValid Then
+            If (Convert.ToString(GrdObj.Item(0, PrcRow).Value)).IsValid Then
                 Dim PrcFld As String = GrdObj.Item(0, PrcRow).Value & _
                     "»" & GrdObj.Item(1, PrcRow).Value & "»" & _
                     GrdObj.Item(2, PrcRow).Value
@@ -347,20 +366,21 @@ Partial Public Class DwgProcess
 #End Region 'ReplaceRepGrd
 #Region "ReplacePrcLst"
     Private Sub ReplacePrcLst_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
-        ' With no pending edit, the selected rule is loaded into the grids. The type is set first,
-        ' because changing it clears both grids.
-        If Not ReplaceEdit Then
-            ReplaceTemp = ReplaceData.Item(ReplacePrcLst.SelectedIndex)
-            RepObjTyp.Text = ReplaceTemp.ObjTyp
-            ReplaceStr2Grd(ReplaceFndGrd, ReplaceTemp.FndDat)
-            ReplaceStr2Grd(ReplaceRepGrd, ReplaceTemp.RepDat)
-            ReplaceLast = ReplacePrcLst.SelectedIndex
-        Else
+        ' A pending edit is saved back first, then the selected rule is loaded into the grids. The
+        ' type is set first, because changing it clears both grids.
+        If ReplaceEdit Then
             ReplaceTemp = ReplaceData.Item(ReplaceLast)
             ReplaceTemp.FndDat = ReplaceGrd2Str(ReplaceFndGrd)
             ReplaceTemp.RepDat = ReplaceGrd2Str(ReplaceRepGrd)
             ReplaceData(ReplaceLast) = ReplaceTemp
             ReplaceEdit = False
+        End If
+        If ReplacePrcLst.SelectedIndex >= 0 Then
+            ReplaceTemp = ReplaceData.Item(ReplacePrcLst.SelectedIndex)
+            RepObjTyp.Text = ReplaceTemp.ObjTyp
+            ReplaceStr2Grd(ReplaceFndGrd, ReplaceTemp.FndDat)
+            ReplaceStr2Grd(ReplaceRepGrd, ReplaceTemp.RepDat)
+            ReplaceLast = ReplacePrcLst.SelectedIndex
         End If
     End Sub
 #End Region 'ReplacePrcLst
