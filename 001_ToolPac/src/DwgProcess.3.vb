@@ -65,6 +65,8 @@ Partial Public Class DwgProcess
 
             'Each File Selected ...
             IsProc = True
+            ' IsProc is cleared however the run ends: finished, stopped or failed.
+            Try
             ' FilCtr counts every row started, skipped ones included. FilTot is the total number
             ' of rows.
             FilCtr = 0
@@ -509,9 +511,9 @@ Partial Public Class DwgProcess
                                 Case "Delete"
 
                                     ' Purge Blocks with Defined Names from the Drawing DataBase
-                                    TsfLst = New List(Of String)(DelBlkFld.Text.ToUpper.Split(CChar(vbCr)))
-                                    ' Block names are entered one per line, split on carriage
-                                    ' returns and compared upper-case.
+                                    TsfLst = New List(Of String)(DelBlkFld.Text.ToUpper.Split({vbCrLf, vbCr, vbLf}, StringSplitOptions.None))
+                                    ' Block names are entered one per line, split on line breaks
+                                    ' and compared upper-case.
                                     For Each TsfObj In DwgBkt
                                         TsfBtr = tr.GetObject(TsfObj, OpenMode.ForWrite)
                                         For Each TsfOid In TsfBtr
@@ -624,7 +626,8 @@ Partial Public Class DwgProcess
                                                         If ExtLea.Checked Then
                                                             LsbMlr = LsbEas
                                                             LsbMlm = LsbMlr.MText
-                                                            ExtractResults.Text &= LsbMlm.Text & vbCrLf
+                                                            ' A leader with block content has no MText.
+                                                            If LsbMlm IsNot Nothing Then ExtractResults.Text &= LsbMlm.Text & vbCrLf
                                                         End If
                                                     Case "MText"
                                                         If ExtMtx.Checked Then
@@ -734,7 +737,7 @@ Partial Public Class DwgProcess
                                             If String.IsNullOrEmpty(PrgLtp) = False Then
                                                 ' The linetype table is opened for write, since
                                                 ' loading from ACAD.LIN adds records to it.
-                                                DwgLtt.UpgradeOpen()
+                                                If DwgLtt.IsWriteEnabled = False Then DwgLtt.UpgradeOpen()
                                                 If DwgLtt.Has(PrgLtp) Then
                                                     ' CONTINUOUS is taken from SymbolUtilityServices
                                                     ' rather than looked up by name.
@@ -2218,7 +2221,9 @@ Partial Public Class DwgProcess
 
             DwgLst.PrcLst.AutoResizeColumns()
             OvrBar.Value = 100
+            Finally
             IsProc = False
+            End Try
 
         Else
             MsgBox("Nothing to Do!", MsgBoxStyle.Exclamation, Me.Text)

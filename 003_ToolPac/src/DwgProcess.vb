@@ -227,11 +227,11 @@ Partial Public Class DwgProcess
                 DoEvents()
                 DwgFil = CStr(DwgLst.PrcLst.Rows(col).Cells(0).Value)
                 ' The checks run in order and the first failure sets FilRes; any non-empty FilRes
-                ' skips the drawing. The lock file path is made by replacing "dwg" with "dwl" in
-                ' the lowercased full path.
+                ' skips the drawing. The lock file path is the drawing path with its extension
+                ' changed to .dwl.
                 If Not System.IO.File.Exists(DwgFil) Then
                     FilRes = "Skipped, Drawing File Missing!"
-                ElseIf System.IO.File.Exists(Replace(DwgFil.ToLower, "dwg", "dwl")) Then
+                ElseIf System.IO.File.Exists(System.IO.Path.ChangeExtension(DwgFil, ".dwl")) Then
                     FilRes = "Skipped, Drawing Lock Found!"
                 ElseIf (System.IO.File.GetAttributes(DwgFil) And System.IO.FileAttributes.ReadOnly) = System.IO.FileAttributes.ReadOnly Then
                     FilRes = "Skipped, Drawing is Read Only!"
@@ -262,9 +262,9 @@ Partial Public Class DwgProcess
                         LayTbl = DrwDtb.LayerTableId.GetObject(OpenMode.ForRead)
                         LinTbl = DrwDtb.LinetypeTableId.GetObject(OpenMode.ForRead)
 
+                        ' Cleared for each drawing; only Replace fills it.
+                        LayerRelock.Clear()
                         For Each ffCmd In FilCmd
-                            ' Cleared for each command; only Replace fills it.
-                            LayerRelock.Clear()
                             CmdLst.Text = ffCmd
                             If PrcAct = False Then Exit Sub
                             CmdLst.SelectedIndex = CmdLst.Items.IndexOf(ffCmd)
@@ -306,9 +306,9 @@ Partial Public Class DwgProcess
                                     Next
                                 Case "Delete"
                                     ' DelBlkFld holds one block name per line; the text is
-                                    ' upper-cased and split on carriage returns, and names are
+                                    ' upper-cased and split on line breaks, and names are
                                     ' then compared as whole strings.
-                                    BlkLst = New List(Of String)(DelBlkFld.Text.ToUpper.Split(Chr(13)))
+                                    BlkLst = New List(Of String)(DelBlkFld.Text.ToUpper.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.None))
                                     For Each bltObjId In BlkTbl
                                         bltRcd = dbTrn.GetObject(bltObjId, OpenMode.ForWrite)
                                         For Each objId In bltRcd
@@ -420,8 +420,10 @@ Partial Public Class DwgProcess
                                                         If ExtLea.Checked = True Then
                                                             Dim MLea As MLeader
                                                             MLea = CType(entEx, MLeader)
-                                                            Dim mtx As MText = MLea.MText
-                                                            ExtractResults.Text &= mtx.Text & vbNewLine
+                                                            If MLea.ContentType = ContentType.MTextContent Then
+                                                                Dim mtx As MText = MLea.MText
+                                                                If Not mtx Is Nothing Then ExtractResults.Text &= mtx.Text & vbNewLine
+                                                            End If
                                                         End If
                                                     Case "MText"
                                                         If ExtMtx.Checked = True Then
@@ -520,7 +522,7 @@ Partial Public Class DwgProcess
                                                 End If
                                             End If
                                             If Not String.IsNullOrEmpty(sLtLay) Then
-                                                LinTbl.UpgradeOpen()
+                                                If Not LinTbl.IsWriteEnabled Then LinTbl.UpgradeOpen()
                                                 If LinTbl.Has(sLtLay) = True Then
                                                     ' Continuous is looked up through
                                                     ' SymbolUtilityServices rather than by table item.
@@ -690,7 +692,7 @@ Partial Public Class DwgProcess
                                         ' doesn't shift the indexes still to be visited. Filters
                                         ' that refuse deletion stay. Assigning LayerFilters
                                         ' afterwards stores the edited tree.
-                                        For trfi = sourceCollection.Count - 2 To 0 Step -1
+                                        For trfi = sourceCollection.Count - 1 To 0 Step -1
                                             aaf = sourceCollection(trfi)
                                             If (aaf.AllowDelete) Then
                                                 sourceCollection.Remove(aaf)
@@ -1431,7 +1433,7 @@ Partial Public Class DwgProcess
                                                             ' A linetype that can't be loaded from ACAD.LIN is
                                                             ' skipped without a message.
                                                             LinTbl.Database.LoadLineTypeFile(Splt(2), "ACAD.LIN")
-                                                            If CreLog.Checked = True Then My.Computer.FileSystem.WriteAllText(LogFil, String.Format("[{0}] Linetype {1} Loaded" & vbNewLine, Now.ToString, Splt(3)), True)
+                                                            If CreLog.Checked = True Then My.Computer.FileSystem.WriteAllText(LogFil, String.Format("[{0}] Linetype {1} Loaded" & vbNewLine, Now.ToString, Splt(2)), True)
                                                         Catch errfet
                                                         End Try
                                                     End If
@@ -1576,8 +1578,8 @@ Partial Public Class DwgProcess
                                         Dim VarNam As String = CStr(VarGrd.Item(0, iCt).Value)
                                         Dim VarVal As String = CStr(VarGrd.Item(1, iCt).Value)
                                         Dim setVal As Object
-                                        setVal = CallByName(DrwDtb, VarNam, CallType.Get)
                                         Try
+                                            setVal = CallByName(DrwDtb, VarNam, CallType.Get)
                                             If TypeOf setVal Is Double Then
                                                 CallByName(DrwDtb, VarNam, CallType.Set, CDbl(VarVal))
                                             ElseIf TypeOf setVal Is Integer Then
@@ -1783,7 +1785,7 @@ Partial Public Class DwgProcess
                                     Using acDocDic As DBDictionary = dbTrn.GetObject(DrwDtb.TableStyleDictionaryId, OpenMode.ForRead)
                                         For Each acDicUse As DictionaryEntry In acDocDic
                                             Using TabSty As TableStyle = CType(dbTrn.GetObject(CType(acDicUse.Value, ObjectId), OpenMode.ForRead), TableStyle)
-                                                TablesDatLst.Add(String.Format("TableStyle¦{0}¦{1}¦{2}¦{3}¦{4}¦{5}¦{6}¦{7}", TabSty.Name, TabSty.FlowDirection.ToString, TabSty.HorizontalCellMargin.ToString, TabSty.IsHeaderSuppressed.ToString, TabSty.IsTitleSuppressed.ToString, TabSty.VerticalCellMargin.ToString, TabSty, TabSty.Description, DwgFil))
+                                                TablesDatLst.Add(String.Format("TableStyle¦{0}¦{1}¦{2}¦{3}¦{4}¦{5}¦{6}¦{7}", TabSty.Name, TabSty.FlowDirection.ToString, TabSty.HorizontalCellMargin.ToString, TabSty.IsHeaderSuppressed.ToString, TabSty.IsTitleSuppressed.ToString, TabSty.VerticalCellMargin.ToString, TabSty.Description, DwgFil))
                                             End Using
                                         Next
                                     End Using
@@ -1837,7 +1839,7 @@ Partial Public Class DwgProcess
                         End If
                         ' All commands share this one transaction, so their edits commit together.
                         ' If an exception skips Commit, the Dispose in Finally aborts every change
-                        ' to this drawing. With no Catch here, the exception then leaves DoProcess
+                        ' to this drawing. The Catch below rethrows, so the exception then leaves DoProcess
                         ' and no file is written.
                         dbTrn.Commit()
                         If WrtFlg = True Then
@@ -1876,10 +1878,14 @@ Partial Public Class DwgProcess
                         Else
                             FilRes = "Processed, Drawing File Read!"
                         End If
+                    Catch
+                        IsProc = False
+                        Throw
                     Finally
                         If Not dbTrn Is Nothing Then dbTrn.Dispose()
+                        DrwDtb.Dispose()
+                        If PrcAct = False Then IsProc = False
                     End Try
-                    DrwDtb.Dispose()
                 End If
 
                 ' Sizes are shown in whole kilobytes; for example, 150000 bytes is 146.48 KB,
