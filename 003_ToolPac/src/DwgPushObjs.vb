@@ -116,8 +116,9 @@ Public Class DwgPushObjs
 
           ' The target is read into a database with no document and no default objects, so the
           ' open drawing is not disturbed.
-          Dim DwgTmp As Database = New Database(False, True)
+          Using DwgTmp As Database = New Database(False, True)
           DwgTmp.ReadDwgFile(DwgPath, FileShare.ReadWrite, False, Nothing)
+          DwgTmp.CloseInput(True)
           Using TmpTra As Transaction = DwgTmp.TransactionManager.StartTransaction()
 
             ' Every Top node must already be built by Load, because a Nothing key throws here.
@@ -215,6 +216,7 @@ Public Class DwgPushObjs
 
             TxtMsg = "Processed, Drawing File Updated!"
 
+          End Using
           End Using
 
         End If
