@@ -158,6 +158,7 @@ Public Class DwgRename
                         ' holds the source file open.
                         DwgObj.Dispose()
                         End Try
+                        Try
                         If SupExtStrings.IsValid(Txtx) Then
                             If TarCpy.Checked Then
                                 ' The new name comes from drawing data and can hold "..\" or a
@@ -182,6 +183,9 @@ Public Class DwgRename
                                 End If
                             End If
                         End If
+                        Catch ex As System.Exception
+                            Msgx = "Skipped, " & ex.Message
+                        End Try
 
                     End If
                     ' Column 3 gets the status even while hidden. A successful row gets an empty
@@ -199,9 +203,8 @@ Public Class DwgRename
 
         Else
             MsgBox(Msg, vbExclamation, Me.Text)
-
+            Return
         End If
-        ' The form closes after the validation message as well as after processing.
         Me.Close()
 
 

@@ -21,7 +21,7 @@ Public Class DwgRename
 
     ''' <summary>
     ''' Each check overwrites sMsg, so only the last failing check is shown. The form closes after a
-    ''' run and also after a validation message.
+    ''' run and stays open after a validation message.
     ''' </summary>
     Private Sub Accept_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Accept.Click
 
@@ -74,6 +74,7 @@ Public Class DwgRename
                         ' A side database with no document attached; it is read from disk and
                         ' never becomes the active drawing.
                         Dim DB As New Database(False, True)
+                        Try
                         '/// Read Dwg File
                         DB.ReadDwgFile(sPthDwg, System.IO.FileShare.ReadWrite, False, Nothing)
                         '/// Start Transaction
@@ -150,10 +151,16 @@ Public Class DwgRename
                             '/// End Transaction
                             TR.Commit()
                         End Using
+                        Catch ex As System.Exception
+                            sNewNam = ""
+                            sSkpMsg = "Skipped, Drawing Read Error!"
+                        Finally
                         '/// Dispose of Database
                         DB.Dispose()
+                        End Try
                         ' If no name is found, the drawing is left alone and gets no report row.
                         ' Its status cell is cleared.
+                        Try
                         If sNewNam.IsValid Then
                             '/// Check for Copy Folder
                             If TarCpy.Checked Then
@@ -178,6 +185,9 @@ Public Class DwgRename
                                 End If
                             End If
                         End If
+                        Catch ex As System.Exception
+                            sSkpMsg = "Skipped, " & ex.Message
+                        End Try
                     End If
                     ' Written for every row, so an empty message clears text left by an earlier
                     ' scan.
@@ -194,6 +204,7 @@ Public Class DwgRename
         Else
             '/// Show Message
             MsgBox(sMsg, MsgBoxStyle.Exclamation, Text)
+            Return
         End If
 
         '/// Close Form
@@ -256,6 +267,7 @@ Public Class DwgRename
         Call RegPutValue("ToolPac", ObjKey, "TarRen", TarRen.Checked)
         Call RegPutValue("ToolPac", ObjKey, "TarCpy", TarCpy.Checked)
         Call RegPutValue("ToolPac", ObjKey, "FolNam", FolNam.Text)
+        Call RegPutValue("ToolPac", ObjKey, "PrpTxt", PrpTxt.Text)
 
     End Sub
     Private Sub MainForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
@@ -324,6 +336,7 @@ Public Class DwgRename
                 If sMsg.Length = 0 Then
                     '/// Pass Variables
                     Dim DB As New Database(False, True)
+                    Try
                     '/// Put Dwg into a Database
                     DB.ReadDwgFile(sPthDwg, System.IO.FileShare.ReadWrite, False, Nothing)
                     '/// Start Transaction
@@ -354,16 +367,20 @@ Public Class DwgRename
 
                         For Each thing As DictionaryEntry In MyCol
                             sPrp = "[" & thing.Key & "]"
-                            ' Custom property names are added upper-cased and only once, after the
+                            ' Custom property names are added as stored and only once, after the
                             ' built-in tokens from the designer.
-                            If Not PrpLst.Items.Contains(sPrp.ToUpper) Then PrpLst.Items.Add(sPrp.ToUpper)
+                            If Not PrpLst.Items.Contains(sPrp) Then PrpLst.Items.Add(sPrp)
                         Next
 
                         '/// End Transaction
                         TR.Commit()
                     End Using
 
+                    Catch ex As System.Exception
+                        sMsg = "Skipped, Drawing Read Error!"
+                    Finally
                     DB.Dispose()
+                    End Try
                 End If
                 If sMsg.IsValid Then DwgLst.PrcLst.Rows(ii).Cells(3).Value = sMsg
 
