@@ -24,7 +24,7 @@ Public Module FacCmdUtils
     Dim PrcOptKwOpt As New ai.PromptKeywordOptions(ControlChars.CrLf & "DS> Option:")
     PrcOptKwOpt.Keywords.Add("Boundaries") : PrcOptKwOpt.Keywords.Add("Direction") : PrcOptKwOpt.Keywords.Add("edGes")
     PrcOptKwOpt.Keywords.Add("Elevation") : PrcOptKwOpt.Keywords.Add("eXplode") : PrcOptKwOpt.Keywords.Add("Location")
-    PrcOptKwOpt.Keywords.Add("Normals") : PrcOptKwOpt.Keywords.Add("Offsets") : PrcOptKwOpt.Keywords.Add("Point")
+    PrcOptKwOpt.Keywords.Add("Merge") : PrcOptKwOpt.Keywords.Add("Normals") : PrcOptKwOpt.Keywords.Add("Offsets") : PrcOptKwOpt.Keywords.Add("Point")
     PrcOptKwOpt.Keywords.Add("Restore") : PrcOptKwOpt.Keywords.Add("Stats") : PrcOptKwOpt.Keywords.Add("subdiVide")
     ' The last option used is remembered in the registry and offered as the default, with Stats as
     ' the fallback on first use.
@@ -263,6 +263,7 @@ Public Module FacCmdUtils
                               ' The merged face is coloured red (index 1) so it can be picked out.
                               SupExtEntity.SetPoints(face, qlst, 1) : face.ColorIndex = 1
                               KleepList.Add(cid) : DespList.Add(ncid)
+                              Exit For
                             End If
                           Next
                         End If

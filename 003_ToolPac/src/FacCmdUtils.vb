@@ -15,6 +15,7 @@ Public Module FacCmdUtils
     opt.Keywords.Add("Elevation")
     opt.Keywords.Add("eXplode")
     opt.Keywords.Add("Location")
+    opt.Keywords.Add("Merge")
     opt.Keywords.Add("Normals")
     opt.Keywords.Add("Offsets")
     opt.Keywords.Add("Point")
@@ -368,9 +369,11 @@ Public Module FacCmdUtils
                               ' after the loop.
                               modIds.Add(id0)
                               erasIds.Add(id1)
+                              Exit For
                             End If
 
                           Next
+                          If modIds.Contains(id0) Then Exit For
 
                         End If
 
