@@ -45,9 +45,10 @@ Module FldCmdUtils
                 ent = tr.GetObject(pnto.ObjectId, OpenMode.ForRead, False, True)
                 If ent.HasFields Then
                     eExtFld = ent.GeometricExtents
+                    eExtFld.TransformBy(pnto.Transform)
                     ' Entry 0 is always the picked annotation. The drawing loop links every later
                     ' entry back to its center.
-                    extsList.Add(ent.GeometricExtents)
+                    extsList.Add(eExtFld)
                     Dim dictbase As DBDictionary = tr.GetObject(ent.ExtensionDictionary, OpenMode.ForRead)
                     Dim dict As DBDictionary = tr.GetObject(dictbase.GetAt("ACAD_FIELD"), OpenMode.ForRead)
                     Dim piped As Field = tr.GetObject(dict.GetAt("TEXT"), OpenMode.ForWrite)

@@ -52,9 +52,10 @@ Public Module FldCmdUtils
                 If obj.HasFields = True Then
                     'get the parent annotation object extents
                     allExtents = obj.GeometricExtents
+                    allExtents.TransformBy(anoResult.Transform)
                     ' Entry 0 is always the annotation itself. The drawing loop and the count
                     ' message both rely on this position.
-                    FieldObjExtents.Add(obj.GeometricExtents)
+                    FieldObjExtents.Add(allExtents)
 
                     'open the dictionaries
                     Dim dbDict As DBDictionary = tr.GetObject(obj.ExtensionDictionary, OpenMode.ForRead)
@@ -194,7 +195,7 @@ Public Module FldCmdUtils
                             'loop through the attribute collection
                             For Each id As ObjectId In coll
                                 'in order to change anything, you must open it for write
-                                Dim attRef As AttributeReference = DirectCast(id.GetObject(OpenMode.ForWrite), AttributeReference)
+                                Dim attRef As AttributeReference = DirectCast(objTrans.GetObject(id, OpenMode.ForWrite, False, True), AttributeReference)
                                 'now if there is a field present convert it
                                 If attRef.HasFields Then attRef.ConvertFieldToText()
                             Next
@@ -204,10 +205,12 @@ Public Module FldCmdUtils
                             Dim mld As MLeader = DirectCast(selObj, MLeader)
                             'get the mtext object contained in the leader
                             Dim mtext As MText = mld.MText
-                            'if there is a field contained within the mtext convert it
-                            If mtext.HasFields Then mtext.ConvertFieldToText()
-                            'reset the leader with the field update
-                            mld.MText = mtext
+                            If mtext IsNot Nothing Then
+                                'if there is a field contained within the mtext convert it
+                                If mtext.HasFields Then mtext.ConvertFieldToText()
+                                'reset the leader with the field update
+                                mld.MText = mtext
+                            End If
 
                         Case "MText"
                             'cast to an mtext object
