@@ -52,6 +52,7 @@ Public Class FldEditor
             Dim ObjFdb As DBDictionary = DatTrn.GetObject(ObjDbd.GetAt("ACAD_FIELD"), OpenMode.ForRead)
             Dim ObjFld1 As Field = DatTrn.GetObject(ObjFdb.GetAt("TEXT"), OpenMode.ForWrite)
             Dim ArrOidFld() As Field = ObjFld1.GetChildren
+            PrcGrd.Rows.Clear()
             Dim ChiKey As String
             For Each ChiFld As Field In ArrOidFld
                 Dim ChiOid As ObjectId = ChiFld.ObjectId
@@ -135,6 +136,7 @@ Public Class FldEditor
     End Sub
 
     Private Sub TbrSav_Click(sender As Object, e As EventArgs) Handles TbrSav.Click
+        If CurOid.IsNull Then Exit Sub
         Dim DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using DatTrn As Transaction = DatBas.TransactionManager.StartTransaction
             ' Col counts rows, not columns.
