@@ -13,8 +13,8 @@ Public Module GenCompression
     ''' empty file gives an empty buffer.
     ''' </summary>
     Public Sub CompressGzip(ByVal SrcFil As String, ByVal TarZip As String)
-        Dim InpFil As FileStream = File.OpenRead(SrcFil)
-        Dim OutFil As FileStream = File.Create(TarZip)
+        Using InpFil As FileStream = File.OpenRead(SrcFil)
+        Using OutFil As FileStream = File.Create(TarZip)
         Dim Buffer(CInt(InpFil.Length) - 1) As Byte
         InpFil.Read(Buffer, 0, Buffer.Length)
 
@@ -26,6 +26,8 @@ Public Module GenCompression
 
         InpFil.Close()
         OutFil.Close()
+        End Using
+        End Using
     End Sub
 
     Public Sub CompressZip(ByVal SrcFol As String, ByVal TarZip As String)
