@@ -215,7 +215,7 @@ Public Class GenCurve
     Public Function SolveAlong(ByVal DesMio As Double) As List(Of Point3d)
         Dim CrdPts As New List(Of Point3d)
         If PtsSol Then
-            Dim IniRad As Double = Radius * 2 * ArcCosine((Radius - DesMio) / Radius)
+            Dim IniRad As Double = Rad2Deg(2 * ArcCosine((Radius - DesMio) / Radius))
             ' EndAzi is unwrapped in place so the loop runs one way without crossing 0/360. The
             ' changed value stays on the object after the call.
             If ClkWis Then
