@@ -60,6 +60,7 @@ Public Module GenDrawObjs
         ' The working database is switched to DatBas for the object builders and switched back
         ' after the Using block.
         HostApplicationServices.WorkingDatabase = DatBas
+        Try
 
         'start transaction
         Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
@@ -269,8 +270,10 @@ Public Module GenDrawObjs
 
         End Using
 
+        Finally
         'reset working database
         HostApplicationServices.WorkingDatabase = OldDbs
+        End Try
 
         DbDrawObjects = RtnIds
 
