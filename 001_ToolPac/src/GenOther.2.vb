@@ -326,10 +326,11 @@ Partial Public Module GenOther
             Using tr As Transaction = curDb.TransactionManager.StartTransaction()
                 Using acLinTbl As LinetypeTable = CType(curDb.LinetypeTableId.
                                        GetObject(OpenMode.ForWrite), LinetypeTable)
+                    If acLinTbl.Has(TxtStr) Then Return False
 
                     Dim acLinTblRec As New LinetypeTableRecord
                     ' TxtStr serves as the linetype name, the comment and the embedded text. It
-                    ' must therefore be a valid symbol name that is not already in the table.
+                    ' must therefore be a valid symbol name; a name already in the table gives False.
                     acLinTblRec.Name = TxtStr
                     acLinTblRec.Comments = TxtStr
                     acLinTblRec.NumDashes = 2

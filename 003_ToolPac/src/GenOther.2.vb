@@ -341,6 +341,7 @@ Partial Public Module GenOther
         Using oTr As Transaction = oDb.TransactionManager.StartTransaction
             Dim ltypeTbl As LinetypeTable = DirectCast(oDb.LinetypeTableId.GetObject(OpenMode.ForWrite), LinetypeTable)
             Using ltypeTbl
+                If ltypeTbl.Has(TxtStr) Then Return False
                 ' Create our new linetype table record...
                 Dim ltypeRec As LinetypeTableRecord = New LinetypeTableRecord()
                 ' ... give it a name and a description(anything will work)...
@@ -365,9 +366,8 @@ Partial Public Module GenOther
                     Using TxtRec
                         ltypeRec.SetShapeStyleAt(0, TxtRec.ObjectId)
                         ltypeRec.SetShapeOffsetAt(0, New Autodesk.AutoCAD.Geometry.Vector2d(0.1, -0.03125))
-                        ' The pattern length is fixed at 0.625 and does not depend on the dash
-                        ' lengths set above.
-                        ltypeRec.PatternLength = 0.625
+                        ' The pattern length is the sum of the absolute dash lengths set above.
+                        ltypeRec.PatternLength = 3.0 + 0.185 * TxtStr.Length
                         ' Add a new line type to the line type table...
                         ltypeTbl.Add(ltypeRec)
                         oTr.AddNewlyCreatedDBObject(ltypeRec, True)
