@@ -8,8 +8,8 @@ Partial Public Module GenOther
     Public Function LtypeListX(IncXrf As Boolean) As List(Of String)
 
         Dim WrkLst As New List(Of String)
-        Using DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database,
-              TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
+        Dim DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
             Using TypTbl As LinetypeTable = DatBas.LinetypeTableId.GetObject(OpenMode.ForRead)
                 For Each TypOid As ObjectId In TypTbl
                     Dim TypRcd As LinetypeTableRecord = TrnAct.GetObject(TypOid, OpenMode.ForRead, False)
@@ -27,8 +27,8 @@ Partial Public Module GenOther
 
     Public Function TableStyleListX(IncXrf As Boolean) As List(Of String)
         Dim WrkLst As New List(Of String)
-        Using DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database,
-              TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
+        Dim DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
             Dim StyDic As DBDictionary = TrnAct.GetObject(DatBas.TableStyleDictionaryId, OpenMode.ForRead)
             For Each Acd As DictionaryEntry In StyDic
                 Dim StyRcd As TableStyle = TrnAct.GetObject(Acd.Value, OpenMode.ForRead)
@@ -39,8 +39,8 @@ Partial Public Module GenOther
     End Function
 
     Public Function TableStyleHasTitleX(StyNam As String) As Boolean
-        Using DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database,
-              TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
+        Dim DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
             Dim StyDic As DBDictionary = TrnAct.GetObject(DatBas.TableStyleDictionaryId, OpenMode.ForRead)
             ' An unknown style name falls through and returns False, the same as a style whose
             ' title is suppressed.
@@ -54,8 +54,8 @@ Partial Public Module GenOther
     Public Function TableStyleNameX(StyOid As ObjectId) As String
         ' Returned when no table style has this ObjectId.
         Dim WrkNam As String = "Standard"
-        Using DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database,
-              TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
+        Dim DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
             Dim StyDic As DBDictionary = TrnAct.GetObject(DatBas.TableStyleDictionaryId, OpenMode.ForRead)
             For Each Acd As DictionaryEntry In StyDic
                 Dim StyRcd As TableStyle = TrnAct.GetObject(Acd.Value, OpenMode.ForRead)
@@ -111,8 +111,8 @@ Partial Public Module GenOther
 
     Public Function ViewListX() As List(Of String)
         Dim WrkLst As New List(Of String)
-        Using DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database,
-              TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
+        Dim DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
             Using VueTbl As ViewTable = DatBas.ViewTableId.GetObject(OpenMode.ForRead)
                 For Each VueOid As ObjectId In VueTbl
                     Using VueRcd As ViewTableRecord = TrnAct.GetObject(VueOid, OpenMode.ForRead)
@@ -125,8 +125,8 @@ Partial Public Module GenOther
     End Function
 
     Public Function ViewSetLayoutX(VueNam As String, LyoNam As String) As Boolean
-        Using DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database,
-              TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
+        Dim DatBas As Database = Application.DocumentManager.MdiActiveDocument.Database
+        Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
             Dim LyoOid As New ObjectId
             Dim VueTbl As ViewTable = DatBas.ViewTableId.GetObject(OpenMode.ForWrite)
             Dim VueRcd As ViewTableRecord = TrnAct.GetObject(VueTbl(VueNam), OpenMode.ForWrite)
@@ -145,6 +145,7 @@ Partial Public Module GenOther
             ' If no layout matched, LyoOid is still a null id and that is what the view gets.
             VueRcd.Layout = LyoOid
             TrnAct.Commit()
+            ViewSetLayoutX = True
         End Using
     End Function
 
