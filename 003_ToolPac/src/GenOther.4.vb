@@ -283,10 +283,10 @@ Partial Public Module GenOther
                     End If
                     ' Only X and Y are compared, so a change to Z alone is not applied.
                     If Not WrkDat.Scale.X = InsBlk.ScaleFactors.X Or Not WrkDat.Scale.Y = InsBlk.ScaleFactors.Y Then
-                        If WrkDat.Scale.X = WrkDat.Scale.Y Then
-                            ' With a uniform target the insert is rescaled about its position. For
-                            ' example, current X 2 and target 3 give a factor of 1.5. Non-uniform
-                            ' targets set ScaleFactors directly.
+                        If WrkDat.Scale.X = WrkDat.Scale.Y AndAlso InsBlk.ScaleFactors.X = InsBlk.ScaleFactors.Y Then
+                            ' With a uniform target and current scale the insert is rescaled about
+                            ' its position. For example, current X 2 and target 3 give a factor of
+                            ' 1.5. Other cases set ScaleFactors directly.
                             Dim ScaFac As Double = WrkDat.Scale.X / InsBlk.ScaleFactors.X
                             InsBlk.TransformBy(Matrix3d.Scaling(ScaFac, InsBlk.Position))
                         Else
