@@ -271,6 +271,7 @@ Partial Public Module GenOther
 
             Dim ObjCrv As Teigha.DatabaseServices.Curve = CType(ObjEnT, Teigha.DatabaseServices.Curve)
             ResDbl = ObjCrv.GetDistanceAtParameter(ObjCrv.EndParam)
+            If ObjEnT.ObjectId.IsNull Then ObjEnT.Dispose()
 
         End Using
 

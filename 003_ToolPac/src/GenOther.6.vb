@@ -73,7 +73,7 @@ Partial Public Module GenOther
             Dim ObjEnt As Entity = TrnAct.GetObject(DatBas.GetObjectId(False, New Handle(ObjHnd), 0), OpenMode.ForWrite)
             If Not Use3D Then
                 If TypeOf ObjEnt Is Line Then
-                    StrLin = ObjEnt
+                    StrLin = ObjEnt.Clone
                     Try
                         StrLin.StartPoint = New Point3d(StrLin.StartPoint.X, StrLin.StartPoint.Y, 0)
                         StrLin.EndPoint = New Point3d(StrLin.EndPoint.X, StrLin.EndPoint.Y, 0)
@@ -94,6 +94,7 @@ Partial Public Module GenOther
                                 ' order. Bulge and widths are 0, so every segment is straight.
                                 TmpPly.AddVertexAt(TmpPly.NumberOfVertices, New Point2d(PlyVrt3D.Position.X, PlyVrt3D.Position.Y), 0, 0, 0)
                             Next
+                            TmpPly.Closed = StrPly3D.Closed
                             ObjEnt = TmpPly.Clone
                         Finally
                             TmpPly.Dispose()
@@ -107,6 +108,7 @@ Partial Public Module GenOther
             ' The distance at EndParam is the full curve length. Entities that are not curves fail
             ' this cast.
             ObjLengthX = ObjCrv.GetDistanceAtParameter(ObjCrv.EndParam)
+            If ObjEnt.ObjectId.IsNull Then ObjEnt.Dispose()
             TrnAct.Commit()
         End Using
 
@@ -398,7 +400,7 @@ Partial Public Module GenOther
                         ObjPointsGetX.Add(New Point3d(PntCrd.X, PntCrd.Y, PntCrd.Z))
                     Next
                 End If
-                If StrSpl.Closed Then ObjPointsGetX.Add(ObjPointsGetX.Item(0))
+                If StrSpl.Closed AndAlso ObjPointsGetX.Count > 0 Then ObjPointsGetX.Add(ObjPointsGetX.Item(0))
             Case "DBText"
                 Dim strTxt As DBText = ObjEnt
                 ObjPointsGetX.Add(strTxt.Position)
