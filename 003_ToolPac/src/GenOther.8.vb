@@ -273,6 +273,7 @@ Partial Public Module GenOther
                         DatBuf.Add(New TypedValue(CInt(AddTyp(I)), AddDat(I)))
                     Next
                     If ActDic.Contains(RecNam) = True Then
+                        CurRec.Dispose()
                         CurRec = CType(TrnAct.GetObject(ActDic.GetAt(RecNam), OpenMode.ForWrite), Xrecord)
                         CurRec.Data = DatBuf
                     Else
