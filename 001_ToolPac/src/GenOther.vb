@@ -384,10 +384,9 @@ Partial Public Module GenOther
                 If BlkLst.Count = 1 Then
                     BlkRcd.Erase()
                     TrnAct.Commit()
+                    BlockPurgeX = True
                 End If
             End Using
-            '
-            BlockPurgeX = True
             '
         End If
     End Function

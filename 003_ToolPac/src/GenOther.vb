@@ -460,6 +460,10 @@ Partial Public Module GenOther
 
             End Using 'gvi
 
+            'release graphics
+            GrhDev.Dispose()
+            GrhMod.Dispose()
+
             'done
             TrnAct.Commit()
 
@@ -576,13 +580,13 @@ Partial Public Module GenOther
                 ' Database.Purge removes from the collection any id that is still referenced, so a
                 ' count of 1 means nothing uses the block and it can be erased.
                 DatBas.Purge(ColTmp)
-                If ColTmp.Count = 1 Then BlkTabRecObj.Erase()
+                If ColTmp.Count = 1 Then BlkTabRecObj.Erase() Else BlkTabRecObj.Name = BlkNam
 
                 'done
                 TrnAct.Commit()
 
                 'ok
-                BlockPurgeX = True
+                BlockPurgeX = (ColTmp.Count = 1)
 
             End Using
 
