@@ -128,6 +128,22 @@ Public Module GenVectorize
           End If
         End If
       End While
+      If Coll.Count > 0 Then
+        DsPol = New DsPolylineX
+        With DsPol
+          .Layer = "0"
+          .Color = 256
+          .Linetype = "Continuous"
+        End With
+        GenPolyline.PolylineResizeX(DsPol, Coll.Count, False)
+        For Index2 = 0 To Coll.Count - 1
+          Chunks = Coll(Index2 + 1).Split(",")
+          DsPol.VtxPts(Index2).X = Chunks(0)
+          DsPol.VtxPts(Index2).Y = Chunks(1)
+        Next Index2
+        DatLst.Add(DsPol)
+        Coll.Clear()
+      End If
       Reader.Close()
     End Using
     Return DatLst
