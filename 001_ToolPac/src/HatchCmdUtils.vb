@@ -46,7 +46,7 @@ Public Module HatchCmdUtils
                 .DefaultValue = CDbl(Application.GetSystemVariable("HPSCALE"))
             }
             Dim UsrOptsHpAng As New PromptDoubleOptions(vbCrLf & "DS> Pattern Angle:") With {
-                .DefaultValue = CDbl(Application.GetSystemVariable("HPANG"))
+                .DefaultValue = SupGenConvert.Rad2Deg(CDbl(Application.GetSystemVariable("HPANG")))
             }
 
             Dim UsrResHpScale As PromptDoubleResult = ActEdt.GetDouble(UsrOptsHpsca)

@@ -51,7 +51,7 @@ Public Module HatchCmdUtils
             Dim ScaleResult As PromptDoubleResult = ActEdt.GetDouble(ScaleOptions)
             If ScaleResult.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
                 Dim AngleOptions As New PromptDoubleOptions(vbCrLf + "DS> Pattern Angle:")
-                AngleOptions.DefaultValue = CDbl(AcadApp.GetSystemVariable("HPANG"))
+                AngleOptions.DefaultValue = SupGenConvert.Rad2Deg(CDbl(AcadApp.GetSystemVariable("HPANG")))
                 Dim AngleResult As PromptDoubleResult = ActEdt.GetDouble(AngleOptions)
                 If AngleResult.Status = Autodesk.AutoCAD.EditorInput.PromptStatus.OK Then
                     ' Scale and angle are taken only when both prompts succeed. If either is
@@ -102,6 +102,7 @@ Public Module HatchCmdUtils
 
                         ''**** Hatch With assoc off
                         Obj2 = SupExtDatabase.LastObjectId(SupExtDatabase.ActDbs)
+                        If Obj2 <> Obj1 Then
                         ' Obj2 is the offset copy, the last object created. The hatch is made
                         ' non-associative so that erasing Obj2 afterwards leaves the hatch in
                         ' place.
@@ -128,6 +129,7 @@ Public Module HatchCmdUtils
                         End Using
                         AcadApp.SetSystemVariable("HPASSOC", 1)
                         ObjectErase(SupExtDatabase.ActDbs, Obj2)
+                        End If
                     End If
 
                     AcadApp.SetSystemVariable("CMDECHO", 1)
