@@ -136,7 +136,8 @@ Public Class ImgBindMul
 
                     End If
 
-                    Using SrcImg As New Drawing.Bitmap(ImgPat)
+                    ' A 32-bit copy of the file's image, since SetPixel refuses an indexed (palette) bitmap.
+                    Using FilImg As New Drawing.Bitmap(ImgPat), SrcImg As New Drawing.Bitmap(FilImg)
 
                         ' The block's base point is the bitmap's bottom-left corner, because pixel
                         ' (Col, Row) is drawn downward from (Col, -Row). A 100-pixel-tall image

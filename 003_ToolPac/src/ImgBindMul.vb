@@ -109,13 +109,13 @@ Public Class ImgBindMul
                     Next
                     'Process bitmap
                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing [" & ScrBlkRecNam & "] ...", False)
-                    Dim imgBmp As New System.Drawing.Bitmap(ImgFil)
+                    Using imgBmp As System.Drawing.Bitmap = LoadArgb(ImgFil)
                     'transform all transparency in white
                     ScrBlkRec.Origin = New Autodesk.AutoCAD.Geometry.Point3d(0.0, -imgBmp.Height, 0.0)
                     For hh = 0 To imgBmp.Height - 1
                         For ww = 0 To imgBmp.Width - 1
                             ' Transparent pixels become white so the white test below skips them.
-                            If imgBmp.GetPixel(ww, hh) = System.Drawing.Color.Transparent Then imgBmp.SetPixel(ww, hh, System.Drawing.Color.White)
+                            If imgBmp.GetPixel(ww, hh).A = 0 Then imgBmp.SetPixel(ww, hh, System.Drawing.Color.White)
                         Next
                     Next
                     'bind image
@@ -216,7 +216,7 @@ Public Class ImgBindMul
                                         Dim oPnt As Autodesk.AutoCAD.Geometry.Point3d = CurImg.Orientation.Origin
                                         Dim oSclX As Double = CurImg.Orientation.Xaxis.Length
                                         Dim oSclY As Double = CurImg.Orientation.Yaxis.Length
-                                        Dim oRot As Double = CurImg.Orientation.Xaxis.GetAngleTo(New Geometry.Vector3d(1.0, 0.0, 0.0))
+                                        Dim oRot As Double = New Geometry.Vector3d(1.0, 0.0, 0.0).GetAngleTo(CurImg.Orientation.Xaxis, Geometry.Vector3d.ZAxis)
                                         ' Orientation axis lengths are the image's placed width
                                         ' and height. Dividing by the pixel count gives drawing
                                         ' units per pixel. For example, 400 px placed 20 units
@@ -247,7 +247,7 @@ Public Class ImgBindMul
                     Next
                     'erasing image
                     ImgDef.Erase()
-                    imgBmp.Dispose()
+                    End Using
                     ScrBlkRec.Dispose()
                     'progress control
                     SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
@@ -268,6 +268,12 @@ Public Class ImgBindMul
             MsgBox("Nothing To Do", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, Me.Text)
         End If
     End Sub
+
+    Private Shared Function LoadArgb(ByVal ImgFil As String) As System.Drawing.Bitmap
+        Using SrcBmp As New System.Drawing.Bitmap(ImgFil)
+            Return New System.Drawing.Bitmap(SrcBmp)
+        End Using
+    End Function
 
     Private Sub Cancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Cancel.Click
         Me.Close()
