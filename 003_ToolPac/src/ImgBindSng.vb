@@ -80,7 +80,7 @@ Public Class ImgBindSng
                             For IX As Integer = 0 To ObjBmp.Width - 1
                                 ' Transparent pixels become white so they count as background in
                                 ' the scan below.
-                                If ObjBmp.GetPixel(IX, IY) = Color.Transparent Then ObjBmp.SetPixel(IX, IY, Color.White)
+                                If ObjBmp.GetPixel(IX, IY).A = 0 Then ObjBmp.SetPixel(IX, IY, Color.White)
                             Next
                         Next
 
@@ -148,12 +148,14 @@ Public Class ImgBindSng
                                         NewSol.Color = Autodesk.AutoCAD.Colors.Color.FromRgb(ObjColor.R, ObjColor.G, ObjColor.B)
                                         ObjBloTabRec.AppendEntity(NewSol)
                                         Trans.AddNewlyCreatedDBObject(NewSol, True)
+                                        ObjBuckets += 1
                                     End If
                                 End If
                             Next
                             ProgressBump(ActEdt)
                         Next
                         ProgressStop(ActEdt)
+                        ObjBmp.Dispose()
                         DwgNeedsReg = True
                     End Using
 
@@ -258,8 +260,16 @@ Public Class ImgBindSng
         If PicBox.Image IsNot Nothing Then PicBox.Image.Dispose() : PicBox.Image = Nothing
         ' ReadWrite sharing lets files still open in other programs be read.
         Dim ImgStrm As New System.IO.FileStream(FilNam, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-        WrkBmp = CType(Bitmap.FromStream(ImgStrm), Bitmap)
-        ImgStrm.Close()
+        Try
+            Using SrcImg As Image = Bitmap.FromStream(ImgStrm)
+                WrkBmp = New Bitmap(SrcImg)
+            End Using
+        Catch
+            Me.Cursor = Cursors.Default
+            Throw
+        Finally
+            ImgStrm.Close()
+        End Try
         BlkFld.Text = IO.Path.GetFileNameWithoutExtension(FilNam)
         PicBox.Image = WrkBmp
         ViewPrep()
@@ -276,6 +286,7 @@ Public Class ImgBindSng
             DoEvents()
 
             'Load Bitmap and Assign As Viewing Image
+            If PicBox.Image IsNot Nothing Then PicBox.Image.Dispose() : PicBox.Image = Nothing
             WrkBmp = CType(My.Computer.Clipboard.GetImage, Bitmap)
             BlkFld.Text = "CLIP" & SupExtDateTime.DateTimeKey(Nothing)
             PicBox.Image = WrkBmp
@@ -310,6 +321,7 @@ Public Class ImgBindSng
                 PicBox.Dock = DockStyle.Fill
                 PicPan.AutoScroll = False
             Else
+                PicBox.Dock = DockStyle.None
                 PicBox.SizeMode = PictureBoxSizeMode.AutoSize
                 PicPan.AutoScroll = True
             End If
