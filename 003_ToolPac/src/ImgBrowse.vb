@@ -14,7 +14,8 @@ Public Class ImgBrowse
     End Sub
 
     Private Sub DocCreated(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
-        AddHandler Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, New Autodesk.AutoCAD.EditorInput.PointMonitorEventHandler(AddressOf HoverCallBack)
+        Dim Doc As Autodesk.AutoCAD.ApplicationServices.Document = If(e IsNot Nothing, e.Document, Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+        AddHandler Doc.Editor.PointMonitor, New Autodesk.AutoCAD.EditorInput.PointMonitorEventHandler(AddressOf HoverCallBack)
     End Sub
 
     Private Sub DocToBeDestroyed(ByVal sender As Object, ByVal e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
@@ -91,9 +92,11 @@ Public Class ImgBrowse
                             Else
                                 ' The file is opened with ReadWrite sharing so it can still be
                                 ' read while another process has it open for writing.
-                                Dim fs As IO.FileStream = New IO.FileStream(LinkFile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                                PicBox.Image = System.Drawing.Image.FromStream(fs)
-                                fs.Close()
+                                Using fs As IO.FileStream = New IO.FileStream(LinkFile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                                    Using Img As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                                        PicBox.Image = New Bitmap(Img)
+                                    End Using
+                                End Using
                             End If
                             FilLbl.Text = LinkFile
                         End If
