@@ -510,12 +510,13 @@ Public Module ImgCmdUtils
                             ' Images with no definition are always removed, whether or not
                             ' anything was chosen in the list. They are counted separately as
                             ' orphans.
+                            ' Opened for write even on a locked layer, which refuses UpgradeOpen.
                             If BtbIds.IsNull Then
-                                RefImg.UpgradeOpen()
+                                RefImg = Trn.GetObject(DbsId, OpenMode.ForWrite, False, True)
                                 RefImg.Erase()
                                 RasCnt += 1
                             ElseIf UrfIds.Contains(RefImg.ImageDefId) Then
-                                RefImg.UpgradeOpen()
+                                RefImg = Trn.GetObject(DbsId, OpenMode.ForWrite, False, True)
                                 RefImg.Erase()
                                 DefCnt += 1
                             End If

@@ -434,7 +434,7 @@ Public Module ImgCmdUtils
                 For Each BlkTyp As ObjectId In BlkTbl
                     Dim BlkTrc As BlockTableRecord = CType(ActTrs.GetObject(BlkTyp, OpenMode.ForWrite), BlockTableRecord)
                     For Each EntId As ObjectId In BlkTrc
-                        Dim EntRef As Entity = CType(ActTrs.GetObject(EntId, OpenMode.ForWrite), Entity)
+                        Dim EntRef As Entity = CType(ActTrs.GetObject(EntId, OpenMode.ForWrite, False, True), Entity)
                         If TypeOf EntRef Is RasterImage Then
                             Dim RasImg As RasterImage = CType(EntRef, RasterImage)
                             ' Orphaned images are erased even when nothing was picked.
@@ -653,12 +653,12 @@ Public Module ImgCmdUtils
                             ' break, and DatLst(0) then throws.
                             Dim DatLst As List(Of String) = ReadWorldFile(RasWld)
                             ' Get worldfile data values
-                            Dim XsclFlt As Double = CDbl(Trim(DatLst(0)))
-                            Dim YsclFlt As Double = CDbl(Trim(DatLst(1)))
-                            Dim XsclSkw As Double = CDbl(Trim(DatLst(2)))
-                            Dim YsclSkw As Double = CDbl(Trim(DatLst(3)))
-                            Dim XlngPrm As Double = CDbl(Trim(DatLst(4)))
-                            Dim YlngPrm As Double = CDbl(Trim(DatLst(5)))
+                            Dim XsclFlt As Double = Double.Parse(Trim(DatLst(0)), InvariantCulture)
+                            Dim YsclFlt As Double = Double.Parse(Trim(DatLst(1)), InvariantCulture)
+                            Dim XsclSkw As Double = Double.Parse(Trim(DatLst(2)), InvariantCulture)
+                            Dim YsclSkw As Double = Double.Parse(Trim(DatLst(3)), InvariantCulture)
+                            Dim XlngPrm As Double = Double.Parse(Trim(DatLst(4)), InvariantCulture)
+                            Dim YlngPrm As Double = Double.Parse(Trim(DatLst(5)), InvariantCulture)
                             ' Create image
                             Try
                                 ' Get the raster image definitions
@@ -724,6 +724,7 @@ Public Module ImgCmdUtils
                                     PwdCnt += 1
                                 End Using
                             Catch elg As System.Exception
+                                EchoString(ActEdt, "DS> [" + Path.GetFileNameWithoutExtension(ImgPth) + "] " + elg.Message, True)
                             End Try
                         Else
                             EchoString(ActEdt, "DS> [" + Path.GetFileNameWithoutExtension(ImgPth) + "] World File Not Found !!!", True)
@@ -732,7 +733,7 @@ Public Module ImgCmdUtils
                     CurTrs.Commit()
                 End Using
                 ' PwdCnt counts only appended images. An exception inside the Try skips that
-                ' file without a message.
+                ' file with a message.
                 EchoString(ActEdt, "DS> Total of (" + PwdCnt.ToString + ") images inserted, zoom extents may be necessary.", True)
             End If
         End If
@@ -771,14 +772,14 @@ Public Module ImgCmdUtils
                     Dim DwgPth As String = ImgPth.Replace(Path.GetExtension(ImgPth), ".dwg")
                     Dim DatLst As List(Of String) = ReadWorldFile(RasWld)
                     ' Get worldfile data values
-                    Dim XsclFlt As Double = CDbl(Trim(DatLst(0)))
-                    Dim YsclFlt As Double = CDbl(Trim(DatLst(1)))
-                    Dim XsclSkw As Double = CDbl(Trim(DatLst(2)))
-                    Dim YsclSkw As Double = CDbl(Trim(DatLst(3)))
-                    Dim XlngPrm As Double = CDbl(Trim(DatLst(4)))
-                    Dim YlngPrm As Double = CDbl(Trim(DatLst(5)))
+                    Dim XsclFlt As Double = Double.Parse(Trim(DatLst(0)), InvariantCulture)
+                    Dim YsclFlt As Double = Double.Parse(Trim(DatLst(1)), InvariantCulture)
+                    Dim XsclSkw As Double = Double.Parse(Trim(DatLst(2)), InvariantCulture)
+                    Dim YsclSkw As Double = Double.Parse(Trim(DatLst(3)), InvariantCulture)
+                    Dim XlngPrm As Double = Double.Parse(Trim(DatLst(4)), InvariantCulture)
+                    Dim YlngPrm As Double = Double.Parse(Trim(DatLst(5)), InvariantCulture)
                     ' Create the new drawing with the properties
-                    Dim NewDbs As New Database(True, False)
+                    Using NewDbs As New Database(True, False)
                     Using NewTrs As Transaction = NewDbs.TransactionManager.StartTransaction
                         ' Get the raster image definitions
                         Dim ImgStr As String = UCase(Path.GetFileNameWithoutExtension(ImgPth))
@@ -832,7 +833,7 @@ Public Module ImgCmdUtils
                     End Using
                     DbZoomExtents(NewDbs)
                     NewDbs.SaveAs(DwgPth, DwgVersion.Current)
-                    NewDbs.Dispose()
+                    End Using
                 End If
             Next
             EchoString(ActEdt, "DS> Total of (" + DwgCnt.ToString + ") drawings created from world files.", True)
