@@ -913,12 +913,12 @@ Module ImpCmdUtils
 
                                     Dim Cmd2 As Byte = Brd.ReadByte
 
-                                    ' The second byte selects the command. Hex(Cmd2) is a string,
-                                    ' so these Case ranges compare text, not numbers. An unmatched
-                                    ' command consumes only its two bytes.
-                                    Select Case Hex(Cmd2)
+                                    ' The second byte selects the command: 0 to 7F is a vector
+                                    ' (its coordinate's high byte), FB to FF are named by their
+                                    ' Hex text. An unmatched command consumes only its two bytes.
+                                    Select Case If(Cmd2 <= &H7F, "0", Hex(Cmd2))
 
-                                        Case "0" To "7F" 'MID BYTE ONLY
+                                        Case "0" 'MID BYTE ONLY
 
                                             ' Four Int16 values give a start point and an end
                                             ' point. The current point then becomes the start
@@ -956,15 +956,15 @@ Module ImpCmdUtils
 
                                             Dim C1 As Byte = Brd.ReadByte
 
-                                            ' A byte above 128 becomes negative, so 246 gives -10.
-                                            ' A byte of exactly 128 stays +128.
-                                            Dim nX1 As Int16 = IIf(Cmd1 > 128, 0 - (256 - Cmd1), Cmd1)
+                                            ' A byte of 128 or above becomes negative, so 246 gives
+                                            ' -10 and 128 gives -128.
+                                            Dim nX1 As Int16 = IIf(Cmd1 >= 128, 0 - (256 - Cmd1), Cmd1)
 
-                                            Dim nX2 As Int16 = IIf(A1 > 128, 0 - (256 - A1), A1)
+                                            Dim nX2 As Int16 = IIf(A1 >= 128, 0 - (256 - A1), A1)
 
-                                            Dim nY1 As Int16 = IIf(B1 > 128, 0 - (256 - B1), B1)
+                                            Dim nY1 As Int16 = IIf(B1 >= 128, 0 - (256 - B1), B1)
 
-                                            Dim nY2 As Int16 = IIf(C1 > 128, 0 - (256 - C1), C1)
+                                            Dim nY2 As Int16 = IIf(C1 >= 128, 0 - (256 - C1), C1)
 
                                             ' These sums are Int16 arithmetic. With VB's overflow
                                             ' checking, a result beyond ±32767 throws
@@ -1083,9 +1083,9 @@ Module ImpCmdUtils
 
                                             Dim A1 As Byte = Brd.ReadByte
 
-                                            Dim nX1 As Int16 = IIf(Cmd1 > 128, 0 - (256 - Cmd1), Cmd1)
+                                            Dim nX1 As Int16 = IIf(Cmd1 >= 128, 0 - (256 - Cmd1), Cmd1)
 
-                                            Dim nY1 As Int16 = IIf(A1 > 128, 0 - (256 - A1), A1)
+                                            Dim nY1 As Int16 = IIf(A1 >= 128, 0 - (256 - A1), A1)
 
                                             Dim bX1 As Int16 = CurX
 
@@ -1229,7 +1229,7 @@ Module ImpCmdUtils
 
                                 Case "STROKE"
 
-                                    DsClr = CInt(Svg2Col(SalLst(1)))
+                                    DsClr = CInt(Math.Max(Svg2Col(SalLst(1)), 0))
 
                                 Case "CX"
 
@@ -1318,7 +1318,7 @@ Module ImpCmdUtils
 
                                 Case "STROKE"
 
-                                    DsClr = CInt(Svg2Col(SalLst(1)))
+                                    DsClr = CInt(Math.Max(Svg2Col(SalLst(1)), 0))
 
                                 Case "CX"
 
@@ -1414,7 +1414,7 @@ Module ImpCmdUtils
 
                                     Case "STROKE"
 
-                                        DsClr = CInt(Svg2Col(ItxLst(1)))
+                                        DsClr = CInt(Math.Max(Svg2Col(ItxLst(1)), 0))
 
                                     Case "STROKE-WIDTH"
 
@@ -1939,7 +1939,7 @@ Module ImpCmdUtils
 
                                 Case "STROKE"
 
-                                    DsPly.Color = CInt(Svg2Col(ItxLst(1)))
+                                    DsPly.Color = CInt(Math.Max(Svg2Col(ItxLst(1)), 0))
 
                                 Case "STROKE-WIDTH"
 
@@ -2009,7 +2009,7 @@ Module ImpCmdUtils
 
                                     Case "STROKE"
 
-                                        DsPly.Color = CInt(Svg2Col(ItxLst(1)))
+                                        DsPly.Color = CInt(Math.Max(Svg2Col(ItxLst(1)), 0))
 
                                     Case "X"
 
@@ -2224,8 +2224,8 @@ Module ImpCmdUtils
 
     ''' <summary>
     ''' Maps an uppercased SVG color name or a #RRGGBB string to an RGB Long, computed as R + G·256
-    ''' + B·65536. When two Cases match, the first one wins. Anything else falls off the end of the
-    ''' function and returns 0.
+    ''' + B·65536, or Long.MinValue for NONE (no colour; a stroke takes it as 0). When two Cases
+    ''' match, the first one wins. Anything else falls off the end of the function and returns 0.
     ''' </summary>
     Private Function Svg2Col(ByVal StrVal As String) As Long
 
@@ -2242,7 +2242,7 @@ Module ImpCmdUtils
         Select Case StrVal.ToUpper
 
             Case "NONE"
-                Return RGB(0, 0, 0)
+                Return Long.MinValue
             Case "ALICEBLUE"
                 Return RGB(240, 248, 255)
             Case "ANTIQUEWHITE"

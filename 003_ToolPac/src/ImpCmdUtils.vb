@@ -126,6 +126,7 @@ Module ImpCmdUtils
                 Dim TxtHgt As Double = 0.01
 
                 CgmStm = New IO.FileStream(FilNam, IO.FileMode.Open, IO.FileAccess.Read)
+                Try
 
                 ' Each pass loads one element record. The loop also ends when the stream runs out.
                 Do While CgmStm.Position < CgmStm.Length
@@ -268,6 +269,15 @@ Module ImpCmdUtils
                                     ArcObj.SetDatabaseDefaults(ActDbs)
                                     ArcObj.Center = New Point3d(CrcRcr.Center.X, CrcRcr.Center.Y, 0.0)
                                     ArcObj.Radius = CrcRcr.Radius
+                                    Dim AngP1 As Double = (New Point2d(P1_X, P1_Y) - CrcRcr.Center).Angle
+                                    Dim AngP3 As Double = (New Point2d(P3_X, P3_Y) - CrcRcr.Center).Angle
+                                    If CrcRcr.IsClockWise Then
+                                        ArcObj.StartAngle = AngP3
+                                        ArcObj.EndAngle = AngP1
+                                    Else
+                                        ArcObj.StartAngle = AngP1
+                                        ArcObj.EndAngle = AngP3
+                                    End If
                                     BlkSpc.AppendEntity(ArcObj)
                                     Trn.AddNewlyCreatedDBObject(ArcObj, True)
 
@@ -301,7 +311,9 @@ Module ImpCmdUtils
                 Loop
 EndGrfFil:
                 ReDat = True
+                Finally
                 CgmStm.Close()
+                End Try
 
             Case ".SHP"
 
@@ -622,15 +634,15 @@ EndGrfFil:
                                         Dim byte2 As Byte = reader.ReadByte()
 
                                         ' The opcode is the high byte of the next word, as Hex
-                                        ' text: upper case, with no leading zero. The tests below
-                                        ' compare these strings, not numbers.
+                                        ' text: upper case, with no leading zero. The tests for FB
+                                        ' to FF below compare these strings, not numbers.
                                         Dim opCode As String = Hex(byte2)
 
-                                        ' A high byte whose Hex text lies between "0" and "7F"
+                                        ' A high byte from 0 to 7F
                                         ' marks a full vector. The reader rewinds and reads both
                                         ' end points as four Int16 values. byte1 and byte2 become
                                         ' the low and high bytes of rX1.
-                                        If opCode >= "0" AndAlso opCode <= "7F" Then
+                                        If byte2 <= &H7F Then
 
                                             reader.BaseStream.Seek(startPos, SeekOrigin.Begin)
                                             rX1 = reader.ReadInt16()
@@ -658,12 +670,12 @@ EndGrfFil:
                                             Dim byte4 As Byte = reader.ReadByte()
                                             Dim byte5 As Byte = reader.ReadByte()
 
-                                            ' Bytes above 128 are read as negative, e.g. 250
+                                            ' Bytes of 128 and above are read as negative, e.g. 250
                                             ' becomes -6.
-                                            Dim R1X1 As Short = IIf(byte1 > 128, (0 - (256 - byte1)), byte1)
-                                            Dim R1Y1 As Short = IIf(byte3 > 128, (0 - (256 - byte3)), byte3)
-                                            Dim R1X2 As Short = IIf(byte4 > 128, (0 - (256 - byte4)), byte4)
-                                            Dim R1Y2 As Short = IIf(byte5 > 128, (0 - (256 - byte5)), byte5)
+                                            Dim R1X1 As Short = IIf(byte1 >= 128, (0 - (256 - byte1)), byte1)
+                                            Dim R1Y1 As Short = IIf(byte3 >= 128, (0 - (256 - byte3)), byte3)
+                                            Dim R1X2 As Short = IIf(byte4 >= 128, (0 - (256 - byte4)), byte4)
+                                            Dim R1Y2 As Short = IIf(byte5 >= 128, (0 - (256 - byte5)), byte5)
 
                                             rX1 = CurntX + R1X1
                                             rY1 = CurntY + R1Y1
@@ -756,8 +768,8 @@ EndGrfFil:
                                             ' point. From (100,50), offsets 3 and 253 draw to
                                             ' (103,47).
                                             Dim byte3 As Byte = reader.ReadByte()
-                                            Dim R2dx As Short = IIf(byte1 > 128, (0 - (256 - byte1)), byte1)
-                                            Dim R2dy As Short = IIf(byte3 > 128, (0 - (256 - byte3)), byte3)
+                                            Dim R2dx As Short = IIf(byte1 >= 128, (0 - (256 - byte1)), byte1)
+                                            Dim R2dy As Short = IIf(byte3 >= 128, (0 - (256 - byte3)), byte3)
 
                                             rX1 = CurntX
                                             rY1 = CurntY
@@ -854,7 +866,7 @@ EndGrfFil:
                                     Case "FILL"
                                         Stkcol = Svg2Col(pntgrp(1))
                                     Case "STROKE"
-                                        Stkclr = Svg2Col(pntgrp(1))
+                                        Stkclr = Svg2Aci(Svg2Col(pntgrp(1)))
                                     Case "CX"
                                         CirCX = pntgrp(1).Replace("cm", "")
                                     Case "CY"
@@ -910,7 +922,7 @@ EndGrfFil:
                                     Case "FILL"
                                         Stkcol = Svg2Col(pntgrp(1))
                                     Case "STROKE"
-                                        Stkclr = Svg2Col(pntgrp(1))
+                                        Stkclr = Svg2Aci(Svg2Col(pntgrp(1)))
                                     Case "CX"
                                         ElpCX = pntgrp(1)
                                     Case "CY"
@@ -960,7 +972,7 @@ EndGrfFil:
                                         Case "FILL"
                                             Stkcol = Svg2Col(pntgrp(1))
                                         Case "STROKE"
-                                            Stkclr = Svg2Col(pntgrp(1))
+                                            Stkclr = Svg2Aci(Svg2Col(pntgrp(1)))
                                         Case "STROKE-WIDTH"
                                             LinWdt = ToDouble(pntgrp(1))
                                         Case "X1"
@@ -1141,7 +1153,7 @@ EndGrfFil:
                                                     If pathCmd = "H" Then
                                                         Pntlst.X = pathCmds(i + 1)
                                                     Else
-                                                        Pntlst.X = Pntlst.X + -pathCmds(i + 1)
+                                                        Pntlst.X = Pntlst.X + pathCmds(i + 1)
                                                     End If
                                                     BezPnts.Add(Pntlst)
                                                     i += 2
@@ -1264,7 +1276,7 @@ EndGrfFil:
 
                                                 ' Z closes the path and ends parsing, so anything
                                                 ' after it in the same d attribute is ignored.
-                                                Case "Z"
+                                                Case "Z", "z"
                                                     Closed = True
                                                     Exit Do
                                                 ' A token that is not a handled letter ends parsing
@@ -1319,6 +1331,7 @@ EndGrfFil:
                             fillcol = 256
 
                         ElseIf line.ToUpper.StartsWith("POLY") Then
+                            Dim IsPlg As Boolean = line.ToUpper.StartsWith("POLYGON")
                             line = line.Substring(8).Trim
                             Dim Grtyp As String
                             Dim PlyTrc As New GenTypeDef.DsPolylineX
@@ -1330,7 +1343,7 @@ EndGrfFil:
                                     Case "FILL"
                                         Stkcol = Svg2Col(Sptgry(1))
                                     Case "STROKE"
-                                        PlyTrc.Color = Svg2Col(Sptgry(1))
+                                        PlyTrc.Color = Math.Max(Svg2Col(Sptgry(1)), 0)
                                     Case "STROKE-WIDTH"
                                         PlyTrc.Width = CDbl(Sptgry(1))
                                     Case "POINTS"
@@ -1348,7 +1361,7 @@ EndGrfFil:
                                 End Select
                             Next
 
-                            If line.ToUpper.StartsWith("POLYGON") Then PlyTrc.Closed = True
+                            If IsPlg Then PlyTrc.Closed = True
 
                         ElseIf line.ToUpper.StartsWith("RECT") Then
                             line = line.Substring(5)
@@ -1372,11 +1385,11 @@ EndGrfFil:
                                         Case "FILL"
                                             Stkcol = Svg2Col(nvlt(1))
                                         Case "STROKE"
-                                            ReTtne.Color = Svg2Col(nvlt(1))
+                                            ReTtne.Color = Math.Max(Svg2Col(nvlt(1)), 0)
                                         Case "X"
                                             RctPnt.X = nvlt(1)
                                         Case "Y"
-                                            RctPnt.X = nvlt(1)
+                                            RctPnt.Y = nvlt(1)
                                         Case "WIDTH"
                                             RctWdt = nvlt(1)
                                         Case "HEIGHT"
@@ -1419,7 +1432,7 @@ EndGrfFil:
                                         Case "FONT-FAMILY"
                                             fntabr = nvr(1)
                                             If fntabr.EndsWith(";") Then
-                                                fntabr = fntabr.Substring(1, fntabr.Length - 1)
+                                                fntabr = fntabr.Substring(0, fntabr.Length - 1)
                                             End If
                                         Case "FONT-SIZE"
                                             FntSiz = CSng(nvr(1).Replace("px", ""))
@@ -1513,7 +1526,7 @@ EndGrfFil:
         ' Matching is done on the upper-cased value.
         Select Case StrVal.ToUpper
             Case "NONE"
-                Return RGB(0, 0, 0)
+                Return Long.MinValue
             Case "ALICEBLUE"
                 Return RGB(240, 248, 255)
             Case "ANTIQUEWHITE"
@@ -1821,6 +1834,15 @@ EndGrfFil:
                     Return RGB(Red, Green, Blue)
                 End If
         End Select
+    End Function
+
+    ''' <summary>
+    ''' Turns a colour from Svg2Col into the nearest colour index. A negative value, the no-colour
+    ''' result, gives 256 (ByLayer).
+    ''' </summary>
+    Private Function Svg2Aci(ByVal RgbVal As Long) As Integer
+        If RgbVal < 0 Then Return 256
+        Return Autodesk.AutoCAD.Colors.EntityColor.LookUpAci(CByte(RgbVal And &HFF), CByte((RgbVal >> 8) And &HFF), CByte((RgbVal >> 16) And &HFF))
     End Function
 
     ''' <summary>
