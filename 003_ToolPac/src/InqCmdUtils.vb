@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Globalization
 Imports System.IO
 Imports System.Windows
 
@@ -434,10 +435,10 @@ Public Module InqCmdUtils
         Dim Vert As Double = Subtract(Ptre.Value.Z, Ptrb.Value.Z)
         Dim Slop As Double = Ptrb.Value.DistanceTo(Ptre.Value)
         Dim Conv As Double
-        ' With LUNITS 4, each value is divided by 12 before formatting, so 144 units is passed in
-        ' as 12.
+        ' With LUNITS 4, values are already inches, which the formatter expects, so 144 units is
+        ' passed in as 144.
         If Lunits = 4 Then
-          Conv = 12.0
+          Conv = 1.0
         Else
           Conv = 1.0
         End If
@@ -545,6 +546,8 @@ Public Module InqCmdUtils
             Dim filList As New List(Of TypedValue)
             filList.Add(New TypedValue(DxfCode.Start, "LWPOLYLINE"))
             Dim pEnt As New PromptEntityOptions(vbLf & "DS> Select Polyline Segment to " & InpMod & ":")
+            pEnt.SetRejectMessage(vbCrLf & "Select only polylines !!!")
+            pEnt.AddAllowedClass(GetType(Polyline), True)
             Dim pEtr As PromptEntityResult = ActEdt.GetEntity(pEnt)
 
             If pEtr.Status = PromptStatus.OK Then
@@ -876,7 +879,7 @@ Public Module InqCmdUtils
           Dim resPnt As PointXYZ = PntPolarX(ObjPnts(1), strAzi + 270.0, strOff)
           ' The coordinates are sent as comma-separated text ending in a carriage return, so they
           ' act as typed point input to the active command.
-          strStr = resPnt.X.ToString & "," & resPnt.Y.ToString & "," & resPnt.Z.ToString & vbCr
+          strStr = resPnt.X.ToString(CultureInfo.InvariantCulture) & "," & resPnt.Y.ToString(CultureInfo.InvariantCulture) & "," & resPnt.Z.ToString(CultureInfo.InvariantCulture) & vbCr
           SendCommand(ActEdt, strStr, False, True, True)
         End If
       End If
@@ -1029,7 +1032,7 @@ Public Module InqCmdUtils
                   Dim vectoCD As Vector2d = plPnts(3).To2D.GetVectorTo(plPnts(2).To2D)
                   Dim vectoDA As Vector2d = plPnts(0).To2D.GetVectorTo(plPnts(3).To2D)
 
-                  If vectoAB.Equals(vectoCD) And vectoBC.Equals(vectoDA) Then
+                  If vectoAB.Equals(vectoCD) And vectoBC.Equals(vectoDA) And vectoAB.IsPerpendicularTo(vectoBC) Then
 
                     Dim cellIter As String = itmIndex.ToString
                     Dim cellPont As String = plCtrd.ToStringXYZ("0.00")
