@@ -177,15 +177,15 @@ Public Class InqDetailList
                                             Next
                                         End If
                                     Case "Hyperlinks"
-                                        If DwgEnt.Hyperlinks.Count > 0 Then
-                                            PrpVal = ""
-                                            Using HypCol As HyperLinkCollection = DwgEnt.Hyperlinks
+                                        Using HypCol As HyperLinkCollection = DwgEnt.Hyperlinks
+                                            If HypCol.Count > 0 Then
+                                                PrpVal = ""
                                                 For Each HypLnk As HyperLink In HypCol
                                                     PrpVal &= IIf(SupExtStrings.IsValid(PrpVal), "<br>", "")
                                                     PrpVal &= HypLnk.Description & " (" & HypLnk.Name & ")"
                                                 Next
-                                            End Using
-                                        End If
+                                            End If
+                                        End Using
                                     Case Else
                                         ' A failing getter is common for properties that do not
                                         ' apply to the current entity; the catch leaves the

@@ -180,20 +180,21 @@ Public Class InqDetailList
                            ' The hyperlink list uses ThisEnt.Hyperlinks directly and disposes the
                            ' collection after reading it.
                            Case "Hyperlinks" ' acDat.HyperLinkCollection
-                              If ThisEnt.Hyperlinks.Count > 0 Then
-                                 Val = ""
-                                 Using PrpObj As acDat.HyperLinkCollection = ThisEnt.Hyperlinks
+                              Using PrpObj As acDat.HyperLinkCollection = ThisEnt.Hyperlinks
+                                 If PrpObj.Count > 0 Then
+                                    Val = ""
                                     For Each PrpDyn As acDat.HyperLink In PrpObj
                                        Val &= IIf(SupExtStrings.IsValid(Val), "<br>", "")
                                        Val &= PrpDyn.Description & " (" & PrpDyn.Name & ")"
                                     Next
-                                 End Using
-                              End If
+                                 End If
+                              End Using
                            Case Else
                               ' A getter that throws, or a value of Nothing (whose ToString
                               ' throws), is swallowed here, so that property is simply omitted.
                               Try
-                                 Using PrpVal As Object = ThisPrp.GetValue(ThisEnt)
+                                 Dim PrpVal As Object = ThisPrp.GetValue(ThisEnt)
+                                 Using PrpDsp As IDisposable = TryCast(PrpVal, IDisposable)
                                     Val = PrpVal.ToString
                                  End Using
                               Catch ExcPrp As Exception
@@ -515,7 +516,7 @@ Public Class InqDetailList
       ' The CSS point size is read from characters 3 and 4 of the size item. "2 (10 pt)" gives
       ' "10", and "1 (8 pt)" gives "8 ", which is trimmed to "8". The item text must stay in this
       ' layout.
-      StrBld.Append("<table border='0' cellpadding='0' style='border-collapse: collapse' bordercolor='#000000' style='font-family: " _
+      StrBld.Append("<table border='0' cellpadding='0' bordercolor='#000000' style='border-collapse: collapse; font-family: " _
                           & HtmFnt.Text & "; font-size: " & HtmSiz.Text.Substring(3, 2).Trim & "pt'>")
       For Each KvpSgl As String In RepLst
          StrBld.Append("<tr>")
