@@ -199,10 +199,10 @@ Public Class InqDwgStatus
             SymDic.Add("UCS Systems", CntObj) 'add collection item to external dictionary
 
             CntObj = 0 'initialise count
-            Dim VptTbl As ViewportTable = DocDbs.ViewportTableId.GetObject(OpenMode.ForRead)
+            Dim VptTbl As ViewTable = DocDbs.ViewTableId.GetObject(OpenMode.ForRead)
             For Each ObjIib As ObjectId In VptTbl 'branch through table getting entity id's
-                Dim ObjBdb As ViewportTableRecord = TraScp.GetObject(ObjIib, OpenMode.ForRead) 'open entity id into transaction
-                If Not ObjBdb.IsDependent Then CntObj += 1 'increment iteration (but exclude xref viewport systems that are dependant)
+                Dim ObjBdb As ViewTableRecord = TraScp.GetObject(ObjIib, OpenMode.ForRead) 'open entity id into transaction
+                If Not ObjBdb.IsDependent Then CntObj += 1 'increment iteration (but exclude xref named views that are dependant)
             Next ObjIib 'finished
             SymDic.Add("Named Views", CntObj) 'add collection item to external dictionary
 
