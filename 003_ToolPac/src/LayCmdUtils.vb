@@ -78,7 +78,7 @@ Public Module LayCmdUtils
                     Dim slr As LayerTableRecord = SbjEnt.LayerId.GetObject(OpenMode.ForRead)
                     Dim iLay As List(Of ObjectId) = GetObjects(slr)
                     For Each oid As ObjectId In iLay
-                        Dim SllEnt As Entity = oid.GetObject(OpenMode.ForWrite)
+                        Dim SllEnt As Entity = oid.GetObject(OpenMode.ForWrite, False, True)
                         SllEnt.LayerId = DupEnt.LayerId
                     Next
                     ActTrn.Commit()
