@@ -231,7 +231,7 @@ Partial Public Class LayManager
                 ' The value kept in the cell's Tag is applied first. Blank, non-numeric or
                 ' out-of-range input therefore leaves that value on the layer.
                 LyrAct.Transparency = PrcGrd.Item("LayTrn", e.RowIndex).Tag
-                TmpTrn = PrcGrd.Item("LayTrn", e.RowIndex).Value
+                TmpTrn = System.Convert.ToString(PrcGrd.Item("LayTrn", e.RowIndex).Value)
                 If SupExtStrings.IsValid(TmpTrn) = True Then
                     If IsNumeric(TmpTrn) = True Then
                         TmpInt = CInt(TmpTrn)
@@ -244,7 +244,7 @@ Partial Public Class LayManager
                     End If
                 End If
             Case PrcGrd.Columns("LayDes").Index
-                LyrAct.Description = PrcGrd.Item("LayDes", e.RowIndex).Value
+                LyrAct.Description = System.Convert.ToString(PrcGrd.Item("LayDes", e.RowIndex).Value)
         End Select
 
         Call RowUpdate(e.RowIndex, LyrAct, False)

@@ -163,7 +163,7 @@ Partial Public Class LayManager
         Dim Ltr As toolpac18.LayerTableRecord = TrnAct.GetObject(Lid, toolpac18.OpenMode.ForWrite)
         Select Case e.ColumnIndex
             Case PrcGrd.Columns("LayNam").Index
-                Dim Str As String = PrcGrd.Item("LayNam", e.RowIndex).Value
+                Dim Str As String = Convert.ToString(PrcGrd.Item("LayNam", e.RowIndex).Value)
                 ' The comparison ignores case, so a change only in letter case is not applied to
                 ' the layer.
                 If Str.ToUpper <> Ltr.Name.ToUpper Then
@@ -192,7 +192,7 @@ Partial Public Class LayManager
                 ' The previous transparency kept in the cell Tag is put back first, so blank,
                 ' non-numeric or out-of-range input leaves the layer unchanged.
                 Ltr.Transparency = PrcGrd.Item("LayTrn", e.RowIndex).Tag
-                Dim VStr As String = PrcGrd.Item("LayTrn", e.RowIndex).Value  ' Get the value from the cell
+                Dim VStr As String = Convert.ToString(PrcGrd.Item("LayTrn", e.RowIndex).Value)  ' Get the value from the cell
                 If SupExtStrings.IsValid(VStr) Then    ' Check value is not nothing or empty string
                     If IsNumeric(VStr) Then    ' Check to see if value is numeric
                         Dim TVal As Integer = CInt(VStr)
@@ -209,7 +209,7 @@ Partial Public Class LayManager
                     End If
                 End If
             Case PrcGrd.Columns("LayDes").Index
-                Ltr.Description = PrcGrd.Item("LayDes", e.RowIndex).Value
+                Ltr.Description = Convert.ToString(PrcGrd.Item("LayDes", e.RowIndex).Value)
         End Select
         RowUpdate(e.RowIndex, Ltr, False)
     End Sub
