@@ -340,11 +340,16 @@ Partial Public Class LayManager
                                 ' Only model space entities add to the extents. Paper space
                                 ' content is not considered.
                                 If EntTmp.LayerId = LayOid Then
-                                    If ExtSet Then
-                                        ExtLay.AddExtents(EntTmp.GeometricExtents)
-                                    Else
-                                        ExtLay = EntTmp.GeometricExtents : ExtSet = True
-                                    End If
+                                    ' An object without extents, such as a construction line,
+                                    ' adds nothing.
+                                    Try
+                                        If ExtSet Then
+                                            ExtLay.AddExtents(EntTmp.GeometricExtents)
+                                        Else
+                                            ExtLay = EntTmp.GeometricExtents : ExtSet = True
+                                        End If
+                                    Catch ex As System.Exception
+                                    End Try
                                 End If
                             End Using
                         Next

@@ -37,6 +37,7 @@ Partial Public Class LayManager
             Dim AvgPnt As Point3d = New Point3d(0, 0, 0)
             Dim MinPnt As Point3d = New Point3d(0, 0, 0)
             Dim MaxPnt As Point3d = New Point3d(0, 0, 0)
+            Dim HasExt As Boolean
             ' This runs before the loop, so only rows still selected afterwards get a view.
             DeSelectZeroOrXref()
             NewObj = 0
@@ -44,6 +45,7 @@ Partial Public Class LayManager
                 LaySCT = CType(PrcGrd.Rows.Item(LayRow.Index).Tag, ObjectId)
                 LayTbl = CType(TrnAct.GetObject(LaySCT, OpenMode.ForWrite), _ACDB.LayerTableRecord)
                 Extent = New Extents3d(AvgPnt, MinPnt)
+                HasExt = False
                 BlkTbl = CType(TrnAct.GetObject(DatBas.BlockTableId, OpenMode.ForRead), BlockTable)
                 Using BlkTbl
                     BlkTblRcd = CType(TrnAct.GetObject(BlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForRead), BlockTableRecord)
@@ -55,7 +57,15 @@ Partial Public Class LayManager
                             Using (EntTbl)
                                 ' Only model space objects on this layer add to its extents.
                                 If EntTbl.LayerId = LaySCT Then
-                                    Extent.AddExtents(EntTbl.GeometricExtents)
+                                    Try
+                                        If HasExt Then
+                                            Extent.AddExtents(EntTbl.GeometricExtents)
+                                        Else
+                                            Extent = EntTbl.GeometricExtents
+                                            HasExt = True
+                                        End If
+                                    Catch ex As Exception
+                                    End Try
                                 End If
                             End Using
                         Loop
@@ -97,7 +107,7 @@ Partial Public Class LayManager
                 LayTbl = CType(TrnAct.GetObject(LaySCT, OpenMode.ForWrite), _ACDB.LayerTableRecord)
                 ' Only layers that are already off get frozen; layers that are on are left as they
                 ' are.
-                If LayTbl.IsOff = True Then
+                If LayTbl.IsOff = True AndAlso LayTbl.ObjectId <> DatBas.Clayer Then
                     LayTbl.IsFrozen = True
                 End If
                 Call RowUpdate(SelRow.Index, LayTbl, False)
