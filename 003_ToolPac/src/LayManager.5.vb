@@ -227,7 +227,7 @@ Partial Public Class LayManager
                             .Regenmode = True
                             ' Each layer gets a fresh mapping. Symbol records that already exist
                             ' in the new drawing are replaced by the source's.
-                            .WblockCloneObjects(LayEnt.Value, SymbolUtilityServices.GetBlockModelSpaceId(NewDbs), _
+                            DatBas.WblockCloneObjects(LayEnt.Value, SymbolUtilityServices.GetBlockModelSpaceId(NewDbs), _
                                                 New IdMapping, DuplicateRecordCloning.Replace, False)
                             DbZoomExtents(NewDbs)
                             If File.Exists(DatFil) Then
