@@ -480,7 +480,7 @@ ExitBlt1:
             Dim CliPnt As Point = PrcGrd.PointToClient(New Point(e.X, e.Y))
             ' HitTest returns -1 when the pointer is not over a row.
             Dim IndNew As Integer = PrcGrd.HitTest(CliPnt.X, CliPnt.Y).RowIndex
-            If IndNew > -1 AndAlso IndNew <= PrcGrd.RowCount Then
+            If IndNew > -1 AndAlso IndNew <= PrcGrd.RowCount AndAlso e.Data.GetDataPresent(GetType(DataGridViewRow)) Then
                 Dim DrgRow As DataGridViewRow = DirectCast(e.Data.GetData((GetType(DataGridViewRow))), DataGridViewRow)
                 ' The row is moved while dragging, and DrgInd follows its current position.
                 PrcGrd.Rows.RemoveAt(DrgInd)

@@ -522,7 +522,7 @@ Partial Public Class LayManager
             Dim rowIndex As Integer = PrcGrd.HitTest(clientPoint.X, clientPoint.Y).RowIndex
 
             'If a valid row 
-            If rowIndex > -1 And rowIndex <= PrcGrd.RowCount Then
+            If rowIndex > -1 And rowIndex <= PrcGrd.RowCount AndAlso e.Data.GetDataPresent(GetType(System.Windows.Forms.DataGridViewRow)) Then
 
                 'Get the dragged row
                 Dim insertedRow As DataGridViewRow = e.Data.GetData(GetType(System.Windows.Forms.DataGridViewRow))
