@@ -342,7 +342,9 @@ Partial Public Class LayManager
             Next ColKvp
             ' Pre-sizes the temporary grid to the visible row count. DgvSqr counts only visible
             ' rows, so it stays inside that range.
-            TmpGrd.Rows.Add(PrcGrd.Rows.GetRowCount(DataGridViewElementStates.Visible))
+            If PrcGrd.Rows.GetRowCount(DataGridViewElementStates.Visible) > 0 Then
+                TmpGrd.Rows.Add(PrcGrd.Rows.GetRowCount(DataGridViewElementStates.Visible))
+            End If
             Dim DgvRow As DataGridViewRow
             Dim DgvSqr As Integer
             DgvSqr = 0
