@@ -339,9 +339,14 @@ Final:
         ' count of zero.
         Using myDic As DBDictionary = TrnAct.GetObject(DatBas.LayerStateManager.LayerStatesDictionaryId(True), OpenMode.ForRead)
             If myDic.Count > 0 Then
+                ' The names are taken first, since each deletion changes the dictionary.
+                Dim myNms As New List(Of String)
                 For Each myEnt As DBDictionaryEntry In myDic
-                    StaMgr.DeleteLayerState(myEnt.Key.ToString)
+                    myNms.Add(myEnt.Key.ToString)
                 Next myEnt
+                For Each myNam As String In myNms
+                    StaMgr.DeleteLayerState(myNam)
+                Next myNam
                 StaTop.Nodes.Clear()
             End If
         End Using

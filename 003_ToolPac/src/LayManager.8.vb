@@ -172,6 +172,7 @@ Partial Public Class LayManager
                     Dim NewNam As String = InputWindow("New Name:", Text, SelStr)
                     If SupExtStrings.IsValid(NewNam) And NewNam <> SelStr Then
                         Filt.Name = NewNam
+                        DatBas.LayerFilters = Filters
                         TreVue.SelectedNode.Text = NewNam
                         TreVue.Sort()
                     End If
@@ -266,8 +267,12 @@ Partial Public Class LayManager
         Using LayDct As DBDictionary = CType(TrnAct.GetObject(DatBas.LayerStateManager.LayerStatesDictionaryId(True), OpenMode.ForRead), DBDictionary)
             ' The tree is cleared only when the dictionary had entries.
             If LayDct.Count > 0 Then
+                Dim StaNms As New List(Of String)
                 For Each Entry As DBDictionaryEntry In LayDct
-                    StaMgr.DeleteLayerState(Entry.Key.ToString)
+                    StaNms.Add(Entry.Key.ToString)
+                Next
+                For Each StaNam As String In StaNms
+                    StaMgr.DeleteLayerState(StaNam)
                 Next
                 StaTop.Nodes.Clear()
             End If
@@ -303,9 +308,7 @@ Partial Public Class LayManager
 
         Using FolDlg As New FolderBrowserDialog
             FolDlg.SelectedPath = Prefix(ActEdt())
-            FolDlg.ShowDialog()
-
-            If SupExtStrings.IsValid(FolDlg.SelectedPath) Then
+            If FolDlg.ShowDialog() = DialogResult.OK AndAlso SupExtStrings.IsValid(FolDlg.SelectedPath) Then
                 Dim FolSel As String = FolDlg.SelectedPath
                 For Each NodChi As TreeNode In StaTop.Nodes
                     Dim LocNam As String = NodChi.Text
@@ -339,7 +342,7 @@ Partial Public Class LayManager
 
         'Select the layer filter
         Dim NewSta As String = ""
-        Dim ImpDia As New OpenFileDialog
+        Using ImpDia As New OpenFileDialog
         With ImpDia
             .Filter = "All Supported Formats|*.las;*.lsf;*.lay|AutoCAD Layer States (*.las)|*.las|ToolPac Layer States (*.lsf)|*.lsf|Express/SurvCADD States (*.lay)|*.lay"
             .Title = "Select Layer State File"
@@ -362,9 +365,11 @@ Partial Public Class LayManager
                             Case ".LAY"
                                 'This needs to be converted
                                 MsgBox("Feature Not Implemented Yet", 0 + vbInformation, Text)
+                                Continue For
                             Case ".LSF"
                                 'This needs to be converted
                                 MsgBox("Feature Not Implemented Yet", 0 + vbInformation, Text)
+                                Continue For
                         End Select
 
                         'Add it to the tree
@@ -381,7 +386,7 @@ Partial Public Class LayManager
                 StaTop.ExpandAll()
 
                 'Now ask if single file if user wishes to restore
-                If .FileNames.Length = 1 Then
+                If .FileNames.Length = 1 AndAlso NewSta <> "" Then
                     ' NewSta holds the last state added, which is the only one when a single file
                     ' was chosen.
                     Dim RstSta As MsgBoxResult = MsgBox("Restore State [" + NewSta + "] Now?", MsgBoxStyle.YesNo, Text)
@@ -397,6 +402,7 @@ Partial Public Class LayManager
                 End If
             End If
         End With
+        End Using
     End Sub
 
     Private Sub StaNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles StaNew.Click
