@@ -31,10 +31,11 @@ Public Class LayProperties
             LayTbr.Name = LayNam.Text
 
             ' Colour text is either one ACI index or "r,g,b". Any other comma count, text that is
-            ' not a number or a component outside 0–255 leaves the layer colour unchanged.
+            ' not a number, an index outside 0–256 or a component outside 0–255 leaves the layer
+            ' colour unchanged.
             If Not LayCol.Text.Contains(",") Then
                 Dim AciVal As Short
-                If Short.TryParse(LayCol.Text, AciVal) Then LayTbr.Color = Color.FromColorIndex(ColorMethod.ByAci, AciVal)
+                If Short.TryParse(LayCol.Text, AciVal) AndAlso AciVal >= 0 AndAlso AciVal <= 256 Then LayTbr.Color = Color.FromColorIndex(ColorMethod.ByAci, AciVal)
             Else
                 Dim Rgb() As String = LayCol.Text.Split(","c)
                 Dim RedVal, GrnVal, BluVal As Byte

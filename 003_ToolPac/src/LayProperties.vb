@@ -30,13 +30,17 @@ Public Class LayProperties
             'Color
             If Not LayCol.Text.Contains(",") Then
                 ' LayCol holds either an ACI index or "R,G,B". This is the same format that Load
-                ' and ColSel write. A comma list without exactly three parts leaves the color
-                ' unchanged.
-                ltr.Color = Color.FromColorIndex(ColorMethod.ByAci, CShort(LayCol.Text))
+                ' and ColSel write. Other text, an index outside 0 to 256 or a part that is no
+                ' byte leaves the color unchanged.
+                Dim AciVal As Short
+                If Short.TryParse(LayCol.Text, AciVal) AndAlso AciVal >= 0 AndAlso AciVal <= 256 Then
+                    ltr.Color = Color.FromColorIndex(ColorMethod.ByAci, AciVal)
+                End If
             Else
                 Dim cola() As String = LayCol.Text.Split(","c)
-                If cola.Length = 3 Then
-                    ltr.Color = Color.FromRgb(CByte(CInt(cola(0))), CByte(CInt(cola(1))), CByte(CInt(cola(2))))
+                Dim RedVal, GrnVal, BluVal As Byte
+                If cola.Length = 3 AndAlso Byte.TryParse(cola(0), RedVal) AndAlso Byte.TryParse(cola(1), GrnVal) AndAlso Byte.TryParse(cola(2), BluVal) Then
+                    ltr.Color = Color.FromRgb(RedVal, GrnVal, BluVal)
                 End If
             End If
 
@@ -263,8 +267,8 @@ Public Class LayProperties
                         If ltr.IsDependent Then
                             ' A dependent layer name has the form "Xref|Layer". Only linetypes
                             ' whose name starts with the same xref prefix are listed, so
-                            ' "Site|Walls" keeps linetypes beginning with "Site".
-                            Dim ParentLayerName As String = ltr.Name.Substring(0, ltr.Name.IndexOf("|"))
+                            ' "Site|Walls" keeps linetypes beginning with "Site|".
+                            Dim ParentLayerName As String = ltr.Name.Substring(0, ltr.Name.IndexOf("|") + 1)
                             If Not tbr.Name.StartsWith(ParentLayerName) Then
                                 ValidLTyp = False
                             End If
