@@ -56,6 +56,9 @@ Public Class LinkDropJig
 
     Protected Overrides Function Sampler(JigPmt As Bricscad.EditorInput.JigPrompts) As Bricscad.EditorInput.SamplerStatus
         PmtRes = JigPmt.AcquirePoint(vbCrLf & "DS> Pick Point:")
+        If PmtRes.Status <> PromptStatus.OK Then
+            Return SamplerStatus.Cancel
+        End If
         ' An unmoved cursor returns NoChange, skipping the transform and redraw.
         If PmtRes.Value.IsEqualTo(BasPnt) Then
             Return SamplerStatus.NoChange

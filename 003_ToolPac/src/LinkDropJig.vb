@@ -11,6 +11,7 @@ Public Class LinkDropJig : Inherits EntityJig
 
     Sub New(ByVal BlockIns As Point3d, ByVal BlockID As ObjectId, ByVal BlkScl As Double)
         MyBase.New(New BlockReference(BlockIns, BlockID))
+        BasPnt = BlockIns
 
         With CType(Me.Entity, BlockReference)
             .ScaleFactors = New Scale3d(BlkScl, BlkScl, BlkScl)
@@ -20,13 +21,16 @@ Public Class LinkDropJig : Inherits EntityJig
     Protected Overrides Function Sampler(ByVal JigPmt As JigPrompts) As SamplerStatus
         PmtRes = JigPmt.AcquirePoint( _
             vbCrLf & "DS> Pick Point:")
+        If PmtRes.Status <> PromptStatus.OK Then
+            Return SamplerStatus.Cancel
+        End If
 
         ' An unchanged point returns NoChange so the preview is not redrawn.
         If PmtRes.Value.IsEqualTo(BasPnt) = True Then
             Return SamplerStatus.NoChange
         Else
             ' Moves the block by the cursor's shift since the last sample; BasPnt starts at the
-            ' origin, so the first move is measured from there.
+            ' insertion point, so the first move is measured from there.
             UseMat = Matrix3d.Displacement(BasPnt.GetVectorTo(PmtRes.Value))
             Me.Entity.TransformBy(UseMat)
             BasPnt = PmtRes.Value
