@@ -251,6 +251,10 @@ Public Module LinkSupport
                     CadTrn.AddNewlyCreatedDBObject(NewTbl, True)
                     Dim TblSty As TableStyle = CadTrn.GetObject(CurDwg.Tablestyle, OpenMode.ForRead)
                     Dim TblDat As System.Data.DataTable = ReadTable(ActFil, AreNam, AreLim)
+                    If TblDat Is Nothing Then
+                        EchoString(ActEdt, "DS> Sheet or Table Not Found !!!", True)
+                        Return
+                    End If
                     UpdateTblObject(NewTbl, TblSty, TblDat)
                     Dim HgtTot As Double
                     For i As Integer = 0 To NewTbl.Rows.Count - 1

@@ -270,6 +270,10 @@ Public Module LinkSupport
 
                     Dim TblSty As TableStyle = ActTrn.GetObject(ActDB.Tablestyle, OpenMode.ForRead)
                     Dim DatTbl As System.Data.DataTable = ReadTable(FilNam, RngNam, RngLim)
+                    If (DatTbl Is Nothing) Then
+                        EchoString(ActEdt, "DS> Sheet or Table Not Found !!!", True)
+                        Return
+                    End If
 
                     UpdateTblObject(TmpTbl, TblSty, DatTbl)
 
@@ -584,7 +588,7 @@ Public Module LinkSupport
                                     OfsX = TtlWth - TtpMrg
                                     OfsY = TtlHgh * 0.5
                                 Case 7  ' Mtext.TextAlignMode.BottomLeft
-                                    OfsX = 0.0
+                                    OfsX = TtpMrg
                                     OfsY = TtlHgh - TtpMrg
                                 Case 8  ' Mtext.TextAlignMode.BottomCenter
                                     OfsX = TtlWth * 0.5
@@ -825,8 +829,11 @@ Public Module LinkSupport
 
         If (FilExt = ".ODS") OrElse (FilExt = ".XLSX") Then
             Dim SprRed As New ZipSprRead(FilNam)
-            ReadSpreadsheet = SprRed.GetRangeCells(RngNam)
-            SprRed.Dispose()
+            Try
+                ReadSpreadsheet = SprRed.GetRangeCells(RngNam)
+            Finally
+                SprRed.Dispose()
+            End Try
         End If
     End Function
     Public Function ReadTable(ByVal FilNam As String, ByVal AreNam As String, ByVal AreLim As String) As System.Data.DataTable
