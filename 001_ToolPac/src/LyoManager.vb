@@ -16,8 +16,8 @@ Imports LayoutEventArgs = Teigha.DatabaseServices.LayoutEventArgs
 Public Class LyoManager
 
     ''' <summary>
-    ''' Number of checked rows in PrcGrd, from which SetButtons enables the commands. ListFill only
-    ''' adds to it, so it must be zeroed before a refill or rows are counted twice.
+    ''' Number of checked rows in PrcGrd, from which SetButtons enables the commands. ListFill
+    ''' zeroes it and counts the checked layouts again.
     ''' </summary>
     Private SelCnt As Integer = 0
     ''' <summary>
@@ -181,7 +181,8 @@ Public Class LyoManager
                                             GrdObj.DrawImage(RszBmp, New Rectangle(0, 0, BmpObj.Width, BmpObj.Height), _
                                                              0, 0, RszBmp.Width, RszBmp.Height, GraphicsUnit.Pixel)
                                         End Using
-                                        RszBmp = CType(BmpObj.Clone, Bitmap)
+                                        RszBmp.Dispose()
+                                        RszBmp = BmpObj
                                     End If
 
                                 Catch ex As System.Exception
@@ -320,8 +321,6 @@ Public Class LyoManager
                     End Using
                 End Using
 
-                ' ListFill adds to SelCnt, so it is zeroed before the grid is rebuilt from the
-                ' drawing.
                 SelCnt = 0
                 ListFill()
                 SetButtons()
@@ -532,8 +531,11 @@ Public Class LyoManager
             RemoveHandler .LayoutRenamed, AddressOf LyoRenamed
             RemoveHandler .LayoutRemoved, AddressOf LyoChanged
             RemoveHandler .LayoutSwitched, AddressOf LyoChanged
-            RemoveHandler .LayoutsReordered, AddressOf LyoChanged
+            RemoveHandler .LayoutsReordered, AddressOf LyoReordered
         End With
+        For Each Doc As Document In Application.DocumentManager
+            If KeyLst.Contains(Doc.Database.FingerprintGuid) Then RemoveHandler Doc.CommandEnded, AddressOf CommandEnded
+        Next
 
     End Sub
 
@@ -549,16 +551,18 @@ Public Class LyoManager
         AddHandler Application.DocumentManager.DocumentBecameCurrent, New Bricscad.ApplicationServices.DocumentCollectionEventHandler(AddressOf DocActivated)
         AddHandler Application.DocumentManager.DocumentToBeDestroyed, New Bricscad.ApplicationServices.DocumentCollectionEventHandler(AddressOf DocDestroyed)
 
-        ' Layout events are bound to the LayoutManager current at load. Renames are routed through
-        ' LyoRenamed only because its event arguments differ.
+        ' Layout events are bound to the LayoutManager current at load. Renames and reorders are
+        ' routed through LyoRenamed and LyoReordered only because their event arguments differ.
         With LayoutManager.Current
             AddHandler .LayoutCreated, AddressOf LyoChanged
             AddHandler .LayoutRenamed, AddressOf LyoRenamed
             AddHandler .LayoutRemoved, AddressOf LyoChanged
             AddHandler .LayoutSwitched, AddressOf LyoChanged
-            AddHandler .LayoutsReordered, AddressOf LyoChanged
+            AddHandler .LayoutsReordered, AddressOf LyoReordered
         End With
 
+        ' The drawing already open gets its CommandEnded handler, as later drawings do.
+        DocCreated(Nothing, Nothing)
         'Populate
         DocActivated(Nothing, Nothing)
         IsInit = False
@@ -640,7 +644,7 @@ Public Class LyoManager
 
         ' Acts on the check-box column only. EndEdit commits the click first, so the cell already
         ' holds its new state when the rows are counted.
-        If e.ColumnIndex = 0 Then
+        If e.ColumnIndex = 0 AndAlso e.RowIndex >= 0 Then
             SelCnt = 0
             PrcGrd.EndEdit()
 
@@ -803,7 +807,7 @@ Public Class LyoManager
 
                         'GetEntityList                        
                         For Each EntPtr As ObjectId In CType(DbsTrn.GetObject(LyoObj.BlockTableRecordId, OpenMode.ForRead), BlockTableRecord)
-                            Dim EntTmp As Entity = DbsTrn.GetObject(EntPtr, OpenMode.ForWrite)
+                            Dim EntTmp As Entity = DbsTrn.GetObject(EntPtr, OpenMode.ForWrite, False, True)
                             '** Update Regular Fields
                             If EntTmp.HasFields Then
                                 Dim EntDic As DBDictionary = DbsTrn.GetObject(EntTmp.ExtensionDictionary, OpenMode.ForRead)
@@ -960,6 +964,7 @@ Public Class LyoManager
     Private Sub ListFill()
 
         PrcGrd.Rows.Clear()
+        SelCnt = 0
 
         'Set Scale
         Dim ImgScl As Double = SupExtStrings.ToDouble(PreScl.Text)
@@ -987,7 +992,8 @@ Public Class LyoManager
                                 GrdObj.DrawImage(RszBmp, New Rectangle(0, 0, BmpObj.Width, BmpObj.Height), _
                                                  0, 0, RszBmp.Width, RszBmp.Height, GraphicsUnit.Pixel)
                             End Using
-                            RszBmp = CType(BmpObj.Clone, Bitmap)
+                            RszBmp.Dispose()
+                            RszBmp = BmpObj
                         End If
                     Catch ex As System.Exception
 
@@ -1039,6 +1045,10 @@ Public Class LyoManager
     End Sub
 
     Private Sub LyoRenamed(sender As Object, e As LayoutRenamedEventArgs)
+        LyoChanged(Nothing, Nothing)
+    End Sub
+
+    Private Sub LyoReordered(sender As Object, e As EventArgs)
         LyoChanged(Nothing, Nothing)
     End Sub
 
@@ -1245,7 +1255,7 @@ Public Class LyoManager
 
                         'GetEntityList
                         For Each EntPtr As ObjectId In CType(DbsTrn.GetObject(LyoObj.BlockTableRecordId, OpenMode.ForRead), BlockTableRecord)
-                            Dim EntTmp As Entity = DbsTrn.GetObject(EntPtr, OpenMode.ForWrite)
+                            Dim EntTmp As Entity = DbsTrn.GetObject(EntPtr, OpenMode.ForWrite, False, True)
 
                             'Update viewports
                             If TypeOf EntTmp Is Viewport Then

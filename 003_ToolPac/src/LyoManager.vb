@@ -139,7 +139,8 @@ Partial Public Class LyoManager
                                                         NewBit.Height,
                                                         GraphicsUnit.Pixel)
                                         End Using
-                                        NewBit = CType(BitMapToDraw.Clone(), Bitmap)
+                                        NewBit.Dispose()
+                                        NewBit = BitMapToDraw
                                     End If
                                 Catch ex As Exception
                                 End Try
@@ -428,6 +429,17 @@ Partial Public Class LyoManager
         SupExtRegistry.RegPutValue("ToolPac", ObjKey, "PreScl", PreScl.Text)
         Dim DocMgr As DocumentCollection = Core.Application.DocumentManager
         RemoveHandler DocMgr.DocumentBecameCurrent, AddressOf DocActivated
+        RemoveHandler DocMgr.DocumentCreated, AddressOf DocCreated
+        RemoveHandler DocMgr.DocumentToBeDestroyed, AddressOf DocDestroyed
+        Dim LyoMgr As LayoutManager = LayoutManager.Current
+        RemoveHandler LyoMgr.LayoutCreated, AddressOf LyoChanged
+        RemoveHandler LyoMgr.LayoutRenamed, AddressOf LyoRenamed
+        RemoveHandler LyoMgr.LayoutRemoved, AddressOf LyoChanged
+        RemoveHandler LyoMgr.LayoutSwitched, AddressOf LyoChanged
+        RemoveHandler LyoMgr.LayoutsReordered, AddressOf LyoReordered
+        For Each Doc As Document In DocMgr
+            If KeyLst.Contains(Doc.Database.FingerprintGuid) Then RemoveHandler Doc.CommandEnded, AddressOf CommandEnded
+        Next
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -446,8 +458,9 @@ Partial Public Class LyoManager
         AddHandler LyoMgr.LayoutRenamed, RenEvt
         AddHandler LyoMgr.LayoutRemoved, LyoEvt
         AddHandler LyoMgr.LayoutSwitched, LyoEvt
-        Dim OrdEvt As New EventHandler(AddressOf LyoChanged)
+        Dim OrdEvt As New EventHandler(AddressOf LyoReordered)
         AddHandler LyoMgr.LayoutsReordered, OrdEvt
+        DocCreated(Nothing, Nothing)
         ' Fills the grid for the current drawing while IsInit is still True. From the next line
         ' on, layout events may refresh it.
         DocActivated(Nothing, Nothing)
@@ -526,7 +539,7 @@ Partial Public Class LyoManager
 
     Private Sub PrcGrd_CellMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles PrcGrd.CellMouseUp
         '******************************************************
-        If e.ColumnIndex = 0 Then
+        If e.ColumnIndex = 0 AndAlso e.RowIndex >= 0 Then
             SelCnt = 0
             ' Commits the pending checkbox edit so Value reflects this click before the rows are
             ' counted.
@@ -697,7 +710,7 @@ Partial Public Class LyoManager
                         For Each NewId As ObjectId In LyoRec
                             ' Opened for write because Visible is switched off and on around the
                             ' evaluation.
-                            Dim NewObj As Entity = CType(LyoTrs.GetObject(NewId, OpenMode.ForWrite), Entity)
+                            Dim NewObj As Entity = CType(LyoTrs.GetObject(NewId, OpenMode.ForWrite, False, True), Entity)
                             ' Only the field stored under ACAD_FIELD then TEXT in the entity's
                             ' extension dictionary is evaluated.
                             If NewObj.HasFields Then
@@ -819,6 +832,7 @@ Partial Public Class LyoManager
     Private Sub ListFill()
         '**********************************************************************************
         PrcGrd.Rows.Clear()
+        SelCnt = 0
         Dim Scale = PreScl.Text.ToDouble
         Using Trans As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
 
@@ -848,8 +862,9 @@ Partial Public Class LyoManager
                                             NewBit.Height,
                                             GraphicsUnit.Pixel)
                             End Using
-                            ' Clone gives the row its own copy of the scaled bitmap.
-                            NewBit = CType(BitMapToDraw.Clone(), Bitmap)
+                            ' The scaled bitmap replaces the thumbnail in the row.
+                            NewBit.Dispose()
+                            NewBit = BitMapToDraw
                         End If
                     Catch ex As Exception
                     End Try
@@ -858,9 +873,8 @@ Partial Public Class LyoManager
                     ' "009" sorts before "010", where "9" would sort after "10". A tab order above
                     ' 999 gives four digits and no longer sorts in step.
                     Dim NewRow As Integer = PrcGrd.Rows.Add(Lyout.TabSelected, Format(Lyout.TabOrder, "000"), Lyout.LayoutName, NewBit)
-                    ' SelCnt is only ever added to here, so every caller must zero it before
-                    ' ListFill, or the count of checked layouts is doubled. The rename handlers
-                    ' and GrdRef_Click do this.
+                    ' SelCnt is zeroed at the top of ListFill and counts the checked layouts
+                    ' here.
                     SelCnt += IIf(Lyout.TabSelected, 1, 0)
                     PrcGrd.Rows(NewRow).Tag = Lyout.ObjectId
 
@@ -904,6 +918,11 @@ Partial Public Class LyoManager
     End Sub
 
     Private Sub LyoRenamed(ByVal sender As System.Object, ByVal e As Autodesk.AutoCAD.DatabaseServices.LayoutRenamedEventArgs)
+        '**********************************************************************************
+        LyoChanged(Nothing, Nothing)
+    End Sub
+
+    Private Sub LyoReordered(ByVal sender As System.Object, ByVal e As System.EventArgs)
         '**********************************************************************************
         LyoChanged(Nothing, Nothing)
     End Sub
@@ -1051,6 +1070,7 @@ Partial Public Class LyoManager
                         If PrcGrd(2, I).Value = Lyt.LayoutName Then
                             ' Copies the checkbox state into each layout's TabSelected. MODEL has
                             ' no row and is skipped.
+                            Lyt.UpgradeOpen()
                             Lyt.TabSelected = PrcGrd(0, I).Value
                             Exit For
                         End If
@@ -1077,7 +1097,7 @@ Partial Public Class LyoManager
                         LyoObj = CType(LyoTrs.GetObject(LyoDic(OldNam), OpenMode.ForRead), Layout)
                         Dim LyoRec As BlockTableRecord = CType(LyoTrs.GetObject(LyoObj.BlockTableRecordId, OpenMode.ForRead), BlockTableRecord)
                         For Each NewId As ObjectId In LyoRec
-                            Dim NewEnt As Entity = CType(LyoTrs.GetObject(NewId, OpenMode.ForWrite), Entity)
+                            Dim NewEnt As Entity = CType(LyoTrs.GetObject(NewId, OpenMode.ForWrite, False, True), Entity)
                             ' Only viewports change, but every entity in the layout block is
                             ' opened for write above.
                             If TypeOf NewEnt Is Viewport Then
