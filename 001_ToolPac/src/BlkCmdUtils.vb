@@ -155,8 +155,9 @@ Public Module BlkCmdUtils
                         Dim btrName As String = btr.Name
                         oTrx.Commit()
                         SupExtEditor.ActEdt.Regen()
-                        ' Command echo is turned off while the scripted command runs, then set to
-                        ' 1 afterwards.
+                        ' Command echo is turned off while the scripted command runs, then set
+                        ' back afterwards.
+                        Dim EchMde As Object = Bricscad.ApplicationServices.Application.GetSystemVariable("CMDECHO")
                         Bricscad.ApplicationServices.Application.SetSystemVariable("CMDECHO", 0)
                         Using rBuf As ResultBuffer = New ResultBuffer()
                             ' The underscore prefixes select the English command and option names.
@@ -167,7 +168,7 @@ Public Module BlkCmdUtils
                             rBuf.Add(New TypedValue(CInt(LispDataType.Text), btrName))
                             SupExtEditor.RunCommand(rBuf)
                         End Using
-                        Bricscad.ApplicationServices.Application.SetSystemVariable("CMDECHO", 1)
+                        Bricscad.ApplicationServices.Application.SetSystemVariable("CMDECHO", EchMde)
                     End If
                 End If
             End Using

@@ -73,6 +73,7 @@ Public Module HatchCmdUtils
             StartTrans = ActDbs.TransactionManager.StartTransaction()
             Try
 
+                Dim EchMde As Object = Application.GetSystemVariable("CMDECHO")
                 Application.SetSystemVariable("CMDECHO", 0)
 
                 ' The last object is recorded before BOUNDARY runs, so NewObjectIds returns only
@@ -161,7 +162,7 @@ Public Module HatchCmdUtils
                     End If
                 End If
 
-                Application.SetSystemVariable("CMDECHO", 1)
+                Application.SetSystemVariable("CMDECHO", EchMde)
                 StartTrans.Commit()
             Finally
                 If StartTrans IsNot Nothing Then StartTrans.Dispose()
@@ -308,7 +309,8 @@ Public Module HatchCmdUtils
                 Dim HatchId As ObjectId
                 Dim UserVals As ResultBuffer
 
-                ' CMDECHO is turned off for the loop and restored to 1 afterwards.
+                ' CMDECHO is turned off for the loop and restored afterwards.
+                Dim EchMde As Object = Application.GetSystemVariable("CMDECHO")
                 Application.SetSystemVariable("CMDECHO", 0)
                 For Each HatchId In HatchIds
 
@@ -330,7 +332,7 @@ Public Module HatchCmdUtils
                         End If
                     End Try
                 Next
-                Application.SetSystemVariable("CMDECHO", 1)
+                Application.SetSystemVariable("CMDECHO", EchMde)
 
                 StartTrans.Commit()
             End Using

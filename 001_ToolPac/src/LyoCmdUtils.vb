@@ -190,7 +190,8 @@ Module LyoCmdUtils
         If Views.Count > 0 Then
             Dim ItmName As String = GenSelectMod.SelectItem("Select View", Views, False)
             If SupExtStrings.IsValid(ItmName) Then
-                ' Hides the echo of the scripted VIEW command. Echo is set back to 1 afterwards.
+                ' Hides the echo of the scripted VIEW command. Echo is set back afterwards.
+                Dim EchMde As Object = Application.GetSystemVariable("CMDECHO")
                 Application.SetSystemVariable("CMDECHO", 0)
                 Using ResBuf As New ResultBuffer
                     ' 5005 is the string result type, so each item is passed as a command
@@ -201,7 +202,7 @@ Module LyoCmdUtils
                     ResBuf.Add(New TypedValue(5005, ItmName))
                     RunCommand(ResBuf)
                 End Using
-                Application.SetSystemVariable("CMDECHO", 1)
+                Application.SetSystemVariable("CMDECHO", EchMde)
             End If
         Else
             EchoString(ActEdt, "DS> No Views Defined !!!", True)

@@ -39,6 +39,7 @@ Public Class PolyFillet3D
                             LinHnd.Add(GenOther.LineAddX("Model", LinDs))
                         Next VtxInx
                         Dim SaveHnd As Long = ActDwg.LastHandleX
+                        Dim EchMde As Object = Application.GetSystemVariable("CMDECHO")
                         Application.SetSystemVariable("CMDECHO", 0)
                         For LinInx As Integer = 0 To LinHnd.Count - 2
                             Dim LinOne As ObjectId = CurDb.GetObjectId(False, New Teigha.DatabaseServices.Handle(LinHnd.Item(LinInx)), 0)
@@ -57,7 +58,7 @@ Public Class PolyFillet3D
                             Dim ArcHndX As Long = FilletLines(LinOne, LinTwo)
                             If ArcHndX <> SaveHnd AndAlso GenOther.ObjTypeX(ArcHndX) = "Arc" Then ArcHnd.Add(ArcHndX)
                         End If
-                        Application.SetSystemVariable("CMDECHO", 1)
+                        Application.SetSystemVariable("CMDECHO", EchMde)
                         ' Arcs become chord lines, then every line goes into one rebuilt polyline,
                         ' and the temporary lines are deleted afterwards.
                         If CnvArc.Checked Then

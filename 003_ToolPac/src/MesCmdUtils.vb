@@ -83,6 +83,8 @@ Friend Module MesCmdUtils
         ' DRAWORDERCTL is saved here and put back after the join.
         Dim shrOld As Int16 = AcadApp.GetSystemVariable("DRAWORDERCTL")
 
+        Dim shrEcho As Int16 = AcadApp.GetSystemVariable("CMDECHO")
+
         AcadApp.SetSystemVariable("CMDECHO", 0)
         AcadApp.SetSystemVariable("DRAWORDERCTL", 0)
 
@@ -105,7 +107,7 @@ Friend Module MesCmdUtils
         End Using
 
         AcadApp.SetSystemVariable("DRAWORDERCTL", shrOld)
-        AcadApp.SetSystemVariable("CMDECHO", 1)
+        AcadApp.SetSystemVariable("CMDECHO", shrEcho)
 
     End Sub
 
@@ -162,6 +164,8 @@ Friend Module MesCmdUtils
                 End If
 
                 objMesFil = Nothing
+
+                File.Delete(strTmp)
 
                 ' The elapsed time is printed with four decimals; for example, 2.5 s shows as
                 ' "2.5000 Seconds".
@@ -372,6 +376,10 @@ Friend Module MesCmdUtils
                     Dim sdmSubD As SubDMesh = entMsh
                     lstTri = Triangles(sdmSubD)
 
+                Else
+
+                    Continue For
+
                 End If
 
                 For Each lgTri As Triangle In lstTri
@@ -536,9 +544,17 @@ Friend Module MesCmdUtils
 
         Using trnTrans As Transaction = ActDbs.TransactionManager.StartTransaction()
 
-            Dim lgMesh As PolygonMesh = prrMeshRes.ObjectId.GetObject(OpenMode.ForRead)
+            Dim entMesh As Entity = prrMeshRes.ObjectId.GetObject(OpenMode.ForRead)
 
-            Dim lstTri As List(Of Triangle) = Triangles(lgMesh)
+            Dim lstTri As List(Of Triangle)
+
+            If TypeOf (entMesh) Is PolyFaceMesh Then
+                Dim pfmPolF As PolyFaceMesh = entMesh
+                lstTri = Triangles(pfmPolF)
+            Else
+                Dim lgMesh As PolygonMesh = entMesh
+                lstTri = Triangles(lgMesh)
+            End If
 
             Dim dicStat As Dictionary(Of String, String) = TriangleList.Statistics(lstTri)
 
