@@ -92,8 +92,7 @@ Public Class MeshFile
     ''' <remarks></remarks>
     Public ReadOnly Property Extents As Extents3d
         Get
-            ' Only points passed to UpdateExtents count here; the DAE branch adds points without
-            ' it.
+            ' Only points passed to UpdateExtents count here.
             Dim MinPnt = New Point3d(_MinEas, _MinNor, _MinElv)
             Dim MaxPnt = New Point3d(_MaxEas, _MaxNor, _MaxElv)
             Dim ExtLoc As New Extents3d(MinPnt, MaxPnt)
@@ -224,9 +223,9 @@ Public Class MeshFile
                             ' Kd values are scaled from 0 to 1 into bytes; 0.5 gives 127.5, which
                             ' CByte rounds to even, 128, and a value above 1 throws
                             ' OverflowException.
-                            Dim red As Byte = CByte(wsa(1) * 255)
-                            Dim grn As Byte = CByte(wsa(2) * 255)
-                            Dim blu As Byte = CByte(wsa(3) * 255)
+                            Dim red As Byte = CByte(Double.Parse(wsa(1), System.Globalization.CultureInfo.InvariantCulture) * 255)
+                            Dim grn As Byte = CByte(Double.Parse(wsa(2), System.Globalization.CultureInfo.InvariantCulture) * 255)
+                            Dim blu As Byte = CByte(Double.Parse(wsa(3), System.Globalization.CultureInfo.InvariantCulture) * 255)
                             ' A material name repeated in the MTL file throws here, and Kd lines
                             ' before any newmtl are stored under "".
                             _MatDic.Add(MatNam, "255," & red & "," & grn & "," & blu)
@@ -357,6 +356,9 @@ Public Class MeshFile
                                     ' the source element must come before vertices in the file, or
                                     ' the lookup throws KeyNotFoundException.
                                     _PntLst.AddRange(srcDic.Item(SrcLnk.Substring(1)))
+                                    For Each DaePnt As Point3d In srcDic.Item(SrcLnk.Substring(1))
+                                        UpdateExtents(DaePnt)
+                                    Next
                                 End If
                             Next
                         ElseIf xSou.Name = "triangles" Then
@@ -371,7 +373,7 @@ Public Class MeshFile
                                     End If
                                 Next
 
-                                Dim ListIdf As List(Of String) = xSou.InnerText.Trim().Split(" "c).ToList
+                                Dim ListIdf As List(Of String) = xSou.InnerText.Trim().Split(New Char() {" "c, ControlChars.Cr, ControlChars.Lf, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries).ToList
                                 Dim icou As Integer = 0
                                 ' The triangle index list interleaves one index per input, so the
                                 ' stride is the number of non-VERTEX inputs plus one; with VERTEX
@@ -397,7 +399,7 @@ Public Class MeshFile
                         End If
                     Next
                     ' This is set after each mesh element and reflects the totals of all meshes
-                    ' read so far; DAE points do not pass through UpdateExtents.
+                    ' read so far.
                     _ValMes = If(_PntLst.Count > 0 AndAlso _TriLst.Count > 0, True, False)
                 Next
 
@@ -762,30 +764,30 @@ Public Class MeshFile
                         ' Group code 8 puts every face on layer "0".
                         swDxf.WriteLine("0")
                         swDxf.WriteLine(" " & 10)
-                        swDxf.WriteLine(_PntLst(onefac.Id1).X.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id1).X.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 20)
-                        swDxf.WriteLine(_PntLst(onefac.Id1).Y.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id1).Y.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 30)
-                        swDxf.WriteLine(_PntLst(onefac.Id1).Z.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id1).Z.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 11)
-                        swDxf.WriteLine(_PntLst(onefac.Id2).X.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id2).X.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 21)
-                        swDxf.WriteLine(_PntLst(onefac.Id2).Y.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id2).Y.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 31)
-                        swDxf.WriteLine(_PntLst(onefac.Id2).Z.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id2).Z.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 12)
-                        swDxf.WriteLine(_PntLst(onefac.Id3).X.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id3).X.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 22)
-                        swDxf.WriteLine(_PntLst(onefac.Id3).Y.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id3).Y.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 32)
-                        swDxf.WriteLine(_PntLst(onefac.Id3).Z.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id3).Z.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         ' The fourth corner repeats the third, which makes the 3DFACE a triangle.
                         swDxf.WriteLine(" " & 13)
-                        swDxf.WriteLine(_PntLst(onefac.Id3).X.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id3).X.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 23)
-                        swDxf.WriteLine(_PntLst(onefac.Id3).Y.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id3).Y.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         swDxf.WriteLine(" " & 33)
-                        swDxf.WriteLine(_PntLst(onefac.Id3).Z.ToString)
+                        swDxf.WriteLine(_PntLst(onefac.Id3).Z.ToString(System.Globalization.CultureInfo.InvariantCulture))
                     Next
 
                     swDxf.WriteLine("  " & 0)
@@ -827,11 +829,11 @@ Public Class MeshFile
                                 ' (P2-P1) x (P3-P1); for P1=(0,0,0), P2=(1,0,0), P3=(0,1,0) the
                                 ' normal is (0,0,1), and its length is twice the triangle area.
                                 Dim Normal = New Point3d(nx, nz, ny) ' Note z,y can be reverse for clockwise or ccw
-                                swSTL.WriteLine(String.Format("  facet normal {0} {1} {2}", Normal.X, Normal.Y, Normal.Z))
+                                swSTL.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "  facet normal {0} {1} {2}", Normal.X, Normal.Y, Normal.Z))
                                 swSTL.WriteLine("    outer loop")
-                                swSTL.WriteLine(String.Format("      vertex {0} {1} {2}", P1.X, P1.Y, P1.Z))
-                                swSTL.WriteLine(String.Format("      vertex {0} {1} {2}", P2.X, P2.Y, P2.Z))
-                                swSTL.WriteLine(String.Format("      vertex {0} {1} {2}", P3.X, P3.Y, P3.Z))
+                                swSTL.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "      vertex {0} {1} {2}", P1.X, P1.Y, P1.Z))
+                                swSTL.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "      vertex {0} {1} {2}", P2.X, P2.Y, P2.Z))
+                                swSTL.WriteLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "      vertex {0} {1} {2}", P3.X, P3.Y, P3.Z))
                                 swSTL.WriteLine("    endloop")
                                 swSTL.WriteLine("  endfacet")
                             Next

@@ -3,6 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
+Imports System.Globalization
 Imports System.IO
 Imports System.Xml
 ''' <summary>
@@ -84,7 +85,7 @@ Public Class MeshFile
     Private _ValMes As Boolean = False
     Private _HorUni As Integer = 0
     ''' <summary>
-    ''' Only the OBJ, PLY and STL readers call UpdateExtents. Until a point passes through it, every
+    ''' Only the Collada, OBJ, PLY and STL readers call UpdateExtents. Until a point passes through it, every
     ''' minimum stays above its maximum, and Extents returns them unchanged.
     ''' </summary>
     Private _MinEas As Double = Double.MaxValue
@@ -125,9 +126,9 @@ Public Class MeshFile
                             ' Kd components run from 0 to 1 and are scaled to 0-255. CByte rounds
                             ' half to even, so 0.5 gives 127.5 and then 128. A product that rounds
                             ' above 255 throws OverflowException.
-                            RedCol = CByte(CDbl(SubStr(1)) * 255)
-                            GrnCol = CByte(CDbl(SubStr(2)) * 255)
-                            BluCol = CByte(CDbl(SubStr(3)) * 255)
+                            RedCol = CByte(Double.Parse(SubStr(1), CultureInfo.InvariantCulture) * 255)
+                            GrnCol = CByte(Double.Parse(SubStr(2), CultureInfo.InvariantCulture) * 255)
+                            BluCol = CByte(Double.Parse(SubStr(3), CultureInfo.InvariantCulture) * 255)
                             ' Keys are upper-case because the whole line was upper-cased, and OBJ
                             ' USEMTL lines are upper-cased the same way so they match. A KD line
                             ' before any NEWMTL is stored under the empty name, and a second KD
@@ -251,6 +252,9 @@ Public Class MeshFile
                                     IdxCnt = _PntLst.Count
                                     'Here you have to find the right Entry from the source point data
                                     _PntLst.AddRange(InpGrp.Item(AppSrc.Substring(1)))
+                                    For Each DaePnt As Point3d In InpGrp.Item(AppSrc.Substring(1))
+                                        UpdateExtents(DaePnt)
+                                    Next
                                 End If
                             Next
                         ElseIf IntNod.Name = "triangles" Then
@@ -271,7 +275,7 @@ Public Class MeshFile
                                     End If
                                 Next
                                 Dim CodStr As String = IntNod.InnerText.Trim
-                                Dim StrLst As List(Of String) = CodStr.Split(" ").ToList
+                                Dim StrLst As List(Of String) = CodStr.Split(New Char() {" "c, ControlChars.Cr, ControlChars.Lf, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries).ToList
                                 Dim SplIdx As Integer = 0
                                 ' The index list holds one value per input for each corner, so the
                                 ' stride is the number of non-VERTEX inputs plus one, and both
@@ -530,7 +534,7 @@ Public Class MeshFile
                         StlRea.BaseStream.Seek(80, SeekOrigin.Begin)
                         Dim NumFac As Integer
                         NumFac = StlRea.ReadInt32
-                        For FacCnt As UInt32 = 0 To NumFac - 1
+                        For FacCnt As Integer = 0 To NumFac - 1
                             'Wind 12 bytes, here normal which is unused
                             StlRea.BaseStream.Seek(12, SeekOrigin.Current)
                             '(stl file format has three sets of X, Y and Z)
@@ -616,31 +620,31 @@ Public Class MeshFile
                         DxfWri.WriteLine("  8")
                         DxfWri.WriteLine("0")
                         DxfWri.WriteLine(" 10")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id1).X.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id1).X.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 20")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id1).Y.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id1).Y.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 30")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id1).Z.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id1).Z.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 11")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id2).X.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id2).X.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 21")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id2).Y.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id2).Y.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 31")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id2).Z.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id2).Z.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 12")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id3).X.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id3).X.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 22")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id3).Y.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id3).Y.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 32")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id3).Z.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id3).Z.ToString(CultureInfo.InvariantCulture))
                         ' A 3DFACE always has four corners, and repeating the third as the fourth
                         ' makes it a triangle.
                         DxfWri.WriteLine(" 13")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id3).X.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id3).X.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 23")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id3).Y.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id3).Y.ToString(CultureInfo.InvariantCulture))
                         DxfWri.WriteLine(" 33")
-                        DxfWri.WriteLine(_PntLst(RecTri.Id3).Z.ToString)
+                        DxfWri.WriteLine(_PntLst(RecTri.Id3).Z.ToString(CultureInfo.InvariantCulture))
                     Next
                     DxfWri.WriteLine("  0")
                     DxfWri.WriteLine("ENDSEC")
@@ -661,7 +665,7 @@ Public Class MeshFile
                         StlRec = New StreamWriter(FilNam, False, System.Text.Encoding.Default)
                         Try
                             StlRec.WriteLine("solid " & SolNam)
-                            For FacCnt As UInt32 = 0 To _TriLst.Count - 1
+                            For FacCnt As Integer = 0 To _TriLst.Count - 1
                                 'First export direction (id1 - id2) x (id2 - id3)
                                 Dim StrPnt As Point3d = _PntLst(_TriLst(FacCnt).Id1)
                                 Dim MidPnt As Point3d = _PntLst(_TriLst(FacCnt).Id2)
@@ -677,11 +681,11 @@ Public Class MeshFile
                                 YVal = (MidPnt.Z - StrPnt.Z) * (EndPnt.X - StrPnt.X) - (EndPnt.Z - StrPnt.Z) * (MidPnt.X - StrPnt.X)
                                 ZVal = (MidPnt.X - StrPnt.X) * (EndPnt.Y - StrPnt.Y) - (EndPnt.X - StrPnt.X) * (MidPnt.Y - StrPnt.Y)
                                 Dim TriNor As Point3d = New Point3d(XVal, YVal, ZVal)
-                                StlRec.WriteLine(String.Format("  facet normal {0} {1} {2}", TriNor.X, TriNor.Y, TriNor.Z))
+                                StlRec.WriteLine(String.Format(CultureInfo.InvariantCulture, "  facet normal {0} {1} {2}", TriNor.X, TriNor.Y, TriNor.Z))
                                 StlRec.WriteLine("    outer loop")
-                                StlRec.WriteLine(String.Format("      vertex {0} {1} {2}", StrPnt.X, StrPnt.Y, StrPnt.Z))
-                                StlRec.WriteLine(String.Format("      vertex {0} {1} {2}", MidPnt.X, MidPnt.Y, MidPnt.Z))
-                                StlRec.WriteLine(String.Format("      vertex {0} {1} {2}", EndPnt.X, EndPnt.Y, EndPnt.Z))
+                                StlRec.WriteLine(String.Format(CultureInfo.InvariantCulture, "      vertex {0} {1} {2}", StrPnt.X, StrPnt.Y, StrPnt.Z))
+                                StlRec.WriteLine(String.Format(CultureInfo.InvariantCulture, "      vertex {0} {1} {2}", MidPnt.X, MidPnt.Y, MidPnt.Z))
+                                StlRec.WriteLine(String.Format(CultureInfo.InvariantCulture, "      vertex {0} {1} {2}", EndPnt.X, EndPnt.Y, EndPnt.Z))
                                 StlRec.WriteLine("    endloop")
                                 StlRec.WriteLine("  endfacet")
                             Next FacCnt
@@ -702,9 +706,10 @@ Public Class MeshFile
                         Dim NumFac As Integer = _TriLst.Count
                         Dim StlFid As Integer = FreeFile()
                         FileOpen(StlFid, FilNam, OpenMode.Binary)
+                        Try
                         FilePut(StlFid, SolNam, -1, False)
                         FilePut(StlFid, NumFac)
-                        For FacCnt As UInt32 = 0 To _TriLst.Count - 1
+                        For FacCnt As Integer = 0 To _TriLst.Count - 1
                             'First export direction (id1 - id2) x (id2 - id3)
                             Dim StrPnt As Point3d = _PntLst(_TriLst(FacCnt).Id1)
                             Dim MidPnt As Point3d = _PntLst(_TriLst(FacCnt).Id2)
@@ -737,7 +742,9 @@ Public Class MeshFile
                             ' triangles give 84 + 10 x 50 = 584 bytes.
                             FilePut(StlFid, CShort(0))
                         Next FacCnt
-                        FileClose(StlFid)
+                        Finally
+                            FileClose(StlFid)
+                        End Try
                         Export = True
                 End Select
         End Select
@@ -767,7 +774,7 @@ Public Class MeshFile
             Case "PURPLE" : RetCol = "255,128,0,128"
             Case "RED" : RetCol = "255,255,0,0"
             Case "WHITE" : RetCol = "255,255,255,255"
-            Case "YELLOW" : RetCol = "255,128,128,0"
+            Case "YELLOW" : RetCol = "255,255,255,0"
         End Select
         Return RetCol
     End Function
