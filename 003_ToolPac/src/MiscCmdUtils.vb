@@ -362,14 +362,13 @@ Public Module MiscCmdUtils
 
                     ' Write scaled extends
                     '------------------------------
-                    kStr = "viewbox='"
+                    kStr = "viewBox='"
                     Dim kScaXts = SupExtExtents3d.ScaledBy(kXtsDwg, 1)
                     ' kStr holds the view box attribute until the header is written below, then is
                     ' reused for each element.
-                    kStr &= kScaXts.MinPoint.X.ToString("F3") & " "
-                    kStr &= kScaXts.MinPoint.Y.ToString("F3") & " "
-                    kStr &= kScaXts.MaxPoint.X.ToString("F3") & " "
-                    kStr &= kScaXts.MaxPoint.Y.ToString("F3") & "'"
+                    kStr &= "0 0 "
+                    kStr &= (kScaXts.MaxPoint.X - kScaXts.MinPoint.X).ToString("F3") & " "
+                    kStr &= (kScaXts.MaxPoint.Y - kScaXts.MinPoint.Y).ToString("F3") & "'"
 
                     ' Store Ids in array
                     '-------------------------
@@ -419,7 +418,7 @@ Public Module MiscCmdUtils
                                 kStr &= " " & SupExtExtents3d.RelativeY(kXtsDwg, kArc.StartPoint, True).ToString("F3") & " "
                                 kStr &= "A " & kArc.Radius.ToString("F3") & " "
                                 kStr &= kArc.Radius.ToString("F3") & " "
-                                kStr &= "0 0 0 "
+                                kStr &= "0 " & IIf(kArc.TotalAngle > Math.PI, "1 ", "0 ") & "0 "
                                 kStr &= SupExtExtents3d.RelativeX(kXtsDwg, kArc.EndPoint, False).ToString("F3") & " "
                                 kStr &= SupExtExtents3d.RelativeY(kXtsDwg, kArc.EndPoint, True).ToString("F3")
                                 kStr &= "' stroke='" & kColSvg & "' stroke-width='1' fill='none' />"
@@ -476,8 +475,8 @@ Public Module MiscCmdUtils
                                 kStr = "<ellipse "
                                 kStr &= "cx='" & SupExtExtents3d.RelativeX(kXtsDwg, kElps.Center, False).ToString("F3") & "' "
                                 kStr &= "cy='" & SupExtExtents3d.RelativeY(kXtsDwg, kElps.Center, True).ToString("F3") & "' "
-                                kStr &= "rx='" & kElps.MinorRadius.ToString("F3") & "' "
-                                kStr &= "ry='" & kElps.MajorRadius.ToString("F3") & "' "
+                                kStr &= "rx='" & If(Math.Abs(kElps.MajorAxis.X) >= Math.Abs(kElps.MajorAxis.Y), kElps.MajorRadius, kElps.MinorRadius).ToString("F3") & "' "
+                                kStr &= "ry='" & If(Math.Abs(kElps.MajorAxis.X) >= Math.Abs(kElps.MajorAxis.Y), kElps.MinorRadius, kElps.MajorRadius).ToString("F3") & "' "
                                 kStr &= "stroke='" & kColSvg & "' stroke-width='1' fill='none' />"
                                 kSw.WriteLine(StrDup(2, " ") & kStr.Replace("'", Chr(&H22)))
 
