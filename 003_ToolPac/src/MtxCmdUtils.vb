@@ -78,7 +78,7 @@ Public Module MtxCmdUtils
                 dlg.Title = "Select Text File"
                 If dlg.ShowDialog = DialogResult.OK Then
                     ' An existing file with the chosen name is overwritten.
-                    File.WriteAllText(dlg.FileName, txt)
+                    File.WriteAllText(dlg.FileName, txt, New UTF8Encoding(True))
                     Dim xdType(1) As Short
                     Dim xdValu(1) As Object
                     xdType(0) = 1001 'Application name
@@ -339,6 +339,8 @@ Public Module MtxCmdUtils
 
             'get destination mtext
             Dim basPrt As New PromptEntityOptions(vbLf & "DS> Pick Base Mtext Object:")
+            basPrt.SetRejectMessage(vbLf & "DS> Object must be MTEXT.")
+            basPrt.AddAllowedClass(GetType(MText), True)
             Dim MtextFilter As New List(Of TypedValue)
             MtextFilter.Add(New TypedValue(CInt(DxfCode.Start), "MText"))
             Dim basRes As PromptEntityResult = ActEdt.GetEntity(basPrt)
@@ -588,6 +590,8 @@ Public Module MtxCmdUtils
 
             'get object to update
             Dim basPrt As New PromptEntityOptions(vbLf & "DS> DS> Select MTEXT object to update:")
+            basPrt.SetRejectMessage(vbLf & "DS> Object must be MTEXT.")
+            basPrt.AddAllowedClass(GetType(MText), True)
             Dim MtextFilter As New List(Of TypedValue)
             MtextFilter.Add(New TypedValue(CInt(DxfCode.Start), "MText"))
             Dim basRes As PromptEntityResult = ActEdt.GetEntity(basPrt)
