@@ -165,7 +165,7 @@ Partial Public Module ObjCmdUtils
 				'→¿
 				For Each ObjId As ObjectId In Pr0.Value.GetObjectIds
 
-					Dim DbsObj As Entity = CType(ObjId.GetObject(OpenMode.ForWrite), Entity)
+					Dim DbsObj As Entity = CType(ObjId.GetObject(OpenMode.ForRead), Entity)
 
 					'→¿¿
 					If DbsObj.OwnerId = OrigBtr.ObjectId Then

@@ -203,6 +203,7 @@ Partial Public Module ObjCmdUtils
         If acSSPrompt.Status = PromptStatus.OK Then
             '
             Dim mExts As Extents3d = New Extents3d()
+            Dim mbFirst As Boolean = True
             Dim objIdB As ObjectId = ObjectId.Null
             Using mTr As Transaction = ActDbs.TransactionManager.StartTransaction
                 ' get the model space
@@ -211,11 +212,16 @@ Partial Public Module ObjCmdUtils
                 ' sum the extents
                 For Each moid As ObjectId In acSSPrompt.Value.GetObjectIds()
                     Dim [me] As Entity =
-                        DirectCast(moid.GetObject(OpenMode.ForWrite), Entity)
+                        DirectCast(moid.GetObject(OpenMode.ForRead), Entity)
                     ' Only objects owned by model space add to the extents; the others are
                     ' skipped.
                     If [me].OwnerId = mBTR.ObjectId Then
-                        mExts.AddExtents([me].GeometricExtents)
+                        If mbFirst Then
+                            mExts = [me].GeometricExtents
+                            mbFirst = False
+                        Else
+                            mExts.AddExtents([me].GeometricExtents)
+                        End If
                     End If
                 Next moid
                 ' Enlarge a extents by a specified factor
@@ -450,10 +456,18 @@ Partial Public Module ObjCmdUtils
                                     If DistanceTo(mGp.Value, mSp.StartPoint, False) <
                                     DistanceTo(mGp.Value, mSp.EndPoint, False) Then
                                         ' do first one
-                                        mSp.SetFitPointAt(0, mGp.Value)
+                                        If mSp.NumFitPoints > 0 Then
+                                            mSp.SetFitPointAt(0, mGp.Value)
+                                        Else
+                                            mSp.SetControlPointAt(0, mGp.Value)
+                                        End If
                                     Else
                                         ' do last one
-                                        mSp.SetFitPointAt(mSp.NumFitPoints - 1, mGp.Value)
+                                        If mSp.NumFitPoints > 0 Then
+                                            mSp.SetFitPointAt(mSp.NumFitPoints - 1, mGp.Value)
+                                        Else
+                                            mSp.SetControlPointAt(mSp.NumControlPoints - 1, mGp.Value)
+                                        End If
                                     End If
                                 End If
                         End Select
