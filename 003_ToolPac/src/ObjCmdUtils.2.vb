@@ -293,8 +293,8 @@ Partial Public Module ObjCmdUtils
                         Select Case Pkr1.StringResult
                             Case "Ellipse"
 
-                                Dim maj = New Vector3d(Crc3.Radius, 0, 0)
-                                ' The major axis runs along X with the circle's radius, and a
+                                Dim maj = Crc3.Normal.GetPerpendicularVector().MultiplyBy(Crc3.Radius)
+                                ' The major axis runs perpendicular to the normal with the circle's radius, and a
                                 ' ratio of 1 makes the minor radius equal to it. The range 0 to 2π
                                 ' makes the ellipse closed.
                                 Using ele = New Ellipse(Crc3.Center, Crc3.Normal, maj, 1, 0, 2 * Math.PI)
@@ -457,9 +457,7 @@ Partial Public Module ObjCmdUtils
 
                                 'create an optional solid from face points
                                 Dim Sld3 As Solid = SupExtBlockRec.AddSolid(Ms3, Pth3)
-                                Ms3.AppendEntity(Sld3)
                                 Sld3.SetPropertiesFrom(Fac3)
-                                Trx.AddNewlyCreatedDBObject(Sld3, True)
                                 Fac3.SwapIdWith(Sld3.ObjectId, True, True)
 
                         End Select
@@ -701,6 +699,9 @@ Partial Public Module ObjCmdUtils
                                         (Ms3, Pth3.Item(0), Pth3.Item(1), Pth3.Item(2), Pth3.Item(3))
                                     Fac3.SetPropertiesFrom(Ply3)
                                     Ply3.SwapIdWith(Fac3.ObjectId, True, True)
+                                Else
+                                    SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
+                                    Continue For
                                 End If
 
                             Case "Mline"
@@ -718,6 +719,9 @@ Partial Public Module ObjCmdUtils
                                     Dim Sld3 As Solid = SupExtBlockRec.AddSolid(Ms3, Pth3)
                                     Sld3.SetPropertiesFrom(Ply3)
                                     Ply3.SwapIdWith(Sld3.ObjectId, True, True)
+                                Else
+                                    SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
+                                    Continue For
                                 End If
 
                             Case "Spline"
