@@ -109,7 +109,7 @@ Partial Public Module ObjCmdUtils
                                 Dim tr As Transaction = ActDbs.TransactionManager.StartTransaction()
                                 Using tr
                                     Dim oid As ObjectId = ObjVal2Oid(val)
-                                    Dim enb As Entity = CType(oid.GetObject(OpenMode.ForWrite), Entity)
+                                    Dim enb As Entity = CType(oid.GetObject(OpenMode.ForRead), Entity)
                                     Dim ext As Extents3d = enb.GeometricExtents
                                     ZoomWindow(ActEdt, ext.MinPoint, ext.MaxPoint, 0.05F)
                                     tr.Commit()

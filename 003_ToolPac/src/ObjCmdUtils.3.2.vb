@@ -63,7 +63,7 @@ Partial Public Module ObjCmdUtils
 					Dim intPmtVal As Integer = ToInteger(prsOidVal.StringResult)
 					Using tatTrnCur As Autodesk.AutoCAD.DatabaseServices.Transaction = ActDbs.TransactionManager.StartTransaction
 						Dim oidObjVal As ObjectId = ObjVal2Oid(intPmtVal)
-						Dim enpEntVal As Entity = oidObjVal.GetObject(OpenMode.ForWrite)
+						Dim enpEntVal As Entity = oidObjVal.GetObject(OpenMode.ForRead)
 						Dim extCenPnt As Extents3d : extCenPnt = enpEntVal.GeometricExtents
 						ZoomWindow(ActEdt, extCenPnt.MinPoint, extCenPnt.MaxPoint, 0.05)
 						tatTrnCur.Commit()
