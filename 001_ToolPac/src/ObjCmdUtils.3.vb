@@ -281,10 +281,14 @@ Partial Public Module ObjCmdUtils
                         ' + 2.5) / 2 = 2.25.
                         Dim MyZoomDx As Double = ObjEnt.GeometricExtents.Height / TmpInsRef.GeometricExtents.Height
                         Dim MyZoomDy As Double = ObjEnt.GeometricExtents.Width / TmpInsRef.GeometricExtents.Width
+                        If Not (MyZoomDx > 0.0) OrElse Double.IsInfinity(MyZoomDx) Then MyZoomDx = MyZoomDy
+                        If Not (MyZoomDy > 0.0) OrElse Double.IsInfinity(MyZoomDy) Then MyZoomDy = MyZoomDx
                         Dim ZoomFact As Double = MyZoomDx.Add(MyZoomDy).MultiplyBy(0.5)
                         ' Scaling about the insertion point keeps the upper-left corner of the
                         ' extents fixed on the original's corner.
-                        TmpInsRef.TransformBy(Matrix3d.Scaling(ZoomFact, TmpInsPnt))
+                        If ZoomFact > 0.0 AndAlso Not Double.IsInfinity(ZoomFact) Then
+                            TmpInsRef.TransformBy(Matrix3d.Scaling(ZoomFact, TmpInsPnt))
+                        End If
                         ' The pieces go to owner space, then the temporary reference and its block
                         ' definition are erased, so only raw geometry remains.
                         TmpInsRef.ExplodeToOwnerSpace()

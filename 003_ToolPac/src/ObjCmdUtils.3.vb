@@ -18,7 +18,7 @@ Partial Public Module ObjCmdUtils
             Dim klClone As New List(Of ObjectId)
             Dim klKeep As New List(Of ObjectId)
             Dim klAllSel As New List(Of ObjectId)(per.Value.GetObjectIds)
-            Dim klflds As New List(Of String)(New String() {"Handle", "ObjectId"})
+            Dim klflds As New List(Of String)(New String() {"Handle", "ObjectId", "Id", "UnmanagedObject"})
             Using trx As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim dProps As New Dictionary(Of ObjectId, List(Of Reflection.PropertyInfo))
                 For Each oid As ObjectId In klAllSel
@@ -44,15 +44,23 @@ Partial Public Module ObjCmdUtils
                                     If ent.GeometricExtents.Equals(xent.GeometricExtents) Then
                                         Dim klPrps As List(Of Reflection.PropertyInfo) = dProps(oid)
                                         Dim klXprps As List(Of Reflection.PropertyInfo) = dProps(xid)
+                                        Dim blSame As Boolean = True
                                         For i As Integer = 0 To klPrps.Count - 1
                                             Dim cpi As Reflection.PropertyInfo = klPrps(i)
                                             Dim xcpi As Reflection.PropertyInfo = klXprps(i)
-                                            If cpi.Equals(xcpi) Then
-                                                klClone.Add(xid)
-                                                blKeepIt = False
+                                            Dim cval As Object = cpi.GetValue(ent, Nothing)
+                                            ' Reference values such as collections are new objects on
+                                            ' every read, so only plain values are compared.
+                                            If (cval Is Nothing OrElse cval.GetType.IsValueType OrElse TypeOf cval Is String) AndAlso
+                                                    Not Object.Equals(cval, xcpi.GetValue(xent, Nothing)) Then
+                                                blSame = False
                                                 Exit For
                                             End If
                                         Next
+                                        If blSame Then
+                                            klClone.Add(xid)
+                                            blKeepIt = False
+                                        End If
                                     End If
                                 End If
                             End If
@@ -226,16 +234,19 @@ Partial Public Module ObjCmdUtils
             Dim idCol As New List(Of ObjectId)(res.Value.GetObjectIds)
             ' Every object uses the same temp path, so each export overwrites the previous file.
             Dim fileName As String = IO.Path.GetTempPath & "tempfile.wmf"
+            Dim klDone As New List(Of ObjectId)
             Using trx As Transaction = ActDbs.TransactionManager.StartTransaction
                 For Each srcID As ObjectId In idCol
                     ' The third argument opens objects on locked layers, so those can still be
                     ' modified and later erased.
                     Dim ent As Entity = srcID.GetObject(OpenMode.ForWrite, False, True)
+                    Dim mtxtOld As String = Nothing
                     If TypeOf ent Is MText Then
                         Dim mtxt As MText = ent
-                        ' The width-factor prefix is written into the source MText itself. The
-                        ' source is erased at the end, so the change does not remain in the
-                        ' drawing.
+                        ' The width-factor prefix is written into the source MText itself. A
+                        ' replaced source is erased at the end and any other has its contents
+                        ' restored, so the change does not remain in the drawing.
+                        mtxtOld = mtxt.Contents
                         mtxt.Contents = "\W1.001x;" & mtxt.Contents
                     End If
                     If ExportWMF(srcID.ToList, fileName, True) Then
@@ -249,22 +260,30 @@ Partial Public Module ObjCmdUtils
                                 ActSpc.AddInsert(btr, entSourceUL, 1.0, 0.0, Nothing)
                             Dim hscl As Double = ent.GeometricExtents.Height / insRef.GeometricExtents.Height
                             Dim wscl As Double = ent.GeometricExtents.Width / insRef.GeometricExtents.Width
+                            If Not (hscl > 0.0) OrElse Double.IsInfinity(hscl) Then hscl = wscl
+                            If Not (wscl > 0.0) OrElse Double.IsInfinity(wscl) Then wscl = hscl
                             ' This is the mean of the height and width ratios. For example, a
                             ' source 10 high and 20 wide with an insert 5 high and 8 wide gives
                             ' hscl 2, wscl 2.5 and a scale of 2.25.
                             Dim meanscl As Double = hscl.Add(wscl).MultiplyBy(0.5)
-                            insRef.TransformBy(Matrix3d.Scaling(meanscl, entSourceUL))
+                            If meanscl > 0.0 AndAlso Not Double.IsInfinity(meanscl) Then
+                                insRef.TransformBy(Matrix3d.Scaling(meanscl, entSourceUL))
+                            End If
                             ' Only the exploded primitives stay. The temporary insert and its
                             ' block definition are erased.
                             insRef.ExplodeToOwnerSpace()
                             insRef.Erase()
                             btr.Erase()
+                            klDone.Add(srcID)
                         End If
                     End If
+                    If mtxtOld IsNot Nothing AndAlso Not klDone.Contains(srcID) Then
+                        DirectCast(ent, MText).Contents = mtxtOld
+                    End If
                 Next
-                ' Every selected object is erased here, whether or not its export and import
-                ' produced a block.
-                ActDbs.ObjectErase(idCol)
+                ' Only selected objects whose export and import produced a block are
+                ' erased here.
+                ActDbs.ObjectErase(klDone)
                 trx.Commit()
             End Using
         End If
