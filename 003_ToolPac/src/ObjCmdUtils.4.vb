@@ -95,11 +95,14 @@ Partial Public Module ObjCmdUtils
 
                         If SupExtVector3d.IsInverted(EntObj.Normal) Then
                             Dim P1 As Point3d = EntObj.Position
+                            Dim R1 As Double = EntObj.Rotation
+                            Dim S1 As Scale3d = EntObj.ScaleFactors
                             EntObj.Normal = New Vector3d(0, 0, 1)
                             ' Position is written back after the normal reset so the insertion
                             ' point stays where it was.
                             EntObj.Position = P1
-                            EntObj.Rotation = EntObj.Rotation + Math.PI / 2
+                            EntObj.ScaleFactors = New Scale3d(S1.X, -S1.Y, -S1.Z)
+                            EntObj.Rotation = Math.PI - R1
                         End If
                         NumObjProcessed = NumObjProcessed + 1
                     End If
@@ -129,8 +132,6 @@ Partial Public Module ObjCmdUtils
                             EntObj.StartPoint = P1
                             EntObj.EndPoint = P2
                         Else
-                            Dim Arc3D As New Autodesk.AutoCAD.Geometry.CircularArc3d(EntObj.StartPoint, SupExtLine.MidPoint(EntObj), EntObj.EndPoint)
-                            plpts = Arc3D.Points(0.1)
                             plpts.Insert(0, EntObj.StartPoint)
                             plpts.Add(EntObj.EndPoint)
                         End If
