@@ -256,12 +256,11 @@ Partial Public Module ObjCmdUtils
                     Case = "PolyFaceMesh"
                         Dim pfm As PolyFaceMesh = ent
                         For Each mlnId As ObjectId In pfm
-                            ' Each id is opened for read and upgraded only when it is a vertex, so
-                            ' face records in the mesh are never opened for write.
+                            ' Each id is opened for read and opened again for write only when it is
+                            ' a vertex, so face records in the mesh are never opened for write.
                             Dim pfmv As DBObject = acTrans.GetObject(mlnId, OpenMode.ForRead)
                             If TypeOf (pfmv) Is PolyFaceMeshVertex Then
-                                Dim pfmVx As PolyFaceMeshVertex = CType(pfmv, PolyFaceMeshVertex)
-                                pfmVx.UpgradeOpen()
+                                Dim pfmVx As PolyFaceMeshVertex = CType(acTrans.GetObject(mlnId, OpenMode.ForWrite, False, True), PolyFaceMeshVertex)
                                 pfmVx.Position = New Point3d(pfmVx.Position.X, pfmVx.Position.Y, CDbl(pdr.Value))
                             End If
                         Next
@@ -289,7 +288,7 @@ Partial Public Module ObjCmdUtils
                     Case = "PolygonMesh"
                         Dim pgm As PolygonMesh = ent
                         For Each mshId As ObjectId In pgm
-                            Dim pmv As Entity = acTrans.GetObject(mshId, OpenMode.ForWrite)
+                            Dim pmv As Entity = acTrans.GetObject(mshId, OpenMode.ForWrite, False, True)
                             If TypeOf (pmv) Is PolygonMeshVertex Then
                                 Dim pmVx As PolygonMeshVertex = CType(pmv, PolygonMeshVertex)
                                 pmVx.Position = New Point3d(pmVx.Position.X, pmVx.Position.Y, CDbl(pdr.Value))

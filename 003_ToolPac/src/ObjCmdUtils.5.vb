@@ -104,6 +104,7 @@ Partial Public Module ObjCmdUtils
 
                 Dim pDblWuks As New ADSK.EditorInput.PromptDoubleOptions(vbCrLf & "DS> Flatten to Elevation:")
                 pDblWuks.DefaultValue = 0
+                pDblWuks.UseDefaultValue = True
 
                 Dim pDblRez As ADSK.EditorInput.PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(pDblWuks)
 
@@ -355,14 +356,14 @@ Partial Public Module ObjCmdUtils
                                 ' vertex indices rather than positions.
                                 For Each idVer As ObjectId In pmRec
 
-                                    Dim pfVerts As DBObject = txSm.GetObject(idVer, OpenMode.ForRead)
+                                    Dim pfVerts As DBObject = txSm.GetObject(idVer, OpenMode.ForWrite, False, True)
 
                                     Dim pvRec As PolyFaceMeshVertex = TryCast(pfVerts, PolyFaceMeshVertex)
 
                                     If pvRec IsNot Nothing Then
-                                        ' The vertex is opened ForRead first, so it must be
-                                        ' upgraded before Position can be assigned.
-                                        pvRec.UpgradeOpen()
+                                        ' The vertex is opened ForWrite, including on locked
+                                        ' layers, so it is only upgraded if not yet writable.
+                                        If Not pvRec.IsWriteEnabled Then pvRec.UpgradeOpen()
                                         pvRec.Position = New Point3d(pvRec.Position.X, pvRec.Position.Y, pDblRez.Value)
                                     End If
                                 Next
@@ -390,7 +391,7 @@ Partial Public Module ObjCmdUtils
                                     ' Each vertex is its own object and must be opened for write.
                                     ' The owning polyline is already open for write from the outer
                                     ' GetObject.
-                                    Dim p3Rec As PolylineVertex3d = txSm.GetObject(idVtx, OpenMode.ForWrite)
+                                    Dim p3Rec As PolylineVertex3d = txSm.GetObject(idVtx, OpenMode.ForWrite, False, True)
 
                                     p3Rec.Position = New Point3d(p3Rec.Position.X, p3Rec.Position.Y, pDblRez.Value)
                                 Next
@@ -401,7 +402,7 @@ Partial Public Module ObjCmdUtils
 
                                 For Each pyId As ObjectId In pyRecIt
 
-                                    Dim pyRec As Entity = txSm.GetObject(pyId, OpenMode.ForWrite)
+                                    Dim pyRec As Entity = txSm.GetObject(pyId, OpenMode.ForWrite, False, True)
 
                                     ' Any entry that is not a PolygonMeshVertex is skipped rather
                                     ' than cast.
