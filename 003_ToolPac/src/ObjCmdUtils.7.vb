@@ -15,6 +15,7 @@ Partial Public Module ObjCmdUtils
 		Dim ssoSltSet As PromptSelectionResult = ActEdt.GetSelection(sofCurFlt)
 		If ssoSltSet.Status = PromptStatus.OK Then
 			Dim pdoSclFac As New PromptDoubleOptions(vbNewLine & "DS> Scale Factor:")
+			pdoSclFac.AllowZero = False
 			Dim pdrSclFac As PromptDoubleResult = ActEdt.GetDouble(pdoSclFac)
 			If pdrSclFac.Status = PromptStatus.OK Then
 				If pdrSclFac.Value.Equals(1.0) = False Then
