@@ -49,6 +49,9 @@ Partial Public Module ObjCmdUtils
             If (pnr.Status <> PromptStatus.OK) And (pnr.Status <> PromptStatus.None) Then
                 Exit Sub
             Else
+                ' The point is answered in user coordinates; objects are scaled about it in world
+                ' coordinates.
+                Dim basPnt As Point3d = pnr.Value.TransformBy(ActEdt.CurrentUserCoordinateSystem)
                 predx = New PromptDoubleOptions(vbNewLine & "DS> X-Scale Factor:")
                 predx.DefaultValue = RegGetValue("ToolPac", "ObjSclXyz", "HorDef", 1.0)
                 resx = ActEdt.GetDouble(predx)
@@ -108,7 +111,7 @@ Partial Public Module ObjCmdUtils
                                             Case "Arc"
                                                 Dim arcenty As Arc
                                                 arcenty = enty
-                                                arcenty.Center = SupExtPoint3d.ScaleBy(arcenty.Center, pnr.Value, sc3)
+                                                arcenty.Center = SupExtPoint3d.ScaleBy(arcenty.Center, basPnt, sc3)
                                                 ' A circle or arc must stay round, so its radius
                                                 ' takes one factor instead of separate X and Y
                                                 ' factors. The Z factor plays no part in the radius.
@@ -116,7 +119,7 @@ Partial Public Module ObjCmdUtils
                                             Case "Circle"
                                                 Dim circenty As Circle
                                                 circenty = enty
-                                                circenty.Center = SupExtPoint3d.ScaleBy(circenty.Center, pnr.Value, sc3)
+                                                circenty.Center = SupExtPoint3d.ScaleBy(circenty.Center, basPnt, sc3)
                                                 circenty.Radius = circenty.Radius * SupExtScale3d.Average2d(sc3)
                                             Case "Dimension"
                                                 Dim dimCnt As Point3d
@@ -125,7 +128,7 @@ Partial Public Module ObjCmdUtils
                                                 ' changes. If it throws, the whole command ends with
                                                 ' nothing committed.
                                                 dimCnt = SupExtExtents3d.Center(enty.GeometricExtents)
-                                                dimPnt = SupExtPoint3d.ScaleBy(dimCnt, pnr.Value, sc3)
+                                                dimPnt = SupExtPoint3d.ScaleBy(dimCnt, basPnt, sc3)
                                                 ' The order matters. The extents centre is first
                                                 ' moved to where ScaleBy would send it, then the
                                                 ' entity is scaled by one factor about that new
@@ -138,7 +141,7 @@ Partial Public Module ObjCmdUtils
                                             Case "Ellipse"
                                                 Dim ellienty As Ellipse
                                                 ellienty = enty
-                                                ellienty.Center = SupExtPoint3d.ScaleBy(ellienty.Center, pnr.Value, sc3)
+                                                ellienty.Center = SupExtPoint3d.ScaleBy(ellienty.Center, basPnt, sc3)
                                                 ellienty.TransformBy(Matrix3d.Scaling(SupExtScale3d.Average2d(sc3), ellienty.Center))
                                             Case "Face"
                                                 Dim facenty As Face
@@ -148,20 +151,20 @@ Partial Public Module ObjCmdUtils
                                                 ' triangular face repeats one vertex, so all four
                                                 ' are mapped.
                                                 For cntFace = 0 To 3
-                                                    facenty.SetVertexAt(cntFace, SupExtPoint3d.ScaleBy(facenty.GetVertexAt(cntFace), pnr.Value, sc3))
+                                                    facenty.SetVertexAt(cntFace, SupExtPoint3d.ScaleBy(facenty.GetVertexAt(cntFace), basPnt, sc3))
                                                 Next
                                             Case "Hatch"
                                                 Dim hchCnt As Point3d
                                                 Dim hchPnt As Point3d
                                                 hchCnt = SupExtExtents3d.Center(enty.GeometricExtents)
-                                                hchPnt = SupExtPoint3d.ScaleBy(hchCnt, pnr.Value, sc3)
+                                                hchPnt = SupExtPoint3d.ScaleBy(hchCnt, basPnt, sc3)
                                                 enty.TransformBy(Matrix3d.Displacement(hchCnt.GetVectorTo(hchPnt)))
                                                 enty.TransformBy(Matrix3d.Scaling(SupExtScale3d.Average2d(sc3), hchPnt))
                                             Case "RasterImage"
                                                 Dim imgCnt As Point3d
                                                 Dim imgPnt As Point3d
                                                 imgCnt = SupExtExtents3d.Center(enty.GeometricExtents)
-                                                imgPnt = SupExtPoint3d.ScaleBy(imgCnt, pnr.Value, sc3)
+                                                imgPnt = SupExtPoint3d.ScaleBy(imgCnt, basPnt, sc3)
                                                 enty.TransformBy(Matrix3d.Displacement(imgCnt.GetVectorTo(imgPnt)))
                                                 enty.TransformBy(Matrix3d.Scaling(SupExtScale3d.Average2d(sc3), imgPnt))
                                             Case "BlockReference"
@@ -170,7 +173,7 @@ Partial Public Module ObjCmdUtils
                                                 Dim newpnt As Point3d
                                                 insrenty = enty
                                                 insrpnt = insrenty.Position
-                                                newpnt = SupExtPoint3d.ScaleBy(insrpnt, pnr.Value, sc3)
+                                                newpnt = SupExtPoint3d.ScaleBy(insrpnt, basPnt, sc3)
                                                 insrenty.TransformBy(Matrix3d.Displacement(insrpnt.GetVectorTo(newpnt)))
                                                 ' The insertion point is moved to its scaled
                                                 ' position first, then the block is scaled uniformly
@@ -180,12 +183,12 @@ Partial Public Module ObjCmdUtils
                                             Case "Line"
                                                 Dim lineenty As Line
                                                 lineenty = enty
-                                                lineenty.StartPoint = SupExtPoint3d.ScaleBy(lineenty.StartPoint, pnr.Value, sc3)
-                                                lineenty.EndPoint = SupExtPoint3d.ScaleBy(lineenty.EndPoint, pnr.Value, sc3)
+                                                lineenty.StartPoint = SupExtPoint3d.ScaleBy(lineenty.StartPoint, basPnt, sc3)
+                                                lineenty.EndPoint = SupExtPoint3d.ScaleBy(lineenty.EndPoint, basPnt, sc3)
                                             Case "MInsertBlock"
                                                 Dim amiblock As MInsertBlock
                                                 amiblock = enty
-                                                amiblock.Position = SupExtPoint3d.ScaleBy(amiblock.Position, pnr.Value, sc3)
+                                                amiblock.Position = SupExtPoint3d.ScaleBy(amiblock.Position, basPnt, sc3)
                                                 ' Here the block's own per-axis scale factors take
                                                 ' the full non-uniform factors. Only the spacing
                                                 ' uses the single factor.
@@ -196,7 +199,7 @@ Partial Public Module ObjCmdUtils
                                                 Dim mldrCnt As Point3d
                                                 Dim mldrPnt As Point3d
                                                 mldrCnt = SupExtExtents3d.Center(enty.GeometricExtents)
-                                                mldrPnt = SupExtPoint3d.ScaleBy(mldrCnt, pnr.Value, sc3)
+                                                mldrPnt = SupExtPoint3d.ScaleBy(mldrCnt, basPnt, sc3)
                                                 enty.TransformBy(Matrix3d.Displacement(mldrCnt.GetVectorTo(mldrPnt)))
                                                 enty.TransformBy(Matrix3d.Scaling(SupExtScale3d.Average2d(sc3), mldrPnt))
                                             Case "Mline"
@@ -207,7 +210,7 @@ Partial Public Module ObjCmdUtils
                                                 Dim newp As Point3d
                                                 For dex = 0 To mlineenty.NumberOfVertices - 1
                                                     pnt = mlineenty.VertexAt(dex)
-                                                    newp = SupExtPoint3d.ScaleBy(pnt, pnr.Value, sc3)
+                                                    newp = SupExtPoint3d.ScaleBy(pnt, basPnt, sc3)
                                                     mlineenty.MoveVertexAt(dex, newp)
                                                 Next
                                                 ' The Mline scale sets the spacing between its
@@ -217,7 +220,7 @@ Partial Public Module ObjCmdUtils
                                             Case "MText"
                                                 Dim txtenty As MText
                                                 txtenty = enty
-                                                txtenty.Location = SupExtPoint3d.ScaleBy(txtenty.Location, pnr.Value, sc3)
+                                                txtenty.Location = SupExtPoint3d.ScaleBy(txtenty.Location, basPnt, sc3)
                                                 txtenty.TextHeight = txtenty.TextHeight * SupExtScale3d.Average2d(sc3)
                                                 ' A width of zero stays zero, so text without a wrap
                                                 ' width keeps that setting.
@@ -225,7 +228,7 @@ Partial Public Module ObjCmdUtils
                                             Case "DBPoint"
                                                 Dim pntenty As DBPoint
                                                 pntenty = enty
-                                                pntenty.Position = SupExtPoint3d.ScaleBy(pntenty.Position, pnr.Value, sc3)
+                                                pntenty.Position = SupExtPoint3d.ScaleBy(pntenty.Position, basPnt, sc3)
                                             Case "Polyline"
                                                 Dim plineenty As Polyline
                                                 plineenty = enty
@@ -234,7 +237,7 @@ Partial Public Module ObjCmdUtils
                                                 Dim pnd As Point3d
                                                 For dex = 0 To plineenty.NumberOfVertices - 1
                                                     pnt = plineenty.GetPoint3dAt(dex)
-                                                    pnd = SupExtPoint3d.ScaleBy(pnt, pnr.Value, sc3)
+                                                    pnd = SupExtPoint3d.ScaleBy(pnt, basPnt, sc3)
                                                     ' SetPointAt takes a 2D point, so the Z of the
                                                     ' scaled point is dropped. Height is carried by
                                                     ' Elevation instead.
@@ -243,7 +246,7 @@ Partial Public Module ObjCmdUtils
                                                 ' Elevation is scaled by the Z factor about the
                                                 ' base point's Z. An elevation of 5 with base Z 1
                                                 ' and a Z factor of 2 becomes 9.
-                                                plineenty.Elevation = pnr.Value.Z + (plineenty.Elevation - pnr.Value.Z) * resz.Value
+                                                plineenty.Elevation = basPnt.Z + (plineenty.Elevation - basPnt.Z) * resz.Value
                                             Case "Polyline2d"
                                                 Dim plineenty As Polyline2d
                                                 plineenty = enty
@@ -254,9 +257,9 @@ Partial Public Module ObjCmdUtils
                                                     ' transaction, so they commit or roll back together
                                                     ' with the polyline.
                                                     vert2d = trn.GetObject(verId, OpenMode.ForWrite)
-                                                    vert2d.Position = SupExtPoint3d.ScaleBy(vert2d.Position, pnr.Value, sc3)
+                                                    vert2d.Position = SupExtPoint3d.ScaleBy(vert2d.Position, basPnt, sc3)
                                                 Next
-                                                plineenty.Elevation = pnr.Value.Z + (plineenty.Elevation - pnr.Value.Z) * resz.Value
+                                                plineenty.Elevation = basPnt.Z + (plineenty.Elevation - basPnt.Z) * resz.Value
                                             Case "Polyline3d"
                                                 Dim plineenty As Polyline3d
                                                 plineenty = enty
@@ -264,7 +267,7 @@ Partial Public Module ObjCmdUtils
                                                 Dim verId As ObjectId
                                                 For Each verId In plineenty
                                                     vert3d = trn.GetObject(verId, OpenMode.ForWrite)
-                                                    vert3d.Position = SupExtPoint3d.ScaleBy(vert3d.Position, pnr.Value, sc3)
+                                                    vert3d.Position = SupExtPoint3d.ScaleBy(vert3d.Position, basPnt, sc3)
                                                 Next
                                             Case "PolygonMesh"
                                                 Dim surfenty As PolygonMesh
@@ -278,7 +281,7 @@ Partial Public Module ObjCmdUtils
                                                     If TypeOf mshVert Is PolygonMeshVertex Then
                                                         Dim pmv As PolygonMeshVertex
                                                         pmv = mshVert
-                                                        pmv.Position = SupExtPoint3d.ScaleBy(pmv.Position, pnr.Value, sc3)
+                                                        pmv.Position = SupExtPoint3d.ScaleBy(pmv.Position, basPnt, sc3)
                                                     End If
                                                 Next
                                             Case "Region"
@@ -287,7 +290,7 @@ Partial Public Module ObjCmdUtils
                                                 Dim rgnCnt As Point3d
                                                 Dim rgnPnt As Point3d
                                                 rgnCnt = SupExtExtents3d.Center(regionenty.GeometricExtents)
-                                                rgnPnt = SupExtPoint3d.ScaleBy(rgnCnt, pnr.Value, sc3)
+                                                rgnPnt = SupExtPoint3d.ScaleBy(rgnCnt, basPnt, sc3)
                                                 regionenty.TransformBy(Matrix3d.Displacement(rgnCnt.GetVectorTo(rgnPnt)))
                                                 regionenty.TransformBy(Matrix3d.Scaling(SupExtScale3d.Average2d(sc3), rgnPnt))
                                             Case "Solid"
@@ -295,7 +298,7 @@ Partial Public Module ObjCmdUtils
                                                 solidenty = enty
                                                 Dim cntSol As Integer
                                                 For cntSol = 0 To 3
-                                                    solidenty.SetPointAt(cntSol, SupExtPoint3d.ScaleBy(solidenty.GetPointAt(cntSol), pnr.Value, sc3))
+                                                    solidenty.SetPointAt(cntSol, SupExtPoint3d.ScaleBy(solidenty.GetPointAt(cntSol), basPnt, sc3))
                                                 Next
                                             Case "Spline"
                                                 Dim splineenty As Spline
@@ -309,13 +312,13 @@ Partial Public Module ObjCmdUtils
                                                 If splineenty.HasFitData Then
                                                     For cnd = 0 To splineenty.NumFitPoints - 1
                                                         srcPnt = splineenty.GetFitPointAt(cnd)
-                                                        objPnt = SupExtPoint3d.ScaleBy(srcPnt, pnr.Value, sc3)
+                                                        objPnt = SupExtPoint3d.ScaleBy(srcPnt, basPnt, sc3)
                                                         splineenty.SetFitPointAt(cnd, objPnt)
                                                     Next
                                                 Else
                                                     For cnd = 0 To splineenty.NumControlPoints - 1
                                                         srcPnt = splineenty.GetControlPointAt(cnd)
-                                                        objPnt = SupExtPoint3d.ScaleBy(srcPnt, pnr.Value, sc3)
+                                                        objPnt = SupExtPoint3d.ScaleBy(srcPnt, basPnt, sc3)
                                                         splineenty.SetControlPointAt(cnd, objPnt)
                                                     Next
                                                 End If
@@ -325,7 +328,7 @@ Partial Public Module ObjCmdUtils
                                                 Dim tbleenty As Table
                                                 tbleenty = enty
                                                 tblPnt = tbleenty.Position
-                                                newPnt = SupExtPoint3d.ScaleBy(tblPnt, pnr.Value, sc3)
+                                                newPnt = SupExtPoint3d.ScaleBy(tblPnt, basPnt, sc3)
                                                 tbleenty.TransformBy(Matrix3d.Displacement(tblPnt.GetVectorTo(newPnt)))
                                                 tbleenty.TransformBy(Matrix3d.Scaling(SupExtScale3d.Average2d(sc3), newPnt))
                                             Case "Trace"
@@ -333,22 +336,22 @@ Partial Public Module ObjCmdUtils
                                                 traceenty = enty
                                                 Dim cnt As Integer
                                                 For cnt = 0 To 3
-                                                    traceenty.SetPointAt(cnt, SupExtPoint3d.ScaleBy(traceenty.GetPointAt(cnt), pnr.Value, sc3))
+                                                    traceenty.SetPointAt(cnt, SupExtPoint3d.ScaleBy(traceenty.GetPointAt(cnt), basPnt, sc3))
                                                 Next
                                             Case "DBText"
                                                 Dim dbtex As DBText
                                                 dbtex = enty
-                                                dbtex.Position = SupExtPoint3d.ScaleBy(dbtex.Position, pnr.Value, sc3)
+                                                dbtex.Position = SupExtPoint3d.ScaleBy(dbtex.Position, basPnt, sc3)
                                                 ' The alignment point is only used when the text is
                                                 ' not left/baseline justified. Otherwise Position
                                                 ' alone places the text.
-                                                If dbtex.HorizontalMode <> TextHorizontalMode.TextLeft OrElse dbtex.VerticalMode <> TextVerticalMode.TextBase Then dbtex.AlignmentPoint = SupExtPoint3d.ScaleBy(dbtex.AlignmentPoint, pnr.Value, sc3)
+                                                If dbtex.HorizontalMode <> TextHorizontalMode.TextLeft OrElse dbtex.VerticalMode <> TextVerticalMode.TextBase Then dbtex.AlignmentPoint = SupExtPoint3d.ScaleBy(dbtex.AlignmentPoint, basPnt, sc3)
                                                 dbtex.Height = dbtex.Height * SupExtScale3d.Average2d(sc3)
                                             Case Else
                                                 Dim objCent As Point3d
                                                 Dim scaCent As Point3d
                                                 objCent = SupExtExtents3d.Center(enty.GeometricExtents)
-                                                scaCent = SupExtPoint3d.ScaleBy(objCent, pnr.Value, sc3)
+                                                scaCent = SupExtPoint3d.ScaleBy(objCent, basPnt, sc3)
                                                 enty.TransformBy(Matrix3d.Displacement(objCent.GetVectorTo(scaCent)))
                                                 enty.TransformBy(Matrix3d.Scaling(SupExtScale3d.Average2d(sc3), scaCent))
                                         End Select

@@ -51,8 +51,9 @@ Partial Public Module ObjCmdUtils
             ppr = ActEdt().GetPoint(ppo)
 
             ' Enter with no point (None) also continues, and ppr.Value is then used as the base
-            ' point as it is.
+            ' point in user coordinates.
             If ppr.Status = PromptStatus.OK Or ppr.Status = PromptStatus.None Then
+                Dim basPnt As Point3d = ppr.Value.TransformBy(ActEdt().CurrentUserCoordinateSystem)
 
                 Dim pdo As PromptDoubleOptions
                 pdo = New PromptDoubleOptions(vbCrLf & "DS> X-Scale Factor:")
@@ -125,7 +126,7 @@ Partial Public Module ObjCmdUtils
 
                                                 Dim acArc As Arc = CType(acEn, Arc)
 
-                                                acArc.Center = acArc.Center.ScaleBy(ppr.Value, actScl)
+                                                acArc.Center = acArc.Center.ScaleBy(basPnt, actScl)
                                                 ' A circular arc must stay circular, so its radius
                                                 ' takes one uniform factor while its center moves by
                                                 ' all three.
@@ -135,7 +136,7 @@ Partial Public Module ObjCmdUtils
 
                                                 Dim acCirc As Circle = CType(acEn, Circle)
 
-                                                acCirc.Center = acCirc.Center.ScaleBy(ppr.Value, actScl)
+                                                acCirc.Center = acCirc.Center.ScaleBy(basPnt, actScl)
                                                 acCirc.Radius *= Average2d(actScl)
 
                                             ' Move the extents center to its scaled location
@@ -145,7 +146,7 @@ Partial Public Module ObjCmdUtils
                                             Case "Dimension"
 
                                                 Dim mePnt = acEn.GeometricExtents.Center()
-                                                Dim vePnt As Point3d = mePnt.ScaleBy(ppr.Value, actScl)
+                                                Dim vePnt As Point3d = mePnt.ScaleBy(basPnt, actScl)
                                                 acEn.TransformBy(Matrix3d.Displacement(mePnt.GetVectorTo(vePnt)))
                                                 acEn.TransformBy(Matrix3d.Scaling(Average2d(actScl), vePnt))
 
@@ -153,8 +154,8 @@ Partial Public Module ObjCmdUtils
 
                                                 Dim acElps As Ellipse = CType(acEn, Ellipse)
 
-                                                acElps.Center = acElps.Center.ScaleBy(ppr.Value, actScl)
-                                                acElps.RadiusRatio *= Average2d(actScl)
+                                                acElps.Center = acElps.Center.ScaleBy(basPnt, actScl)
+                                                acElps.TransformBy(Matrix3d.Scaling(Average2d(actScl), acElps.Center))
 
                                             Case "Face"
 
@@ -164,20 +165,20 @@ Partial Public Module ObjCmdUtils
                                                 ' 0 to 3. A triangular face repeats a corner, so the
                                                 ' loop still covers it.
                                                 For nPt = 0 To 3
-                                                    acFace.SetVertexAt(nPt, acFace.GetVertexAt(nPt).ScaleBy(ppr.Value, actScl))
+                                                    acFace.SetVertexAt(nPt, acFace.GetVertexAt(nPt).ScaleBy(basPnt, actScl))
                                                 Next
 
                                             Case "Hatch"
 
                                                 Dim mePnt = acEn.GeometricExtents.Center()
-                                                Dim vePnt As Point3d = mePnt.ScaleBy(ppr.Value, actScl)
+                                                Dim vePnt As Point3d = mePnt.ScaleBy(basPnt, actScl)
                                                 acEn.TransformBy(Matrix3d.Displacement(mePnt.GetVectorTo(vePnt)))
                                                 acEn.TransformBy(Matrix3d.Scaling(Average2d(actScl), vePnt))
 
                                             Case "RasterImage"
 
                                                 Dim mePnt = acEn.GeometricExtents.Center()
-                                                Dim vePnt As Point3d = mePnt.ScaleBy(ppr.Value, actScl)
+                                                Dim vePnt As Point3d = mePnt.ScaleBy(basPnt, actScl)
                                                 acEn.TransformBy(Matrix3d.Displacement(mePnt.GetVectorTo(vePnt)))
                                                 acEn.TransformBy(Matrix3d.Scaling(Average2d(actScl), vePnt))
 
@@ -188,7 +189,7 @@ Partial Public Module ObjCmdUtils
                                                 ' the reference point here, so the block's base
                                                 ' point lands on its scaled location.
                                                 Dim mePnt As Point3d = acBlkRef.Position
-                                                Dim vePnt As Point3d = mePnt.ScaleBy(ppr.Value, actScl)
+                                                Dim vePnt As Point3d = mePnt.ScaleBy(basPnt, actScl)
                                                 acBlkRef.TransformBy(Matrix3d.Displacement(mePnt.GetVectorTo(vePnt)))
                                                 acBlkRef.TransformBy(Matrix3d.Scaling(Average2d(actScl), vePnt))
 
@@ -196,14 +197,14 @@ Partial Public Module ObjCmdUtils
 
                                                 Dim acLine As Line = CType(acEn, Line)
 
-                                                acLine.StartPoint = acLine.StartPoint.ScaleBy(ppr.Value, actScl)
-                                                acLine.EndPoint = acLine.EndPoint.ScaleBy(ppr.Value, actScl)
+                                                acLine.StartPoint = acLine.StartPoint.ScaleBy(basPnt, actScl)
+                                                acLine.EndPoint = acLine.EndPoint.ScaleBy(basPnt, actScl)
 
                                             Case "MInsertBlock"
 
                                                 Dim acInsertB As MInsertBlock = CType(acEn, MInsertBlock)
 
-                                                acInsertB.Position = acInsertB.Position.ScaleBy(ppr.Value, actScl)
+                                                acInsertB.Position = acInsertB.Position.ScaleBy(basPnt, actScl)
                                                 ' This multiplies the array's existing scale factors
                                                 ' by each axis. For example, (1,1,1) times (2,3,1)
                                                 ' gives (2,3,1), so the array can stretch unevenly
@@ -215,7 +216,7 @@ Partial Public Module ObjCmdUtils
                                             Case "MLeader"
 
                                                 Dim mePnt = acEn.GeometricExtents.Center()
-                                                Dim vePnt As Point3d = mePnt.ScaleBy(ppr.Value, actScl)
+                                                Dim vePnt As Point3d = mePnt.ScaleBy(basPnt, actScl)
                                                 acEn.TransformBy(Matrix3d.Displacement(mePnt.GetVectorTo(vePnt)))
                                                 acEn.TransformBy(Matrix3d.Scaling(Average2d(actScl), vePnt))
 
@@ -225,7 +226,7 @@ Partial Public Module ObjCmdUtils
 
                                                 For nVtx As Integer = 0 To acMline.NumberOfVertices - 1
                                                     Dim vtxPnt As Point3d = acMline.VertexAt(nVtx)
-                                                    Dim scdPnt As Point3d = vtxPnt.ScaleBy(ppr.Value, actScl)
+                                                    Dim scdPnt As Point3d = vtxPnt.ScaleBy(basPnt, actScl)
                                                     ' Each vertex is moved to its scaled location. The
                                                     ' multiline's element spacing is then scaled
                                                     ' uniformly through Scale.
@@ -237,14 +238,14 @@ Partial Public Module ObjCmdUtils
 
                                                 Dim acMText As MText = CType(acEn, MText)
 
-                                                acMText.Location = acMText.Location.ScaleBy(ppr.Value, actScl)
+                                                acMText.Location = acMText.Location.ScaleBy(basPnt, actScl)
                                                 acMText.TextHeight *= Average2d(actScl)
                                                 acMText.Width *= Average2d(actScl)
 
                                             Case "DBPoint"
 
                                                 Dim acDbPnt As DBPoint = CType(acEn, DBPoint)
-                                                acDbPnt.Position = acDbPnt.Position.ScaleBy(ppr.Value, actScl)
+                                                acDbPnt.Position = acDbPnt.Position.ScaleBy(basPnt, actScl)
 
                                             Case "Polyline"
 
@@ -252,17 +253,16 @@ Partial Public Module ObjCmdUtils
 
                                                 For nVtx As Integer = 0 To acPoly.NumberOfVertices() - 1
                                                     Dim vtxPnt As Point3d = acPoly.GetPoint3dAt(nVtx)
-                                                    Dim scdPnt As Point3d = vtxPnt.ScaleBy(ppr.Value, actScl)
+                                                    Dim scdPnt As Point3d = vtxPnt.ScaleBy(basPnt, actScl)
                                                     ' A lightweight polyline stores only X and Y per
                                                     ' vertex, so the scaled Z is dropped here and height
                                                     ' is carried by Elevation.
                                                     acPoly.SetPointAt(nVtx, scdPnt.To2D())
                                                 Next
-                                                ' Elevation is multiplied directly and ignores the
-                                                ' base point's Z. For example, an elevation of 5
-                                                ' with a Z factor of 2 becomes 10 wherever the base
-                                                ' point is.
-                                                acPoly.Elevation *= pdrE.Value
+                                                ' Elevation is scaled about the base point's Z. For
+                                                ' example, an elevation of 5 with a Z factor of 2
+                                                ' and a base point at Z 1 becomes 9.
+                                                acPoly.Elevation = basPnt.Z + (acPoly.Elevation - basPnt.Z) * pdrE.Value
 
                                             Case "Polyline2d"
 
@@ -273,9 +273,9 @@ Partial Public Module ObjCmdUtils
                                                     ' for write in the same transaction and committed
                                                     ' with the parent.
                                                     Dim acVrtx As Vertex2d = acTrans.GetObject(vId, OpenMode.ForWrite)
-                                                    acVrtx.Position = acVrtx.Position.ScaleBy(ppr.Value, actScl)
+                                                    acVrtx.Position = acVrtx.Position.ScaleBy(basPnt, actScl)
                                                 Next
-                                                acPoly2d.Elevation *= pdrE.Value
+                                                acPoly2d.Elevation = basPnt.Z + (acPoly2d.Elevation - basPnt.Z) * pdrE.Value
 
                                             Case "Polyline3d"
 
@@ -283,7 +283,7 @@ Partial Public Module ObjCmdUtils
 
                                                 For Each vId As ObjectId In acPoly3d
                                                     Dim acVrtx As PolylineVertex3d = acTrans.GetObject(vId, OpenMode.ForWrite)
-                                                    acVrtx.Position = acVrtx.Position.ScaleBy(ppr.Value, actScl)
+                                                    acVrtx.Position = acVrtx.Position.ScaleBy(basPnt, actScl)
                                                 Next
 
                                             Case "PolygonMesh"
@@ -298,7 +298,7 @@ Partial Public Module ObjCmdUtils
                                                     ' left as it is.
                                                     If TypeOf vtx Is PolygonMeshVertex Then
                                                         Dim mvt As PolygonMeshVertex = CType(vtx, PolygonMeshVertex)
-                                                        mvt.Position = mvt.Position.ScaleBy(ppr.Value, actScl)
+                                                        mvt.Position = mvt.Position.ScaleBy(basPnt, actScl)
                                                     End If
                                                 Next
 
@@ -306,7 +306,7 @@ Partial Public Module ObjCmdUtils
 
                                                 Dim acRgn As Region = CType(acEn, Region)
                                                 Dim mePnt = acRgn.GeometricExtents.Center()
-                                                Dim vePnt As Point3d = mePnt.ScaleBy(ppr.Value, actScl)
+                                                Dim vePnt As Point3d = mePnt.ScaleBy(basPnt, actScl)
                                                 acRgn.TransformBy(Matrix3d.Displacement(mePnt.GetVectorTo(vePnt)))
                                                 acRgn.TransformBy(Matrix3d.Scaling(Average2d(actScl), vePnt))
 
@@ -319,7 +319,7 @@ Partial Public Module ObjCmdUtils
                                                 ' corner indices. A three-sided solid repeats its
                                                 ' last corner.
                                                 For nPt = 0 To 3
-                                                    acSolid.SetPointAt(nPt, acSolid.GetPointAt(nPt).ScaleBy(ppr.Value, actScl))
+                                                    acSolid.SetPointAt(nPt, acSolid.GetPointAt(nPt).ScaleBy(basPnt, actScl))
                                                 Next
 
                                             Case "Spline"
@@ -339,7 +339,7 @@ Partial Public Module ObjCmdUtils
                                                     ' when there is no fit data.
                                                     For nPt = 0 To acSpline.NumFitPoints - 1
                                                         Dim vtxPnt As Point3d = acSpline.GetFitPointAt(nPt)
-                                                        Dim scdPnt As Point3d = vtxPnt.ScaleBy(ppr.Value, actScl)
+                                                        Dim scdPnt As Point3d = vtxPnt.ScaleBy(basPnt, actScl)
                                                         acSpline.SetFitPointAt(nPt, scdPnt)
                                                     Next
 
@@ -347,7 +347,7 @@ Partial Public Module ObjCmdUtils
 
                                                     For nPt = 0 To acSpline.NumControlPoints - 1
                                                         Dim vtxPnt As Point3d = acSpline.GetControlPointAt(nPt)
-                                                        Dim scdPnt As Point3d = vtxPnt.ScaleBy(ppr.Value, actScl)
+                                                        Dim scdPnt As Point3d = vtxPnt.ScaleBy(basPnt, actScl)
                                                         acSpline.SetControlPointAt(nPt, scdPnt)
                                                     Next
                                                 End If
@@ -356,7 +356,7 @@ Partial Public Module ObjCmdUtils
 
                                                 Dim acTable As Table = CType(acEn, Table)
                                                 Dim mePnt = acTable.Position
-                                                Dim vePnt As Point3d = mePnt.ScaleBy(ppr.Value, actScl)
+                                                Dim vePnt As Point3d = mePnt.ScaleBy(basPnt, actScl)
                                                 acTable.TransformBy(Matrix3d.Displacement(mePnt.GetVectorTo(vePnt)))
                                                 acTable.TransformBy(Matrix3d.Scaling(Average2d(actScl), vePnt))
 
@@ -365,20 +365,20 @@ Partial Public Module ObjCmdUtils
                                                 Dim acTrace As Trace = CType(acEn, Trace)
 
                                                 For nPt = 0 To 3
-                                                    acTrace.SetPointAt(nPt, acTrace.GetPointAt(nPt).ScaleBy(ppr.Value, actScl))
+                                                    acTrace.SetPointAt(nPt, acTrace.GetPointAt(nPt).ScaleBy(basPnt, actScl))
                                                 Next
 
                                             Case "DBText"
 
                                                 Dim acText As DBText = CType(acEn, DBText)
 
-                                                acText.Position = acText.Position.ScaleBy(ppr.Value, actScl)
+                                                acText.Position = acText.Position.ScaleBy(basPnt, actScl)
                                                 '
                                                 ' If in any of the alignment modes other than baseline-left,
                                                 ' set the alignment points as well
                                                 '
                                                 If acText.HorizontalMode <> 0 OrElse acText.VerticalMode <> 0 Then
-                                                    acText.AlignmentPoint = acText.AlignmentPoint.ScaleBy(ppr.Value, actScl)
+                                                    acText.AlignmentPoint = acText.AlignmentPoint.ScaleBy(basPnt, actScl)
                                                 End If
                                                 ' Text height takes one uniform factor, so the
                                                 ' characters keep their proportions while the
@@ -391,7 +391,7 @@ Partial Public Module ObjCmdUtils
                                                 ' move-then-uniform-scale approach about its extents
                                                 ' center.
                                                 Dim mePnt = acEn.GeometricExtents.Center()
-                                                Dim vePnt As Point3d = mePnt.ScaleBy(ppr.Value, actScl)
+                                                Dim vePnt As Point3d = mePnt.ScaleBy(basPnt, actScl)
                                                 acEn.TransformBy(Matrix3d.Displacement(mePnt.GetVectorTo(vePnt)))
                                                 acEn.TransformBy(Matrix3d.Scaling(Average2d(actScl), vePnt))
                                         End Select
