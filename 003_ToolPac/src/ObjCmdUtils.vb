@@ -45,7 +45,7 @@ Partial Public Module ObjCmdUtils
             If SegObj.Count = 0 Then EchoString(ActEdt, "DS> Error Breaking Selected Object !!!", True)
             ' The original object is removed so that only the new segments returned by Break
             ' remain.
-            ObjectErase(ActDbs, EntResObj.ObjectId)
+            If SegObj.Count > 0 Then ObjectErase(ActDbs, EntResObj.ObjectId)
             TrnMng.Commit()
         End Using
         ' The portion is picked only after the break has been committed, so the new segments are
@@ -79,7 +79,8 @@ Partial Public Module ObjCmdUtils
                 ' Stops one step short of the length so no break point lands on the far end. For
                 ' example, a length of 100 in 4 segments gives a step of 25 and breaks at 25, 50
                 ' and 75.
-                For Dst = Stp To Len - Stp Step Stp
+                For I As Integer = 1 To IntResObj.Value - 1
+                    Dst = Stp * I
                     BrkPnt.Add(CvtObj.GetPointAtDist(Dst))
                 Next
                 Dim SegObj As List(Of ObjectId) = SupExtEntity.Break(Ent, BrkPnt, False)
