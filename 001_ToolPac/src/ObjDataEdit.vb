@@ -225,6 +225,7 @@ Public Class ObjDataEdit
         ShowPrompt(ActEdt)
     End Sub
     Private Sub DatImp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DatImp.Click
+        If ActDatSet Is Nothing Then Exit Sub
         Me.Enabled = False
         AppActivate(Caption(ActEdt))
         ShowPrompt(ActEdt)
@@ -291,9 +292,10 @@ Public Class ObjDataEdit
                         End If
                         ProgressBump(ActEdt)
                     Next
+                    ' The written objects are committed while the document is still locked.
+                    Trans.Commit()
                 End Using
                 ProgressStop(ActEdt)
-                Trans.Commit()
             End Using
             FillDropDowns()
         End If
@@ -396,7 +398,7 @@ Public Class ObjDataEdit
         SupExtDataGrid.SendToBrowser(RecGrd)
     End Sub
     Private Sub RecSav_Click(sender As Object, e As EventArgs) Handles RecSav.Click
-        If ActOid.IsValid Then
+        If ActOid.IsValid AndAlso RecGrd.RowCount > 0 Then
             ' Row 0 of RecGrd must be the HANDLE field. This holds when HANDLE is the table's
             ' first column, as it is for tables created by DatExp, where HANDLE is added right
             ' after the table.

@@ -64,6 +64,7 @@ Public Class ObjDataEdit
 
     Private Sub DatSav_Click(sender As Object, e As EventArgs) Handles DatSav.Click
         If IsValid(CurFil) Then
+            CheckSaveData(CurFil)
         Else
             Using SavDatFil As New SaveFileDialog
                 SavDatFil.Filter = "OpenXML Spreadsheets (*.xlsx)|*.xlsx"
@@ -119,6 +120,9 @@ Public Class ObjDataEdit
         RegPutValue("ToolPac", ObjKey, "PlnAre", PlnAre.Checked)
         RegPutValue("ToolPac", ObjKey, "PlnLen", PlnLen.Checked)
         RegPutValue("ToolPac", ObjKey, "TxtCon", TxtCon.Checked)
+        For Each ActDocItm As Document In Core.Application.DocumentManager
+            RemoveHandler ActDocItm.ImpliedSelectionChanged, AddressOf RecChanged
+        Next
         'Remove DocCreated Event Handler
         RemoveHandler Core.Application.DocumentManager.DocumentCreated, AddressOf DocCreated
     End Sub
@@ -148,6 +152,7 @@ Public Class ObjDataEdit
 
     Private Sub DatExp_Click(sender As Object, e As EventArgs) Handles DatExp.Click
         Dim ActDrw As DataRow   'Active Data Row
+        If ActDatSet Is Nothing Then Exit Sub
         ' The palette stays disabled while the editor waits for a selection, so no other button
         ' can change the dataset mid-pick. It is re-enabled at the end whether or not the pick
         ' succeeded.
@@ -251,6 +256,7 @@ Public Class ObjDataEdit
     End Sub
 
     Private Sub DatImp_Click(sender As Object, e As EventArgs) Handles DatImp.Click
+        If ActDatSet Is Nothing Then Exit Sub
         Enabled = False
         AppActivate(Caption(ActEdt))
         ShowPrompt(ActEdt)
@@ -288,7 +294,7 @@ Public Class ObjDataEdit
                                         ' candidate keyed in upper case. When two columns differ
                                         ' only by case, the first one wins.
                                         For Each ActCol As DataColumn In ActDatSet.Tables(TblNam).Columns
-                                            If AtbVal.ContainsKey(ActCol.ColumnName.ToUpper) = False Then
+                                            If AtbVal.ContainsKey(ActCol.ColumnName.ToUpper) = False AndAlso IsDBNull(ActRow(ActCol.ColumnName)) = False Then
                                                 AtbVal(ActCol.ColumnName.ToUpper) = CStr(ActRow(ActCol.ColumnName))
                                             End If
                                         Next
@@ -297,14 +303,14 @@ Public Class ObjDataEdit
                                 ElseIf TypeOf (ActEnt) Is Dimension Then
                                     Dim ActDim As Dimension = CType(ActEnt, Dimension)
                                     If DimTxt.Checked Then
-                                        If ActDatSet.Tables(TblNam).Columns.Contains("TEXT") Then
+                                        If ActDatSet.Tables(TblNam).Columns.Contains("TEXT") AndAlso IsDBNull(ActRow("TEXT")) = False Then
                                             ActDim.DimensionText = CStr(ActRow("TEXT"))
                                         End If
                                     End If
                                 ElseIf TypeOf (ActEnt) Is MText Then
                                     Dim ActMtx As MText = CType(ActEnt, MText)
                                     If MtxCon.Checked Then
-                                        If ActDatSet.Tables(TblNam).Columns.Contains("TEXT") Then
+                                        If ActDatSet.Tables(TblNam).Columns.Contains("TEXT") AndAlso IsDBNull(ActRow("TEXT")) = False Then
                                             ' Export reads MText.Text, which has formatting codes
                                             ' stripped. Writing it back into Contents therefore
                                             ' replaces any formatting with plain text.
@@ -316,7 +322,7 @@ Public Class ObjDataEdit
                                 ElseIf TypeOf (ActEnt) Is DBText Then
                                     Dim ActDbt As DBText = CType(ActEnt, DBText)
                                     If TxtCon.Checked Then
-                                        If ActDatSet.Tables(TblNam).Columns.Contains("TEXT") Then
+                                        If ActDatSet.Tables(TblNam).Columns.Contains("TEXT") AndAlso IsDBNull(ActRow("TEXT")) = False Then
                                             ActDbt.TextString = CStr(ActRow("TEXT"))
                                         End If
                                     End If
@@ -325,9 +331,9 @@ Public Class ObjDataEdit
                         End If
                         SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
                     Next
+                    ActTra.Commit()
                 End Using
                 SupExtEditor.ProgressStop(SupExtEditor.ActEdt)
-                ActTra.Commit()
             End Using
             FillDropDowns()
         End If
@@ -345,8 +351,8 @@ Public Class ObjDataEdit
         ShowHelp(ActEdt, ObjKey)
     End Sub
 
-    Private Sub TxtCon_TabIndexChanged(sender As Object, e As EventArgs) Handles TxtCon.TabIndexChanged
-        If TabCon.SelectedIndex = 1 Then
+    Private Sub TxtCon_TabIndexChanged(sender As Object, e As EventArgs) Handles TabCon.SelectedIndexChanged
+        If TabCon.SelectedIndex = 1 AndAlso ActDatSet IsNot Nothing Then
             FillDropDowns()
             ShtSel.SelectedIndex = -1
             ShtGrd.DataSource = Nothing
@@ -431,6 +437,7 @@ Public Class ObjDataEdit
 
     Private Sub RecDel_Click(sender As Object, e As EventArgs) Handles RecDel.Click
         ' Column 0 of the record grid holds field names, and column 1 holds values.
+        If RecGrd.CurrentCell Is Nothing Then Exit Sub
         Dim FldNam As String = CStr(RecGrd(0, RecGrd.CurrentCell.RowIndex).Value)  'Get Field Name
         ' HANDLE cannot be removed because every lookup finds rows by it.
         If FldNam.ToUpper.Equals("HANDLE") = False Then
@@ -454,7 +461,7 @@ Public Class ObjDataEdit
     Private Sub RecSav_Click(sender As Object, e As EventArgs) Handles RecSav.Click
         Dim ActFld As String
         Dim ActVal As String
-        If ActOid.IsValid Then
+        If ActOid.IsValid AndAlso RecGrd.RowCount > 0 Then
             ' Row 0 is the HANDLE field, because it is the table's first column. The loop below
             ' starts at 1 so the handle itself is never overwritten.
             Dim ObjHnd As String = CStr(RecGrd(1, 0).Value)
@@ -644,8 +651,11 @@ Public Class ObjDataEdit
                 ' LstSho is the last object highlighted here. It is unhighlighted first so only
                 ' one object stays highlighted.
                 If IsValid(LstSho) Then
-                    Dim PrvEnt As Entity = CType(ObjHnd2Oid(LstSho).GetObject(OpenMode.ForRead), Entity)
-                    PrvEnt.Unhighlight()
+                    Dim PrvOid As ObjectId = ObjHnd2Oid(LstSho)
+                    If PrvOid.IsValid AndAlso PrvOid.IsErased = False Then
+                        Dim PrvEnt As Entity = CType(PrvOid.GetObject(OpenMode.ForRead), Entity)
+                        PrvEnt.Unhighlight()
+                    End If
                 End If
                 ActOid = ObjHnd2Oid(HndStr)
                 ActEnt = CType(ActOid.GetObject(OpenMode.ForRead), Entity)
