@@ -335,7 +335,7 @@ Public Class ObjGroupDia
             CurEnt.Dispose()
         End If
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
     End Sub
 
     ''' <summary>
