@@ -86,8 +86,11 @@ Partial Public Class ObjManager
                     Case "LineWeight" : CallByName(PrcObj, FldVal, CallType.Set, WgtDic(CelVal))
                     ' The cell holds comma-separated coordinates, so "1.5,2" becomes the point
                     ' (1.5, 2).
-                    Case "Point2d" : Dim VecAry As New List(Of String)(CelVal.Split(",")) : Dim SngPnt As New Point2d(VecAry(0), VecAry(1)) : CallByName(PrcObj, FldVal, CallType.Set, SngPnt)
-                    Case "Point3d", "Vector3d" : Dim VecAry As New List(Of String)(CelVal.Split(",")) : Dim SngVec As New Point3d(VecAry(0), VecAry(1), VecAry(2)) : If TypeOf PrpVal Is Vector3d Then CallByName(PrcObj, FldVal, CallType.Set, SngVec.GetAsVector()) Else CallByName(PrcObj, FldVal, CallType.Set, SngVec)
+                    ' Text with too few parts or a part that is not a number keeps the point, and
+                    ' the grid shows it again.
+                    Case "Point2d" : Try : Dim VecAry As New List(Of String)(CelVal.Split(",")) : Dim SngPnt As New Point2d(VecAry(0), VecAry(1)) : CallByName(PrcObj, FldVal, CallType.Set, SngPnt) : Catch ex As Exception : PrcGrd.Item("ValCol", e.RowIndex).Value = PrpVal.ToString.Replace("(", "").Replace(")", "") : End Try
+                    Case "Point3d", "Vector3d" : Try : Dim VecAry As New List(Of String)(CelVal.Split(",")) : Dim SngVec As New Point3d(VecAry(0), VecAry(1), VecAry(2)) : If TypeOf PrpVal Is Vector3d Then CallByName(PrcObj, FldVal, CallType.Set, SngVec.GetAsVector()) Else CallByName(PrcObj, FldVal, CallType.Set, SngVec)
+                        Catch ex As Exception : PrcGrd.Item("ValCol", e.RowIndex).Value = PrpVal.ToString.Replace("(", "").Replace(")", "") : End Try
                     Case "String" : CallByName(PrcObj, FldVal, CallType.Set, CelVal)
                         ' After the path changes, only this xref is reloaded so the new path takes
                         ' effect.

@@ -113,14 +113,22 @@ Partial Public Class ObjManager
                 ElseIf PrcTyp = "Point2d" Then
                     ' Text is split on commas, e.g. "1.5,2" gives Point2d(1.5, 2). The parts
                     ' convert to Double implicitly.
-                    NewLst = New List(Of String)(OldVal.Split(","c))
-                    NewPnt = New Point2d(NewLst(0), NewLst(1))
-                    CallByName(PrcObj, PrcFld, CallType.Set, NewPnt)
+                    Try
+                        NewLst = New List(Of String)(OldVal.Split(","c))
+                        NewPnt = New Point2d(NewLst(0), NewLst(1))
+                        CallByName(PrcObj, PrcFld, CallType.Set, NewPnt)
+                    Catch PrcExc
+                        'Do not change value
+                    End Try
                 ElseIf PrcTyp = "Point3d" OrElse PrcTyp = "Vector3d" Then
                     ' Three comma-separated parts are needed, e.g. "0,0,1".
-                    NewLst = New List(Of String)(OldVal.Split(","c))
-                    NewCrd = New Point3d(NewLst(0), NewLst(1), NewLst(2))
-                    CallByName(PrcObj, PrcFld, CallType.Set, NewCrd)
+                    Try
+                        NewLst = New List(Of String)(OldVal.Split(","c))
+                        NewCrd = New Point3d(NewLst(0), NewLst(1), NewLst(2))
+                        CallByName(PrcObj, PrcFld, CallType.Set, IIf(PrcTyp = "Vector3d", NewCrd.GetAsVector(), NewCrd))
+                    Catch PrcExc
+                        'Do not change value
+                    End Try
                 ElseIf PrcTyp = "String" Then
                     CallByName(PrcObj, PrcFld, CallType.Set, OldVal)
                     ' After a new PathName, only this xref is reloaded so it picks up the path.
