@@ -122,9 +122,9 @@ Partial Public Class ObjManager
             For Each LayOid As ObjectId In LayTab
                 Dim LayTabRec As LayerTableRecord = TrnAct.GetObject(LayOid, OpenMode.ForWrite, False)
                 If OidCol.Contains(LayTabRec.ObjectId) = True Then
-                    LayLockLi.Add(LayTabRec.ObjectId)
+                    If LayTabRec.IsLocked = True Then LayLockLi.Add(LayTabRec.ObjectId)
                     ' Entities on a locked layer cannot be changed or erased, so the listed layers
-                    ' are unlocked and relocked at the end.
+                    ' are unlocked and those that were locked are relocked at the end.
                     LayTabRec.IsLocked = False
                 End If
             Next
