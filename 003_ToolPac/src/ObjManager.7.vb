@@ -293,6 +293,10 @@ Partial Public Class ObjManager
                                     Case "OVERLAY"
                                         xRecId = DatBas.OverlayXref(XrfPth, XrfNam)
                                 End Select
+                                If PthTyp.ToUpper() = "RELATIVE" AndAlso Not xRecId.IsNull Then
+                                    Dim XrfRec As BlockTableRecord = TrnAct.GetObject(xRecId, OpenMode.ForWrite)
+                                    XrfRec.PathName = SupGenSystem.GetRelativePath(SupExtEditor.FullName(SupExtEditor.ActEdt()), XrfPth)
+                                End If
                                 ' The ObjectId string is the node key, and the ObjectId itself
                                 ' goes in Tag for the bind and detach handlers.
                                 NewNod = XrfTop.Nodes.Add(xRecId.ToString(), XrfNam, "XrfItm", "XrfItm")
@@ -313,7 +317,7 @@ Partial Public Class ObjManager
                             BlkRef.SetDatabaseDefaults(DatBas)
                             ' Colour index 256 is ByLayer.
                             BlkRef.ColorIndex = 256
-                            BlkRef.Rotation = RotAng
+                            BlkRef.Rotation = RotAng * Math.PI / 180.0
                             BlkRef.ScaleFactors = New Scale3d(SclFac, SclFac, SclFac)
                             CurSpc.AppendEntity(BlkRef)
                             ' The new reference must be registered with the transaction after
