@@ -92,7 +92,11 @@ Public Class ObjUnErase
                                         DwgHnd = FrtObj.Handle.Value.ToString()
                                         Klay = FrtObj.Layer
                                         Clr = FrtObj.Color.ColorNameForDisplay
-                                        Bnds = FrtObj.GeometricExtents.MinPoint.ToString() & " " & FrtObj.GeometricExtents.MaxPoint.ToString()
+                                        Try
+                                            Bnds = FrtObj.GeometricExtents.MinPoint.ToString() & " " & FrtObj.GeometricExtents.MaxPoint.ToString()
+                                        Catch ex As System.Exception
+                                            Bnds = ""
+                                        End Try
                                         ' New rows start ticked, so UnErase restores everything
                                         ' unless the user clears rows.
                                         ResGrd.Rows.Add(True, DwgHnd, ObjTyp, Lyt, Klay, Clr, Bnds)
