@@ -174,6 +174,7 @@ Public Module PathCmdUtils
         Select Case proKeyRes.StringResult
             Case "Distance"
                 Dim disDouOpt As New PromptDoubleOptions(vbCrLf & "DS> Break Distance:")
+                disDouOpt.AllowZero = False
                 Dim disDouRes As PromptDoubleResult = ActEdt.GetDouble(disDouOpt)
                 If disDouRes.Status <> PromptStatus.OK Then Exit Sub
                 For Each thsId In selRes.Value.GetObjectIds
@@ -1924,8 +1925,7 @@ Public Module PathCmdUtils
                 Dim endRes As PromptPointResult = ActEdt.GetPoint(endOpt)
                 If endRes.Status = PromptStatus.OK Then
                     DrawTriangle(ActEdt, endRes.Value, 10)
-                    ' The endpoint snap set above makes both picks land on vertices, which
-                    ' FigStraighten looks up by index.
+                    ' FigStraighten looks both picks up among the vertices by index.
                     FigStraighten(entRes.ObjectId, begRes.Value, endRes.Value)
                 End If
 
@@ -2013,7 +2013,7 @@ Public Module PathCmdUtils
                     'Get Xdata values From Temp Object
                     Dim pkyKie() As Short = Nothing
                     Dim pkyVal() As Object = Nothing
-                    XdataGet(ediTxt, ramId, pkyKie, pkyVal)
+                    If Not XdataGet(ediTxt, ramId, pkyKie, pkyVal) Then Continue Do
                     'Get Figure ObjectId from Temp Xdata Values
                     Dim thsOid As ObjectId
                     ' The stored handle text is parsed as hex back into a handle.
@@ -2344,6 +2344,10 @@ Public Module PathCmdUtils
         ' Vertices strictly between the two picks are removed; the picked vertices stay.
         Dim begInx As Integer = Vertex3dList.IndexOf(varVtx3lst, BegPnt)
         Dim endInx As Integer = Vertex3dList.IndexOf(varVtx3lst, EndPnt)
+        If begInx = -1 OrElse endInx = -1 Then
+            EchoString(ActEdt, "DS> One or more picks were not on figure vertices !!!", True)
+            Exit Sub
+        End If
         ' Swapping makes the removal run upward from begInx. Example: indexes 6 and 2 become 2 and
         ' 6, and vertices 5, 4 and 3 are removed.
         If begInx > endInx Then

@@ -1701,7 +1701,7 @@ Public Module PathCmdUtils
                     Dim VtxTag As MText = TxtRes.ObjectId.GetObject(OpenMode.ForWrite)
                     Dim XData() As Short = Nothing
                     Dim VData() As Object = Nothing
-                    SupExtEntity.XdataGet(VtxTag, FigApp, XData, VData)
+                    If Not SupExtEntity.XdataGet(VtxTag, FigApp, XData, VData) Then Continue While
                     ' The handle string is read as hexadecimal to rebuild the figure's ObjectId.
                     Dim FigId As Long = Integer.Parse(VData(1), Globalization.NumberStyles.HexNumber)
                     Dim FigEnt As ObjectId = ActDbs.GetObjectId(False, New Handle(FigId), 0)
@@ -1982,6 +1982,10 @@ Public Module PathCmdUtils
         Dim FigVtxs As List(Of Vertex3d) = GetData(FigEnt)
         Dim BegIdx As Integer = Vertex3dList.IndexOf(FigVtxs, BegPnt)
         Dim EndIdx As Integer = Vertex3dList.IndexOf(FigVtxs, EndPnt)
+        If BegIdx = -1 OrElse EndIdx = -1 Then
+            EchoString(ActEdt, "DS> One or more picks were not on figure vertices !!!", True)
+            Exit Sub
+        End If
         ' Picks made end-first are swapped so removal runs from the lower index to the higher.
         If BegIdx > EndIdx Then
             SwapWith(BegPnt, EndPnt)

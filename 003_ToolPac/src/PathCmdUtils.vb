@@ -198,6 +198,7 @@ Public Module PathCmdUtils
         Select Case PriOptRes.StringResult
             Case "Distance"
                 Dim DistOpt As New PromptDoubleOptions(ControlChars.CrLf & "DS> Break Distance:")
+                DistOpt.AllowZero = False
                 Dim DistGet As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(DistOpt)
                 If DistGet.Status = PromptStatus.OK Then
                     For Each AcdOid As ObjectId In SSetR.Value.GetObjectIds
@@ -259,6 +260,7 @@ Public Module PathCmdUtils
                     Dim PriNam As String = Surfaces.EditorSelect                                'Set surface name
                     If SupExtStrings.IsValid(PriNam) Then
                         For Each CrvOid As ObjectId In SSetR.Value.GetObjectIds
+                            iSrfPnt = New List(Of Point3d)
                             'Get Point List
                             Dim CrvEnt As Entity = DirectCast(CrvOid.GetObject(OpenMode.ForRead), Entity)               'Pointer to figure Autodesk entity
                             Dim CrvVerLst As List(Of Vertex3d) = SupExtFigures.GetData(CrvEnt)                          'Create Vertex3dList
@@ -902,20 +904,24 @@ Public Module PathCmdUtils
                                                 ' from the plane picks.
                                                 Dim BegInd As Integer = Vertex3dList.IndexOf(VerLst, FigBeg)
                                                 Dim EndInd As Integer = Vertex3dList.IndexOf(VerLst, FigEnd)
-                                                If BegInd > EndInd Then
-                                                    AppSupport.SwapWith(FigBeg, FigEnd)
-                                                    AppSupport.SwapWith(BegInd, EndInd)
+                                                If (BegInd > -1) And (EndInd > -1) Then
+                                                    If BegInd > EndInd Then
+                                                        AppSupport.SwapWith(FigBeg, FigEnd)
+                                                        AppSupport.SwapWith(BegInd, EndInd)
+                                                    End If
+                                                    For Ipnt As Integer = BegInd To EndInd
+                                                        Dim VerLoc As Point3d = VerLst.Item(Ipnt).Point
+                                                        ' The two ray points differ only in Z, so the ray is
+                                                        ' vertical through the vertex plan position.
+                                                        Dim RayBeg As New Point3d(VerLoc.X, VerLoc.Y, 32000.0)
+                                                        Dim RayEnd As New Point3d(VerLoc.X, VerLoc.Y, 30000.0)
+                                                        SupGenMath.RayPlaneIntersect(RayBeg, RayEnd, FigBeg2, PlnFp1, PlnFp2, VerLoc)
+                                                        SupExtPoint3d.SetElevAbsolute(VerLst.Item(Ipnt).Point, VerLoc.Z)
+                                                    Next
+                                                    SupExtFigures.SetElevList(Fignt, Vertex3dList.Elevations(VerLst))
+                                                Else
+                                                    SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> One or more picks were not on figure vertices !!!", True)
                                                 End If
-                                                For Ipnt As Integer = BegInd To EndInd
-                                                    Dim VerLoc As Point3d = VerLst.Item(Ipnt).Point
-                                                    ' The two ray points differ only in Z, so the ray is
-                                                    ' vertical through the vertex plan position.
-                                                    Dim RayBeg As New Point3d(VerLoc.X, VerLoc.Y, 32000.0)
-                                                    Dim RayEnd As New Point3d(VerLoc.X, VerLoc.Y, 30000.0)
-                                                    SupGenMath.RayPlaneIntersect(RayBeg, RayEnd, FigBeg2, PlnFp1, PlnFp2, VerLoc)
-                                                    SupExtPoint3d.SetElevAbsolute(VerLst.Item(Ipnt).Point, VerLoc.Z)
-                                                Next
-                                                SupExtFigures.SetElevList(Fignt, Vertex3dList.Elevations(VerLst))
                                             End If
                                         End If
                                     End If
@@ -1462,10 +1468,10 @@ Public Module PathCmdUtils
                 ElseIf SrcEntRes.Status = PromptStatus.Keyword Then
                     Dim SrcPnt As PromptPointResult = SupExtEditor.ActEdt.GetPoint(New PromptPointOptions(ControlChars.CrLf & "DS> Base Point:"))
                     If SrcPnt.Status = PromptStatus.OK Then
-                        Using InpLne As New Line
-                            InpLne.StartPoint = SrcPnt.Value
-                            InpLne.EndPoint = SrcPnt.Value
-                        End Using
+                        Dim InpLne As New Line
+                        InpLne.StartPoint = SrcPnt.Value
+                        InpLne.EndPoint = SrcPnt.Value
+                        SrcCrv = InpLne
                     End If
                 End If
 
@@ -1506,6 +1512,7 @@ Public Module PathCmdUtils
                         SupExtEditor.DrawClear(SupExtEditor.ActEdt)
                     End If
                 End If
+                If (SrcEntRes.Status = PromptStatus.Keyword) AndAlso (SrcCrv IsNot Nothing) Then SrcCrv.Dispose()
             Else
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> No Surfaces or Invalid Surface Selected !!!", True)
             End If
@@ -2255,23 +2262,25 @@ Public Module PathCmdUtils
                     Dim DxrAry As Short() = Nothing
                     Dim DxvAry As Object() = Nothing
                     SupExtEntity.XdataGet(TagMtx, AppNam, DxrAry, DxvAry)                       'Get tag xdata vertex settings
-                    ' Values are read back in the order they were written. Entry 1 is the figure
-                    ' handle, parsed as hexadecimal, and entry 2 is the vertex index.
-                    Dim FigAsw As Long = Integer.Parse(CStr(DxvAry.GetValue(1)), Globalization.NumberStyles.HexNumber)
-                    Dim FigOid As ObjectId = SupExtDatabase.ActDbs.GetObjectId(False, New Handle(FigAsw), Nothing)
-                    Dim FigEnt As Entity = DirectCast(FigOid.GetObject(OpenMode.ForRead), Entity)
-                    ' Elevations are read fresh on every pick, so earlier edits to the same figure
-                    ' are kept.
-                    Dim ElvLst As List(Of Double) = Vertex3dList.Elevations(SupExtFigures.GetData(FigEnt))
-                    Dim VerNum As Integer = CInt(DxvAry.GetValue(2))
-                    Dim ElvOpt As New PromptDoubleOptions(ControlChars.CrLf & "DS> New Elevation:")
-                    ElvOpt.DefaultValue = ElvLst.Item(VerNum)
-                    Dim ElvRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(ElvOpt)
-                    If ElvRes.Status = PromptStatus.OK Then
-                        ElvLst.Item(VerNum) = ElvRes.Value
-                        SupExtFigures.SetElevList(FigEnt, ElvLst)                                 'Save list with new elevation
-                        TagMtx.Contents = ElvRes.Value.ToString("F" & DecPlcNum.ToString)   'Set text to new elevation
-                        SupExtPoint3d.SetElevAbsolute(TagMtx.Location, ElvRes.Value)        'Set text elevation to new elevation
+                    If (DxvAry IsNot Nothing) AndAlso (DxvAry.Length > 2) Then
+                        ' Values are read back in the order they were written. Entry 1 is the figure
+                        ' handle, parsed as hexadecimal, and entry 2 is the vertex index.
+                        Dim FigAsw As Long = Integer.Parse(CStr(DxvAry.GetValue(1)), Globalization.NumberStyles.HexNumber)
+                        Dim FigOid As ObjectId = SupExtDatabase.ActDbs.GetObjectId(False, New Handle(FigAsw), Nothing)
+                        Dim FigEnt As Entity = DirectCast(FigOid.GetObject(OpenMode.ForRead), Entity)
+                        ' Elevations are read fresh on every pick, so earlier edits to the same figure
+                        ' are kept.
+                        Dim ElvLst As List(Of Double) = Vertex3dList.Elevations(SupExtFigures.GetData(FigEnt))
+                        Dim VerNum As Integer = CInt(DxvAry.GetValue(2))
+                        Dim ElvOpt As New PromptDoubleOptions(ControlChars.CrLf & "DS> New Elevation:")
+                        ElvOpt.DefaultValue = ElvLst.Item(VerNum)
+                        Dim ElvRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(ElvOpt)
+                        If ElvRes.Status = PromptStatus.OK Then
+                            ElvLst.Item(VerNum) = ElvRes.Value
+                            SupExtFigures.SetElevList(FigEnt, ElvLst)                                 'Save list with new elevation
+                            TagMtx.Contents = ElvRes.Value.ToString("F" & DecPlcNum.ToString)   'Set text to new elevation
+                            SupExtPoint3d.SetElevAbsolute(TagMtx.Location, ElvRes.Value)        'Set text elevation to new elevation
+                        End If
                     End If
                     Trn.Commit()
                 End Using
@@ -2436,6 +2445,8 @@ Public Module PathCmdUtils
                     Next Loc
                     SupExtFigures.SetData(FigEnt, VerLst)
                     VawCnt += CUInt(FigPnt.Count)  'Add vertex count to weeded vertex count
+                Else
+                    VawCnt += CUInt(FigPnt.Count)
                 End If
             Next Soid
 
@@ -2578,13 +2589,13 @@ Public Module PathCmdUtils
         If PntLst.Contains(NewOrg) Then
             Dim NewInd As Integer = PntLst.IndexOf(NewOrg)
             Dim NewVerLst As New List(Of Vertex3d)
-            ' The new list runs from NewInd to the end and then from 0 through NewInd, so NewInd
-            ' appears at both ends. With five vertices and NewInd 2 the order is 2 3 4 0 1 2, six
+            ' The new list runs from NewInd to the end and then from 0 up to just before NewInd.
+            ' With five vertices and NewInd 2 the order is 2 3 4 0 1, five
             ' entries in all.
             For NewSeg As Integer = NewInd To VerLst.Count - 1
                 NewVerLst.Add(VerLst.Item(NewSeg))
             Next NewSeg
-            For NewSeg As Integer = 0 To NewInd
+            For NewSeg As Integer = 0 To NewInd - 1
                 NewVerLst.Add(VerLst.Item(NewSeg))
             Next NewSeg
             SupExtFigures.SetData(AcdEnt, NewVerLst)
@@ -2594,7 +2605,7 @@ Public Module PathCmdUtils
 
     ''' <summary>
     ''' Reverses the vertex order of one figure, moving bulges onto the vertex that now starts each
-    ''' segment, then hands the old first point to FigOrigin.
+    ''' segment, then, for a closed figure, hands the old first point to FigOrigin.
     ''' </summary>
     Private Sub FigReverse(ByVal FigOid As ObjectId)
 
@@ -2616,8 +2627,8 @@ Public Module PathCmdUtils
             End If
         Next I
         SupExtFigures.SetData(AcdEnt, VerRev)
-        ' The old first point goes to FigOrigin, which rotates the list so that point leads again.
-        FigOrigin(FigOid, VerLst.Item(0).Point)
+        ' For a closed figure the old first point goes to FigOrigin, which rotates the list so that point leads again.
+        If SupExtEntity.IsClosed(AcdEnt) Then FigOrigin(FigOid, VerLst.Item(0).Point)
 
     End Sub
 
@@ -2630,10 +2641,13 @@ Public Module PathCmdUtils
         'take out readOnly when running a transaction
         Dim AcdEnt As Entity = DirectCast(FigOid.GetObject(OpenMode.ForWrite), Entity)
         Dim VerLst As List(Of Vertex3d) = SupExtFigures.GetData(AcdEnt)
-        ' Both picks have to match vertex locations; the endpoint snap set by Straighten keeps
-        ' them there.
+        ' Both picks have to match vertex locations; otherwise the figure is left unchanged.
         Dim BegInd As Integer = Vertex3dList.IndexOf(VerLst, BegPnt)
         Dim EndInd As Integer = Vertex3dList.IndexOf(VerLst, EndPnt)
+        If (BegInd = -1) OrElse (EndInd = -1) Then
+            SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> One or more picks were not on figure vertices !!!", True)
+            Exit Sub
+        End If
         ' The swap puts the lower index first, so one range serves whatever order the picks came
         ' in.
         If BegInd > EndInd Then

@@ -211,6 +211,7 @@ Public Module PathCmdUtils
                         For Each FigId As ObjectId In FigPsr.Value.GetObjectIds
                             Dim FigObj As Entity = FigId.GetObject(OpenMode.ForRead)
                             Dim FigPts As List(Of Point3d) = Vertex3dList.Points(FigObj.GetData)
+                            SegLst = New List(Of Point3d)
                             For SegCrd = 0 To FigPts.Count - 2
                                 Dim FigPt1 As Point3d = FigPts(SegCrd + 0)
                                 Dim FigPt2 As Point3d = FigPts(SegCrd + 1)
@@ -589,7 +590,7 @@ Public Module PathCmdUtils
                                     If EndElvRes.Status <> PromptStatus.OK Then Exit Select
                                     Dim BegPntIdx As Integer = Vertex3dList.IndexOf(FigCrv, BegPnt)
                                     Dim EndPntIdx As Integer = Vertex3dList.IndexOf(FigCrv, EndPnt)
-                                    If BegPntIdx > -1 Or EndPntIdx > -1 Then
+                                    If BegPntIdx > -1 AndAlso EndPntIdx > -1 Then
                                         ' The entered elevations are applied to the picked points
                                         ' before any swap, so each elevation stays with the point
                                         ' it was entered for.
@@ -663,7 +664,7 @@ Public Module PathCmdUtils
                                     Dim SegPct As Double = SegSlp2.Value
                                     Dim BegPntIdx As Integer = Vertex3dList.IndexOf(FigCrv, BegPnt)
                                     Dim EndPntIdx As Integer = Vertex3dList.IndexOf(FigCrv, EndPnt)
-                                    If BegPntIdx > -1 Or EndPntIdx > -1 Then
+                                    If BegPntIdx > -1 AndAlso EndPntIdx > -1 Then
                                         Dim CrvElv As Double = BegElvRes1.Value
                                         ' GRADE does not swap the picks, so the slope runs in pick
                                         ' order. Each segment's length times percent/100 is added
@@ -735,23 +736,27 @@ Public Module PathCmdUtils
                                                 Dim PlnPln2 As Point3d = PntPolar(PlnEnd, PlnAzm + 90, SegLen2 * 0.5, PlnEnd.Z)
                                                 Dim FigInx1 As Integer = Vertex3dList.IndexOf(FigCrv, BegPnt)
                                                 Dim FigInx2 As Integer = Vertex3dList.IndexOf(FigCrv, EndPnt)
-                                                If FigInx1 > FigInx2 Then
-                                                    AppSupport.SwapWith(BegPnt, EndPnt)
-                                                    AppSupport.SwapWith(FigInx1, FigInx2)
+                                                If FigInx1 > -1 AndAlso FigInx2 > -1 Then
+                                                    If FigInx1 > FigInx2 Then
+                                                        AppSupport.SwapWith(BegPnt, EndPnt)
+                                                        AppSupport.SwapWith(FigInx1, FigInx2)
+                                                    End If
+                                                    ' Project each vertex vertically onto the plane
+                                                    For FigInx = FigInx1 To FigInx2
+                                                        Dim CrPp As Point3d = FigCrv(FigInx).Point
+                                                        ' The two points only define a vertical line through
+                                                        ' the vertex XY, so their elevations matter only in
+                                                        ' being different. The Z left in CrPp after the call
+                                                        ' is taken as the plane elevation.
+                                                        Dim CrPa As New Point3d(CrPp.X, CrPp.Y, 32000)
+                                                        Dim CrPb As New Point3d(CrPp.X, CrPp.Y, 30000)
+                                                        RayPlaneIntersect(CrPa, CrPb, PlnBeg, PlnPln1, PlnPln2, CrPp)
+                                                        FigCrv(FigInx).Point.SetElevAbsolute(CrPp.Z)
+                                                    Next
+                                                    FigObj.SetElevList(FigCrv.Elevations)
+                                                Else
+                                                    EchoString(ActEdt, "DS> One or more picks were not on figure vertices !!!", True)
                                                 End If
-                                                ' Project each vertex vertically onto the plane
-                                                For FigInx = FigInx1 To FigInx2
-                                                    Dim CrPp As Point3d = FigCrv(FigInx).Point
-                                                    ' The two points only define a vertical line through
-                                                    ' the vertex XY, so their elevations matter only in
-                                                    ' being different. The Z left in CrPp after the call
-                                                    ' is taken as the plane elevation.
-                                                    Dim CrPa As New Point3d(CrPp.X, CrPp.Y, 32000)
-                                                    Dim CrPb As New Point3d(CrPp.X, CrPp.Y, 30000)
-                                                    RayPlaneIntersect(CrPa, CrPb, PlnBeg, PlnPln1, PlnPln2, CrPp)
-                                                    FigCrv(FigInx).Point.SetElevAbsolute(CrPp.Z)
-                                                Next
-                                                FigObj.SetElevList(FigCrv.Elevations)
                                             End If
                                         End If
                                     End If
@@ -1189,12 +1194,11 @@ Public Module PathCmdUtils
                     Dim PrjRefPnt As New PromptPointOptions(vbCrLf & "DS> Base Point:")
                     Dim PrjPntRes As PromptPointResult = ActEdt.GetPoint(PrjRefPnt)
                     If PrjPntRes.Status = PromptStatus.OK Then
-                        ' The line made for a base point is disposed at once and never added to
-                        ' the drawing.
-                        Using PrjPnt As New Line
-                            PrjPnt.StartPoint = PrjPntRes.Value
-                            PrjPnt.EndPoint = PrjPntRes.Value
-                        End Using
+                        ' The line made for a base point is never added to the drawing.
+                        Dim PrjPnt As New Line
+                        PrjPnt.StartPoint = PrjPntRes.Value
+                        PrjPnt.EndPoint = PrjPntRes.Value
+                        PrjCrvObj = PrjPnt
                     End If
                 End If
                 ' If an object was selected, do projection
@@ -1792,7 +1796,7 @@ ExitSub:
                     Dim TagTxt As MText = TxtRes.ObjectId.GetObject(OpenMode.ForWrite)
                     Dim DatTyp As Short() = Nothing
                     Dim DatTmp As Object() = Nothing
-                    TagTxt.XdataGet(RegApp, DatTyp, DatTmp)
+                    If Not TagTxt.XdataGet(RegApp, DatTyp, DatTmp) Then Continue While
                     ' Handle strings are hexadecimal, so the stored figure handle is parsed as hex
                     ' before it is turned back into an object id.
                     Dim DatOid As Long = Integer.Parse(DatTmp(1), System.Globalization.NumberStyles.HexNumber)
@@ -1942,10 +1946,10 @@ ExitSub:
             For Each FigOid As ObjectId In FigPsr.Value.GetObjectIds
                 Dim FigObj As Entity = ActTrn.GetObject(FigOid, OpenMode.ForWrite)
                 Dim FigPts As List(Of Point3d) = FigObj.GetData.Points
-                FigTot += FigPts.Count
                 ' Only figures that MultiPoint accepts are weeded. Their vertices are rebuilt from
                 ' points, which drops bulges as the warning says.
                 If FigObj.MultiPoint Then
+                    FigTot += FigPts.Count
                     Dim NewVrt As New List(Of Vertex3d)
                     FigPts.Weed(AglVal.Value, DisVal.Value, MaxVal.Value)
                     For Each NewPnt As Point3d In FigPts
@@ -2055,11 +2059,11 @@ ExitSub:
             Dim OrgIdx As Integer = FigPts.IndexOf(NewOrg)
             Dim NewVrt As New List(Of Vertex3d)
             ' The new list starts at the picked vertex and runs to the end of the list, then
-            ' continues from the first vertex.
+            ' continues from the first vertex up to just before the picked one.
             For VtxIdx = OrgIdx To FigVrt.Count - 1
                 NewVrt.Add(FigVrt(VtxIdx))
             Next
-            For VtxIdx = 0 To OrgIdx
+            For VtxIdx = 0 To OrgIdx - 1
                 NewVrt.Add(FigVrt(VtxIdx))
             Next
             FigEnt.SetData(NewVrt)
@@ -2089,9 +2093,10 @@ ExitSub:
             End If
         Next
         FigEnt.SetData(NewVrt)
-        ' After reversal the old first point is the last vertex. FigOrigin rotates the list so the
-        ' figure starts at that same point again, and only the direction changes.
-        FigOrigin(FigOid, OldVrt(0).Point)
+        ' After reversal the old first point is the last vertex. For a closed figure FigOrigin
+        ' rotates the list so the figure starts at that same point again, and only the direction
+        ' changes.
+        If FigEnt.IsClosed Then FigOrigin(FigOid, OldVrt(0).Point)
     End Sub
 
     ''' <summary>
@@ -2102,6 +2107,10 @@ ExitSub:
         Dim FigVrt As List(Of Vertex3d) = FigEnt.GetData
         Dim BegIdx As Integer = Vertex3dList.IndexOf(FigVrt, BegPnt)
         Dim EndIdx As Integer = Vertex3dList.IndexOf(FigVrt, EndPnt)
+        If BegIdx = -1 OrElse EndIdx = -1 Then
+            EchoString(ActEdt, "DS> One or more picks were not on figure vertices !!!", True)
+            Exit Sub
+        End If
         ' The swap makes removal independent of pick order.
         If BegIdx > EndIdx Then
             AppSupport.SwapWith(BegPnt, EndPnt)
