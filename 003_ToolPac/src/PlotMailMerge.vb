@@ -79,7 +79,7 @@ Public Class PlotMailMerge
                                 ' Only attributes whose tag matches a grid column name are
                                 ' overwritten. Other attributes keep their current value.
                                 If PrcGrd.Columns.Contains(ATTRef.Tag) Then
-                                    ATTRef.TextString = PrcGrd.Item(ATTRef.Tag, i).Value
+                                    ATTRef.TextString = Convert.ToString(PrcGrd.Item(ATTRef.Tag, i).Value)
                                 End If
                             Next
                         End If
@@ -323,6 +323,7 @@ Public Class PlotMailMerge
             '
             '   Fill Tables list
             If DatTblLst.Count > 0 Then
+                TblLst.Enabled = True
                 TblLst.Items.Clear()
                 TblLst.Items.AddRange(DatTblLst.ToArray)
                 ' TblLst is sorted, and Clear resets the index to -1. Setting index 0 therefore
