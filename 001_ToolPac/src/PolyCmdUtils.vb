@@ -68,10 +68,12 @@ Public Module PolyCmdUtils
                         ' is built from the same points.
                         If SupExtPoint3d.IsFlat(PntLst, -1) Then
                             Dim PolObj As Polyline = SupExtPoint3d.ToPolyline(PntLst)
+                            PolObj.SetPropertiesFrom(DbObj)
                             AcBlkTblRec.AppendEntity(PolObj)
                             AcTrans.AddNewlyCreatedDBObject(PolObj, True)
                         Else
                             Dim PolObj As Polyline3d = SupExtPoint3d.ToPolyline(PntLst)
+                            PolObj.SetPropertiesFrom(DbObj)
                             AcBlkTblRec.AppendEntity(PolObj)
                             AcTrans.AddNewlyCreatedDBObject(PolObj, True)
                         End If
@@ -1205,13 +1207,12 @@ Public Module PolyCmdUtils
                         ' picking. The picked point is then matched in plan, whatever the vertex
                         ' elevations or the current view depth. Only this projected clone is used
                         ' for the lookup; the entity that gets edited is still AcEnt.
-                        Using AcPln3d As Polyline3d = AcPlnCrv
-                            Dim AcVtyVec As New Vector3d(0, 0, 1)
-                            Dim AcVtyOrg As New Point3d(0, 0, 0)
-                            Using AcPlnLck As New Plane(AcVtyOrg, AcVtyVec)
-                                Using AcCrvPrj As Curve = AcPln3d.GetProjectedCurve(AcPlnLck, AcVtyVec)
-                                    AcPlnCrv = AcCrvPrj.Clone
-                                End Using
+                        Dim AcPln3d As Polyline3d = AcPlnCrv
+                        Dim AcVtyVec As New Vector3d(0, 0, 1)
+                        Dim AcVtyOrg As New Point3d(0, 0, 0)
+                        Using AcPlnLck As New Plane(AcVtyOrg, AcVtyVec)
+                            Using AcCrvPrj As Curve = AcPln3d.GetProjectedCurve(AcPlnLck, AcVtyVec)
+                                AcPlnCrv = AcCrvPrj.Clone
                             End Using
                         End Using
                     End If
@@ -1221,6 +1222,9 @@ Public Module PolyCmdUtils
                     ' and taken as the vertex index. A pick just before or after a vertex
                     ' therefore resolves to that vertex, not to the start of the segment.
                     Dim SelPrm As Integer = CInt(Math.Round(AcPlnCrv.GetParameterAtPoint(SelPnt3d)))
+                    ' On a closed polyline a pick near the start on the closing segment rounds to
+                    ' the end parameter, which is the first vertex again.
+                    If AcPlnCrv.Closed AndAlso SelPrm >= CInt(Math.Round(AcPlnCrv.EndParam)) Then SelPrm = 0
 
 
                     ' For an open polyline EndParam equals vertex count minus one, so a value of 2

@@ -72,10 +72,12 @@ Public Module PolyCmdUtils
                     ' cast must match what ToPolyline returns in each case.
                     If IsFlat(xPnts, -1) Then
                         Dim flatE As Polyline = CType(ToPolyline(xPnts), Polyline)
+                        flatE.SetPropertiesFrom(ent)
                         mSpace.AppendEntity(flatE)
                         trans.AddNewlyCreatedDBObject(flatE, True)
                     Else
                         Dim flat3ds As Polyline3d = CType(ToPolyline(xPnts), Polyline3d)
+                        flat3ds.SetPropertiesFrom(ent)
                         mSpace.AppendEntity(flat3ds)
                         trans.AddNewlyCreatedDBObject(flat3ds, True)
                     End If
@@ -790,16 +792,14 @@ Public Module PolyCmdUtils
                     Dim polyEnt As Entity = DirectCast(trans.GetObject(vtxPick.ObjectId, OpenMode.ForWrite, True, True), Entity)
                     Dim polyCrv As Curve = DirectCast(trans.GetObject(vtxPick.ObjectId, OpenMode.ForRead), Curve)
                     If TypeOf polyCrv Is Polyline3d Then
-                        Using poly3d As Polyline3d = DirectCast(polyCrv, Polyline3d)
-                            Dim norVtr As New Vector3d(0, 0, 1)
-                            Dim iniPnt As New Point3d(0, 0, 0)
-                            Using plan As New Plane(iniPnt, norVtr)
-                                ' A 3D polyline is projected onto the world XY plane along Z, so
-                                ' the closest point is found in plan, the same way the pick was
-                                ' made.
-                                Using plyPrj As Curve = polyCrv.GetProjectedCurve(plan, norVtr)
-                                    polyCrv = CType(plyPrj.Clone, Curve)
-                                End Using
+                        Dim norVtr As New Vector3d(0, 0, 1)
+                        Dim iniPnt As New Point3d(0, 0, 0)
+                        Using plan As New Plane(iniPnt, norVtr)
+                            ' A 3D polyline is projected onto the world XY plane along Z, so
+                            ' the closest point is found in plan, the same way the pick was
+                            ' made.
+                            Using plyPrj As Curve = polyCrv.GetProjectedCurve(plan, norVtr)
+                                polyCrv = CType(plyPrj.Clone, Curve)
                             End Using
                         End Using
                     End If
@@ -807,6 +807,7 @@ Public Module PolyCmdUtils
                     ' The curve parameter counts segments, so rounding gives the nearest vertex
                     ' index: 2.4 picks vertex 2, 2.6 picks vertex 3.
                     Dim sltInd As Integer = CInt(Math.Round(polyCrv.GetParameterAtPoint(sltPnt)))
+                    If polyCrv.Closed AndAlso sltInd >= CInt(Math.Round(polyCrv.EndParam)) Then sltInd = 0
                     ' An EndParam of at least 2 means two or more segments, so a polyline never
                     ' drops below two vertices.
                     If Math.Round(polyCrv.EndParam) >= 2 Then

@@ -79,10 +79,12 @@ Public Module PolyCmdUtils
                         ' keeps the varying Z values.
                         If SupExtPoint3d.IsFlat(PntList, -1) Then
                             Dim NewPoly As Polyline = CType(SupExtPoint3d.ToPolyline(PntList), Polyline)
+                            NewPoly.SetPropertiesFrom(AcEnt)
                             AcBloTbl.AppendEntity(NewPoly)
                             AcTrans.AddNewlyCreatedDBObject(NewPoly, True)
                         Else
                             Dim Poly3d As Polyline3d = CType(SupExtPoint3d.ToPolyline(PntList), Polyline3d)
+                            Poly3d.SetPropertiesFrom(AcEnt)
                             AcBloTbl.AppendEntity(Poly3d)
                             AcTrans.AddNewlyCreatedDBObject(Poly3d, True)
                         End If
@@ -472,8 +474,8 @@ Public Module PolyCmdUtils
                     BegSeg = BegLen / NumPar
                     BegPts = New List(Of Double)
                     BegPts.Add(0)
-                    For BegDis As Double = BegSeg To BegLen - BegSeg Step BegSeg
-                        BegPts.Add(BegDis)
+                    For BegIdx As Integer = 1 To NumPar - 1
+                        BegPts.Add(BegIdx * BegSeg)
                     Next
                     ' The end station is added explicitly, so the last sample lands exactly on the
                     ' polyline end regardless of rounding in the loop.
@@ -484,8 +486,8 @@ Public Module PolyCmdUtils
                     EndSeg = EndLen / NumPar
                     EndPts = New List(Of Double)
                     EndPts.Add(0)
-                    For EndDis As Double = EndSeg To EndLen - EndSeg Step EndSeg
-                        EndPts.Add(EndDis)
+                    For EndIdx As Integer = 1 To NumPar - 1
+                        EndPts.Add(EndIdx * EndSeg)
                     Next
                     EndPts.Add(EndLen)
                     EndCrd = ObjPointsAtDistX(PolList(1), EndPts)
@@ -818,8 +820,8 @@ Public Module PolyCmdUtils
                                         Dim EndPnt As New List(Of Point3d)
                                         Dim PolBul As New List(Of Double)
                                         Dim AcPoly As Polyline = CType(ObjId.GetObject(OpenMode.ForWrite), Polyline)
-                                        Dim TolWid As Double = EndRes.Value - BegRes.Value + BegRes.Value
-                                        Dim DivWid As Double = TolWid / AcPoly.NumberOfVertices
+                                        Dim TolWid As Double = EndRes.Value - BegRes.Value
+                                        Dim DivWid As Double = TolWid / (AcPoly.NumberOfVertices - 1)
                                         Dim OfsWid As Double = BegRes.Value
                                         For VtxIdx As Integer = 0 To AcPoly.NumberOfVertices - 1
                                             ''-------
@@ -858,8 +860,8 @@ Public Module PolyCmdUtils
                                     For Each AcId As ObjectId In ObjIds
                                         ''-----------
                                         Dim AcPoly As Polyline = CType(AcId.GetObject(OpenMode.ForWrite), Polyline)
-                                        Dim TolWid As Double = EndRes.Value - BegRes.Value + BegRes.Value
-                                        Dim DivWid As Double = TolWid / AcPoly.NumberOfVertices
+                                        Dim TolWid As Double = EndRes.Value - BegRes.Value
+                                        Dim DivWid As Double = TolWid / (AcPoly.NumberOfVertices - 1)
                                         ' The last vertex starts no segment on an open polyline,
                                         ' so it gets no widths.
                                         For VtxIdx As Integer = 0 To AcPoly.NumberOfVertices - 2
@@ -957,6 +959,7 @@ Public Module PolyCmdUtils
             If EvRes.Status = PromptStatus.OK Then
                 Cancel = False
                 Points = New List(Of Point3d)
+                Points.Add(New Point3d(PtRes.Value.X, PtRes.Value.Y, EvRes.Value))
                 ''--------------------------
                 Dim PtNext As New PromptPointOptions(vbCrLf & "DS> Next Location:")
                 PtNext.AllowNone = True
@@ -1019,13 +1022,11 @@ Public Module PolyCmdUtils
                 ' A 3D polyline is flattened onto the XY plane, so that a pick made in plan finds
                 ' the vertex below it whatever its elevation.
                 If (TypeOf (AceCrv) Is Polyline3d) Then
-                    Using AceCrv
-                        Dim VecNor As New Vector3d(0, 0, 1)
-                        Dim OriPln As New Point3d(0, 0, 0)
-                        Using AcePln As New Plane(OriPln, VecNor)
-                            Using AceCrx As Curve = AceCrv.GetProjectedCurve(AcePln, VecNor)
-                                AceCrv = CType(AceCrx.Clone, Curve)
-                            End Using
+                    Dim VecNor As New Vector3d(0, 0, 1)
+                    Dim OriPln As New Point3d(0, 0, 0)
+                    Using AcePln As New Plane(OriPln, VecNor)
+                        Using AceCrx As Curve = AceCrv.GetProjectedCurve(AcePln, VecNor)
+                            AceCrv = CType(AceCrx.Clone, Curve)
                         End Using
                     End Using
                 End If
@@ -1033,6 +1034,7 @@ Public Module PolyCmdUtils
                 ' A polyline vertex i sits at parameter i, so rounding gives the nearest vertex.
                 ' For example, parameter 2.4 selects vertex 2, which is reported as vertex 3.
                 Dim VtxPos As Integer = CInt(Math.Round(AceCrv.GetParameterAtPoint(AceVtx)))
+                If AceCrv.Closed AndAlso VtxPos >= CInt(Math.Round(AceCrv.EndParam)) Then VtxPos = 0
                 ' For an open polyline the end parameter is the vertex count minus one. A value of
                 ' 2 therefore means at least three vertices, leaving two after the delete.
                 If Math.Round(AceCrv.EndParam) >= 2 Then

@@ -84,10 +84,12 @@ Public Module PolyCmdUtils
                         ' polyline.
                         If IsFlat(PtsArr) = True Then
                             Dim TmpPln As Polyline = ToPolyline(PtsArr)
+                            TmpPln.SetPropertiesFrom(SelEnt)
                             ModSpc.AppendEntity(TmpPln)
                             ActTrn.AddNewlyCreatedDBObject(TmpPln, True)
                         Else
                             Dim TmpPly As Polyline3d = ToPolyline(PtsArr)
+                            TmpPly.SetPropertiesFrom(SelEnt)
                             ModSpc.AppendEntity(TmpPly)
                             ActTrn.AddNewlyCreatedDBObject(TmpPly, True)
                         End If
@@ -447,8 +449,8 @@ Public Module PolyCmdUtils
         ' Zero and the full length are added explicitly, so both ends are always included. For
         ' example, a length of 10 with 4 divisions gives 0, 2.5, 5, 7.5 and 10.
         divPnt.Add(0)
-        For DX As Double = divInc To pllLen - divInc Step divInc
-            divPnt.Add(DX)
+        For DX As Integer = 1 To divLng - 1
+            divPnt.Add(DX * divInc)
         Next
         divPnt.Add(pllLen)
 
@@ -459,8 +461,8 @@ Public Module PolyCmdUtils
 
         divPnt = New List(Of Double)
         divPnt.Add(0)
-        For DX As Double = divInc To pllLen - divInc Step divInc
-            divPnt.Add(DX)
+        For DX As Integer = 1 To divLng - 1
+            divPnt.Add(DX * divInc)
         Next
         divPnt.Add(pllLen)
 
@@ -749,9 +751,9 @@ Public Module PolyCmdUtils
                         Dim rawPly As New List(Of Point3d)
                         Dim bulArr As New List(Of Double)
                         Dim selPly As Polyline = polId.GetObject(OpenMode.ForWrite)
-                        ' This expression reduces to endWid divided by the vertex count. For
-                        ' example, widths 5 and 10 on 4 vertices give an increment of 2.5.
-                        Dim sngInc As Double = ((endWid.Value - begWid.Value) + begWid.Value) / selPly.NumberOfVertices
+                        ' The width runs from begWid to endWid over the segments. For example,
+                        ' widths 5 and 10 on 3 vertices give an increment of 2.5.
+                        Dim sngInc As Double = (endWid.Value - begWid.Value) / (selPly.NumberOfVertices - 1)
 
                         Dim sngOfs As Double = begWid.Value
                         For IX As Integer = 0 To selPly.NumberOfVertices - 1
@@ -769,7 +771,7 @@ Public Module PolyCmdUtils
                             ' keep the source's bulge values rather than being rescaled.
                             bulArr.Add(selPly.GetBulgeAt(IX))
                             ' The offset width grows by sngInc at each vertex. With a start of 5
-                            ' and an increment of 2.5, the widths are 5, 7.5, 10 and 12.5.
+                            ' and an increment of 2.5, the widths are 5, 7.5 and 10.
                             sngOfs += sngInc
                         Next
 
@@ -790,7 +792,7 @@ Public Module PolyCmdUtils
                 Using actTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                     For Each PolId As ObjectId In selLst
                         Dim selPly As Polyline = PolId.GetObject(OpenMode.ForWrite)
-                        Dim sngInc As Double = ((endWid.Value - begWid.Value) + begWid.Value) / selPly.NumberOfVertices
+                        Dim sngInc As Double = (endWid.Value - begWid.Value) / (selPly.NumberOfVertices - 1)
                         ' Only segments that start at vertices 0 to n-2 are widened. On a closed
                         ' polyline, the closing segment keeps its widths.
                         For IX As Integer = 0 To selPly.NumberOfVertices() - 2
@@ -874,6 +876,7 @@ Public Module PolyCmdUtils
         Dim nxtPnt As PromptPointResult
 
         Dim ptrLst As New List(Of Point3d)
+        ptrLst.Add(New Point3d(begPnt.Value.X, begPnt.Value.Y, begEle.Value))
         endPnt = New PromptPointOptions(vbCrLf & "DS> Next Location:")
         endPnt.AllowNone = True
         nxtPnt = ActEdt.GetPoint(endPnt)
@@ -927,14 +930,12 @@ Public Module PolyCmdUtils
                     ' A 3D polyline is projected onto the XY plane so that the closest point and
                     ' its parameter follow the plan-view pick whatever the vertex elevations are.
                     If TypeOf pljObj Is Polyline3d Then
-                        Using tmpPly As Polyline3d = pljObj
-                            Dim XTnorm As Vector3d = New Vector3d(0.0, 0.0, 1.0)
-                            Dim voriPnt As New Point3d(0, 0, 0)
+                        Dim XTnorm As Vector3d = New Vector3d(0.0, 0.0, 1.0)
+                        Dim voriPnt As New Point3d(0, 0, 0)
 
-                            Using Pln As Plane = New Plane(voriPnt, XTnorm)
-                                Using newCrv As Curve = pljObj.GetProjectedCurve(Pln, XTnorm)
-                                    pljObj = newCrv.Clone
-                                End Using
+                        Using Pln As Plane = New Plane(voriPnt, XTnorm)
+                            Using newCrv As Curve = pljObj.GetProjectedCurve(Pln, XTnorm)
+                                pljObj = newCrv.Clone
                             End Using
                         End Using
                     End If
@@ -945,6 +946,7 @@ Public Module PolyCmdUtils
                     ' segment. For example, a parameter of 2.4 gives vertex 2 and 2.6 gives vertex
                     ' 3.
                     Dim intDex As Integer = pljObj.GetParameterAtPoint(polPnt)
+                    If pljObj.Closed AndAlso intDex >= CInt(Math.Round(pljObj.EndParam)) Then intDex = 0
                     ' The vertex is removed only when EndParam rounds to at least 2. Fewer would
                     ' leave a single segment.
                     If Math.Round(pljObj.EndParam) >= 2 Then
