@@ -32,9 +32,11 @@ Public Class PolyFillet3D
 
     Private Sub Accept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Accept.Click
         If HndCol.Count > 0 Then
-            ' Implicit conversion throws if the text is not numeric.
-            Dim FRdVal As Double = FilRad.Text
+            ' Text that is not numeric leaves the value at zero.
+            Dim FRdVal As Double
+            Double.TryParse(FilRad.Text, FRdVal)
             If FRdVal > 0 Then
+                acApp.SetSystemVariable("FILLETRAD", FRdVal)
                 ProgressInit(ActEdt, "Processing: ", HndCol.Count)
                 For Each CurHnd As Long In HndCol
                     Dim PolDat As New DsPolylineX
@@ -50,7 +52,7 @@ Public Class PolyFillet3D
                         For Pc1 As Integer = 0 To VpxPts.Count - 2
                             LinDat.BegPnt = VpxPts.Item(Pc1) : LinDat.EndPnt = VpxPts.Item(Pc1 + 1) : FltLst.Add(LineAddX("Model", LinDat))
                         Next
-                        ' Captured before any fillet runs. A FILLET call that adds no entity
+                        ' Holds the last handle before the current fillet. A FILLET call that adds no entity
                         ' leaves the last handle unchanged, so a result equal to this value is not
                         ' recorded.
                         Dim LstEnd As Long = LastHandleX()
@@ -60,6 +62,7 @@ Public Class PolyFillet3D
                             ' Only arcs are kept. Each arc is later replaced by chords or left in
                             ' the drawing.
                             If FilVal <> LstEnd Then If ObjTypeX(FilVal) = "Arc" Then FilArr.Add(FilVal)
+                            LstEnd = FilVal
                         Next
                         ' The corner between the last and first line exists only for closed
                         ' polylines.
