@@ -71,6 +71,8 @@ Public Class ProjectJig
                 ' PrjUsePnt changes only on a valid hit, so a miss leaves the line ending at the
                 ' last point found.
                 Me.PrjUsePnt = SctPnt
+            Else
+                SctPnt = Me.PrjUsePnt
             End If
             '
             '

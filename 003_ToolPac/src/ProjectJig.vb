@@ -58,6 +58,8 @@ Public Class ProjectJig
             ' If both tries miss, PrjUsePnt keeps its last hit.
             If SupExtPoint3d.IsValid(SurPnt) = True Then
                 PrjUsePnt = SurPnt
+            Else
+                SurPnt = PrjUsePnt
             End If
             PrjLstPnt = AngRes.Value
             MsgStr = ""

@@ -80,6 +80,8 @@ Public Class ProjectJig
             ' line stays at its last end.
             If PtrObj.IsValid Then
                 PrjUsePnt = PtrObj
+            Else
+                PtrObj = PrjUsePnt
             End If
 
             PrjLstPnt = PrjPtrRes.Value
