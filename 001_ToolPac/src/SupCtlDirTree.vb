@@ -252,7 +252,8 @@ Public Class SupCtlDirTree
             End If
         End If
 
-        SelNod = FolTre.Nodes(TarFol)
+        Dim FndLst As TreeNode() = FolTre.Nodes.Find(TarFol, True)
+        If FndLst.Length > 0 Then SelNod = FndLst(0) Else SelNod = Nothing
         FolTre.SelectedNode = SelNod
         FolTre.Focus()
 

@@ -200,7 +200,8 @@ Public Class SupCtlDirTree
       End If
     End If
 
-    TarNod = FolTre.Nodes(TarFol)
+    Dim FndAry() As TreeNode = FolTre.Nodes.Find(TarFol, True)
+    If FndAry.Length > 0 Then TarNod = FndAry(0) Else TarNod = Nothing
     FolTre.SelectedNode = TarNod
     FolTre.Focus()
   End Sub
@@ -229,6 +230,7 @@ Public Class SupCtlDirTree
 
   ReadOnly Property Path
     Get
+      If FolTre.SelectedNode Is Nothing Then Return CurPth
       Return FolTre.SelectedNode.Name
     End Get
   End Property
