@@ -13,7 +13,7 @@ Public Module SupExtArc
 
     <System.Runtime.CompilerServices.Extension>
     Public Function [Clockwise](ByVal ArcObj As Arc) As Boolean
-        Dim PtsCol() As Point3d = {ArcObj.StartPoint, ArcObj.EndPoint, ArcObj.Center}
+        Dim PtsCol() As Point3d = {ArcObj.StartPoint, ArcObj.MidPoint, ArcObj.EndPoint}
         Return New List(Of Point3d)(PtsCol).Clockwise
     End Function
 
@@ -22,12 +22,15 @@ Public Module SupExtArc
         ToPolyline = New Polyline
 
         ToPolyline.SetPropertiesFrom(ArcObj)
+        Dim WcsOcs As Matrix3d = Matrix3d.PlaneToWorld(ArcObj.Normal).Inverse
+        ToPolyline.Normal = ArcObj.Normal
+        ToPolyline.Elevation = ArcObj.Center.TransformBy(WcsOcs).Z
 
         Dim PlBlg As Double = ArcObj.Bulge
         ' The bulge on the first vertex shapes the segment to the second vertex. The last vertex
         ' has no following segment, so it takes 0.
-        ToPolyline.AddVertexAt(0, ArcObj.StartPoint.To2d, PlBlg, 0, 0)
-        ToPolyline.AddVertexAt(1, ArcObj.EndPoint.To2d, 0, 0, 0)
+        ToPolyline.AddVertexAt(0, ArcObj.StartPoint.TransformBy(WcsOcs).To2d, PlBlg, 0, 0)
+        ToPolyline.AddVertexAt(1, ArcObj.EndPoint.TransformBy(WcsOcs).To2d, 0, 0, 0)
     End Function
 
     <System.Runtime.CompilerServices.Extension>

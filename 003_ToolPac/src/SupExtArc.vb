@@ -24,8 +24,8 @@ Public Module SupExtArc
 
   <System.Runtime.CompilerServices.Extension()> _
   Public Function Clockwise(ByVal ArcObj As Arc) As Boolean
-    Dim L_Pnt3ds() As Point3d = New Point3d() {ArcObj.StartPoint, ArcObj.EndPoint, ArcObj.Center}
-    ' Direction is judged from the order start, end, centre passed to SupExtPoint3d.Clockwise.
+    Dim L_Pnt3ds() As Point3d = New Point3d() {ArcObj.StartPoint, MidPoint(ArcObj), ArcObj.EndPoint}
+    ' Direction is judged from the order start, mid, end passed to SupExtPoint3d.Clockwise.
     Clockwise = SupExtPoint3d.Clockwise(New List(Of Point3d)(L_Pnt3ds))
   End Function
 
@@ -53,12 +53,15 @@ Public Module SupExtArc
     ToPolyline = New Polyline()
     ' Copies the arc's entity properties before any vertex is added.
     ToPolyline.SetPropertiesFrom(ArcObj)
+    Dim L_Wcs2Ocs As Matrix3d = Matrix3d.WorldToPlane(ArcObj.Normal)
+    ToPolyline.Normal = ArcObj.Normal
+    ToPolyline.Elevation = ArcObj.Center.TransformBy(L_Wcs2Ocs).Z
 
     Dim L_Bulge As Double = Bulge(ArcObj)
     ' The bulge belongs on the start vertex because it shapes the segment to the next vertex. The
     ' end vertex gets 0 since no segment follows it.
-    ToPolyline.AddVertexAt(0, SupExtPoint3d.To2D(ArcObj.StartPoint), L_Bulge, 0.0, 0.0)
-    ToPolyline.AddVertexAt(1, SupExtPoint3d.To2D(ArcObj.EndPoint), 0.0, 0.0, 0.0)
+    ToPolyline.AddVertexAt(0, SupExtPoint3d.To2D(ArcObj.StartPoint.TransformBy(L_Wcs2Ocs)), L_Bulge, 0.0, 0.0)
+    ToPolyline.AddVertexAt(1, SupExtPoint3d.To2D(ArcObj.EndPoint.TransformBy(L_Wcs2Ocs)), 0.0, 0.0, 0.0)
   End Function
 
 End Module
