@@ -127,6 +127,8 @@ Public Module SupExtBlockRef
                     End If
                     DbTxt.Height = AttDef.Height
                     DbTxt.Rotation = AttDef.Rotation
+                    DbTxt.TextStyleId = AttDef.TextStyleId
+                    DbTxt.WidthFactor = AttDef.WidthFactor
                     If AttDef.Constant Then DbTxt.TextString = AttDef.TextString
                     For Each AttId As ObjectId In BlkRef.AttributeCollection
                         Dim AttRef As AttributeReference = AttId.GetObject(OpenMode.ForRead)

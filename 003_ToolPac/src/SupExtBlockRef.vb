@@ -126,9 +126,12 @@ Public Module SupExtBlockRef
                     SetTxt.VerticalMode = AttrDef.VerticalMode
                     ' Left/baseline text is placed by Position alone. The alignment point is
                     ' copied only for other justifications.
-                    If SetTxt.VerticalMode <> TextVerticalMode.TextBase AndAlso _
+                    If SetTxt.VerticalMode <> TextVerticalMode.TextBase OrElse _
                        SetTxt.HorizontalMode <> TextHorizontalMode.TextLeft Then SetTxt.AlignmentPoint = AttrDef.AlignmentPoint
                     SetTxt.Height = AttrDef.Height
+                    SetTxt.Rotation = AttrDef.Rotation
+                    SetTxt.TextStyleId = AttrDef.TextStyleId
+                    SetTxt.WidthFactor = AttrDef.WidthFactor
                     For Each AttObjID As ObjectId In BlkRef.AttributeCollection
                         Dim AttrRef As AttributeReference = AttObjID.GetObject(OpenMode.ForRead)
                         If AttrRef.Tag = AttrDef.Tag Then
