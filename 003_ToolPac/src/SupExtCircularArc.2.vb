@@ -284,7 +284,7 @@ Partial Public Module SupExtCircularArc
 				Int_arcs.Add(New CircularArc3d(U, PntLst(Ndx), V))
 			Next
 			' Build WgtLst
-			Dim SumX, SumY, SumZ As Double
+			Dim SumX, SumY, SumZ, SumW As Double
 			Dim X_Avg, Y_Avg, Z_Avg, Rad_Avg As Double
 			Dim Rads As New List(Of Double)
 			For Ndx As Integer = 0 To Int_arcs.Count - 1
@@ -292,10 +292,11 @@ Partial Public Module SupExtCircularArc
 				SumX += CurArc.Center.X * WgtLst(Ndx)
 				SumY += CurArc.Center.Y * WgtLst(Ndx)
 				SumZ += CurArc.Center.Z * WgtLst(Ndx)
+				SumW += WgtLst(Ndx)
 				Rads.Add(CurArc.Radius)
 			Next
-			' The weighted sums are divided by the arc count, not by the total of the weights.
-			Dim Count As Double = SupExtInteger.ToDouble(Int_arcs.Count)
+			' The weighted sums are divided by the total of the weights.
+			Dim Count As Double = SumW
 			Y_Avg = SumY / Count
 			X_Avg = SumX / Count
 			Z_Avg = SumZ / Count

@@ -172,7 +172,7 @@ Public Module SupExtCircularArc
         IntLst.Add(New CircularArc3d(SrtPnt, PntLst(Knt), EndPnt))
       Next
       Dim RadLst As New List(Of Double)
-      Dim SumY, SumZ, SumX As Double
+      Dim SumY, SumZ, SumX, SumW As Double
       ' Weight Knt belongs to the arc through PntLst(Knt + 1), so WgtLst needs at least Count - 2
       ' entries.
       For Knt As Integer = 0 To IntLst.Count - 1
@@ -182,10 +182,11 @@ Public Module SupExtCircularArc
         SumY += Arc.Center.X * WgtLst(Knt)
         SumX += Arc.Center.Y * WgtLst(Knt)
         SumZ += Arc.Center.Z * WgtLst(Knt)
+        SumW += WgtLst(Knt)
         RadLst.Add(Arc.Radius)
       Next
-      Dim CntInt As Double = SupExtInteger.ToDouble(IntLst.Count)
-      ' Each sum is divided by the number of arcs, not by the total weight.
+      Dim CntInt As Double = SumW
+      ' Each sum is divided by the total of the weights.
       Dim SetY As Double = SumX / CntInt
       Dim SetX As Double = SumY / CntInt
       Dim SetZ As Double = SumZ / CntInt
