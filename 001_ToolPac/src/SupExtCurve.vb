@@ -483,7 +483,11 @@ Public Module SupExtCurve
     Public Function PointAtDist(ByVal CrvObj As Curve, ByVal DisVal As Double, Optional ByVal Use3D As Boolean = True) As Point3d
         PointAtDist = New Point3d(Double.NaN, Double.NaN, Double.NaN)
 
-        If Use3D = False And CrvObj.IsPlanar = False Then CrvObj = Flattened(CrvObj)
+        Dim FlaObj As Curve = Nothing
+        If Use3D = False And CrvObj.IsPlanar = False Then
+            FlaObj = Flattened(CrvObj)
+            CrvObj = FlaObj
+        End If
 
         Try
             Dim CurLen As Double = CrvObj.GetDistanceAtParameter(CrvObj.EndParam)
@@ -506,6 +510,8 @@ Public Module SupExtCurve
 
         End Try
 
+        If FlaObj IsNot Nothing Then FlaObj.Dispose()
+
     End Function
 
     Public Function PointsAtDist(ByVal CrvObj As Curve, ByVal DisLst As List(Of Double)) As List(Of Point3d)
@@ -520,7 +526,11 @@ Public Module SupExtCurve
     Public Function PointAtPerc(ByVal CrvObj As Curve, ByVal PerVal As Double, Optional ByVal Use3D As Boolean = True) As Point3d
         PointAtPerc = New Point3d(Double.NaN, Double.NaN, Double.NaN)
 
-        If Use3D = False And CrvObj.IsPlanar = False Then CrvObj = Flattened(CrvObj)
+        Dim FlaObj As Curve = Nothing
+        If Use3D = False And CrvObj.IsPlanar = False Then
+            FlaObj = Flattened(CrvObj)
+            CrvObj = FlaObj
+        End If
 
         Try
             Dim CurLen As Double = CrvObj.GetDistanceAtParameter(CrvObj.EndParam)
@@ -542,6 +552,8 @@ Public Module SupExtCurve
             'leave as nothing
 
         End Try
+
+        If FlaObj IsNot Nothing Then FlaObj.Dispose()
 
     End Function
 

@@ -205,9 +205,10 @@ Public Module SupExtCurve
 
         'Combine the results 
         For Each MrePar In FndDic
+            Dim MreDst As Double = CrvObj.GetDistanceAtParameter(FltCrv.GetParameterAtDistance(MrePar.Key))
             ' Existing way-points take priority over inserted points with the same key.
-            If Not ZerRes.ContainsKey(MrePar.Key) Then _
-                    ZerRes.Add(MrePar.Key, MrePar.Value)
+            If Not ZerRes.ContainsKey(MreDst) Then _
+                    ZerRes.Add(MreDst, MrePar.Value)
         Next
         'Create result
         For Each SrtPar In ZerRes
@@ -232,7 +233,8 @@ Public Module SupExtCurve
                            ChkPnt As Geometry.Point3d, Optional SegFac As Double = 0.01) As Double
         Dim StaDir As Double = Double.NaN
         ' A non-planar curve is replaced by its flattened copy, so the direction is found in plan.
-        If Not CrvObj.IsPlanar Then CrvObj = Flattened(CrvObj)
+        Dim IsFlt As Boolean = Not CrvObj.IsPlanar
+        If IsFlt Then CrvObj = Flattened(CrvObj)
         Dim StaPnt As Geometry.Point3d = CrvObj.GetClosestPointTo(ChkPnt, False)
         Dim StaPar As Double = CrvObj.GetParameterAtPoint(StaPnt)
         ' SegFac is added to the parameter, so the spacing is in parameter units, not length. At
@@ -253,6 +255,7 @@ Public Module SupExtCurve
             EndPnt = CrvObj.GetPointAtParameter(EndPar)
             StaDir = SupGenMath.Azimuth(StaPnt, EndPnt)
         End If
+        If IsFlt Then CrvObj.Dispose()
         Return StaDir
     End Function
     ''' <summary>
@@ -514,7 +517,8 @@ Public Module SupExtCurve
         'This is closest to what is required.
         PointAtDist = New Geometry.Point3d(Double.NaN, Double.NaN, Double.NaN)
         ' With Use3D False a non-planar curve is measured in plan.
-        If Use3D = False And Not CrvObj.IsPlanar Then
+        Dim IsFlt As Boolean = Use3D = False And Not CrvObj.IsPlanar
+        If IsFlt Then
             CrvObj = Flattened(CrvObj)
         End If
         ' If anything fails, the result stays the NaN point, so callers can test for NaN.
@@ -531,6 +535,7 @@ Public Module SupExtCurve
             End If
         Catch ex As Exception
         End Try
+        If IsFlt Then CrvObj.Dispose()
     End Function
     ''' <summary>
     ''' Returns a list of point atthe supplied list on distances along a curve
@@ -560,7 +565,8 @@ Public Module SupExtCurve
     Optional Use3D As Boolean = True) As Geometry.Point3d
         'This is closest to what is required.
         PointAtPerc = New Geometry.Point3d(Double.NaN, Double.NaN, Double.NaN)
-        If Use3D = False And Not CrvObj.IsPlanar Then
+        Dim IsFlt As Boolean = Use3D = False And Not CrvObj.IsPlanar
+        If IsFlt Then
             CrvObj = Flattened(CrvObj)
         End If
         Try
@@ -577,6 +583,7 @@ Public Module SupExtCurve
             End If
         Catch ex As Exception
         End Try
+        If IsFlt Then CrvObj.Dispose()
 
 
     End Function
@@ -645,6 +652,7 @@ Public Module SupExtCurve
   ) As Double
         ' A curve with equal lowest and highest Z is used as is. Other curves are replaced by a
         ' plan projection.
+        Dim CrvCln As Autodesk.AutoCAD.DatabaseServices.Curve = Nothing
         If CrvObj.GeometricExtents.MinPoint.Z.Equals(CrvObj.GeometricExtents.MaxPoint.Z) Then
 
         Else
@@ -654,14 +662,16 @@ Public Module SupExtCurve
             Dim In2DPnt As New Geometry.Point3d(0, 0, 0)
             Using In2DPln As New Geometry.Plane(In2DPnt, In2D)
                 Using CrvObj2D As Autodesk.AutoCAD.DatabaseServices.Curve = CrvObj.GetProjectedCurve(In2DPln, In2D)
-                    CrvObj = CrvObj2D.Clone
+                    CrvCln = CrvObj2D.Clone
+                    CrvObj = CrvCln
                 End Using
             End Using
         End If
         Dim StaPnt As Geometry.Point3d = CrvObj.GetClosestPointTo(ChkPnt, False)
         ' The whole part is the segment index and the fraction is the position along it. 2.25
         ' means a quarter of the way along segment 2.
-        Return CrvObj.GetParameterAtPoint(StaPnt)
+        Segment = CrvObj.GetParameterAtPoint(StaPnt)
+        If CrvCln IsNot Nothing Then CrvCln.Dispose()
     End Function
     ''' <summary>
     ''' Returns the list of the key values to a curve. 
@@ -756,6 +766,7 @@ Public Module SupExtCurve
         Next
         ' The trailing 0 gives the last vertex a bulge, so both lists have one entry per vertex.
         FinBlg.Add(0)
+        If CrvObj.Closed AndAlso FinCrd(FinCrd.Count - 1).IsEqualTo(FinCrd(0)) Then FinCrd.RemoveAt(FinCrd.Count - 1)
         Dim TmpPly As New Autodesk.AutoCAD.DatabaseServices.Polyline(FinCrd.Count)
         TmpPly.SetPropertiesFrom(CrvObj)
         For k As Integer = 0 To FinCrd.Count - 1
