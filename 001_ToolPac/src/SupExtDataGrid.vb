@@ -509,9 +509,9 @@ Public Module SupExtDataGrid
 		Dim RowIni As Integer = 0
 		'
 		TarGrd.Tag = ""
-		' When the style shows headers, table row 0 is read into Tag as the title, row 1 supplies
-		' the column headers, and data starts at row 2. A 10-row table then gives 8 grid rows.
-		If Not SrcSty.IsHeaderSuppressed Then
+		' When the style shows the title, table row 0 is read into Tag as the title. When it shows
+		' headers, the next row supplies the column headers. With both, a 10-row table gives 8 grid rows.
+		If Not SrcSty.IsTitleSuppressed Then
 			TarGrd.Tag = SrcTbl.Cells(0, 0).GetTextString(FormatOption.IgnoreMtextFormat)
 			RowIni = 1
 		End If
@@ -2032,7 +2032,7 @@ Public Module SupExtDataGrid
 			For ColInd As Integer = 0 To WrkGrd.Columns.Count - 1
 				' Column names become element names, so each must be a valid XML name.
 				ColNam = WrkGrd.Columns(ColInd).Name
-				OutTxt.AppendLine("    <" & ColNam & ">" & WrkGrd.Rows(RowInd).Cells(ColInd).FormattedValue & "</" & ColNam & ">")
+				OutTxt.AppendLine("    <" & ColNam & ">" & System.Security.SecurityElement.Escape(System.Convert.ToString(WrkGrd.Rows(RowInd).Cells(ColInd).FormattedValue)) & "</" & ColNam & ">")
 			Next
 			OutTxt.AppendLine("  </RowData>")
 		Next

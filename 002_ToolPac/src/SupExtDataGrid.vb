@@ -1764,7 +1764,7 @@ Public Module SupExtDataGrid
             StrBld.AppendLine("  <RowData>")
             For col As Integer = 0 To WrkGrd.Columns.Count - 1
                 SavBoxStr = WrkGrd.Columns(col).Name
-                StrBld.AppendLine("    <" & SavBoxStr & ">" & WrkGrd.Rows(row).Cells(col).FormattedValue & "</" & SavBoxStr & ">")
+                StrBld.AppendLine("    <" & SavBoxStr & ">" & System.Security.SecurityElement.Escape(System.Convert.ToString(WrkGrd.Rows(row).Cells(col).FormattedValue)) & "</" & SavBoxStr & ">")
             Next
             StrBld.AppendLine("  </RowData>")
         Next

@@ -51,9 +51,9 @@ Public Module SupExtDataGrid
         Next
         ' Only values and foreground and background colours are copied per cell. Other cell style
         ' settings keep the column defaults.
-        NewGrd.Rows.Add(OrgGrd.RowCount)
+        If ActualRows(OrgGrd) > 0 Then NewGrd.Rows.Add(ActualRows(OrgGrd))
         'populate and copy the cells
-        For CurRow = 0 To OrgGrd.RowCount - 1
+        For CurRow = 0 To ActualRows(OrgGrd) - 1
             For CurCol = 0 To OrgGrd.ColumnCount - 1
                 NewGrd.Item(CurCol, CurRow).Value = OrgGrd.Item(CurCol, CurRow).Value
                 NewGrd.Item(CurCol, CurRow).Style.ForeColor = OrgGrd.Item(CurCol, CurRow).Style.ForeColor
@@ -126,7 +126,7 @@ Public Module SupExtDataGrid
         Dim NewCol As DataGridViewColumn
 
         If WrkGrd.ColumnCount > 0 Then
-            NewCol = New DataGridViewColumn
+            NewCol = New DataGridViewTextBoxColumn
             NewCol.Name = DateTimeKey(Nothing)
             ' The new column is placed before the current one, which shifts the current column one
             ' place right.
@@ -216,7 +216,7 @@ Public Module SupExtDataGrid
                 ' The count on the first line sets how many rows are created. The file needs at
                 ' least that many lines after the header, or a missing line comes back as Nothing
                 ' and Split fails.
-                WrkGrd.Rows.Add(ColCnt)
+                If ColCnt > 0 Then WrkGrd.Rows.Add(ColCnt)
                 Dim HdrLin As String = SR.ReadLine
                 ' Cells are addressed by these names, not by position. The grid must already have
                 ' columns whose Name matches each header field, because only the rows are cleared
@@ -292,7 +292,7 @@ Public Module SupExtDataGrid
                 For j As Integer = 0 To RowCnt - 1
                     SndLin = ""
                     For i As Integer = 0 To WrkGrd.ColumnCount - 1
-                        SndLin &= IIf(IsValid(SndLin), "¦", "")
+                        SndLin &= IIf(i > 0, "¦", "")
                         SndLin &= WrkGrd.Item(i, j).Value
                     Next
                     SW.WriteLine(SndLin)
@@ -456,7 +456,7 @@ Public Module SupExtDataGrid
             If AuxDic.Count > 0 Then
                 ' With HasHdr set, the first non-empty row supplies header texts instead of a data
                 ' row. HasHdr is then cleared so every later row is data.
-                If HasHdr And TarGrd.RowCount = 0 Then
+                If HasHdr And ActualRows(TarGrd) = 0 Then
                     DicInx = 0
                     For Each DicItr In AuxDic
                         TarGrd.Columns(DicInx).HeaderText = DicItr.Value
@@ -509,7 +509,7 @@ Public Module SupExtDataGrid
         TarGrd.Tag = ""
         ' When the style does not suppress the header, row 0 is read as the title into Tag and row
         ' 1 as column headers. Data then starts at row 2, so a 10-row table gives 8 grid rows.
-        If BlkTrf.IsHeaderSuppressed = False Then
+        If BlkTrf.IsTitleSuppressed = False Then
             TarGrd.Tag = SrcTbl.Cells(0, 0).GetTextString(FormatOption.IgnoreMtextFormat)
             IniRow = 1
         End If
@@ -588,7 +588,7 @@ Public Module SupExtDataGrid
 
         If WrkGrd.CurrentCell Is Nothing Then Exit Sub
         If WrkGrd.SelectedRows.Count = 0 Then
-            If WrkGrd.CurrentCell.RowIndex >= WrkGrd.RowCount - 1 Then Exit Sub
+            If WrkGrd.CurrentCell.RowIndex >= ActualRows(WrkGrd) - 1 Then Exit Sub
             CurRow = WrkGrd.CurrentCell.RowIndex
             RowObj = WrkGrd.Rows(CurRow)
             WrkGrd.Rows.Remove(RowObj)
@@ -653,9 +653,9 @@ Public Module SupExtDataGrid
         RowObj = WrkGrd.SelectedRows(0)
         WrkGrd.Rows.Remove(RowObj)
         SupGenSystem.DoEvents()
-        WrkGrd.Rows.Insert(WrkGrd.RowCount, RowObj)
+        WrkGrd.Rows.Insert(ActualRows(WrkGrd), RowObj)
         SupGenSystem.DoEvents()
-        WrkGrd.Rows(WrkGrd.RowCount - 1).Selected = True
+        WrkGrd.Rows(ActualRows(WrkGrd) - 1).Selected = True
     End Sub
     ''' <summary>
     ''' Moves a group or a single row to the top of the list
@@ -2001,8 +2001,8 @@ Public Module SupExtDataGrid
             For ColInd As Integer = 0 To WrkGrd.Columns.Count - 1
                 ColNam = WrkGrd.Columns(ColInd).Name
                 ' Element names come from column Name, so each Name must be a valid XML element
-                ' name. Values are written as formatted text without escaping.
-                sb.AppendLine("    <" & ColNam & ">" & WrkGrd.Rows(RowInd).Cells(ColInd).FormattedValue & "</" & ColNam & ">")
+                ' name. Values are written as formatted text with XML special characters escaped.
+                sb.AppendLine("    <" & ColNam & ">" & System.Security.SecurityElement.Escape(System.Convert.ToString(WrkGrd.Rows(RowInd).Cells(ColInd).FormattedValue)) & "</" & ColNam & ">")
             Next
             sb.AppendLine("  </RowData>")
         Next
