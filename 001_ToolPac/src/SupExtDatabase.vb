@@ -258,7 +258,7 @@ Public Module SupExtDatabase
 
         ' Get the list of valid blocks.
         Dim BID_Lst As List(Of ObjectId) = _
-            ValidBlocks(IncXrf, AttReq)
+            ValidBlocks(IncXrf, AttReq, DatBas)
 
         ' Loop over the list of block record ObjectIds.
         For Each BLT_Oid As ObjectId In BID_Lst
@@ -302,7 +302,7 @@ Public Module SupExtDatabase
 
         ' Get the list of valid blocks.
         Dim BID_Lst As List(Of ObjectId) = _
-            ValidBlocks(IncXrf, AttReq)
+            ValidBlocks(IncXrf, AttReq, DatBas)
 
         ' Loop over the list of block record ObjectIds.
         For Each BLK_Oid As ObjectId In BID_Lst
@@ -2376,11 +2376,11 @@ Public Module SupExtDatabase
     End Function
 
     ''' <summary>
-    ''' Reads the active document's database and needs a transaction started by the caller. The
+    ''' Reads the given database and needs a transaction started by the caller. The
     ''' rules below are tested in order, and the first that matches drops the block.
     ''' </summary>
     Private Function ValidBlocks(ByVal IncXrf As Boolean,
-                                 Optional ByVal AttReq As Boolean = False) As List(Of ObjectId)
+                                 ByVal AttReq As Boolean, ByVal DatBas As Database) As List(Of ObjectId)
 
         '**************************************************************************
         '
@@ -2397,9 +2397,6 @@ Public Module SupExtDatabase
         '**************************************************************************
 
         Dim OID_Lst As New List(Of ObjectId)
-
-        ' Identify the current drawing document.
-        Dim DatBas As Database = ActDbs()
 
         ' Identify the block table.
         Dim BLT_Tbl As BlockTable = _

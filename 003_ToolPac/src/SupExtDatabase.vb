@@ -105,7 +105,7 @@ Public Module SupExtDatabase
 
     Public Function BlockList(ByRef DatBas As Database, ByVal IncXrf As Boolean, Optional ByVal AttReq As Boolean = False) As List(Of String)
 
-        Dim BlkLst As List(Of ObjectId) = ValidBlocks(IncXrf, AttReq)
+        Dim BlkLst As List(Of ObjectId) = ValidBlocks(IncXrf, AttReq, DatBas)
         Dim TmpLst As New List(Of String)
         For Each BlkId As ObjectId In BlkLst
             Dim Blk As BlockTableRecord = BlkId.GetObject(OpenMode.ForRead)
@@ -118,7 +118,7 @@ Public Module SupExtDatabase
 
     Public Function BlockDictionary(ByRef DatBas As Database, ByVal IncXrf As Boolean, Optional ByVal AttReq As Boolean = False) As Dictionary(Of String, String)
 
-        Dim BlkLst As List(Of ObjectId) = ValidBlocks(IncXrf, AttReq)
+        Dim BlkLst As List(Of ObjectId) = ValidBlocks(IncXrf, AttReq, DatBas)
         ' Sorted first so the names are added below in sorted order. The returned dictionary looks
         ' names up case-insensitively.
         Dim TmpDic As New SortedDictionary(Of String, String)
@@ -509,8 +509,8 @@ Public Module SupExtDatabase
             Dim TxtTrc As TextStyleTableRecord = TxtTbl(StyNam).GetObject(OpenMode.ForRead)
             LtpTblRec.SetShapeStyleAt(0, TxtTrc.ObjectId)
             LtpTblRec.SetShapeOffsetAt(0, New Autodesk.AutoCAD.Geometry.Vector2d(0.1, -0.03125))
-            ' PatternLength is fixed at 0.625 whatever the text length.
-            LtpTblRec.PatternLength = 0.625
+            ' PatternLength is the dash plus the text gap.
+            LtpTblRec.PatternLength = 3 + 0.185 * TxtStr.Length
             LtpTbl.Add(LtpTblRec)
             ActTrn().AddNewlyCreatedDBObject(LtpTblRec, True)
             Done = True
@@ -527,7 +527,7 @@ Public Module SupExtDatabase
         For Each LtpIdd As ObjectId In LtpTbl
 
             Dim LtpTblRec As LinetypeTableRecord = LtpIdd.GetObject(OpenMode.ForRead, False)
-            TmpDic.Add(LtpTblRec.Name, LtpTblRec.Comments)
+            If IncXrf OrElse Not LtpTblRec.IsDependent Then TmpDic.Add(LtpTblRec.Name, LtpTblRec.Comments)
 
         Next
 
@@ -778,7 +778,7 @@ Public Module SupExtDatabase
         XRecordRename = False
         Dim DicObj As DBDictionary = DatBas.NamedObjectsDictionaryId.GetObject(OpenMode.ForRead)
         If DicObj.Contains(DicNam) Then
-            Dim TmpDic As DBDictionary = DicObj.GetAt(DicNam).GetObject(OpenMode.ForRead)
+            Dim TmpDic As DBDictionary = DicObj.GetAt(DicNam).GetObject(OpenMode.ForWrite)
             If TmpDic.Contains(OldNam) AndAlso Not TmpDic.Contains(NewNam) Then
                 TmpDic.SetName(OldNam, NewNam)
                 XRecordRename = True
@@ -977,7 +977,7 @@ Public Module SupExtDatabase
             Using ViwTblRec
                 ' The match ignores case. Nothing is returned when no view matches.
                 If ViwTblRec.Name.ToUpper = VueNam.ToUpper Then
-                    ViewByName = ViwTblRec
+                    ViewByName = ViwIdd.GetObject(OpenMode.ForRead)
                     Exit For
                 End If
             End Using
@@ -986,13 +986,13 @@ Public Module SupExtDatabase
     End Function
 
     ''' <summary>
-    ''' Reads the active document's block table. Layout blocks are always left out, and anonymous
-    ''' "*" blocks are kept only when dynamic.
+    ''' Reads the given database's block table, or the active document's when none is given. Layout
+    ''' blocks are always left out, and anonymous "*" blocks are kept only when dynamic.
     ''' </summary>
-    Private Function ValidBlocks(ByVal IncXrf As Boolean, Optional ByVal AttReq As Boolean = False) As List(Of ObjectId)
+    Private Function ValidBlocks(ByVal IncXrf As Boolean, Optional ByVal AttReq As Boolean = False, Optional ByVal DatBas As Database = Nothing) As List(Of ObjectId)
 
         Dim LstIdd As New List(Of ObjectId)
-        Dim BlkTbl As BlockTable = ActDbs.BlockTableId.GetObject(OpenMode.ForRead)
+        Dim BlkTbl As BlockTable = If(DatBas, ActDbs()).BlockTableId.GetObject(OpenMode.ForRead)
         For Each BlkIdd As ObjectId In BlkTbl
 
             Dim BlkTblRec As BlockTableRecord = BlkIdd.GetObject(OpenMode.ForRead)
