@@ -1681,6 +1681,8 @@ Public Module SupExtEditor
             AcaApp = Nothing
         Catch vbfup As Teigha.Runtime.Exception
             Succes = False
+        Catch vbfup As COMException
+            Succes = False
         End Try
         Return Succes
     End Function

@@ -354,7 +354,7 @@ Public Module SupExtEditor
   End Sub
 
   Public Sub DrawCircle(ByVal CurEdt As Editor, ByVal CenPnt As Point3d, ByVal RadDis As Double, Optional ByVal DrwCol As Integer = 7)
-    Dim NewCir As New Circle(CenPnt, Nothing, RadDis)
+    Dim NewCir As New Circle(CenPnt, New Vector3d(0, 0, 1), RadDis)
     NewCir.ColorIndex = DrwCol
     DrawAdd(ActEdt, NewCir)
   End Sub
@@ -621,6 +621,7 @@ Public Module SupExtEditor
     Dim AcdCom As Object
     Dim RtnVal As Boolean = False
     AcdCom = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication.Documents.Open(DwgNam, False)
+    RtnVal = Not AcdCom Is Nothing
     If SetAct Then Activate(ActEdt, DwgNam)
     Return RtnVal
   End Function
@@ -1023,6 +1024,7 @@ Public Module SupExtEditor
                       Try
                         BMP = CType(Bitmap.FromStream(SegStr), Bitmap)
                       Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                      Catch ex As ArgumentException
                       End Try
                     ' Type 6 data is already a complete image file and is decoded as is.
                     Case 6 ' bmp
@@ -1749,7 +1751,10 @@ Public Module SupExtEditor
       AcdApp = Marshal.GetActiveObject(ComAppString(ActEdt))
       AcdApp.Documents(System.IO.Path.GetFileName(DwgNam)).Save()
       AcdApp = Nothing
+      RtnVal = True
     Catch ex As Autodesk.AutoCAD.Runtime.Exception
+      RtnVal = False
+    Catch ex As COMException
       RtnVal = False
     End Try
     Return RtnVal
