@@ -177,7 +177,7 @@ Public Module SupExtEntity
     Public Function LtypeShown(ChkEnt As Entity) As String
         'Bylayer = Layer Linetype
         LtypeShown = "Continuous"
-        If ChkEnt.Linetype = "BYLAYER" Then
+        If String.Equals(ChkEnt.Linetype, "BYLAYER", StringComparison.OrdinalIgnoreCase) Then
             Dim LayTblRcd As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             Dim LinTblRcd As LinetypeTableRecord = CType(LayTblRcd.LinetypeObjectId.GetObject(OpenMode.ForRead), LinetypeTableRecord)
             ' For BYLAYER the layer's linetype name is returned.
@@ -493,8 +493,10 @@ Public Module SupExtEntity
         If ChkEnt.ColorIndex = 256 Then
             Dim LayTblRcd As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             NewCol = LayTblRcd.Color.ColorValue
-            ' Alpha is applied only when the layer's transparency is set by alpha.
-            If LayTblRcd.Transparency.IsByAlpha Then
+            ' The entity's own alpha is applied, or the layer's when the entity takes it by layer.
+            If ChkEnt.Transparency.IsByAlpha Then
+                NewCol = Color.FromArgb(ChkEnt.Transparency.Alpha, NewCol.R, NewCol.G, NewCol.B)
+            ElseIf ChkEnt.Transparency.IsByLayer AndAlso LayTblRcd.Transparency.IsByAlpha Then
                 NewCol = Color.FromArgb(LayTblRcd.Transparency.Alpha, NewCol.R, NewCol.G, NewCol.B)
             End If
         Else

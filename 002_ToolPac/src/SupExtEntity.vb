@@ -223,9 +223,9 @@ Public Module SupExtEntity
     Public Function LtypeShown(ByVal ChkEnt As Entity) As String
 
         LtypeShown = "Continuous"
-        ' Only the exact text "BYLAYER" is resolved through the layer. BYBLOCK and explicit names
+        ' "BYLAYER", in any case, is resolved through the layer. BYBLOCK and explicit names
         ' are returned as stored.
-        If ChkEnt.Linetype = "BYLAYER" Then
+        If String.Equals(ChkEnt.Linetype, "BYLAYER", StringComparison.OrdinalIgnoreCase) Then
             Dim ActLay As LayerTableRecord = ChkEnt.LayerId.GetObject(OpenMode.ForRead)
             Dim ActLtp As LinetypeTableRecord = ActLay.LinetypeObjectId.GetObject(OpenMode.ForRead)
             LtypeShown = ActLtp.Name

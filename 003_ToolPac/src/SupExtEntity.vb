@@ -78,6 +78,7 @@ Public Module SupExtEntity
                 If IsNumeric(ActTxt.Contents) Then
                     Area2D = CDbl(ActTxt.Contents)
                 End If
+                ActTxt.Erase()
             End Using
         ElseIf TypeOf ChkEnt Is cDb.Region Then
             Dim ActRgn As cDb.Region = ChkEnt
@@ -232,8 +233,8 @@ Public Module SupExtEntity
         PriCur.IntersectWith(SecCur, cDb.Intersect.OnBothOperands, PntCol, IntPtr.Zero, IntPtr.Zero)
         IntPnts = SupExtPntCollection.ToList3D(PntCol)
 
-        PriCur.Dispose()
-        SecCur.Dispose()
+        If PriCur IsNot PriEnt Then PriCur.Dispose()
+        If SecCur IsNot SecEnt Then SecCur.Dispose()
 
         Return IntPnts
     End Function
@@ -243,7 +244,7 @@ Public Module SupExtEntity
 
         ' BYLAYER is resolved through the layer's linetype. Any other name, BYBLOCK included, is
         ' returned as stored.
-        If ChkEnt.Linetype = "BYLAYER" Then
+        If String.Equals(ChkEnt.Linetype, "BYLAYER", StringComparison.OrdinalIgnoreCase) Then
             Dim LyrTbl As cDb.LayerTableRecord = ChkEnt.LayerId.GetObject(cDb.OpenMode.ForRead)
             Dim ActLtp As cDb.LinetypeTableRecord = LyrTbl.LinetypeObjectId.GetObject(cDb.OpenMode.ForRead)
             LtypeShown = ActLtp.Name
@@ -519,7 +520,7 @@ Public Module SupExtEntity
                     Points.Add(CrvEnt.EndPoint)
                 End If
 
-                If CrvEnt.Closed Then Points.Add(Points.Item(0))
+                If CrvEnt.Closed AndAlso Points.Count > 0 Then Points.Add(Points.Item(0))
 
             Case "DBText"
                 Dim TxtEnt As cDb.DBText = ChkEnt
@@ -591,12 +592,14 @@ Public Module SupExtEntity
     End Function
 
     Public Function TrueColor(ChkEnt As cDb.Entity) As System.Drawing.Color
-        ' Index 256 is ByLayer, so the layer's colour is taken. Alpha is applied only when the
-        ' entity's transparency is set by alpha.
+        ' Index 256 is ByLayer, so the layer's colour is taken. Alpha is applied when the
+        ' entity's transparency is set by alpha, or, for ByLayer colour, when it takes the layer's.
         If ChkEnt.ColorIndex = 256 Then
             Dim LyrTbl As cDb.LayerTableRecord = ChkEnt.LayerId.GetObject(cDb.OpenMode.ForRead)
             TrueColor = LyrTbl.Color.ColorValue
             If ChkEnt.Transparency.IsByAlpha Then
+                TrueColor = System.Drawing.Color.FromArgb(ChkEnt.Transparency.Alpha, TrueColor.R, TrueColor.G, TrueColor.B)
+            ElseIf ChkEnt.Transparency.IsByLayer AndAlso LyrTbl.Transparency.IsByAlpha Then
                 TrueColor = System.Drawing.Color.FromArgb(LyrTbl.Transparency.Alpha, TrueColor.R, TrueColor.G, TrueColor.B)
             End If
         Else
@@ -990,6 +993,7 @@ Public Module SupExtEntity
                         PlyPcn += 1
                     End If
                 Next
+                SetPoints = True
 
             Case "Polyline"
                 Dim PlyEnt As cDb.Polyline = ChkEnt
@@ -1257,6 +1261,7 @@ Public Module SupExtEntity
                 Dim ActRec As New cDb.Xrecord
                 ActRec.Data = ResBuf
                 ActDic.SetAt(DicKey, ActRec)
+                PrcEnt.Database.TransactionManager.TopTransaction.AddNewlyCreatedDBObject(ActRec, True)
             End If
             Return True
         End If
@@ -1267,8 +1272,14 @@ Public Module SupExtEntity
     ''' </summary>
     Public Function Extents(ChkLst As List(Of cDb.Entity)) As cDb.Extents3d
         Dim OveExt As New cDb.Extents3d
+        Dim HasExt As Boolean = False
         For Each ChkEnt As cDb.Entity In ChkLst
-            OveExt.AddExtents(ChkEnt.GeometricExtents)
+            If HasExt Then
+                OveExt.AddExtents(ChkEnt.GeometricExtents)
+            Else
+                OveExt = ChkEnt.GeometricExtents
+                HasExt = True
+            End If
         Next
         Return OveExt
     End Function
