@@ -123,7 +123,7 @@ Public Module SupExtExtents3d
         Dim PntLst As List(Of Point3d) = Points3D(ChkExt)
         Dim EncList As New List(Of Boolean)
         For Each TmpPnt As Point3d In Points3D(ChkExt)
-            EncList.Add(Encloses(WrkExt, TmpPnt, True))
+            EncList.Add(Encloses(WrkExt, TmpPnt, IgnElv))
         Next
         Return SupExtBoolean.AllTrue(EncList)
     End Function
@@ -167,7 +167,7 @@ Public Module SupExtExtents3d
     End Function
     ''' <summary>
     ''' Boxes apart in X or Y are rejected first. Otherwise there is overlap when any XY corner of
-    ''' either box lies inside the other, edges included. The corners are flat and tested with
+    ''' either box lies inside the other, edges included, or when the boxes cross. The corners are flat and tested with
     ''' elevation ignored, so Z never decides the result.
     ''' </summary>
     Public Function Overlaps(ByVal PriExt As Extents3d, ByVal SecExt As Extents3d, Optional ByVal IgnElv As Boolean = True) As Boolean
@@ -187,7 +187,7 @@ Public Module SupExtExtents3d
             DblChk += IIf(Encloses(SecExt, UpperLeft(PriExt), True), 1, 0)
             DblChk += IIf(Encloses(SecExt, UpperRight(PriExt), True), 1, 0)
             DblChk += IIf(Encloses(SecExt, LowerRight(PriExt), True), 1, 0)
-            If DblChk = 0 Then IsOvr = False
+            If DblChk = 0 AndAlso Not ((SecExt.MinPoint.X >= PriExt.MinPoint.X AndAlso SecExt.MaxPoint.X <= PriExt.MaxPoint.X AndAlso PriExt.MinPoint.Y >= SecExt.MinPoint.Y AndAlso PriExt.MaxPoint.Y <= SecExt.MaxPoint.Y) OrElse (PriExt.MinPoint.X >= SecExt.MinPoint.X AndAlso PriExt.MaxPoint.X <= SecExt.MaxPoint.X AndAlso SecExt.MinPoint.Y >= PriExt.MinPoint.Y AndAlso SecExt.MaxPoint.Y <= PriExt.MaxPoint.Y)) Then IsOvr = False
         End If
         Return IsOvr
     End Function

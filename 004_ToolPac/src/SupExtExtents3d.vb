@@ -133,7 +133,7 @@ Public Module SupExtExtents3d
         Dim WrkPnts As List(Of Point3d) = Points3D(ChkExt)
         Dim EncLst As New List(Of Boolean)
         For Each WrkPnt In Points3D(ChkExt)
-            EncLst.Add(Encloses(WrkExt, WrkPnt, True))
+            EncLst.Add(Encloses(WrkExt, WrkPnt, IgnElv))
         Next
         Return SupExtBoolean.AllTrue(EncLst)
     End Function
