@@ -303,7 +303,7 @@ Public Module SupExtFace
 					PntLst(n1, RowNum) = SupGenMath.PntOnLine(pp0, pp1, LenOfSubLn)
 					LenOfSubLn += IncInSubLn
 					RowNum += 1
-				Loop While LenOfSubLn <= (DisInSubLn + (IncInSubLn * 0.1))
+				Loop While RowNum <= NumDiv
 			Next
 		End If
 		For n1 As Integer = 0 To NumDiv - 1

@@ -72,7 +72,8 @@ Public Module SupExtFace
         Dim avg As Double
 
         If SupExtFace.IsTriangle(FacObj) = True Then
-            avg = (FacObj.GetVertexAt(0).Z + FacObj.GetVertexAt(1).Z + FacObj.GetVertexAt(2).Z) / 3
+            Dim VertLst As List(Of Point3d) = SupExtFace.UniquePoints(FacObj)
+            avg = (VertLst(0).Z + VertLst(1).Z + VertLst(2).Z) / 3
         Else
             avg = (FacObj.GetVertexAt(0).Z + FacObj.GetVertexAt(1).Z + FacObj.GetVertexAt(2).Z + FacObj.GetVertexAt(3).Z) / 4
         End If
@@ -150,11 +151,11 @@ Public Module SupExtFace
 
         Dim L As New List(Of Double)
         Dim d As Double
-        Dim Cnt As New List(Of Integer)(New Integer() {0, 1, 2, 0})
-        ' Only Cnt.Count is used, so i runs from 0 to 2 and the edges measured are 0-1, 1-2 and
-        ' 2-3. Zero-length edges from repeated vertices are dropped unless IncZer is set.
+        Dim Cnt As New List(Of Integer)(New Integer() {0, 1, 2, 3, 0})
+        ' The edges measured are 0-1, 1-2, 2-3 and 3-0. Zero-length edges from repeated
+        ' vertices are dropped unless IncZer is set.
         For i As Integer = 0 To Cnt.Count - 2
-            d = SupGenMath.Distance(FacObj.GetVertexAt(i + 0), FacObj.GetVertexAt(i + 1), False)
+            d = SupGenMath.Distance(FacObj.GetVertexAt(Cnt(i)), FacObj.GetVertexAt(Cnt(i + 1)), False)
             If d > 0 Then
                 L.Add(d)
             Else
@@ -283,7 +284,7 @@ Public Function Perimeter2D(ByVal FacObj As Face) As Double
         Do
             ptsAlongE_F.Add(SupGenMath.PntOnLine(FacObj.GetVertexAt(1), FacObj.GetVertexAt(2), dWk))
             dWk += dInc
-        Loop Until dWk > d + (dInc * 0.1)
+        Loop Until ptsAlongE_F.Count > NumDiv
 
         Dim ptsAlongC_D As New List(Of Point3d)
         d = SupGenMath.Distance(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), False)  ' 'Easier to work with a limited number of points instead of a large amount...
@@ -292,7 +293,7 @@ Public Function Perimeter2D(ByVal FacObj As Face) As Double
         Do
             ptsAlongC_D.Add(SupGenMath.PntOnLine(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), dWk))
             dWk += dInc
-        Loop Until dWk > d + (dInc * 0.1)
+        Loop Until ptsAlongC_D.Count > NumDiv
 
         ' VB array bounds are inclusive, so this is a (NumDiv + 1) by (NumDiv + 1) grid. The first
         ' index steps along the 0-3 and 1-2 edges; the second steps along the rung between the
@@ -311,7 +312,7 @@ Public Function Perimeter2D(ByVal FacObj As Face) As Double
                     intPt(iMain, iSub) = SupGenMath.PntOnLine(ptE1, ptF1, dWk)
                     dWk += dInc
                     iSub += 1
-                Loop Until dWk > d + (dInc * 0.1)
+                Loop Until iSub > NumDiv
             Next
 
         End If
