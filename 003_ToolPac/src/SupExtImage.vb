@@ -33,9 +33,7 @@ Public Module SupExtImage
         'end paste------------------------------------------------------------------
 
         ImgByt = File.ReadAllBytes(ImgFil)
-        Using StrImg As New MemoryStream(ImgByt)
-            NewBmp = Image.FromStream(StrImg)
-        End Using
+        NewBmp = Image.FromStream(New MemoryStream(ImgByt))
 
         Return NewBmp
 
@@ -61,8 +59,7 @@ Public Module SupExtImage
                 Dim ProcessEncoder As ImageCodecInfo
                 Dim ImgEncoder As Imaging.Encoder
 
-                'PERSPE 2009 categorizes 75 to 100 as ultra high quality where 130 to 195 gains a slight increase in ultra high quality
-                JpgQtyEstimate = 130
+                JpgQtyEstimate = JpgQty
                 ' ProcessEncoder is Nothing if no installed codec matches JPEG.
                 ProcessEncoder = GetEncoder(ImageFormat.Jpeg)
                 ImgEncoder = Imaging.Encoder.Quality
@@ -119,11 +116,12 @@ Public Module SupExtImage
     <System.Runtime.CompilerServices.Extension()>
     Public Function ImageDownload(ImgUrl As String) As Bitmap
 
-        Dim WebCnt As New WebClient
         Dim FilDat As Byte()
         Dim MemStr As MemoryStream
 
-        FilDat = WebCnt.DownloadData(ImgUrl)
+        Using WebCnt As New WebClient
+            FilDat = WebCnt.DownloadData(ImgUrl)
+        End Using
         MemStr = New MemoryStream(FilDat)
         Return New Bitmap(MemStr)
 
@@ -176,6 +174,7 @@ Public Module SupExtImage
         Using StrImg As New MemoryStream(ImgByt)
             ImgBmp = Image.FromStream(StrImg)
             ImageSize = New Size(ImgBmp.Width, ImgBmp.Height)
+            ImgBmp.Dispose()
         End Using
 
     End Function
@@ -273,7 +272,7 @@ Public Module SupExtImage
         End If
 
         ' 2.5 gives 25/10 and 0.25 gives 25/100. With 3 or more decimals, 3.14159 gives Den of
-        ' about 683,565,851, so Num stays inside Int32. Values of 1 or less get Integer.MaxValue.
+        ' about 683,565,851, so Num stays inside Int32. Values of size 1 or less get Integer.MaxValue.
         Select Case Idx
             Case 0, 1
                 Den = 10
@@ -287,8 +286,8 @@ Public Module SupExtImage
                 ' If the conversion throws, the outputs keep the values reached so far, and Den
                 ' may be set while Num is still 0.
                 Try
-                    If SrcDbl > 1 Then
-                        Den = (Integer.MaxValue / SrcDbl) - 1
+                    If Math.Abs(SrcDbl) > 1 Then
+                        Den = (Integer.MaxValue / Math.Abs(SrcDbl)) - 1
                     Else
                         Den = Integer.MaxValue
                     End If
