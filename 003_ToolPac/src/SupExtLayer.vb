@@ -66,8 +66,8 @@ Public Module SupExtLayer
     ''' <summary>
     ''' Purge switches the current layer to 0, unlocks the listed layers and sends each entity or
     ''' attribute on them to layer 0 (Moderate), erases it (Aggressive) or leaves it. It then erases
-    ''' whatever Database.Purge reports as unreferenced. Listed layers that survive are locked
-    ''' again. It returns the listed layers that were kept.
+    ''' whatever Database.Purge reports as unreferenced. Listed layers that were locked and survive
+    ''' are locked again. It returns the listed layers that were kept.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()>
     Public Function Purge(ByRef LayTbl As Autodesk.AutoCAD.DatabaseServices.LayerTable,
@@ -105,12 +105,14 @@ Public Module SupExtLayer
 
         OidLck = New List(Of Autodesk.AutoCAD.DatabaseServices.ObjectId)
 
-        ' Every listed layer is recorded here whether or not it was locked, and every listed layer
-        ' that survives is locked at the end.
+        ' Only listed layers that were locked are recorded here, and each of them that survives is
+        ' locked again at the end.
         For Each OidLay As Autodesk.AutoCAD.DatabaseServices.ObjectId In LayTbl
             ObjLay = OidLay.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite, False)
             If OidLst.Contains(ObjLay.ObjectId) Then
-                OidLck.Add(ObjLay.ObjectId)
+                If ObjLay.IsLocked Then
+                    OidLck.Add(ObjLay.ObjectId)
+                End If
                 ObjLay.IsLocked = False
             End If
         Next OidLay
