@@ -34,7 +34,8 @@ Public Module SupExtLine
         Dim xPrj As Object = PrjPnt.X - (u * (LinObj.EndPoint.Y - LinObj.StartPoint.Y))
         Dim yPrj As Object = PrjPnt.Y + (u * (LinObj.EndPoint.X - LinObj.StartPoint.X))
 
-        Dim SnaDst As Double = Distance(LinObj.StartPoint, New Point3d(xPrj, yPrj, 0), False)
+        Dim SnaDst As Double = ((xPrj - LinObj.StartPoint.X) * (LinObj.EndPoint.X - LinObj.StartPoint.X) + (yPrj - LinObj.StartPoint.Y) * (LinObj.EndPoint.Y - LinObj.StartPoint.Y)) _
+            / Distance(LinObj.StartPoint, LinObj.EndPoint, False)
         Dim LinLen As Double = Distance(LinObj.StartPoint, LinObj.EndPoint, False)
         ' Z is interpolated linearly between the end Zs by how far along the line the projected
         ' point lies.
