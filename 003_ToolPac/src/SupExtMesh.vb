@@ -46,10 +46,10 @@ Public Module SupExtMesh
                 If VrtCol.Count = 3 Then
                     RtnLst.Add(New Triangle(VrtCol(0), VrtCol(1), VrtCol(2)))
                 ElseIf VrtCol.Count = 4 Then
-                    ' A quad splits along its second to third corner diagonal; faces with fewer
+                    ' A quad splits along its first to third corner diagonal; faces with fewer
                     ' than three used corners add nothing.
                     RtnLst.Add(New Triangle(VrtCol(0), VrtCol(1), VrtCol(2)))
-                    RtnLst.Add(New Triangle(VrtCol(1), VrtCol(2), VrtCol(3)))
+                    RtnLst.Add(New Triangle(VrtCol(0), VrtCol(2), VrtCol(3)))
                 End If
             End If
         Next
@@ -149,7 +149,7 @@ Public Module SupExtMesh
         ' indices to stay valid.
         OldLst = MesObj.FaceArray
         VrtLst = SupExtPntCollection.ToList3D(MesObj.Vertices)
-        VrtLst = SupExtPoint3d.Flattened(VrtLst, 0)
+        VrtLst = SupExtPoint3d.Flattened(VrtLst, NewElv)
         MesObj.SetSubDMesh(SupExtPntCollection.ToCollection(VrtLst), OldLst, 0)
 
     End Sub
@@ -223,9 +223,9 @@ Public Module SupExtMesh
                     RtnLst.Add(New Triangle(RefPnt(VrtCol(ItmCnt + 1)), RefPnt(VrtCol(ItmCnt + 2)), RefPnt(VrtCol(ItmCnt + 3))))
                 Case 4
                     RtnLst.Add(New Triangle(RefPnt(VrtCol(ItmCnt + 1)), RefPnt(VrtCol(ItmCnt + 2)), RefPnt(VrtCol(ItmCnt + 3)))) '2.1.0
-                    ' A quad splits along its second to third corner diagonal, so both triangles
+                    ' A quad splits along its first to third corner diagonal, so both triangles
                     ' share that edge.
-                    RtnLst.Add(New Triangle(RefPnt(VrtCol(ItmCnt + 2)), RefPnt(VrtCol(ItmCnt + 3)), RefPnt(VrtCol(ItmCnt + 4))))
+                    RtnLst.Add(New Triangle(RefPnt(VrtCol(ItmCnt + 1)), RefPnt(VrtCol(ItmCnt + 3)), RefPnt(VrtCol(ItmCnt + 4))))
             End Select
             ItmCnt += (VrtCol(ItmCnt) + 1)
         End While
