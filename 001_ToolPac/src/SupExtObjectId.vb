@@ -96,7 +96,7 @@ Public Module SupExtObjectId
 
     <Extension()> _
     Public Function ToInteger(ByVal PrcOid As Teigha.DatabaseServices.ObjectId) As Int32
-        Return System.Convert.ToInt32(PrcOid)
+        Return CInt(AsString(PrcOid))
     End Function
 
 #End Region

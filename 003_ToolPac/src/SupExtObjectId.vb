@@ -67,7 +67,7 @@ Public Module SupExtObjectId
 
     End Function
     Public Function ToInteger(PrcOid As ObjectId) As Integer
-        Return Convert.ToInt32(PrcOid)
+        Return CInt(AsString(PrcOid))
     End Function
     ''' <summary>
     ''' Returns the id's number as shown by ToString, not the handle value.
