@@ -91,9 +91,8 @@ Partial Public Module SupExtPoint3d
     Public Function IsValid(ByVal WrkPnt As Point3d) As Boolean
         Dim RptVal As Boolean = False
         If Math.Abs(WrkPnt.X) < 10 ^ 20 AndAlso Math.Abs(WrkPnt.Y) < 10 ^ 20 AndAlso Math.Abs(WrkPnt.Z) < 10 ^ 20 Then
-            ' Any point whose coordinates sum to zero, including the origin, counts as invalid, as
-            ' does any axis of magnitude 1E+20 or more.
-            RptVal = Not (WrkPnt.X + WrkPnt.Y + WrkPnt.Z = 0)
+            ' The origin counts as invalid, as does any axis of magnitude 1E+20 or more.
+            RptVal = Not (WrkPnt.X = 0 AndAlso WrkPnt.Y = 0 AndAlso WrkPnt.Z = 0)
         End If
         Return RptVal
     End Function
@@ -1375,10 +1374,11 @@ Partial Public Module SupExtPoint3d
     <System.Runtime.CompilerServices.Extension()>
     Public Function ToPolyline(ByVal PntLst As List(Of Point3d)) As Entity
         Dim ClsFlg As Boolean = False
-        ' The closing duplicate is removed from the caller's list itself and becomes the Closed
-        ' flag. The returned entity is not in any database, so the caller must append or dispose
-        ' it. An empty list throws.
+        ' The closing duplicate is removed from a copy of the list and becomes the Closed flag.
+        ' The returned entity is not in any database, so the caller must append or dispose it. An
+        ' empty list throws.
         If PntLst(PntLst.Count - 1).Equals(PntLst(0)) Then
+            PntLst = New List(Of Point3d)(PntLst)
             PntLst.RemoveAt(PntLst.Count - 1)
             ClsFlg = True
         End If

@@ -134,7 +134,7 @@ Partial Public Module SupExtPoint3d
     ''' The value rises with the true angle but does not equal it: (0,0) to (1,1) gives 45, while
     ''' (0,0) to (2,1) gives 30 rather than about 26.6.
     ''' </summary>
-    Private Function HullAngle(ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer) As Double
+    Private Function HullAngle(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double
         Dim Xdif As Double = x2 - x1
         Dim xAbs As Double = Math.Abs(Xdif)
         Dim Ydif As Double = y2 - y1
@@ -168,12 +168,11 @@ Partial Public Module SupExtPoint3d
     <Extension()>
     Public Function IsValid(ByVal WrkPnt As Point3d) As Boolean
         Dim IsVal As Boolean = False
-        ' A coordinate of 1e20 or more in size fails. So does any point whose X, Y and Z add up to
-        ' 0, such as (5, -5, 0), not only the origin.
+        ' A coordinate of 1e20 or more in size fails. So does the origin.
         If Math.Abs(WrkPnt.X) < 1.0E+20 Then
             If Math.Abs(WrkPnt.Y) < 1.0E+20 Then
                 If Math.Abs(WrkPnt.Z) < 1.0E+20 Then
-                    IsVal = Not (WrkPnt.X + WrkPnt.Y + WrkPnt.Z = 0)
+                    IsVal = Not (WrkPnt.X = 0 AndAlso WrkPnt.Y = 0 AndAlso WrkPnt.Z = 0)
                 End If
             End If
         End If
@@ -835,7 +834,7 @@ Partial Public Module SupExtPoint3d
             ' Keys are distances along the polyline, so the dictionary holds vertices and added
             ' points in travel order. An added point at exactly an existing distance is dropped.
             Dim PntPrs As New Generic.SortedDictionary(Of Double, Point3d)
-            ' When ChkLst is closed, ToPolyline removes its closing duplicate from ChkLst itself.
+            ' When ChkLst is closed, ToPolyline drops its closing duplicate from a copy and sets Closed.
             Using MainLin As Polyline = ChkLst.ToPolyline
                 ''first run is to fix nodes on the main portion
                 For Each CurPnt As Point3d In SupExtEntity.GetPoints(MainLin)
@@ -1143,13 +1142,11 @@ Partial Public Module SupExtPoint3d
 
             For Each NexCrn As Point3d In NewCnt
 
-                ' Coordinates pass through CInt, so the hull walk compares directions between
-                ' points rounded to whole units. Points closer together than about one unit can
-                ' share a direction or coincide here.
-                Dim CntCrn As Double = HullAngle(CInt(ConPnt.Item(ConPnt.Count - 1).X),
-                                                 CInt(ConPnt.Item(ConPnt.Count - 1).Y),
-                                                      CInt(NexCrn.X),
-                                                      CInt(NexCrn.Y))
+                ' The hull walk compares directions between points at full precision.
+                Dim CntCrn As Double = HullAngle(ConPnt.Item(ConPnt.Count - 1).X,
+                                                 ConPnt.Item(ConPnt.Count - 1).Y,
+                                                      NexCrn.X,
+                                                      NexCrn.Y)
                 ' HulCrn never decreases. Each new corner is therefore the candidate with the
                 ' smallest direction that is not behind the previous one, which wraps
                 ' counterclockwise from the lowest point.
@@ -1159,10 +1156,10 @@ Partial Public Module SupExtPoint3d
                 End If
             Next
 
-            Dim TstAng As Double = HullAngle(CInt(ConPnt.Item(ConPnt.Count - 1).X),
-                                             CInt(ConPnt.Item(ConPnt.Count - 1).Y),
-                                             CInt(ConPnt.Item(0).X),
-                                             CInt(ConPnt.Item(0).Y))
+            Dim TstAng As Double = HullAngle(ConPnt.Item(ConPnt.Count - 1).X,
+                                             ConPnt.Item(ConPnt.Count - 1).Y,
+                                             ConPnt.Item(0).X,
+                                             ConPnt.Item(0).Y)
 
             ' The walk stops when returning to the start point is at least as good as the best
             ' remaining candidate. This closes the hull without adding the start point a second
@@ -1536,7 +1533,7 @@ Partial Public Module SupExtPoint3d
                 If KepOrd Then
                     Dim OrdLst As New List(Of Point3d)(SrtPnt.Count)
                     For Each PrcPnt As Point3d In ChkPts
-                        If SrtPnt.Contains(PrcPnt) Then
+                        If Not OrdLst.Contains(PrcPnt) Then
                             OrdLst.Add(PrcPnt)
                         End If
                     Next PrcPnt
@@ -1784,9 +1781,9 @@ Partial Public Module SupExtPoint3d
 
         Dim Clsd As Boolean = False
 
-        ' The closing point is removed from the caller's list, not from a copy, and Closed is set
-        ' in its place.
+        ' The closing point is removed from a copy of the list, and Closed is set in its place.
         If PntLst(PntLst.Count - 1).Equals(PntLst(0)) Then
+            PntLst = New List(Of Point3d)(PntLst)
             PntLst.RemoveAt(PntLst.Count - 1)
             Clsd = True
         End If
@@ -1838,7 +1835,7 @@ Partial Public Module SupExtPoint3d
             ' A change of direction of at least DefAng keeps the point once it is at least MinDis
             ' from the last kept point. On an unchanged direction a point is kept only at MaxDis
             ' or more. OldAng starts at 0.
-            If Math.Abs(NewDif - OldAng) >= DefAng Then
+            If Math.Min(Math.Abs(NewDif - OldAng) Mod 360.0, 360.0 - Math.Abs(NewDif - OldAng) Mod 360.0) >= DefAng Then
                 If AngDif >= MinDis Then
                     NewPnt.Add(PntLst(Itm))
                     OldAng = NewDif
@@ -1977,7 +1974,7 @@ Partial Public Module SupExtPoint3d
             ' halving work in either direction.
             DifDir = CLng(ChkPts(Lowp).X > ChkPts(Uppp).X)
             'When DifDir = 0 the array ascends in X, when DifDir = -1 it descends
-            PntArrIndex = Lowp - 1
+            PntArrIndex = -1
 
             Do
                 'Set the current point index as half of the summation of the start and end index.
@@ -1987,7 +1984,7 @@ Partial Public Module SupExtPoint3d
                 ' the current window Lowp to Uppp picks out the exact point.
                 If Math.Abs(ChkPts(Indx).X - ChkPnt.X) < 0.00000001 Then ''If equal, then base case.
                     ''Take the window found by the binary search and start a sequential search on the points.
-                    PntArrIndex = PntArrIndex(ChkPnt, ChkPts, False, False, Lowp, Uppp)
+                    PntArrIndex = PntArrIndex(ChkPnt, ChkPts, False, ConElv, Lowp, Uppp)
                     Exit Do
                 ElseIf (ChkPts(Indx).X < ChkPnt.X) Xor DifDir Then
                     'Use the upper half portion of the array.
