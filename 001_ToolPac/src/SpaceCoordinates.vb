@@ -185,6 +185,7 @@ Public Module SupExtPolyline
         ' outside the extents on any axis returns -1 whatever TolVal is.
         CrnExp = New Vector3d(1.1, 1.1, 1.1)
         Ext.ExpandBy(CrnExp)
+        Ext.ExpandBy(CrnExp.Negate())
 
         If SupExtExtents3d.Encloses(Ext, ChkPnt, False) Then
             CrvObj = PlnObj

@@ -144,6 +144,7 @@ Public Module SupExtPolyline
         ' closest-point search.
         Dim ExpVec As New Geometry.Vector3d(1.1, 1.1, 1.1)
         Boundary.ExpandBy(ExpVec)
+        Boundary.ExpandBy(ExpVec.Negate())
         If SupExtExtents3d.Encloses(Boundary, ChkPnt, False) = False Then Exit Function
         Dim CurCrv As Curve = PlnObj
         Dim ClsPnt As Geometry.Point3d = CurCrv.GetClosestPointTo(ChkPnt, False)
@@ -203,7 +204,8 @@ Public Module SupExtPolyline
             NxtPnt = PlnObj.GetPoint3dAt(NxtInd)
             RefAng = SupGenMath.Azimuth(CurPnt, NxtPnt)
             RefDis = SupGenMath.Distance(CurPnt, NxtPnt, False)
-            If Math.Abs(RefAng - RefAzm) >= DefAng Then
+            Dim DifAng As Double = Math.Abs(RefAng - RefAzm) Mod 360
+            If Math.Min(DifAng, 360 - DifAng) >= DefAng Then
                 If RefDis >= MinDis Then
                     KeepLst.Add(N)
                     RefAzm = RefAng
@@ -215,6 +217,7 @@ Public Module SupExtPolyline
                 End If
             End If
         Next N
+        If PlnObj.Closed = False Then KeepLst.Add(PlnObj.NumberOfVertices - 1)
         Dim WedLst As New List(Of Integer)
         For N As Integer = 0 To PlnObj.NumberOfVertices - 1
             If KeepLst.Contains(N) = False Then WedLst.Add(N)
