@@ -160,7 +160,7 @@ Public Module SupExtRasterRef
         Using BlnGrp As System.Drawing.Graphics = Graphics.FromImage(BlnBmp)
           BlnGrp.Clear(System.Drawing.Color.White)
           BlnGrp.SetClip(DrwPth)
-          BlnGrp.DrawImage(ImgBmp, 0, 0)
+          BlnGrp.DrawImage(ImgBmp, 0, 0, ImgBmp.Width, ImgBmp.Height)
         End Using
         BlnBmp.Save(FilNam, SupExtImage.FormatByExt(Path.GetExtension(FilNam)))
       End Using

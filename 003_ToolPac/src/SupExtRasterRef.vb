@@ -188,11 +188,12 @@ Public Module SupExtRasterRef
                     ' With the clip set, only pixels inside the polygon are drawn; everything
                     ' outside stays white.
                     Gri.SetClip(PthBbnCm)
-                    Gri.DrawImage(BitImg, 0, 0)
+                    Gri.DrawImage(BitImg, 0, 0, BitImg.Width, BitImg.Height)
                 End Using
                 BitImgNew.Save(FilNam, FormatByExt(System.IO.Path.GetExtension(FilNam)))
             End Using
         End Using
+        PthBbnCm.Dispose()
     End Sub
 
     ''' <summary>
