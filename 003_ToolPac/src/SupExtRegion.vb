@@ -23,10 +23,15 @@ Public Module SupExtRegion
         ' OpnCrvCnt and expanded later.
         RegObj.Explode(RegLst)
 
-        ' Needs at least one exploded entity, and the first must be a Curve. The plane through its
-        ' start point holds the 2D polyline vertices.
-        Dim SupCrv As Curve = TryCast(RegLst(0), Curve)
-        Using SupPln As New Plane(SupCrv.StartPoint, RegObj.Normal)
+        ' The plane through the start point of the first exploded Curve holds the 2D polyline
+        ' vertices. When only nested regions are present, no vertex is placed on this plane.
+        Dim SupCrv As Curve = Nothing
+        For Each SupObj As DBObject In RegLst
+            SupCrv = TryCast(SupObj, Curve)
+            If SupCrv IsNot Nothing Then Exit For
+        Next
+        Dim SupOrg As Point3d = If(SupCrv Is Nothing, Point3d.Origin, SupCrv.StartPoint)
+        Using SupPln As New Plane(SupOrg, RegObj.Normal)
 
             Dim FlgFin As Boolean = False
             Dim CurCrvCnt As Integer = 0
