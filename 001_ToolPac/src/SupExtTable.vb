@@ -15,7 +15,8 @@ Public Module SupExtTable
         TblObj.SuppressRegenerateTable(True)
         ' Despite the names, ColWid holds one entry per row, the tallest text in that row. RowLst
         ' holds one entry per column, the widest text in that column.
-        Dim HgtDef As Double = 0, ColWid As List(Of Double), RowHgt As Double
+        Dim Stl As TableStyle = TblObj.TableStyle.GetObject(OpenMode.ForRead)
+        Dim HgtDef As Double = Stl.TextHeight(RowType.DataRow), ColWid As List(Of Double), RowHgt As Double
         ColWid = New List(Of Double)
         For Row = 0 To TblObj.Rows.Count - 1 : ColWid.Add(0) : Next
         Dim RowLst As New List(Of Double)
@@ -28,7 +29,8 @@ Public Module SupExtTable
                     Using Mtx As New MText
                         Dim tmpVal As Double = TblObj.Cells(Row, Col).TextHeight.Value
                         ' Heights of 0.1 or less fall back to the height of the last measured
-                        ' cell, which is 0 until one has been measured.
+                        ' cell, which is the style's data row text height until one has been
+                        ' measured.
                         Mtx.TextHeight = IIf(tmpVal > 0.1, tmpVal, HgtDef)
                         Mtx.SetContents(TblObj.Cells(Row, Col).TextString)
                         ColWid(Row) = Math.Max(Mtx.ActualHeight, ColWid(Row))
@@ -40,7 +42,6 @@ Public Module SupExtTable
             RowLst.Add(RowHgt)
         Next
 
-        Dim Stl As TableStyle = TblObj.TableStyle.GetObject(OpenMode.ForRead)
         ' Width is the widest text times SclFac plus both horizontal margins: 10 * 1.05 + 2 * 0.5
         ' = 11.5.
         For Col = 0 To TblObj.Columns.Count - 1 : TblObj.Columns(Col).Width = RowLst(Col) * SclFac + Stl.HorizontalCellMargin * 2 : Next

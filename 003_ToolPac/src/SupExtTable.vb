@@ -25,7 +25,7 @@ Public Module SupExtTable
         ' Regeneration stays off while sizes change and is turned back on, followed by a layout,
         ' at the end.
         TblObj.SuppressRegenerateTable(True)
-        Dim RowHigVal As Double = 0.0
+        Dim RowHigVal As Double = TblStyObj.TextHeight(RowType.DataRow)
         Dim RowHigLst As New List(Of Double)
         For RowInd As Integer = 0 To TblObj.Rows.Count - 1 : RowHigLst.Add(0.0) : Next
         Dim ColWidLst As New List(Of Double)
@@ -36,7 +36,7 @@ Public Module SupExtTable
                     Using MTxtObj As New MText
                         Dim TexLoc As Double = CDbl(TblObj.Cells(RowInd, ColInd).TextHeight)
                         ' A cell with a height of 0.1 or less borrows the last measured text
-                        ' height, which starts at 0.
+                        ' height, which starts at the style's data row text height.
                         MTxtObj.TextHeight = IIf(TexLoc > 0.1, TexLoc, RowHigVal)
                         MTxtObj.SetContents(TblObj.Cells(RowInd, ColInd).TextString)
                         RowHigLst(RowInd) = Math.Max(MTxtObj.ActualHeight, RowHigLst(RowInd))
@@ -78,11 +78,11 @@ Public Module SupExtTable
     ''' <param name="TblObj"></param>
     ''' <returns></returns>
     <Extension()> Public Function HeaderRow(ByVal TblObj As Table) As Integer
-        ' Uses the same count as FirstRow.
+        ' Gives 1 below a shown title, 0 without one, and -1 when the header is suppressed.
         HeaderRow = 0 : If TblObj.TableStyle.IsValid Then
             Dim TblStyObj As TableStyle = TblObj.TableStyle.GetObject(OpenMode.ForRead)
             If Not TblStyObj.IsTitleSuppressed Then HeaderRow += 1
-            If Not TblStyObj.IsHeaderSuppressed Then HeaderRow += 1
+            If TblStyObj.IsHeaderSuppressed Then HeaderRow = -1
         End If
     End Function
 
