@@ -195,8 +195,9 @@ Public Module SupExtText
     Public Function Boundary(ByVal TxtObj As DBText) As List(Of Point3d)
         Dim PntLst As New List(Of Point3d)
         ' This MText is only a measuring copy and is never added to the database.
-        Dim MtxObj As MText = ToMtext(TxtObj)
-        PntLst = Boundary(MtxObj)
+        Using MtxObj As MText = ToMtext(TxtObj)
+            PntLst = Boundary(MtxObj)
+        End Using
         Boundary = PntLst
     End Function
     Public Function ToMtext(ByVal TxtObj As DBText) As MText
