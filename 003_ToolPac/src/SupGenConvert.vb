@@ -136,7 +136,7 @@ Public Module SupGenConvert
         AddMin = Fix(LeftMin)
         LeftSec = ((LeftMin - AddMin) * 60)
         AddSec = Fix(LeftSec)
-        ' Seconds are rounded to whole values before the carry. Example: 10.99999 gives 59.964
+        ' With NumDec 0, seconds are rounded to whole values before the carry. Example: 10.99999 gives 59.964
         ' seconds, which rounds to 60 and carries to 11°00'00".
         If (LeftSec - AddSec >= 0.5) Then AddSec = AddSec + 1
         If NumDec = 0 Then
@@ -149,7 +149,7 @@ Public Module SupGenConvert
                 End If
             End If
         Else
-            If AddSec = 60 And AddMin < 60 Then
+            If Math.Round(LeftSec, NumDec, MidpointRounding.AwayFromZero) >= 60 And AddMin < 60 Then
                 AddMin = AddMin + 1
                 AddSec = 0
                 LeftSec = 0
