@@ -110,7 +110,7 @@ Public Module SupGenMath
         If Math.Abs(UseVal) <> 0 Then
             ArcSin = Math.Atan(InVal / UseVal)
         Else
-            ArcSin = (Math.PI / 2)
+            ArcSin = Math.Sign(InVal) * (Math.PI / 2)
         End If
     End Function
     Public Function Azimuth(ByVal Point1 As acGm.Point3d, ByVal Point2 As acGm.Point3d) As Double
@@ -407,9 +407,9 @@ Public Module SupGenMath
         Dim U As Double = ((EndPnt.Y - BegPnt.Y) * (PrjPnt.X - BegPnt.X) - (EndPnt.X - BegPnt.X) * (PrjPnt.Y - BegPnt.Y)) / ((EndPnt.Y - BegPnt.Y) ^ 2 + (EndPnt.X - BegPnt.X) ^ 2)
         Dim X1 As Double = PrjPnt.X - U * (EndPnt.Y - BegPnt.Y)
         Dim Y1 As Double = PrjPnt.Y + U * (EndPnt.X - BegPnt.X)
-        Dim NewDis As Double = SupGenMath.Distance(BegPnt, PrjPnt)
+        Dim NewDis As Double = SupGenMath.Distance(BegPnt, New acGm.Point3d(X1, Y1, 0))
         Dim TotDis As Double = SupGenMath.Distance(BegPnt, EndPnt)
-        ' Elevation uses the distance from BegPnt to PrjPnt over the line length.
+        ' Elevation uses the distance from BegPnt to the projected foot over the line length.
         Dim NewElv As Double = BegPnt.Z + ((NewDis / TotDis) * (EndPnt.Z - BegPnt.Z))
         Return (New acGm.Point3d(X1, Y1, NewElv))
     End Function
