@@ -143,7 +143,7 @@ Public Module SupGenUnits
       ElseIf (SrcUni = -4 And TarUni = 6) Then
         Return 0.201168
       ElseIf (SrcUni = -5 And TarUni = 1) Then
-        Return 198.00039370079
+        Return 198.0
       ElseIf (SrcUni = -5 And TarUni = 2) Then
         Return 16.5
       ElseIf (SrcUni = -5 And TarUni = 6) Then
