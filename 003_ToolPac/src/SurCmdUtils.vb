@@ -48,6 +48,7 @@ Module SurCmdUtils
             '
             For Each pObjIdAct As ObjectId In pSSt.Value.GetObjectIds
                 Dim pEntAct As Entity = pObjIdAct.GetObject(OpenMode.ForRead)
+                pPtsBrk.Clear()
 
                 Dim pVtcAct As List(Of Vertex3d) = SupExtFigures.GetData(pEntAct)
                 Dim pPtsSeg As List(Of Point3d) = Vertex3dList.Points(pVtcAct)
@@ -64,7 +65,7 @@ Module SurCmdUtils
                     End If
                 Next
 
-                ' The figure is broken at every point collected so far.
+                ' The figure is broken at every point collected for it.
                 SupExtEntity.Break(pEntAct, pPtsBrk, True)
 
             Next
@@ -165,7 +166,9 @@ Module SurCmdUtils
                         Try
                             ' If conversion throws, Erase below is skipped. The mesh stays in
                             ' model space and is still committed.
-                            pSur = pSbd.ConvertToSurface(False, False)
+                            Dim pSurCnv As Autodesk.AutoCAD.DatabaseServices.Surface = pSbd.ConvertToSurface(False, False)
+                            pSur.Dispose()
+                            pSur = pSurCnv
                             pBlkTblRec.AppendEntity(pSur)
                             pTrs.AddNewlyCreatedDBObject(pSur, True)
                             ' A density of 0 draws no isolines across the surface.
