@@ -49,6 +49,9 @@ Public Module Surfaces
                     ' The quad is split along its diagonal from vertex 1 to vertex 3.
                     Triangles.Add(New Triangle(Msh.VertexArray(Msh.FaceArray.Item(I + 1)), Msh.VertexArray(Msh.FaceArray.Item(I + 3)), Msh.VertexArray(Msh.FaceArray.Item(I + 4)), 0))
                     I += 5
+                Case Else
+                    ' Faces with other vertex counts add nothing, but their indices are skipped.
+                    I += Msh.FaceArray.Item(I) + 1
             End Select
         End While
     End Function
