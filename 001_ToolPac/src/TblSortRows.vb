@@ -56,9 +56,9 @@ Public Class TblSortRows
                         Dim ColsNum As Integer = Tbl.Columns.Count
 
                         Dim TblSty As TableStyle = Trx.GetObject(Tbl.TableStyle, OpenMode.ForRead)
-                        ' This is 1 when a header row exists. That header row supplies the grid's
-                        ' column names.
-                        Dim RowSta As Integer = CInt(IIf(TblSty.IsHeaderSuppressed, 0, 1))
+                        ' The header row is row 0 when the title is suppressed, otherwise row 1. It
+                        ' supplies the grid's column names.
+                        Dim RowSta As Integer = CInt(IIf(TblSty.IsTitleSuppressed, 0, 1))
 
                         Using TmpGrd As New DataGridView
                             ' Column Headers 
@@ -81,7 +81,7 @@ Public Class TblSortRows
                             ' matching table rows 2 to 9 in the loop below.
                             TmpGrd.Rows.Add(RowsNum - RowSta - 1)
 
-                            For TblRow As Integer = RowSta + 1 To RowsNum - RowSta
+                            For TblRow As Integer = RowSta + 1 To RowsNum - 1
                                 For ColIdx As Integer = 0 To ColsNum - 1
                                     Dim Txt As String = Tbl.TextString(TblRow, ColIdx, FormatOption.FormatOptionNone)
                                     TmpGrd(ColIdx, RowIdx).Value = Txt
@@ -173,9 +173,9 @@ Public Class TblSortRows
                     Accept.Enabled = False
                 Else
                     For ColIdx As Long = 0 To Tbl.Columns.Count - 1
-                        ' Row 1 is read as the header, the same row Accept_Click uses when the
-                        ' header is not suppressed.
-                        Dim Val As String = Tbl.TextString(1, ColIdx, FormatOption.FormatOptionNone)
+                        ' The header row is read, the same row Accept_Click uses: row 0 when the
+                        ' title is suppressed, otherwise row 1.
+                        Dim Val As String = Tbl.TextString(CInt(IIf(TblSty.IsTitleSuppressed, 0, 1)), ColIdx, FormatOption.FormatOptionNone)
                         Sp1Val.Items.Add(Val)
                         Sp2Val.Items.Add(Val)
                         Sp3Val.Items.Add(Val)

@@ -46,9 +46,9 @@ Public Class TblSortRows
                         Dim TotRow As Integer = TblObj.Rows.Count
                         Dim TotCol As Integer = TblObj.Columns.Count
                         Dim TblStl As TableStyle = DbTrs.GetObject(TblObj.TableStyle, OpenMode.ForRead)
-                        ' Row 0 holds the header when it is suppressed; otherwise the header is
-                        ' row 1.
-                        Dim FstRow As Integer = IIf(TblStl.IsHeaderSuppressed, 0, 1)
+                        ' Row 0 holds the header when the title is suppressed; otherwise the
+                        ' header is row 1.
+                        Dim FstRow As Integer = IIf(TblStl.IsTitleSuppressed, 0, 1)
                         Using Dtg As New DataGridView
                             For Col As Long = 0 To TotCol - 1
                                 Dim FldNam As String = TblObj.Cells(FstRow, Col).GetTextString(FormatOption.FormatOptionNone)
@@ -63,7 +63,7 @@ Public Class TblSortRows
                             ' loaded as data.
                             Dtg.AllowUserToAddRows = False
                             Dtg.Rows.Add(TotRow - FstRow - 1)
-                            For RowId As Integer = FstRow + 1 To TotRow - FstRow
+                            For RowId As Integer = FstRow + 1 To TotRow - 1
                                 For ColId As Integer = 0 To TotCol - 1
                                     Dim ContVal As String = TblObj.Cells(RowId, ColId).GetTextString(FormatOption.FormatOptionNone)
                                     Dtg(ColId, NewRId).Value = ContVal
@@ -128,15 +128,18 @@ Public Class TblSortRows
                 Dim OriTbl As Table = TblOid.GetObject(OpenMode.ForRead)
                 Me.TblRes.Text = "(" & OriTbl.Rows.Count.ToString & ") Rows x (" & OriTbl.Columns.Count.ToString & ") Columns"
                 Dim OriTso As TableStyle = Tr.GetObject(OriTbl.TableStyle, OpenMode.ForRead)
-                ' Column names come from row 1, so a table without a header cannot be sorted here.
+                ' Column names come from the header row, so a table without a header cannot be sorted here.
                 If OriTso.IsHeaderSuppressed Then
                     MsgBox("Table Header Suppressed", vbExclamation, Me.Text)
                     Me.Accept.Enabled = False
                     Exit Sub
                 End If
                 ' All three lists get the same headers, so any column can be chosen at each level.
+                Me.Sp1Val.Items.Clear()
+                Me.Sp2Val.Items.Clear()
+                Me.Sp3Val.Items.Clear()
                 For Clm As Long = 0 To OriTbl.Columns.Count - 1
-                    Dim str As String = OriTbl.Cells(1, Clm).GetTextString(FormatOption.FormatOptionNone)
+                    Dim str As String = OriTbl.Cells(IIf(OriTso.IsTitleSuppressed, 0, 1), Clm).GetTextString(FormatOption.FormatOptionNone)
                     Me.Sp1Val.Items.Add(str)
                     Me.Sp2Val.Items.Add(str)
                     Me.Sp3Val.Items.Add(str)
