@@ -31,9 +31,12 @@ Public Class Triangle
     End Sub
     ''' <summary>
     ''' Only a list of exactly three points is taken. Any other count leaves all vertices at their
-    ''' default value.
+    ''' default value. The vertex indices are -1, unknown.
     ''' </summary>
     Public Sub New(ByVal PntLst As List(Of Point3d))
+        _I1 = -1
+        _I2 = -1
+        _I3 = -1
         If PntLst.Count = 3 Then
             PointA = PntLst(0)
             PointB = PntLst(1)

@@ -153,7 +153,7 @@ Public Class Triangle
     End Property
     Public Function Clockwise() As Boolean
 
-        Return (Area2D < 0)
+        Return ((_P2.X - _P1.X) * (_P3.Y - _P1.Y) - (_P3.X - _P1.X) * (_P2.Y - _P1.Y)) < 0
 
     End Function
     ''' <summary>
@@ -468,6 +468,10 @@ Public Class Triangle
     ''' A list whose count is not three leaves every point at the origin.
     ''' </summary>
     Public Sub New(PntLst As List(Of Point3d))
+        ' -1 marks a vertex index as unknown.
+        _I1 = -1
+        _I2 = -1
+        _I3 = -1
         If PntLst.Count = 3 Then
             _P1 = PntLst(0)
             _P2 = PntLst(1)
