@@ -60,7 +60,7 @@ Public Module Triangulation
         Z = 1
         CircumCircle(CurPnt.Item(IPT1(0)), CurPnt.Item(IPT2(0)), CurPnt.Item(IPT3(0)), _
                      XC(0), YC(0), RE(0))
-        For I As Integer = 0 To OrgCnt - 1
+        For I As Integer = 0 To CInt(NPT) - 1
             J = 0
             IND = 0
             Pt1 = CurPnt.Item(I)
@@ -131,7 +131,7 @@ Public Module Triangulation
         '=======================================================================
         J = 0
         While (J < Z)
-            If IPT1(J) >= OrgCnt OrElse IPT2(J) >= OrgCnt OrElse IPT3(J) >= OrgCnt Then
+            If IPT1(J) >= NPT OrElse IPT2(J) >= NPT OrElse IPT3(J) >= NPT Then
                 Z -= 1S
                 IPT1(J) = IPT1(Z)
                 IPT2(J) = IPT2(Z)
@@ -228,7 +228,7 @@ Public Module Triangulation
         DY = P2.Y - yc
         ' r is the squared distance from the center to P2. For P1 (0,0), P2 (2,0) and P3 (0,2),
         ' the first horizontal branch gives center (1,1) and r 2.
-        r = DX * DX + DY * DY
+        If OutVal Then r = DX * DX + DY * DY
         Return OutVal
     End Function
 
