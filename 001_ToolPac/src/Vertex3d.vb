@@ -56,9 +56,8 @@ End Class
 
 Public Module Vertex3dList
     ''' <summary>
-    ''' Needs at least one vertex, since CUInt of a negative bound overflows. The last vertex always
-    ''' joins back to the first, so an open list is measured as closed and the last vertex's bulge
-    ''' counts.
+    ''' An empty list gives 0. The last vertex always joins back to the first, so an open list is
+    ''' measured as closed and the last vertex's bulge counts.
     ''' </summary>
     Public Function Area(VtxLst As List(Of Vertex3d)) As Double
         '###############################################################################################
@@ -67,8 +66,8 @@ Public Module Vertex3dList
         '###############################################################################################
         Dim ClkWis As Object
         Dim Ar As Double = 0
-        Dim J, p1, I, p2 As UInteger
-        For J = 0 To CUInt(VtxLst.Count - 1)
+        Dim J, p1, I, p2 As Integer
+        For J = 0 To VtxLst.Count - 1
             p1 = IIf(J < (VtxLst.Count - 1), J + 1, 0)
             ' Shoelace sum over the edges. For the unit square (0,0),(1,0),(1,1),(0,1), only edge
             ' (1,1)-(0,1) contributes: (0-1)*(1+1)*0.5 = -1, and Abs gives 1.
@@ -79,7 +78,7 @@ Public Module Vertex3dList
         Ar = Math.Abs(Ar)
         'Check to see if pts are clockwise
         ClkWis = SupExtPoint3d.Clockwise(Vertex3dList.Points(VtxLst))
-        For I = 0 To CUInt(VtxLst.Count - 1)
+        For I = 0 To VtxLst.Count - 1
             p2 = IIf(I < (VtxLst.Count - 1), I + 1, 0)
             'Add or subtract based on bulge
             If VtxLst(I).Bulge <> 0 Then

@@ -13,10 +13,10 @@ Public Module Vertex3dList
   <System.Runtime.CompilerServices.Extension()> _
   Public Function Area(ByVal VtxLst As List(Of Vertex3d)) As Double
     Dim DatVal As Double = 0.0
-    Dim Index1 As UInteger
-    Dim Index2 As UInteger
-    Dim Index3 As UInteger
-    Dim Index4 As UInteger
+    Dim Index1 As Integer
+    Dim Index2 As Integer
+    Dim Index3 As Integer
+    Dim Index4 As Integer
 
     ' Trapezoid form of the shoelace sum. Index2 wraps to 0 on the last vertex, so the closing
     ' edge is always included. Example: the unit square (0,0),(1,0),(1,1),(0,1) sums to -1, and
@@ -213,7 +213,7 @@ Bye:
  Public Function Length(ByVal VtxLst As List(Of Vertex3d)) As Double
     Dim DatVal As Double = 0.0
     Dim Chord, ThetaF, RadiusC As Double
-    Dim Index As UInteger
+    Dim Index As Integer
     ' Only segments from each vertex to the next are measured. The bulge of the last vertex adds
     ' nothing and there is no closing segment.
     For Index = 0 To VtxLst.Count - 2
