@@ -210,6 +210,7 @@ Public Class XrefAttach
 
                             ' If Move fails after this Delete, the drawing survives only as the
                             ' .bak and .tmp files.
+                            Db.CloseInput(True)
                             System.IO.File.Delete(Fil)
                             System.IO.File.Move(tmp_path, Fil)
 
@@ -317,7 +318,7 @@ Public Class XrefAttach
 
     Private Sub PrcAdd_Click(sender As Object, e As EventArgs) Handles PrcAdd.Click
 
-        Dim Ofe As New OpenFileDialog
+        Using Ofe As New OpenFileDialog
         With Ofe
             .Filter = "AutoCAD Drawing Files (*.dwg)|*.dwg"
             .Title = "Select Drawings to Process"
@@ -339,6 +340,7 @@ Public Class XrefAttach
 
             End If
         End With
+        End Using
 
     End Sub
 
