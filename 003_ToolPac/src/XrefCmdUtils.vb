@@ -21,7 +21,7 @@ Public Module XrefCmdUtils
                         ' can be read and saved without opening them in the editor.
                         ' FileShare.ReadWrite lets the read go ahead while another process
                         ' still has the file open.
-                        Dim xDb As New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
+                        Using xDb As New Autodesk.AutoCAD.DatabaseServices.Database(False, True)
                         xDb.ReadDwgFile(strFle, System.IO.FileShare.ReadWrite, False, vbNullString)
                         Using xTrx As Autodesk.AutoCAD.DatabaseServices.Transaction = xDb.TransactionManager.StartTransaction()
                             Dim xBlt As Autodesk.AutoCAD.DatabaseServices.BlockTable = _
@@ -79,6 +79,7 @@ Public Module XrefCmdUtils
                                 IO.File.Delete(strFle)
                                 IO.File.Move(strTmp, strFle)
                             End If
+                        End Using
                         End Using
                     Catch ex As System.Exception
                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Error Processing: [" & strFle & "]", True)
@@ -214,11 +215,12 @@ Public Module XrefCmdUtils
                                 For Each lypFrz As String In layLstTmp
                                     xRes.Add(New Autodesk.AutoCAD.DatabaseServices.TypedValue(300, lypFrz))
                                 Next
-                                Dim xCds As New Autodesk.AutoCAD.DatabaseServices.Xrecord
+                                Dim xCds As Autodesk.AutoCAD.DatabaseServices.Xrecord
                                 If xObj.Contains(xDic) Then
                                     xCds = xObj.GetAt(xDic).GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
                                     xCds.Data = xRes
                                 Else
+                                    xCds = New Autodesk.AutoCAD.DatabaseServices.Xrecord
                                     xCds.Data = xRes
                                     ' A new Xrecord must be added to the dictionary and to the
                                     ' transaction, or it is not kept on commit.
@@ -273,9 +275,9 @@ Public Module XrefCmdUtils
                 While iteBlk.MoveNext
                     Using xBlk As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = iteBlk.Current.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                         If xBlk.IsFromExternalReference Then
-                            ' An xref definition with no insert found in the selection is
-                            ' detached.
-                            If Not xLst.Contains(xBlk.ObjectId) Then
+                            ' An xref definition with no insert found in the selection, and
+                            ' none nested in another block definition, is detached.
+                            If Not xLst.Contains(xBlk.ObjectId) AndAlso Not IsNestedRef(xBlk) Then
                                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Xref [" & xBlk.Name & "] Unreferenced ... Detaching", True)
                                 xDbs.DetachXref(xBlk.ObjectId)
                             End If
@@ -286,5 +288,14 @@ Public Module XrefCmdUtils
             xTrx.Commit()
         End Using
     End Sub
+
+    Private Function IsNestedRef(ByVal xBlk As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord) As Boolean
+        For Each refId As Autodesk.AutoCAD.DatabaseServices.ObjectId In xBlk.GetBlockReferenceIds(True, False)
+            Dim xRef As Autodesk.AutoCAD.DatabaseServices.BlockReference = refId.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+            Dim xOwn As Autodesk.AutoCAD.DatabaseServices.BlockTableRecord = xRef.OwnerId.GetObject(Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+            If Not xOwn.IsLayout Then Return True
+        Next
+        Return False
+    End Function
 
 End Module
