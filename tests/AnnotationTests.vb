@@ -619,7 +619,7 @@ Public Class AnnotationTests
     Public Sub AnnHndCpyAndAnnHndPstCarryEditedTextBackByHandle()
         Using s As New HostSession(Numbers, "Normal", "30 31")
             AnnCmdUtils.HandleCopy()
-            Assert.Contains("DS> (4) Annotation Objects Copied to Clipboard", s.Output)
+            Assert.Contains("DS> (2) Annotation Objects Copied to Clipboard", s.Output)
             Dim copied = Clipboard.GetText()
             Assert.Contains("*48*", copied)
             Assert.Contains("*49*", copied)

@@ -573,9 +573,8 @@ Public Module AnnCmdUtils
         Dim blnMatch As Boolean = False
         ' One matching line is enough. For blocks, each attribute is tested as a separate line.
         For Each strMthLn As String In lstMthLns
-          ' The find string is a regular expression, not plain text. "1.5" also matches "125",
-          ' because the dot matches any character.
-          If Regex.IsMatch(strMthLn, strSearch) Then
+          ' The find string is matched as plain text, not as a regular expression.
+          If Regex.IsMatch(strMthLn, Regex.Escape(strSearch)) Then
             blnMatch = True
             Exit For
           End If
@@ -763,7 +762,7 @@ Public Module AnnCmdUtils
       End If
       '//
       SupExtEditor.EchoString(SupExtEditor.ActEdt, _
-          "DS> (" & lstClpStr.Count.ToString & ") Annotation Objects Copied to Clipboard", True)
+          "DS> (" & (lstClpStr.Count \ 2).ToString & ") Annotation Objects Copied to Clipboard", True)
       '//
     End If
     '//
@@ -792,9 +791,10 @@ Public Module AnnCmdUtils
       '//
       For Each strLine As String In lstClpBd
         ' Clipboard text from HandleCopy arrives as marker lines "*handle*", each followed by that
-        ' object's text lines. Any line that both starts and ends with an asterisk is read as a
-        ' marker.
-        If strLine.StartsWith("*") AndAlso strLine.EndsWith("*") Then
+        ' object's text lines. A line that both starts and ends with an asterisk is read as a
+        ' marker only if it holds an Integer; any other such line is text.
+        Dim intHdlVal As Integer
+        If strLine.StartsWith("*") AndAlso strLine.EndsWith("*") AndAlso strLine.Length > 1 AndAlso Integer.TryParse(strLine.Substring(1, strLine.Length - 2), intHdlVal) Then
           ' The text gathered so far belongs to the previous marker and is stored only if it is
           ' non-empty.
           If intObjId > 0 AndAlso SupExtStrings.IsValid(strHdlTxt) Then
@@ -802,7 +802,7 @@ Public Module AnnCmdUtils
             strHdlTxt = ""
           End If
           ' The number between the asterisks is the decimal handle value written by HandleCopy.
-          intObjId = CInt(strLine.Substring(1, strLine.Length - 2))
+          intObjId = intHdlVal
         Else
           strHdlTxt &= IIf(SupExtStrings.IsValid(strHdlTxt), vbCrLf, "")
           strHdlTxt &= strLine
@@ -1606,7 +1606,7 @@ Public Module AnnCmdUtils
         For Each acObjId As ObjectId In acSelRes.Value.GetObjectIds
           '//
           ' Create an entity from the objectid...
-          Dim acEnt As Entity = acTrx.GetObject(acObjId, OpenMode.ForWrite)
+          Dim acEnt As Entity = acTrx.GetObject(acObjId, OpenMode.ForRead)
           '//
           If TypeOf (acEnt) Is BlockReference Then
             Dim acPrtRef As BlockReference = acEnt

@@ -420,9 +420,8 @@ Public Module AnnCmdUtils
 
                 Dim bMat As Boolean = False
                 For Each sItem As String In lTxt
-                    ' The find string is used as a regular expression, so characters such as "."
-                    ' or "(" act as pattern syntax.
-                    If Regex.IsMatch(sItem, sPat) = True Then
+                    ' The find string is matched as plain text, not as a regular expression.
+                    If Regex.IsMatch(sItem, Regex.Escape(sPat)) = True Then
                         bMat = True
                         Exit For
                     End If
@@ -597,7 +596,7 @@ Public Module AnnCmdUtils
             My.Computer.Clipboard.SetText(sClip)
         End If
 
-        EchoString(ActEdt(), "DS> (" + lText.Count.ToString + ") Annotation Objects Copied to Clipboard", True)
+        EchoString(ActEdt(), "DS> (" + (lText.Count \ 2).ToString + ") Annotation Objects Copied to Clipboard", True)
 
     End Sub
 
@@ -614,8 +613,9 @@ Public Module AnnCmdUtils
             Dim dText As New Dictionary(Of Integer, String)
             '   group content for given object id
             For Each sItem In aClip
-                '   check for object id declaration
-                If sItem.StartsWith("*") AndAlso sItem.EndsWith("*") Then
+                '   check for object id declaration; a starred line without an Integer is text
+                Dim iHndVal As Integer
+                If sItem.StartsWith("*") AndAlso sItem.EndsWith("*") AndAlso sItem.Length > 1 AndAlso Integer.TryParse(sItem.Substring(1, sItem.Length - 2), iHndVal) Then
                     '   save existing content if exists
                     If iObjId > 0 AndAlso IsValid(sContent) = True Then
                         dText.Add(iObjId, sContent)
@@ -624,7 +624,7 @@ Public Module AnnCmdUtils
                     ' A line wrapped in asterisks is the "*handle*" marker written by HandleCopy.
                     ' The handle is the decimal value of Handle.Value, and the text lines that
                     ' follow belong to it until the next marker.
-                    iObjId = CInt(sItem.Substring(1, sItem.Length - 2))
+                    iObjId = iHndVal
                 Else
                     '   add to content
                     sContent += IIf(IsValid(sContent), vbCrLf, "") + sItem

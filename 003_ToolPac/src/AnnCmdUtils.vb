@@ -374,9 +374,7 @@ Public Module AnnCmdUtils
         If oLngLst.Count <= 0 Then Return
 
         Dim sTxtFnd As String = ""
-        ' The find string is used as a regular expression. Characters such as "." or "(" carry
-        ' their regex meaning, and a malformed pattern makes Regex.IsMatch throw
-        ' ArgumentException.
+        ' The find string is matched as plain text, not as a regular expression.
         If Not AcdApp.PmtGetString("DS> Find String: ", "", sTxtFnd) Then Return
 
         Dim extrPointXYZ As New GenTypeDef.PointXYZ()
@@ -432,7 +430,7 @@ Public Module AnnCmdUtils
                 ' One matching string is enough. Any attribute of a block can trigger the
                 ' line.
                 For Each sTxt As String In oTxtLst
-                    If Regex.IsMatch(sTxt, sTxtFnd) Then
+                    If Regex.IsMatch(sTxt, Regex.Escape(sTxtFnd)) Then
                         bDoMOV = True
                         Exit For
                     End If
@@ -589,7 +587,7 @@ Public Module AnnCmdUtils
             Dim sTxtVal As String = oSB.ToString
             My.Computer.Clipboard.SetText(sTxtVal)
         End If
-        EchoString(ActEdt, "DS> (" & oHanLst.Count.ToString & ") Annotation Objects Copied to Clipboard", True)
+        EchoString(ActEdt, "DS> (" & (oHanLst.Count \ 2).ToString & ") Annotation Objects Copied to Clipboard", True)
 
     End Sub
 
@@ -612,9 +610,10 @@ Public Module AnnCmdUtils
         Dim sTxtAdd As String = ""
         Dim oDicPar As New Dictionary(Of Integer, String)
         For Each sLinTxt As String In oTxtLst
-            ' Any line that both starts and ends with "*" is taken as a handle line. Text
-            ' lines must not have that shape.
-            If sLinTxt.StartsWith("*") AndAlso sLinTxt.EndsWith("*") Then
+            ' A line that both starts and ends with "*" is taken as a handle line only if it
+            ' holds an Integer; any other such line is text.
+            Dim lHanVal As Integer
+            If sLinTxt.StartsWith("*") AndAlso sLinTxt.EndsWith("*") AndAlso sLinTxt.Length > 1 AndAlso Integer.TryParse(sLinTxt.Substring(1, sLinTxt.Length - 2), lHanVal) Then
                 If lHanSav > 0 Then
                     If IsValid(sTxtAdd) Then
                         ' A handle that appears twice in the clipboard makes Dictionary.Add
@@ -625,7 +624,7 @@ Public Module AnnCmdUtils
                 End If
                 ' The handle is parsed as a decimal integer, the form HandleCopy writes with
                 ' Handle.Value.
-                lHanSav = CInt(sLinTxt.Substring(1, sLinTxt.Length - 2))
+                lHanSav = lHanVal
             Else
                 ' The text lines that follow a handle are joined back into one string with
                 ' line breaks, until the next handle line.
@@ -692,6 +691,7 @@ Public Module AnnCmdUtils
                     Else
                         Using oMld As MText = CallByName(oTgtObj, "MText", CallType.Get)
                             oMld.Contents = sTxtVal
+                            CallByName(oTgtObj, "MText", CallType.Set, oMld)
                         End Using
                     End If
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception

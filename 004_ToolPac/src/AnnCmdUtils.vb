@@ -526,10 +526,9 @@ Public Module AnnCmdUtils
 
                         Dim doAdd As Boolean = False
                         For Each strTmp As String In strSrc
-                            ' strFnd is matched as a regular expression, not as literal text. For
-                            ' example, "1.5" also matches "105", and an empty pattern matches
-                            ' every object, so a line is drawn to each one.
-                            If System.Text.RegularExpressions.Regex.IsMatch(strTmp, strFnd) Then
+                            ' strFnd is matched as literal text, not as a regular expression. An
+                            ' empty string matches every object, so a line is drawn to each one.
+                            If System.Text.RegularExpressions.Regex.IsMatch(strTmp, System.Text.RegularExpressions.Regex.Escape(strFnd)) Then
                                 doAdd = True
                                 Exit For
                             End If
@@ -760,7 +759,7 @@ Public Module AnnCmdUtils
             End If
 
             '   Provide message
-            SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> (" & newStr.Count.ToString & ") Annotation Objects Copied to Clipboard", True)
+            SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> (" & (newStr.Count \ 2).ToString & ") Annotation Objects Copied to Clipboard", True)
 
         End If
 
@@ -797,17 +796,17 @@ Public Module AnnCmdUtils
             '   Count added
             For Each str As String In strLst
                 ' A line that starts and ends with "*" is read as a handle marker and starts a new
-                ' entry. A text line of that shape is read as a marker too.
-                If str.StartsWith("*") AndAlso str.EndsWith("*") Then
+                ' entry. A text line of that shape is read as a marker only if it holds an Integer.
+                Dim hndVal As Integer
+                If str.StartsWith("*") AndAlso str.EndsWith("*") AndAlso str.Length > 1 AndAlso Integer.TryParse(str.Substring(1, str.Length - 2), hndVal) Then
                     ' The text gathered so far belongs to the previous marker. If a handle appears
                     ' twice, Dictionary.Add throws.
                     If intCnt > 0 AndAlso SupExtStrings.IsValid(allTxt) Then
                         hndDct.Add(intCnt, allTxt)
                         allTxt = ""
                     End If
-                    ' Marker text that is not a number, or that lies outside the Integer range,
-                    ' makes CInt throw here.
-                    intCnt = CInt(str.Substring(1, str.Length - 2))
+                    ' The marker value was parsed as an Integer above.
+                    intCnt = hndVal
                 Else
                     ' Lines after a marker are joined with CRLF to rebuild multi-line text.
                     allTxt &= IIf(SupExtStrings.IsValid(allTxt), vbCrLf, "") & str
@@ -867,6 +866,7 @@ Public Module AnnCmdUtils
                         Else
                             Using mText As MText = CType(CallByName(ent, "MText", CallType.Get), MText)
                                 mText.Contents = strTmp
+                                CallByName(ent, "MText", CallType.Set, mText)
                             End Using
                         End If
                     Catch ex As Autodesk.AutoCAD.Runtime.Exception
@@ -1258,6 +1258,7 @@ Public Module AnnCmdUtils
         dblOpt.AllowNone = True
         ' The last value used is the default.
         dblOpt.DefaultValue = CDbl(SupExtRegistry.RegGetValue("ToolPac", "AnnNumFac", "FacVal", 1.0))
+        dblOpt.UseDefaultValue = True
         Dim prdRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(dblOpt)
         If prdRes.Status <> PromptStatus.OK Then Exit Sub
 
@@ -1536,8 +1537,8 @@ Public Module AnnCmdUtils
                 theMtext.UpgradeOpen()
 
                 '   Set new values
-                theMtext.Width = theMtext.ActualWidth
-                theMtext.Height = theMtext.ActualHeight
+                theMtext.Width = theMtext.ActualWidth * dblRes.Value
+                theMtext.Height = theMtext.ActualHeight * dblRes.Value
 
             Next
             acTrans.Commit()
@@ -1573,7 +1574,7 @@ Public Module AnnCmdUtils
 
             '   Get objects in selection
             For Each objId As ObjectId In pickSet.Value.GetObjectIds
-                Dim ent As Entity = CType(acTrans.GetObject(objId, OpenMode.ForWrite), Entity)
+                Dim ent As Entity = CType(acTrans.GetObject(objId, OpenMode.ForRead), Entity)
                 ' Block references are never returned themselves. Their attributes are added only
                 ' when their tags are chosen below.
                 If TypeOf ent Is BlockReference Then
