@@ -51,7 +51,9 @@ Public Class AnnEditMulti
 
                             Using acData As Dimension = CType(acBlkTableRec, Dimension)
 
-                                acData.DimensionText = Val
+                                ' A row read from the dimension block keeps that text in its Tag;
+                                ' left unchanged, the dimension keeps showing its measurement.
+                                If PrcGrd(1, Ind).Tag Is Nothing OrElse Val <> CStr(PrcGrd(1, Ind).Tag) Then acData.DimensionText = Val
 
                             End Using
 
@@ -195,6 +197,8 @@ Public Class AnnEditMulti
 
                                                         PrcGrd.Rows.Add("", acMtxt.Contents)
 
+                                                        PrcGrd(1, PrcGrd.RowCount - 1).Tag = acMtxt.Contents
+
                                                         PrcGrd(0, PrcGrd.RowCount - 1).Tag = acData.ObjectId.Handle.Value
 
                                                         ' Only the first MText found in the dimension block
@@ -240,9 +244,14 @@ Public Class AnnEditMulti
 
                             Using acData As MText = CallByName(acBlkTableRec, "MText", CallType.Get)
 
-                                PrcGrd.Rows.Add("", acData.Contents)
+                                ' A multileader with block content has no MText and gives no row.
+                                If acData IsNot Nothing Then
 
-                                PrcGrd(0, PrcGrd.RowCount - 1).Tag = acBlkTableRec.ObjectId.Handle.Value
+                                    PrcGrd.Rows.Add("", acData.Contents)
+
+                                    PrcGrd(0, PrcGrd.RowCount - 1).Tag = acBlkTableRec.ObjectId.Handle.Value
+
+                                End If
 
                             End Using
 

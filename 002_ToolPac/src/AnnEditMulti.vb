@@ -43,7 +43,9 @@ Public Class AnnEditMulti
 
                             Using DimRef As Teigha.DatabaseServices.Dimension = CurObj
 
-                                DimRef.DimensionText = NewTxt
+                                ' A row read from the dimension block keeps that text in its Tag;
+                                ' left unchanged, the dimension keeps showing its measurement.
+                                If PrcGrd.Item(1, CurNdx).Tag Is Nothing OrElse NewTxt <> CStr(PrcGrd.Item(1, CurNdx).Tag) Then DimRef.DimensionText = NewTxt
                             End Using
 
                         ElseIf TypeOf CurObj Is Teigha.DatabaseServices.MText Then
@@ -133,7 +135,7 @@ Public Class AnnEditMulti
 
                             For Each objID As Teigha.DatabaseServices.ObjectId In att
 
-                                Dim ObjAtt As Teigha.DatabaseServices.AttributeReference = DirectCast(objID.GetObject(Teigha.DatabaseServices.OpenMode.ForWrite), Teigha.DatabaseServices.AttributeReference)
+                                Dim ObjAtt As Teigha.DatabaseServices.AttributeReference = DirectCast(objID.GetObject(Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.AttributeReference)
 
                                 PrcGrd.Rows.Add("", ObjAtt.TextString)
                                 ' Each attribute gets its own row, tagged with the attribute's
@@ -168,6 +170,7 @@ Public Class AnnEditMulti
                                                     Using ObjMTx As Teigha.DatabaseServices.MText = blkEnt
 
                                                         PrcGrd.Rows.Add("", ObjMTx.Contents)
+                                                        PrcGrd.Item(1, PrcGrd.RowCount - 1).Tag = ObjMTx.Contents
                                                         PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = DimRef.ObjectId.Handle.Value
                                                         Exit For
                                                     End Using
@@ -200,8 +203,11 @@ Public Class AnnEditMulti
 
                             Using ObjMTx As Teigha.DatabaseServices.MText = CallByName(ent, "MText", CallType.Get)
 
-                                PrcGrd.Rows.Add("", ObjMTx.Contents)
-                                PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = ent.ObjectId.Handle.Value
+                                ' A multileader with block content has no MText and gives no row.
+                                If ObjMTx IsNot Nothing Then
+                                    PrcGrd.Rows.Add("", ObjMTx.Contents)
+                                    PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = ent.ObjectId.Handle.Value
+                                End If
                             End Using
                         End If
                     End Using

@@ -91,7 +91,9 @@ Partial Public Class AnnEditMulti
                                 End Using
                             Case TypeOf Ent Is Dimension
                                 Using Dim1 As Dimension = Ent
-                                    Dim1.DimensionText = Con
+                                    ' A row read from the dimension block keeps that text in its
+                                    ' Tag; left unchanged, the dimension keeps its measurement.
+                                    If PrcGrd.Item(1, X).Tag Is Nothing OrElse Con <> CStr(PrcGrd.Item(1, X).Tag) Then Dim1.DimensionText = Con
                                 End Using
                             Case TypeOf Ent Is MText
                                 Using Mtx As MText = Ent
@@ -182,8 +184,8 @@ Partial Public Class AnnEditMulti
                                         ' Empty text, or text containing "<>", means the measured
                                         ' value is shown. The grid then takes the first MText in
                                         ' the dimension's block. The row is tagged with the
-                                        ' dimension's handle, so saving it writes fixed text to
-                                        ' DimensionText in place of the measurement.
+                                        ' dimension's handle, and saving it writes fixed text to
+                                        ' DimensionText only when that text was changed.
                                         If DimT.Contains("<>") = False Then
                                             PrcGrd.Rows.Add("", Dimn.DimensionText)
                                             PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = Dimn.ObjectId.Handle.Value
@@ -196,6 +198,7 @@ Partial Public Class AnnEditMulti
                                                 If Mtm.GetType.Name = "MText" Then
                                                     Using MT As MText = Mtm
                                                         PrcGrd.Rows.Add("", MT.Contents)
+                                                        PrcGrd.Item(1, PrcGrd.RowCount - 1).Tag = MT.Contents
                                                         PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = Dimn.ObjectId.Handle.Value
                                                         Exit For
                                                     End Using
@@ -222,8 +225,11 @@ Partial Public Class AnnEditMulti
                             Case Else
 
                                 Using Mtx As MText = CallByName(Ent, "MText", CallType.Get)
-                                    PrcGrd.Rows.Add("", Mtx.Contents)
-                                    PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = Ent.ObjectId.Handle.Value
+                                    ' A multileader with block content has no MText and gives no row.
+                                    If Mtx IsNot Nothing Then
+                                        PrcGrd.Rows.Add("", Mtx.Contents)
+                                        PrcGrd.Item(0, PrcGrd.RowCount - 1).Tag = Ent.ObjectId.Handle.Value
+                                    End If
                                 End Using
                         End Select
                     End Using

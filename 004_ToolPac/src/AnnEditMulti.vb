@@ -37,7 +37,9 @@ Public Class AnnEditMulti
                             End Using
                         ElseIf TypeOf (Ent) Is Dimension Then
                             Using [DIM] As Dimension = CType(Ent, Dimension)
-                                [DIM].DimensionText = Str
+                                If PrcGrd(1, Row).Tag Is Nothing OrElse Not String.Equals(Str, CType(PrcGrd(1, Row).Tag, String)) Then
+                                    [DIM].DimensionText = Str
+                                End If
                             End Using
                         ElseIf TypeOf (Ent) Is MText Then
                             Using MTX As MText = CType(Ent, MText)
@@ -55,6 +57,7 @@ Public Class AnnEditMulti
                             ' MText property.
                             Using MLD As MText = CType(CallByName(Ent, "MText", CallType.Get), MText)
                                 MLD.Contents = Str
+                                CallByName(Ent, "MText", CallType.Set, MLD)
                             End Using
                         End If
                     End Using
@@ -115,7 +118,7 @@ Public Class AnnEditMulti
                             '
                             Dim ACol As AttributeCollection = CType(Ent, BlockReference).AttributeCollection
                             For Each AId As ObjectId In ACol
-                                Dim ATR As AttributeReference = CType(AId.GetObject(OpenMode.ForWrite), AttributeReference)
+                                Dim ATR As AttributeReference = CType(AId.GetObject(OpenMode.ForRead), AttributeReference)
                                 PrcGrd.Rows.Add("", ATR.TextString)
                                 PrcGrd(0, PrcGrd.RowCount - 1).Tag = ATR.ObjectId.Handle.Value
                             Next
@@ -138,6 +141,7 @@ Public Class AnnEditMulti
                                                 If EXX.GetType.Name = "MText" Then
                                                     Using MXX As MText = CType(EXX, MText)
                                                         PrcGrd.Rows.Add("", MXX.Contents)
+                                                        PrcGrd(1, PrcGrd.RowCount - 1).Tag = MXX.Contents
                                                         PrcGrd(0, PrcGrd.RowCount - 1).Tag = [DIM].ObjectId.Handle.Value
                                                         Exit For
                                                     End Using
@@ -161,8 +165,10 @@ Public Class AnnEditMulti
                             End Using
                         Else
                             Using MLD As MText = CType(CallByName(Ent, "MText", CallType.Get), MText)
-                                PrcGrd.Rows.Add("", MLD.Contents)
-                                PrcGrd(0, PrcGrd.RowCount - 1).Tag = MLD.ObjectId.Handle.Value
+                                If MLD IsNot Nothing Then
+                                    PrcGrd.Rows.Add("", MLD.Contents)
+                                    PrcGrd(0, PrcGrd.RowCount - 1).Tag = Ent.ObjectId.Handle.Value
+                                End If
                             End Using
                         End If
                     End Using
