@@ -43,7 +43,7 @@ Public Class AnnEncrypt
                                     Next
                                 End If
                                 If XDatFlg Then
-                                    Using XdatBuf As ResultBuffer = Ent.XData
+                                    Using XdatBuf As ResultBuffer = Ent.GetXDataForApplication(AppNam)
                                         Dim StrStp As Long = 0
                                         Dim XdtCnt As Integer = 0
                                         Dim XDatBin As Byte() = Nothing
@@ -69,7 +69,7 @@ Public Class AnnEncrypt
                                         Next
                                         ' Must decode as Unicode, because the bytes were written
                                         ' with Encoding.Unicode.
-                                        Dim StrDec As String = SupExtStrings.Decompressed(System.Text.Encoding.Unicode.GetString(XDatBin))(KeyTxt.Text)
+                                        Dim StrDec As String = SupExtStrings.Decrypted(System.Text.Encoding.Unicode.GetString(XDatBin), KeyTxt.Text)
                                         ' Only a result passing IsValid replaces the text;
                                         ' otherwise the note and its stored data stay unchanged.
                                         If SupExtStrings.IsValid(StrDec) Then
