@@ -43,6 +43,10 @@ Public Class AnnStyleMerge
                 ' Purge collects the ids of every selected source style and is used both to test
                 ' references and as the purge candidate set.
                 Using StyTab = CType(.TextStyleTableId.GetObject(OpenMode.ForRead, False), TextStyleTable)
+                    If TarLst.Text = "" OrElse Not StyTab.Has(TarLst.Text) Then
+                        MsgBox("Target Style Not Found", vbOKOnly + vbExclamation, Text)
+                        Exit Sub
+                    End If
                     For Each Sel As String In SrcLst.SelectedItems
                         With CType(Trans.GetObject(StyTab.Item(Sel), OpenMode.ForRead), TextStyleTableRecord)
                             Purge.Add(.ObjectId)
