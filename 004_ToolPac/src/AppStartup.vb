@@ -58,6 +58,7 @@ Public Class AppStartup
             RegHnd.SetValue("LOADER", TpoApp, Microsoft.Win32.RegistryValueKind.String)
             RegHnd.SetValue("LOADCTRLS", 2, Microsoft.Win32.RegistryValueKind.DWord)
             RegHnd.SetValue("MANAGED", 1, Microsoft.Win32.RegistryValueKind.DWord)
+            RegHnd.Close()
             Dim EdtMsg As String = vbCr + "*** ToolPac Registered for Autoloading ***" + vbCrLf
             Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(EdtMsg)
         Else
@@ -67,6 +68,7 @@ Public Class AppStartup
                 Dim EdtMsg As String = vbCr + "*** ToolPac Autoloading Registration Updated ***" + vbCrLf
                 Application.DocumentManager.MdiActiveDocument.Editor.WriteMessage(EdtMsg)
             End If
+            RegHnd.Close()
         End If
 
         'Menu installation
@@ -291,8 +293,11 @@ Public Class AppStartup
         'Command and Database Reactors
         AddHandler PrcDoc.CommandWillStart, AddressOf AppCommandStarted
         AddHandler PrcDoc.CommandEnded, AddressOf AppCommandEnded
+        AddHandler PrcDoc.CommandCancelled, AddressOf AppCommandEnded
+        AddHandler PrcDoc.CommandFailed, AddressOf AppCommandEnded
         AddHandler PrcDoc.LispWillStart, AddressOf AppLspStarted
         AddHandler PrcDoc.LispEnded, AddressOf AppLspEnded
+        AddHandler PrcDoc.LispCancelled, AddressOf AppLspEnded
         AddHandler PrcDoc.Database.BeginSave, AddressOf DocBeginSave
         AddHandler PrcDoc.Database.ObjectAppended, AddressOf ObjAppended
 
@@ -462,8 +467,8 @@ Public Class AppStartup
                                     TipStr = TipStr.Replace("<EndX>", TmpArc.EndPoint.X.ToString(FrmNbr))
                                     TipStr = TipStr.Replace("<EndY>", TmpArc.EndPoint.Y.ToString(FrmNbr))
                                     TipStr = TipStr.Replace("<EndZ>", TmpArc.EndPoint.Z.ToString(FrmNbr))
-                                    TipStr = TipStr.Replace("<StartAngle>", SupGenFormat.FmtDmsAng(TmpArc.StartAngle, 0))
-                                    TipStr = TipStr.Replace("<EndAngle>", SupGenFormat.FmtDmsAng(TmpArc.EndAngle, 0))
+                                    TipStr = TipStr.Replace("<StartAngle>", SupGenFormat.FmtDmsAng(SupGenConvert.Rad2Deg(TmpArc.StartAngle), 0))
+                                    TipStr = TipStr.Replace("<EndAngle>", SupGenFormat.FmtDmsAng(SupGenConvert.Rad2Deg(TmpArc.EndAngle), 0))
                                     TipStr = TipStr.Replace("<Radius>", TmpArc.Radius.ToString(FrmNbr))
                                     TipStr = TipStr.Replace("<Diameter>", Format((TmpArc.Radius * 2), FrmNbr))
                                     TipStr = TipStr.Replace("<TotalAngle>", SupGenFormat.FmtDmsAng(SupGenConvert.Rad2Deg(TmpArc.TotalAngle), 0))
@@ -545,7 +550,7 @@ Public Class AppStartup
                                     TipStr = TipStr.Replace("<Area>", TmpPln2.Area.ToString(FrmNbr))
                                     TipStr = TipStr.Replace("<Closed>", TmpPln2.Closed.ToString)
                                     TipStr = TipStr.Replace("<Elevation>", TmpPln2.Elevation.ToString(FrmNbr))
-                                    TipStr = TipStr.Replace("<Length2D>", Format(TmpPln2.GetDistanceAtParameter(TmpPln2.EndParam).ToString, "0.000"))
+                                    TipStr = TipStr.Replace("<Length2D>", Format(TmpPln2.GetDistanceAtParameter(TmpPln2.EndParam), "0.000"))
                                     TipStr = TipStr.Replace("<IsPlanar>", TmpPln2.IsPlanar.ToString)
                                     TipStr = TipStr.Replace("<Thickness>", TmpPln2.Thickness.ToString(FrmNbr))
                                 Case "Polyline3d"
@@ -553,7 +558,7 @@ Public Class AppStartup
                                     TipStr = TipStr.Replace("<Area>", TmpPln3.Area.ToString(FrmNbr))
                                     TipStr = TipStr.Replace("<Closed>", TmpPln3.Closed.ToString)
                                     TipStr = TipStr.Replace("<IsPlanar>", TmpPln3.IsPlanar.ToString)
-                                    TipStr = TipStr.Replace("<Length2D>", Format(TmpPln3.GetDistanceAtParameter(TmpPln3.EndParam).ToString, "0.000"))
+                                    TipStr = TipStr.Replace("<Length2D>", Format(TmpPln3.GetDistanceAtParameter(TmpPln3.EndParam), "0.000"))
                                     TipStr = TipStr.Replace("<MinElv>", TmpPln3.GeometricExtents.MinPoint.Z.ToString(FrmNbr))
                                     TipStr = TipStr.Replace("<MaxElv>", TmpPln3.GeometricExtents.MaxPoint.Z.ToString(FrmNbr))
                                 Case "RasterImage"
