@@ -97,12 +97,13 @@ Public Module AppSupport
 
 	''' <summary>
 	''' Exchanges the two references. When SecObj is Nothing, PriObj is set to Nothing and SecObj
-	''' keeps Nothing.
+	''' takes PriObj's value.
 	''' </summary>
 	Public Sub SwapWith(Of T)(ByRef PriObj As T, ByRef SecObj As T)
 
 		Dim Tmpobj As Object
 		If SecObj Is Nothing Then
+			SecObj = PriObj
 			PriObj = Nothing
 		Else
 			Tmpobj = PriObj

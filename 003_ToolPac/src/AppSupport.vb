@@ -134,8 +134,9 @@ Public Module AppSupport
 
     Public Sub SwapWith(Of T)(ByRef PriObj As T,
                                ByRef SecObj As T)
-        ' A Nothing in SecObj clears PriObj and leaves SecObj as Nothing.
+        ' A Nothing in SecObj clears PriObj and hands its value to SecObj.
         If SecObj Is Nothing Then
+            SecObj = PriObj
             PriObj = Nothing
         Else
             Dim TmpObj As Object = PriObj

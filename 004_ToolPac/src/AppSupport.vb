@@ -43,7 +43,7 @@ Public Module AppSupport
     Public HovIns As String = RegGetValue(AppKey, "Hover", "InsStr", "T: <ObjType>" & vbCrLf & "N: <Name>" & vbCrLf & "L: <Layer>" & vbCrLf & "R: <Rotation>" & vbCrLf & "-----------------------------" & vbCrLf & "<AttrColl>")
     Public HovLin As String = RegGetValue(AppKey, "Hover", "LinStr", "T: <ObjType>" & vbCrLf & "B: <StartX>,<StartY>" & vbCrLf & "E: <EndX>,<EndY>" & vbCrLf & "A: <Angle>" & vbCrLf & "L: <Length2D>")
     Public HovLwp As String = RegGetValue(AppKey, "Hover", "LwpStr", "T: <ObjType>" & vbCrLf & "V: <NumVertices>" & vbCrLf & "A: <Area>" & vbCrLf & "L: <Length2D>")
-    Public HovMln As String = RegGetValue(AppKey, "Hover", "MtxStr", "T: <ObjType>" & vbCrLf & "V: <NumVertices>")
+    Public HovMln As String = RegGetValue(AppKey, "Hover", "MlnStr", "T: <ObjType>" & vbCrLf & "V: <NumVertices>")
     Public HovMtx As String = RegGetValue(AppKey, "Hover", "MtxStr", "T: <ObjType>" & vbCrLf & "T: <Text>")
     Public HovPl2 As String = RegGetValue(AppKey, "Hover", "Pl2Str", "T: <ObjType>" & vbCrLf & "A: <Area>" & vbCrLf & "L: <Length2D>")
     Public HovPl3 As String = RegGetValue(AppKey, "Hover", "Pl3Str", "T: <ObjType>" & vbCrLf & "A: <Area>" & vbCrLf & "B: <MinElv>" & vbCrLf & "T: <MaxElv>")
@@ -135,6 +135,7 @@ Public Module AppSupport
     ''' <typeparam name="T"></typeparam><param name="PriObj"></param><param name="SecObj"></param>
     Public Sub SwapWith(Of T)(ByRef PriObj As T, ByRef SecObj As T)
         If SecObj Is Nothing Then
+            SecObj = PriObj
             PriObj = Nothing
         Else
             Dim TmpObj As Object = PriObj
