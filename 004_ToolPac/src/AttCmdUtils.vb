@@ -89,7 +89,7 @@ Public Module AttCmdUtils
                                         ' nearest text first. This applies even when the text is
                                         ' not erased.
                                         If Not DelIds.Contains(TxtId) Then
-                                            Dim TxtEnt As Entity = TxtId.GetObject(OpenMode.ForWrite)
+                                            Dim TxtEnt As Entity = TxtId.GetObject(OpenMode.ForRead)
                                             Dim TxtLoc As New Point3d
                                             If TypeOf (TxtEnt) Is DBText Then
                                                 Dim TxtObj As DBText = TxtEnt
@@ -200,7 +200,8 @@ Public Module AttCmdUtils
         If SelRes.Status = PromptStatus.OK Then
             Using AttTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                 '+++ GET SOURCE ATTRIBUTE
-                Dim AttObj As AttributeReference = SelRes.ObjectId.GetObject(OpenMode.ForWrite)
+                Dim AttObj As AttributeReference = TryCast(SelRes.ObjectId.GetObject(OpenMode.ForWrite), AttributeReference)
+                If AttObj Is Nothing Then Exit Sub
                 ' The temporary DBText copies layer, height, text and style so that the dragged
                 ' preview looks like the attribute.
                 Dim AttTmp As New DBText
