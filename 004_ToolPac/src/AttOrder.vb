@@ -120,6 +120,7 @@ Public Class AttOrder
         ' Loading a block clears the change flag, so moves made on a previously shown block are
         ' discarded. OK then needs a new move.
         WasChg = False
+        OidLst.Clear()
     End Sub
 
     Private Sub BlkPik_Click(sender As Object, e As EventArgs) Handles BlkPik.Click
