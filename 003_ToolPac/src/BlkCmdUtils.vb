@@ -721,10 +721,9 @@ Public Module BlkCmdUtils
                                             idColl.Add(oId)
                                         Next
 
-                                        ' AssumeOwnershipOf moves the entities out of the
-                                        ' static definition into the new block instead of
-                                        ' copying them.
-                                        addBlk.AssumeOwnershipOf(idColl)
+                                        ' DeepCloneObjects copies the entities into the new
+                                        ' block, so the static definition keeps its own.
+                                        hDbs.DeepCloneObjects(idColl, addBlk.ObjectId, idMap, False)
 
                                     End Using
                                 End Using

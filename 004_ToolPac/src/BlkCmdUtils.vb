@@ -228,9 +228,9 @@ Public Module BlkCmdUtils
                                         For Each _Id As ObjectId In _BlockStd
                                             _Ids.Add(_Id)
                                         Next
-                                        ' AssumeOwnershipOf moves the entities rather than copying
-                                        ' them, so _BlockStd is left without them.
-                                        _BlockTableRecord.AssumeOwnershipOf(_Ids)
+                                        ' DeepCloneObjects copies the entities into the new record,
+                                        ' so _BlockStd keeps its own.
+                                        _Database.DeepCloneObjects(_Ids, _BlockTableRecord.ObjectId, _Map, False)
                                     End Using
                                 End Using
                             End Using
