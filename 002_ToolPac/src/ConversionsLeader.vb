@@ -178,7 +178,7 @@ Partial Public Module Conversions
                     ' These placeholder contents mean "no text found yet". A leader whose
                     ' annotation supplies other contents skips the search.
                     mText.Contents = "\A1;"
-                    If ldrCh.Annotation.IsValid Then
+                    If ldrCh.Annotation.IsValid AndAlso ldrCh.Annotation.ObjectClass.DxfName = "MTEXT" Then
                         mText = act.GetObject(ldrCh.Annotation, OpenMode.ForWrite, False, True)
                         olMTxt.Remove(ldrCh.Annotation)
                         tmpId.Add(ldrCh.Annotation)

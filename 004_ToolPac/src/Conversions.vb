@@ -37,7 +37,7 @@ Public Module Conversions
                 ' This content acts as a marker that no text has been found yet. If the leader's
                 ' own annotation has this same content, the proximity search below still runs.
                 Mtx.Contents = "\A1;"
-                If Ldr.Annotation.IsValid Then
+                If Ldr.Annotation.IsValid AndAlso Ldr.Annotation.ObjectClass.DxfName = "MTEXT" Then
                     ' Opening on locked layers lets annotation on a locked layer still be moved
                     ' and erased.
                     Mtx = tx.GetObject(Ldr.Annotation, OpenMode.ForWrite, False, True)
@@ -95,7 +95,7 @@ Public Module Conversions
                         doglegend = PntPolarX(P3D2XYZ(HalfWayTo(XYZ2P3D(mtxrect(0)), XYZ2P3D(mtxrect(1)))), AzimuthX(mtxrect(2), mtxrect(1)), DoglegLength)
                         Mldr.SetDogleg(LdrIdx, Vector3d.XAxis)
                     Else
-                        doglegend = PntPolarX(P3D2XYZ(HalfWayTo(XYZ2P3D(mtxrect(2)), XYZ2P3D(mtxrect(3)))), AzimuthX(mtxrect(1), mtxrect(1)), DoglegLength)
+                        doglegend = PntPolarX(P3D2XYZ(HalfWayTo(XYZ2P3D(mtxrect(2)), XYZ2P3D(mtxrect(3)))), AzimuthX(mtxrect(1), mtxrect(2)), DoglegLength)
                         Mldr.SetDogleg(LdrIdx, Vector3d.XAxis.MultiplyBy(-1))
                     End If
                     Vtx1 = XYZ2P3D(doglegend)
@@ -161,7 +161,7 @@ Public Module Conversions
                 mtxt.Location = SupGenMath.PntPolar(ptn, 0, mtxt.TextHeight * 0.5, Double.MinValue)
             Else
                 mtxt.Attachment = AttachmentPoint.MiddleRight
-                mtxt.Location = SupGenMath.PntPolar(ptn, Math.PI / 2, mtxt.TextHeight * 0.5, Double.MinValue)
+                mtxt.Location = SupGenMath.PntPolar(ptn, 270, mtxt.TextHeight * 0.5, Double.MinValue)
             End If
             SupExtText.SetContents(mtxt, textitm1.StringResult)
             ' Width 0 stops wrapping, keeping the text on one line.
@@ -384,7 +384,7 @@ Public Module Conversions
                 doglegend = PntPolarX(P3D2XYZ(HalfWayTo(XYZ2P3D(mtxtP(0)), XYZ2P3D(mtxtP(1)))), AzimuthX(mtxtP(2), mtxtP(1)), DoglegLength)
                 Mldr.SetDogleg(LdrIdx, Vector3d.XAxis)
             Else
-                doglegend = PntPolarX(P3D2XYZ(HalfWayTo(XYZ2P3D(mtxtP(2)), XYZ2P3D(mtxtP(3)))), AzimuthX(mtxtP(1), mtxtP(1)), DoglegLength)
+                doglegend = PntPolarX(P3D2XYZ(HalfWayTo(XYZ2P3D(mtxtP(2)), XYZ2P3D(mtxtP(3)))), AzimuthX(mtxtP(1), mtxtP(2)), DoglegLength)
                 Mldr.SetDogleg(LdrIdx, Vector3d.XAxis.MultiplyBy(-1))
             End If
             Vtx1 = XYZ2P3D(doglegend)
