@@ -75,11 +75,17 @@ Public Module DisCmdUtils
                         Dim edtSet As New List(Of ObjectId)(okSel.Value.GetObjectIds())
 
                         Using edTran As Transaction = ActDbs.TransactionManager.StartTransaction()
-                            ' The extents start empty and grow to hold every selected entity.
+                            ' The extents start from the first selected entity and grow to hold every other one.
                             Dim sldExt As New Extents3d
+                            Dim extSet As Boolean = False
                             For Each objId As ObjectId In edtSet
                                 Dim edtEnt As Entity = edTran.GetObject(objId, OpenMode.ForRead)
-                                sldExt.AddExtents(edtEnt.GeometricExtents)
+                                If extSet Then
+                                    sldExt.AddExtents(edtEnt.GeometricExtents)
+                                Else
+                                    sldExt = edtEnt.GeometricExtents
+                                    extSet = True
+                                End If
                             Next
                             ZoomWindow(ActEdt, sldExt.MinPoint, sldExt.MaxPoint, 0.05F)
                             edTran.Commit()
