@@ -50,12 +50,12 @@ Public Class DisFltPickList
 
             Dim WorDat As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
 
-            Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
-                Using LayTbl As LayerTable = WorDat.LayerTableId.GetObject(OpenMode.ForRead)
+            ' The document is locked before the layer record is opened for write, because
+            ' the panel acts outside a running command.
+            Using Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
+                Using WorTrn As Transaction = WorDat.TransactionManager.StartTransaction()
+                    Using LayTbl As LayerTable = WorDat.LayerTableId.GetObject(OpenMode.ForRead)
 
-                    ' The document is locked before the layer record is opened for write, because
-                    ' the panel acts outside a running command.
-                    Using Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
                         Using LayTblRec As LayerTableRecord = WorTrn.GetObject(LayTbl(SelLay), OpenMode.ForWrite)
                             Select Case OptPop.Text
                                 Case "Layer Freeze"
@@ -68,17 +68,15 @@ Public Class DisFltPickList
                                     Else
                                         LayTblRec.IsFrozen = False
                                     End If
-                                    ' A regen is needed for the frozen or off change to show in
-                                    ' the drawing.
-                                    ActEdt.Regen()
                                 Case "Layer On/Off"
                                     LayTblRec.IsOff = Not State
-                                    ActEdt.Regen()
                             End Select
                         End Using
                     End Using
+                    WorTrn.Commit()
                 End Using
-                WorTrn.Commit()
+                ' A regen is needed for the frozen or off change to show in the drawing.
+                ActEdt.Regen()
             End Using
         End If
     End Sub
@@ -101,6 +99,12 @@ Public Class DisFltPickList
         RemoveHandler Core.Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
         RemoveHandler Core.Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
         RemoveHandler Core.Application.SystemVariableChanged, AddressOf SysVarChanged
+        For Each Doc As Document In Core.Application.DocumentManager
+            RemoveHandler Doc.CommandEnded, AddressOf AppCommandEnded
+            RemoveHandler Doc.LispWillStart, AddressOf LspStarted
+            RemoveHandler Doc.LispCancelled, AddressOf LspEnded
+            RemoveHandler Doc.LispEnded, AddressOf LspEnded
+        Next
 
     End Sub
 
@@ -150,7 +154,8 @@ Public Class DisFltPickList
 
                 End Using
             Case "Layout List"
-                Using LayLstMan As LayoutManager = LayoutManager.Current
+                Using Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
+                    Dim LayLstMan As LayoutManager = LayoutManager.Current
                     LayLstMan.CurrentLayout = LstBox.Text
                 End Using
 

@@ -114,13 +114,19 @@ Public Class DisFltPickList
     End Sub
 
     ''' <summary>
-    ''' Detaches the document manager handlers added in Load so a disposed panel is not called back.
+    ''' Detaches the handlers added in Load and DocCreated so a disposed panel is not called back.
     ''' </summary>
     Private Sub FloatingPickList_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         RemoveHandler AcadApp.DocumentManager.DocumentCreated, AddressOf DocCreated
         RemoveHandler AcadApp.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
         RemoveHandler AcadApp.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
         RemoveHandler AcadApp.SystemVariableChanged, AddressOf SysVarChanged
+        For Each Doc As Document In AcadApp.DocumentManager
+            RemoveHandler Doc.CommandEnded, AddressOf AppCommandEnded
+            RemoveHandler Doc.LispWillStart, AddressOf LspStarted
+            RemoveHandler Doc.LispCancelled, AddressOf LspEnded
+            RemoveHandler Doc.LispEnded, AddressOf LspEnded
+        Next
     End Sub
 
 
@@ -165,9 +171,8 @@ Public Class DisFltPickList
                 End Using
             Case "Layout List"
                 Using DL As DocumentLock = AcadApp.DocumentManager.MdiActiveDocument.LockDocument
-                    Using LM As LayoutManager = LayoutManager.Current
-                        LM.CurrentLayout = LstBox.Text
-                    End Using
+                    Dim LM As LayoutManager = LayoutManager.Current
+                    LM.CurrentLayout = LstBox.Text
                 End Using
             Case "Named Views"
 

@@ -56,30 +56,34 @@ Public Class DisFltPickList
 
             Dim db As Database
             db = Application.DocumentManager.MdiActiveDocument.Database
-            Using tr As Transaction = db.TransactionManager.StartTransaction
-                Using lt As LayerTable = db.LayerTableId.GetObject(OpenMode.ForRead)
-                    ' The lock is needed before the layer record is opened for write, since this
-                    ' handler runs from the panel and not from a command.
-                    Using doc As DocumentLock = Application.DocumentManager.MdiActiveDocument.LockDocument
+            ' The lock is needed before the layer record is opened for write, since this
+            ' handler runs from the panel and not from a command.
+            Using doc As DocumentLock = Application.DocumentManager.MdiActiveDocument.LockDocument
+                Using tr As Transaction = db.TransactionManager.StartTransaction
+                    Using lt As LayerTable = db.LayerTableId.GetObject(OpenMode.ForRead)
                         Using ltr As LayerTableRecord = tr.GetObject(lt.Item(Itm), OpenMode.ForWrite)
                             Select Case OptPop.Text
                                 Case "Layer Freeze"
                                     If Not State Then
-                                        ltr.IsFrozen = True
+                                        If ltr.ObjectId = db.Clayer Then
+                                            ' The current layer cannot be frozen, so the box keeps its state.
+                                            e.NewValue = e.CurrentValue
+                                        Else
+                                            ltr.IsFrozen = True
+                                        End If
                                     Else
                                         ltr.IsFrozen = False
                                     End If
-                                    ' Regen makes the freeze change show in the drawing.
-                                    ActEdt.Regen()
                                 Case "Layer On/Off"
                                     ltr.IsOff = Not State
-                                    ActEdt.Regen()
                             End Select
 
                         End Using
                     End Using
+                    tr.Commit()
                 End Using
-                tr.Commit()
+                ' Regen makes the freeze or on/off change show in the drawing.
+                ActEdt.Regen()
             End Using
         End If
     End Sub
@@ -94,14 +98,24 @@ Public Class DisFltPickList
 
     Private Sub DocCreated(sender As Object, e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
         ListFill()
-        ' AddDocEvents always attaches to whichever document is active at that moment.
-        AddDocEvents()
+        ' The handlers are attached to the document just created, which may not be active yet.
+        AddHandler e.Document.CommandEnded, AddressOf AppCommandEnded
+        AddHandler e.Document.LispWillStart, AddressOf LspStarted
+        AddHandler e.Document.LispCancelled, AddressOf LspEnded
+        AddHandler e.Document.LispEnded, AddressOf LspEnded
     End Sub
 
     Private Sub FloatingPickList_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
         RemoveHandler Application.DocumentManager.DocumentCreated, AddressOf DocCreated
         RemoveHandler Application.DocumentManager.DocumentBecameCurrent, AddressOf DocActivated
         RemoveHandler Application.DocumentManager.DocumentToBeDestroyed, AddressOf DocDestroyed
+        RemoveHandler Application.SystemVariableChanged, AddressOf SysVarChanged
+        For Each d As Document In Application.DocumentManager
+            RemoveHandler d.CommandEnded, AddressOf AppCommandEnded
+            RemoveHandler d.LispWillStart, AddressOf LspStarted
+            RemoveHandler d.LispCancelled, AddressOf LspEnded
+            RemoveHandler d.LispEnded, AddressOf LspEnded
+        Next
     End Sub
 
     Private Sub FloatingPickList_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
@@ -143,7 +157,8 @@ Public Class DisFltPickList
                     End Using
                 End Using
             Case "Layout List"
-                Using lystmng As LayoutManager = LayoutManager.Current
+                Using doc As DocumentLock = Application.DocumentManager.MdiActiveDocument.LockDocument
+                    Dim lystmng As LayoutManager = LayoutManager.Current
                     lystmng.CurrentLayout = lstbox.Text
                 End Using
             Case "Named Views"
