@@ -177,10 +177,10 @@ Public Module DrawCmdUtils
                 Dim MyEnt As Entity = trans.GetObject(AcId, OpenMode.ForRead)
                 Dim Pnts3 As Point3dCollection = ObjPointsGetX(
                             MyEnt.Database, trans, AcId, -1)
-                ' Origin acts as the marker for "no previous vertex yet". It is reset for each
-                ' object, so connecting rectangles only join vertices of the same object. A vertex
-                ' lying exactly at the origin is also treated as having no predecessor.
+                ' HasBas marks that a previous vertex exists. It is reset for each object, so
+                ' connecting rectangles only join vertices of the same object.
                 Dim BasPnt As Point3d = Point3d.Origin
+                Dim HasBas As Boolean = False
                 For Each TmpPnt As Point3d In Pnts3
                     Dim ActPnt As Point3d = TmpPnt
                     '
@@ -193,7 +193,7 @@ Public Module DrawCmdUtils
                     trans.AddNewlyCreatedDBObject(LinPlin, True)
                     EntIds.Add(LinPlin.ObjectId)
                     '
-                    If Not BasPnt.Equals(Point3d.Origin) Then
+                    If HasBas Then
                         ' The rectangle between the previous vertex and this one has its sides at
                         ' azimuth +270 and +90 of the segment direction. This gives a band twice
                         ' the offset wide that joins the two end circles.
@@ -211,6 +211,7 @@ Public Module DrawCmdUtils
                     End If
                     '
                     BasPnt = ActPnt
+                    HasBas = True
                 Next
             Next
             ObjCol = New DBObjectCollection
@@ -651,13 +652,15 @@ Public Module DrawCmdUtils
                 '
                 Dim SltPnt As New Point3d
                 Dim TmpEnt As Entity = SltId.GetObject(OpenMode.ForWrite)
-                ' Dimensions that are not ordinate dimensions leave SltPnt at the origin, so they
-                ' are relabelled with zero coordinates.
+                ' Dimensions that are not ordinate dimensions have no labelled point and are
+                ' left unchanged.
                 If TypeOf TmpEnt Is Dimension Then
                     Dim MyDim As Dimension = TmpEnt
                     If TypeOf MyDim Is OrdinateDimension Then
                         Dim MyOrd As OrdinateDimension = MyDim
                         SltPnt = MyOrd.Origin
+                    Else
+                        Continue For
                     End If
                 ElseIf TypeOf TmpEnt Is Leader Then
                     Dim MyLdr As Leader = TmpEnt

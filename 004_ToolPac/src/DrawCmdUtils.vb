@@ -266,9 +266,10 @@ Public Module DrawCmdUtils
             'CIRCLES ON THE NODES, RECTANGLES ON THE SEGMENTS
             For Each LidObj As ObjectId In LprSsr.Value.GetObjectIds
                 Dim LpcPts As Point3dCollection = GenOther.ObjPointsGetX(CType(LtrDbs.GetObject(LidObj, OpenMode.ForRead), Entity).Database, LtrDbs, LidObj, -1.0)
-                ' Point3d.Origin marks that no previous node has been seen. It is reset for each
+                ' LblFst marks that no previous node has been seen. It is reset for each
                 ' object, so rectangles never join nodes of two different objects.
                 Dim LpoPrv As Point3d = Point3d.Origin
+                Dim LblFst As Boolean = True
                 For Each LpoCur As Point3d In LpcPts
 
                     'CIRCLE AROUND THE NODE
@@ -285,7 +286,7 @@ Public Module DrawCmdUtils
                     LlbTmp.Add(LpyCir.ObjectId)
 
                     'RECTANGLE ALONG THE SEGMENT FROM THE PREVIOUS NODE
-                    If Not LpoPrv.Equals(Point3d.Origin) Then
+                    If Not LblFst Then
                         ' The rectangle is 2 × offset wide, which matches the circle diameter, so
                         ' it meets the node circles and the union has no notches.
                         Dim LpyRec As New Polyline(4)
@@ -304,6 +305,7 @@ Public Module DrawCmdUtils
                         LlbTmp.Add(LpyRec.ObjectId)
                     End If
                     LpoPrv = LpoCur
+                    LblFst = False
                 Next
             Next
 
@@ -891,6 +893,8 @@ Public Module DrawCmdUtils
                     Dim LdmObj As Dimension = CType(LenObj, Dimension)
                     If TypeOf LdmObj Is OrdinateDimension Then
                         LpoRef = CType(LdmObj, OrdinateDimension).Origin
+                    Else
+                        Continue For
                     End If
                 ElseIf TypeOf LenObj Is Leader Then
                     LpoRef = CType(LenObj, Leader).StartPoint
@@ -1218,7 +1222,8 @@ Public Module DrawCmdUtils
                             LpaAng.UseBasePoint = CType(True, Boolean)
                             ' GetAngle returns a math angle. It is converted so that it matches
                             ' the azimuth convention of the other keywords.
-                            LdbAzm = SupGenMath.Math2Azimuth(SupExtEditor.ActEdt.GetAngle(LpaAng).Value)
+                            Dim LprAng As PromptDoubleResult = SupExtEditor.ActEdt.GetAngle(LpaAng)
+                            If LprAng.Status = PromptStatus.OK Then LdbAzm = SupGenMath.Math2Azimuth(LprAng.Value)
 
                         Case "CLOSE"
                             LblExt = CType(True, Boolean)
