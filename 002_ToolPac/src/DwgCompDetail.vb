@@ -642,7 +642,7 @@ Public Class DwgCompDetail
                                                                                 ' One row is written for each differing property.
                                                                                 ' The entity goes into the colour list at most once,
                                                                                 ' tagged C.
-                                                                                ResGrd.Rows.Add("Objects", OldEnt.GetType.Name, "ObjectID:" & OldEnt.ObjectId.ToString, "ObjectID:" & OldEnt.ObjectId.ToString, PrpNme & " Property Varies")
+                                                                                ResGrd.Rows.Add("Objects", OldEnt.GetType.Name, "ObjectID:" & OldEnt.ObjectId.ToString, "ObjectID:" & NewOjb.ToString, PrpNme & " Property Varies")
                                                                                 'Place the old object in the row color change reference list
                                                                                 If Not ObjLst.Contains(OldOjb) Then
                                                                                     ' ObjHnd and ObjLst are filled in step. ObjLst keeps

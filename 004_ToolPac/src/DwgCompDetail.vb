@@ -96,8 +96,24 @@ Public Class DwgCompDetail
                 Using acDbOld As New acDbDbs(False, True)
                     Using acDbNew As New acDbDbs(False, True)
                         ' FileShare.ReadWrite allows a drawing that is open elsewhere to be read.
-                        acDbOld.ReadDwgFile(OldFil.Text, FileShare.ReadWrite, False, "")
-                        acDbNew.ReadDwgFile(NewFil.Text, FileShare.ReadWrite, False, "")
+                        Try
+                            acDbOld.ReadDwgFile(OldFil.Text, FileShare.ReadWrite, False, "")
+                            acDbNew.ReadDwgFile(NewFil.Text, FileShare.ReadWrite, False, "")
+                        Catch ex As Exception
+                            ' Restore Active Drawing and Form
+                            Using DocLck As acAppSvc.DocumentLock = acApp.DocumentManager.MdiActiveDocument.LockDocument
+                                Using trans As acDbTrx = ActDbs.TransactionManager.StartTransaction
+                                    LayoutRename(ActEdt, ".", "Layout1")
+                                    acDbLpm.Current.CreateLayout("Layout2")
+                                    trans.Commit()
+                                End Using
+                            End Using
+                            Me.Cursor = Cursors.Default
+                            ResGrd.ResumeLayout()
+                            Accept.Enabled = True
+                            MsgBox("A specified file cannot be read !!!", vbExclamation, Text)
+                            Exit Sub
+                        End Try
 
                         ' Prepare Transactions
                         Using trnOld As acDbTrx = acDbOld.TransactionManager.StartTransaction
@@ -233,7 +249,7 @@ Public Class DwgCompDetail
                                         For Each dbe As DictionaryEntry In snsDct
                                             Using snsGrp As acDbGrp = CType(trnNew.GetObject(CType(dbe.Value, acDbObjId), acOpenMode.ForRead), acDbGrp)
                                                 If Not osDct.Contains(snsGrp.Name) Then
-                                                    ResGrd.Rows.Add("Groups", "", snsGrp.Name, "", "Added")
+                                                    ResGrd.Rows.Add("Groups", "", "", snsGrp.Name, "Added")
                                                 End If
                                             End Using
                                         Next
@@ -399,7 +415,7 @@ Public Class DwgCompDetail
                                                             End Using
                                                         Next
                                                         If Not LayFnd Then
-                                                            ResGrd.Rows.Add("Layouts", "", osnLyo.LayoutName, "", "Added")
+                                                            ResGrd.Rows.Add("Layouts", "", "", osnLyo.LayoutName, "Added")
                                                         End If
                                                     End Using
                                                 End If
@@ -437,40 +453,40 @@ Public Class DwgCompDetail
                                           snsDct As acDbDct = CType(trnNew.GetObject(acDbNew.PlotSettingsDictionaryId, acOpenMode.ForRead), acDbDct)
                                         For Each dbe As DictionaryEntry In osDct
                                             Using osrPse As acDbPse = CType(trnOld.GetObject(CType(dbe.Value, acDbObjId), acOpenMode.ForRead), acDbPse)
-                                                If Not snsDct.Contains(osrPse.PlotConfigurationName) Then
+                                                If Not snsDct.Contains(osrPse.PlotSettingsName) Then
                                                     ResGrd.Rows.Add({"PlotConfigs", "", osrPse.PlotConfigurationName, "", "Not Found"})
                                                 Else
-                                                    Using snsPse As acDbPse = CType(trnNew.GetObject(CType(snsDct(osrPse.PlotConfigurationName), acDbObjId), acOpenMode.ForRead), acDbPse)
+                                                    Using snsPse As acDbPse = CType(trnNew.GetObject(CType(snsDct(osrPse.PlotSettingsName), acDbObjId), acOpenMode.ForRead), acDbPse)
                                                         ' Page Setup Media Differences
                                                         If osrPse.CanonicalMediaName.ToUpper <> snsPse.CanonicalMediaName.ToUpper Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.CanonicalMediaName, snsPse.CanonicalMediaName, "Media Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.CanonicalMediaName, snsPse.CanonicalMediaName, "Media Varies")
                                                         End If
                                                         If osrPse.PlotCentered <> snsPse.PlotCentered Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.PlotCentered.ToString, snsPse.PlotCentered.ToString, "Centered Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.PlotCentered.ToString, snsPse.PlotCentered.ToString, "Centered Varies")
                                                         End If
                                                         If osrPse.PlotConfigurationName.ToUpper <> snsPse.PlotConfigurationName.ToUpper Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.PlotConfigurationName, snsPse.PlotConfigurationName, "Config Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.PlotConfigurationName, snsPse.PlotConfigurationName, "Config Varies")
                                                         End If
                                                         If osrPse.PlotHidden <> snsPse.PlotHidden Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.PlotHidden.ToString, snsPse.PlotHidden.ToString, "Hidden Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.PlotHidden.ToString, snsPse.PlotHidden.ToString, "Hidden Varies")
                                                         End If
                                                         If osrPse.PlotOrigin <> snsPse.PlotOrigin Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.PlotOrigin.ToString, snsPse.PlotOrigin.ToString, "Origin Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.PlotOrigin.ToString, snsPse.PlotOrigin.ToString, "Origin Varies")
                                                         End If
                                                         If osrPse.PlotPaperUnits <> snsPse.PlotPaperUnits Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.PlotPaperUnits.ToString, snsPse.PlotPaperUnits.ToString, "Units Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.PlotPaperUnits.ToString, snsPse.PlotPaperUnits.ToString, "Units Varies")
                                                         End If
                                                         If osrPse.PlotRotation <> snsPse.PlotRotation Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.PlotRotation.ToString, snsPse.PlotRotation.ToString, "Rotation Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.PlotRotation.ToString, snsPse.PlotRotation.ToString, "Rotation Varies")
                                                         End If
                                                         If osrPse.PlotType <> snsPse.PlotType Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.PlotType.ToString, snsPse.PlotType.ToString, "Type Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.PlotType.ToString, snsPse.PlotType.ToString, "Type Varies")
                                                         End If
                                                         If osrPse.PlotViewportBorders <> snsPse.PlotViewportBorders Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.PlotViewportBorders.ToString, snsPse.PlotViewportBorders.ToString, "VpBorders Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.PlotViewportBorders.ToString, snsPse.PlotViewportBorders.ToString, "VpBorders Varies")
                                                         End If
                                                         If osrPse.StdScale <> snsPse.StdScale Then
-                                                            ResGrd.Rows.Add("Layouts", osrPse.PlotConfigurationName, osrPse.StdScale.ToString, snsPse.StdScale.ToString, "StdScale Varies")
+                                                            ResGrd.Rows.Add("PlotConfigs", osrPse.PlotConfigurationName, osrPse.StdScale.ToString, snsPse.StdScale.ToString, "StdScale Varies")
                                                         End If
                                                     End Using
                                                 End If
@@ -478,8 +494,8 @@ Public Class DwgCompDetail
                                         Next
                                         For Each dbe As DictionaryEntry In snsDct
                                             Using snsPse As acDbPse = CType(trnNew.GetObject(CType(dbe.Value, acDbObjId), acOpenMode.ForRead), acDbPse)
-                                                If Not osDct.Contains(snsPse.PlotConfigurationName) Then
-                                                    ResGrd.Rows.Add({"PlotConfigs", "", snsPse.PlotConfigurationName, "", "Added"})
+                                                If Not osDct.Contains(snsPse.PlotSettingsName) Then
+                                                    ResGrd.Rows.Add({"PlotConfigs", "", "", snsPse.PlotConfigurationName, "Added"})
                                                 End If
                                             End Using
                                         Next
@@ -717,7 +733,7 @@ Public Class DwgCompDetail
                                                                                     Dim oseVal As String = osePpt.GetValue(osoEnt, Nothing).ToString
                                                                                     Dim osnVal As String = osePpt.GetValue(osnObj, Nothing).ToString
                                                                                     If oseVal <> osnVal Then
-                                                                                        ResGrd.Rows.Add("Objects", osoEnt.GetType.Name, "ObjectID:" & osoEnt.ObjectId.ToString, "ObjectID:" & osoEnt.ObjectId.ToString, osePpt.Name & " Property Varies")
+                                                                                        ResGrd.Rows.Add("Objects", osoEnt.GetType.Name, "ObjectID:" & osoEnt.ObjectId.ToString, "ObjectID:" & osnOid.ToString, osePpt.Name & " Property Varies")
                                                                                         ' Each object is queued for copying once, however
                                                                                         ' many of its properties differ. A report row is
                                                                                         ' still added for every differing property.
@@ -817,6 +833,7 @@ Public Class DwgCompDetail
                                         ' The copy phase runs on the active document's database
                                         ' while both side databases are still open.
                                         ' WblockCloneObjects needs its source databases alive.
+                                        Using DocLck As acAppSvc.DocumentLock = acApp.DocumentManager.MdiActiveDocument.LockDocument
                                         Using trnSav As acDbTrx = acApp.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                                             Dim CpyCln As New acDbObjIdCol
                                             For Each oid As acDbObjId In ChgCln
@@ -884,6 +901,7 @@ Public Class DwgCompDetail
                                             ' object has been processed.
                                             trnSav.Commit()
                                         End Using
+                                        End Using
                                     End If
                                 End If
 
@@ -894,16 +912,17 @@ Public Class DwgCompDetail
                 End Using
 
                 ' Remove New Layouts
+                Using DocLck As acAppSvc.DocumentLock = acApp.DocumentManager.MdiActiveDocument.LockDocument
                 Using trnSav As acDbTrx = ActDbs.TransactionManager.StartTransaction
                     ' "." is removed only when LayoutList reports more than two entries, so the
                     ' placeholder stays if no layout was added by the copy.
                     If LayoutList(ActEdt).Count > 2 Then
                         LayoutDelete(ActEdt, ".")
-                        trnSav.Commit()
                     End If
                     trnSav.Commit()
                     ' Regen makes the recoloured clones show at once.
                     ActEdt.Regen
+                End Using
                 End Using
 
                 ' Set Form (Post-Processing)
