@@ -593,7 +593,7 @@ Partial Public Class DwgProcess
 
     Private Sub ExtractSave_Click(sender As Object, e As EventArgs) Handles ExtractSave.Click
 
-        Dim Dlg As New SaveFileDialog
+        Using Dlg As New SaveFileDialog
         Dlg.Filter = "Hypertext Markup Language (*.htm)|*.htm|Rich Text Format (*.rtf)|*.rtf|Plain Text Format (*.txt)|*.txt"
         ' FilterIndex is 1-based, so RTF is the default.
         Dlg.FilterIndex = 2
@@ -629,6 +629,7 @@ Partial Public Class DwgProcess
             End If
 
         End If
+        End Using
 
     End Sub
 

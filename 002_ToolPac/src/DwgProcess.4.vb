@@ -491,7 +491,7 @@ Partial Public Class DwgProcess
 
     Private Sub ExtractSave_Click(sender As Object, e As EventArgs) _
     Handles ExtractSave.Click
-        Dim sfd As New SaveFileDialog()
+        Using sfd As New SaveFileDialog()
 
         sfd.Filter = "Hypertext Markup Language (*.htm)|*.htm" _
                  + "|" + "Rich Text Format (*.rtf)|*.rtf" _
@@ -516,6 +516,7 @@ Partial Public Class DwgProcess
                 End Select
             End If
         End If
+        End Using
     End Sub
 
     Private Sub LayerDatClr_Click(sender As Object, e As EventArgs) _

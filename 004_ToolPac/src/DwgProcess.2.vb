@@ -542,7 +542,7 @@ Partial Public Class DwgProcess
 	''' </summary>
 	Private Sub ExtractSave_Click(sender As Object, e As EventArgs)
 		'
-		Dim DlgSav As New WinForms.SaveFileDialog()
+		Using DlgSav As New WinForms.SaveFileDialog()
 		'
 		DlgSav.Filter = "Hypertext Markup Language (*.htm)|*.htm|" +
 						"Rich Text Format (*.rtf)|*.rtf|" +
@@ -580,6 +580,8 @@ Partial Public Class DwgProcess
 			End If
 			'
 		End If
+		'
+		End Using
 		'
 	End Sub
 	Private Sub LayerDatClr_Click(sender As Object, e As EventArgs)
