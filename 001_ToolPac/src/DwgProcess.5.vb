@@ -175,7 +175,7 @@ Partial Public Class DwgProcess
                             PrpFL5.Text = "<Comments>"
                         Case "HYPERLINKBASE"
                             PrpHlb.Checked = True
-                            PrpFL6.Text = "<HyperlinkBase>"
+                            PrpFL6.Text = "<" & Col.ColumnName & ">"
                         Case "LASTSAVEDBY"
                             PrpLsb.Checked = True
                             PrpFL7.Text = "<" & Col.ColumnName & ">"

@@ -202,7 +202,7 @@ Partial Public Class DwgProcess
                             PrpFL5.Text = "<Comments>"
                         Case "HYPERLINKBASE"
                             PrpHlb.Checked = True
-                            PrpFL6.Text = "<HyperlinkBase>"
+                            PrpFL6.Text = "<" & UseCol.ColumnName & ">"
                         Case "LASTSAVEDBY"
                             PrpLsb.Checked = True
                             PrpFL7.Text = "<" & UseCol.ColumnName & ">"

@@ -145,7 +145,7 @@ Partial Public Class DwgProcess
                 For i As Short = 0 To LayerPrcGrd.RowCount - 1
                     Dim RowDat As String = ""
                     For j As Short = 0 To LayerPrcGrd.ColumnCount - 1
-                        RowDat &= IIf(IsValid(RowDat), "¦", "")
+                        RowDat &= IIf(j > 0, "¦", "")
                         RowDat &= LayerPrcGrd(j, i).Value
                     Next
                     PrintLine(1, RowDat)
@@ -225,13 +225,13 @@ Partial Public Class DwgProcess
                                 PrpFL5.Text = "<Comments>"
                             Case Is = "HYPERLINKBASE"
                                 PrpHlb.Checked = True
-                                PrpFL6.Text = "<HyperlinkBase>"
+                                PrpFL6.Text = "<" & DataCol.ColumnName & ">"
                             Case Is = "LASTSAVEDBY"
                                 PrpLsb.Checked = True
-                                PrpFL7.Text = "<LastSavedBy>"
+                                PrpFL7.Text = "<" & DataCol.ColumnName & ">"
                             Case Is = "REVISIONNUMBER"
                                 PrpRev.Checked = True
-                                PrpFL8.Text = "<RevisionNumber>"
+                                PrpFL8.Text = "<" & DataCol.ColumnName & ">"
                             ' Unrecognised columns become custom properties whose value is a
                             ' placeholder for the same column.
                             Case Else
