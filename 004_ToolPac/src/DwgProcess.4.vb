@@ -202,6 +202,7 @@ Partial Public Class DwgProcess
             Case "UCS" : Selections = RenameUcsLst
             Case "View" : Selections = RenameVueLst
         End Select
+        If Selections Is Nothing Then Exit Sub
         '  sorts the list in an alphabetical order.
         Selections.Sort()
         '  Create a Selection list
@@ -220,9 +221,9 @@ Partial Public Class DwgProcess
             '  Open the file for use
             Const FilInp As Short = 1
             Dim RowMax As Short
-            ' File number 1 is fixed. FileOpen throws if that number is already open, and it stays
-            ' open if anything throws before FileClose.
+            ' File number 1 is fixed. FileOpen throws if that number is already open.
             FileOpen(FilInp, DgnOpen.FileName, Microsoft.VisualBasic.OpenMode.Input)      ' Create an input file channel, Overwriting, global Scope, basic file for ascii data storage
+            Try
             '  Input the number of rows and loop for each line from file
             RowMax = CShort(LineInput(FilInp))                                 ' Pick up the maximal number of rows to input
             RenGrd.Rows.Clear()                                                ' Clear the rows
@@ -237,7 +238,9 @@ Partial Public Class DwgProcess
                     RenGrd(R, C).Value = TmpAry(R)
                 Next R
             Next C
-            FileClose(FilInp)
+            Finally
+                FileClose(FilInp)
+            End Try
             ReplaceListUpdate()
         End If
 
@@ -285,6 +288,7 @@ Partial Public Class DwgProcess
             Const FilInp As Short = 1
             Dim RowMax As Short
             FileOpen(FilInp, DgnOpen.FileName, Microsoft.VisualBasic.OpenMode.Input)             ' Create an input file channel, Overwriting, global Scope, basic file for ascii data storage
+            Try
             '   Input the number of rows And loop for each line from file
             RowMax = CShort(LineInput(FilInp))                                        ' Pick up the maximal number of rows to input
             RepathPrcGrd.Rows.Clear()                                                 ' Clear the rows
@@ -297,7 +301,9 @@ Partial Public Class DwgProcess
                     RepathPrcGrd(X, Y).Value = LineInput(FilInp)
                 Next X
             Next Y
-            FileClose(FilInp)
+            Finally
+                FileClose(FilInp)
+            End Try
             ReplaceListUpdate()
         End If
     End Sub                                                                             ' Request location for the load of the data structure
@@ -352,8 +358,9 @@ Partial Public Class DwgProcess
     End Sub
 
     Private Sub ReplaceClear_Click(sender As Object, e As EventArgs)               ' Clear the item list
-        ' This empties the records only. ReplacePrcLst is not refreshed here.
+        ' This empties the records and refreshes ReplacePrcLst to match.
         ReplaceData.Clear()                                                                                   ' Clear the items in the replace data
+        ReplaceListUpdate()                                                                                   ' Update the item list
         RepObjTyp.Text = "*"                                                                                  ' Clear the Object Type
         ReplaceFndGrd.Rows.Clear()                                                                            ' Clear the Finding Grid
         ReplaceRepGrd.Rows.Clear()                                                                            ' Clear the Replacing Grid
