@@ -29,6 +29,7 @@ Partial Public Class DwgProcess
         Dim RepI3L As String() = PrcRul.FndDat.Split(ChrW(166))
         For Each GrpSub As String In RepI3L
             Dim RepGrp As Boolean = False
+            PrcVal = Nothing
             Dim RepI2L As String() = GrpSub.Split(ChrW(187))
             ' BlockName starts as a pass without reading the object.
             If RepI2L(0) = "BlockName" Then
@@ -87,12 +88,12 @@ Partial Public Class DwgProcess
                 ' by the last find group, not by this row's property.
                 If RepC2L(1) = "RB" Then
                     Dim RepFnd As String = SplitLast(PrcRul.FndDat, ChrW(187))
-                    If PrcVal.ToString.ToUpper.StartsWith(RepFnd.ToUpper) Then
+                    If PrcVal IsNot Nothing AndAlso PrcVal.ToString.ToUpper.StartsWith(RepFnd.ToUpper) Then
                         RepC2L(2) &= PrcVal.ToString.Substring(RepFnd.Length)
                     End If
                 ElseIf RepC2L(1) = "RE" Then
                     Dim RepFnd As String = SplitLast(PrcRul.FndDat, ChrW(187))
-                    If PrcVal.ToString.ToUpper.StartsWith(RepFnd.ToUpper) Then
+                    If PrcVal IsNot Nothing AndAlso PrcVal.ToString.ToUpper.StartsWith(RepFnd.ToUpper) Then
                         RepC2L(2) = PrcVal.ToString.Substring(0, RepFnd.Length) & RepC2L(2)
                     End If
                 ElseIf RepC2L(1) = "SP" Then 'Set Prefix
@@ -117,14 +118,17 @@ Partial Public Class DwgProcess
                     Using HypLnkCol As HyperLinkCollection = PrcObj.Hyperlinks
                         ' The first link is read before the collection is emptied so its
                         ' Description and SubLocation carry over to the single replacement link.
-                        Dim HypLnk As HyperLink = HypLnkCol.Item(0)
+                        Dim HypLnk As HyperLink = Nothing
+                        If HypLnkCol.Count > 0 Then HypLnk = HypLnkCol.Item(0)
                         Do Until HypLnkCol.Count = 0
                             HypLnkCol.RemoveAt(0)
                         Loop
                         Using newHypLnk As New HyperLink
                             newHypLnk.Name = RepC2L(2)
-                            newHypLnk.Description = HypLnk.Description
-                            newHypLnk.SubLocation = HypLnk.SubLocation
+                            If HypLnk IsNot Nothing Then
+                                newHypLnk.Description = HypLnk.Description
+                                newHypLnk.SubLocation = HypLnk.SubLocation
+                            End If
                             HypLnkCol.Add(newHypLnk)
                         End Using
                     End Using
@@ -160,7 +164,7 @@ Partial Public Class DwgProcess
         ' Stops at RowCount - 2 to leave out the grid's empty new-entry row. Rows with no valid
         ' property cell are dropped.
         For GrdCtr As Int16 = 0 To GrdObj.RowCount - 2
-            If GrdObj.Item(0, GrdCtr).Value.ToString.IsValid Then
+            If GrdObj.Item(0, GrdCtr).Value IsNot Nothing AndAlso GrdObj.Item(0, GrdCtr).Value.ToString.IsValid Then
                 GrpSub = GrdObj.Item(0, GrdCtr).Value & ChrW(187) & GrdObj.Item(1, GrdCtr).Value & ChrW(187) & GrdObj.Item(2, GrdCtr).Value
                 ' The separator goes only between groups, so a single row gives no leading ¦.
                 GrpStr &= IIf(GrpStr.IsValid, ChrW(166), "")
@@ -393,6 +397,7 @@ Partial Public Class DwgProcess
         ' While grid edits are pending, the grids still show the rule at ReplaceLast. That rule is
         ' saved back and the new selection is not loaded on this change.
         If ReplaceEdit = False Then
+            If ReplacePrcLst.SelectedIndex < 0 Then Exit Sub
             ReplaceTemp = ReplaceData(ReplacePrcLst.SelectedIndex)
             RepObjTyp.Text = ReplaceTemp.ObjTyp
             ReplaceStr2Grd(ReplaceFndGrd, ReplaceTemp.FndDat)
