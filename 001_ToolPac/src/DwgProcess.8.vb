@@ -29,6 +29,11 @@ Partial Public Class DwgProcess
             ' keeps this from running on an empty grid.
             VarNam = VarGrd.Item(0, VarGrd.CurrentRow.Index).Value         'Get the variable name in the list so we know which one to get
             Dim myval = Bricscad.ApplicationServices.Application.GetSystemVariable(VarNam)          'Get the system variable
+            If TypeOf myval Is Point3d Then
+                myval = New Double() {myval.X, myval.Y, myval.Z}
+            ElseIf TypeOf myval Is Point2d Then
+                myval = New Double() {myval.X, myval.Y}
+            End If
             Select Case VarType(myval)
                 Case VariantType.Double                     'Is it a real number? Then convert to significant digits
                     VarVal = FormatSig(myval, 16)

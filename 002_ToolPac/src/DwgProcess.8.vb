@@ -106,6 +106,11 @@ Partial Public Class DwgProcess
         If VarGrd.RowCount > 0 Then
             Dim StrVarVal As String = ""
             Dim SysVal As Object = IcadApp.GetSystemVariable(CStr(VarGrd(0, VarGrd.CurrentRow.Index).Value))
+            If TypeOf SysVal Is Point3d Then
+                SysVal = DirectCast(SysVal, Point3d).ToArray()
+            ElseIf TypeOf SysVal Is Point2d Then
+                SysVal = DirectCast(SysVal, Point2d).ToArray()
+            End If
             Select Case VarType(SysVal)
                 Case VariantType.Double
                     StrVarVal = FormatSig(CDbl(SysVal), 16)

@@ -120,6 +120,11 @@ Partial Public Class DwgProcess
             ' current row.
             VarNam = VarGrd(0, VarGrd.CurrentRow.Index).Value				'Get current cell
             Res = Core.Application.GetSystemVariable(VarNam)				'Get the system variable value
+            If TypeOf Res Is Autodesk.AutoCAD.Geometry.Point3d Then
+                Res = DirectCast(Res, Autodesk.AutoCAD.Geometry.Point3d).ToArray()
+            ElseIf TypeOf Res Is Autodesk.AutoCAD.Geometry.Point2d Then
+                Res = DirectCast(Res, Autodesk.AutoCAD.Geometry.Point2d).ToArray()
+            End If
             Select Case VarType(Res)										'Case Select Variable Type
                 Case vbDouble													'Double value
                     ' Doubles are shown to 16 significant digits so the stored precision is kept.

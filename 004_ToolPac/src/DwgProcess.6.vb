@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Text
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Runtime
+Imports Autodesk.AutoCAD.Geometry
 
 Partial Public Class DwgProcess
     Inherits System.Windows.Forms.Form
@@ -82,6 +83,11 @@ Partial Public Class DwgProcess
         ' The variable name is read from column 0 of the current row. The result goes to column 1
         ' of that same row.
         Dim VariableVal As Object = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable(VarGrd.Item(0, VarGrd.CurrentRow.Index).Value)
+        If TypeOf VariableVal Is Point3d Then
+            VariableVal = DirectCast(VariableVal, Point3d).ToArray()
+        ElseIf TypeOf VariableVal Is Point2d Then
+            VariableVal = DirectCast(VariableVal, Point2d).ToArray()
+        End If
         VarDatTyp = VarType(VariableVal)
         Select Case VarDatTyp
             Case VariantType.Double
