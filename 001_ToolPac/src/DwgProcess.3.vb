@@ -842,14 +842,14 @@ Partial Public Class DwgProcess
                                                     ' ends the scan. With an empty IncLst nothing is
                                                     ' marked.
                                                     If PurItm.StartsWith("*") AndAlso PurItm.EndsWith("*") Then
-                                                        PurItm = PurItm.Substring(1, PurItm.Length - 2)
+                                                        PurItm = PurItm.Substring(1, Math.Max(PurItm.Length - 2, 0))
                                                         If PurDcy.Key.ToString.ToUpper.Contains(PurItm) Then
                                                             LstDel = True
                                                         Else
                                                             Continue For
                                                         End If
                                                     Else
-                                                        If System.Text.RegularExpressions.Regex.IsMatch(PurDcy.Key.ToString.ToUpper, PurItm) Then
+                                                        If PurItm.Length > 0 AndAlso System.Text.RegularExpressions.Regex.IsMatch(PurDcy.Key.ToString.ToUpper, PurItm) Then
                                                             LstDel = True
                                                         Else
                                                             Continue For
@@ -865,7 +865,7 @@ Partial Public Class DwgProcess
                                                     ' exclude "ACAD_GROUP" removes ACAD_MLINESTYLE but
                                                     ' keeps ACAD_GROUP.
                                                     If PurItm.StartsWith("*") AndAlso PurItm.EndsWith("*") Then
-                                                        PurItm = PurItm.Substring(1, PurItm.Length - 2)
+                                                        PurItm = PurItm.Substring(1, Math.Max(PurItm.Length - 2, 0))
                                                         If PurDcy.Key.ToString.ToUpper.Contains(PurItm) Then
                                                             LstDel = False
                                                         Else
@@ -1911,7 +1911,11 @@ Partial Public Class DwgProcess
                                                         EsdDbd = tr.GetObject(DwgDb.LayerStateManager.LayerStatesDictionaryId(False), OpenMode.ForRead)
                                                         If EsdDbd.Count > 0 Then
                                                             For Each EsdDby In EsdDbd
-                                                                StaLys.ExportLayerState(EsdDby.Key.ToString, String.Concat(StaIdk, "/", EsdDby.Key.ToString, ".las"))
+                                                                Try
+                                                                    StaLys.ExportLayerState(EsdDby.Key.ToString, String.Concat(StaIdk, "/", EsdDby.Key.ToString, ".las"))
+                                                                Catch ex As System.Exception
+                                                                    SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Error Processing [" & IO.Path.GetFileNameWithoutExtension(DwgFil) & "] while exporting to [" & StaIdk & "]", True)
+                                                                End Try
                                                             Next
                                                         End If
                                                     Catch ex As System.Exception

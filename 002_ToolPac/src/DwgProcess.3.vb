@@ -319,7 +319,7 @@ Partial Public Class DwgProcess
                                                 End If
                                             End If
                                             If Not String.IsNullOrEmpty(NewLayLtp) Then
-                                                DwgLinTbl.UpgradeOpen()
+                                                If Not DwgLinTbl.IsWriteEnabled Then DwgLinTbl.UpgradeOpen()
                                                 If DwgLinTbl.Has(NewLayLtp) Then
                                                     ' Continuous is always resolved through
                                                     ' SymbolUtilityServices rather than by looking it up
@@ -414,14 +414,14 @@ Partial Public Class DwgProcess
                                                     ' test. For example "*ACAD*" matches any key
                                                     ' containing ACAD.
                                                     If Fnd.StartsWith("*") AndAlso Fnd.EndsWith("*") Then
-                                                        Fnd = Fnd.Substring(1, Fnd.Length - 2)
+                                                        Fnd = Fnd.Substring(1, Math.Max(Fnd.Length - 2, 0))
                                                         If devent.Key.ToString.ToUpper.Contains(Fnd) Then Flg = True : Exit For
                                                     Else
                                                         ' Any other pattern is an unanchored regular
                                                         ' expression. "ACAD_GROUP" matches any key
                                                         ' containing it, and "ACAD*" means ACA followed by
                                                         ' any number of D.
-                                                        If System.Text.RegularExpressions.Regex.IsMatch(devent.Key.ToString.ToUpper, Fnd) Then Flg = True : Exit For
+                                                        If Fnd.Length > 0 AndAlso System.Text.RegularExpressions.Regex.IsMatch(devent.Key.ToString.ToUpper, Fnd) Then Flg = True : Exit For
                                                     End If
                                                 Next
                                                 ' Exclusions run after inclusions and win. With
@@ -429,7 +429,7 @@ Partial Public Class DwgProcess
                                                 ' ACAD_GROUP is kept.
                                                 For Each Fnd As String In ExcLst
                                                     If Fnd.StartsWith("*") AndAlso Fnd.EndsWith("*") Then
-                                                        Fnd = Fnd.Substring(1, Fnd.Length - 2)
+                                                        Fnd = Fnd.Substring(1, Math.Max(Fnd.Length - 2, 0))
                                                         If devent.Key.ToString.ToUpper.Contains(Fnd) Then Flg = False : Exit For
                                                     Else
                                                         If System.Text.RegularExpressions.Regex.IsMatch(devent.Key.ToString.ToUpper, Fnd) Then Flg = False : Exit For
@@ -1329,7 +1329,11 @@ Partial Public Class DwgProcess
                                                             For Each LayDte As td.DBDictionaryEntry In LayDic
                                                                 ' The argument is a folder. Each state is written
                                                                 ' there as its own .las file named after the state.
-                                                                LayStaMgm.ExportLayerState(LayDte.Key.ToString, NamStr & "\" & LayDte.Key.ToString & ".las")
+                                                                Try
+                                                                    LayStaMgm.ExportLayerState(LayDte.Key.ToString, NamStr & "\" & LayDte.Key.ToString & ".las")
+                                                                Catch ExpErr As System.Exception
+                                                                    EchoString(ActEdt, "DS> Error Processing [" & System.IO.Path.GetFileNameWithoutExtension(DwgFil) & "] while exporting to [" & NamStr & "]", True)
+                                                                End Try
                                                             Next
                                                         End If
                                                     Catch Ex As System.Exception

@@ -602,6 +602,7 @@ Partial Public Class DwgProcess
                                     If PurDic.Checked = True Then
                                         DocDic = dbTrn.GetObject(DrwDtb.NamedObjectsDictionaryId, OpenMode.ForWrite)
                                         '               Objd is incorporated in For Each to deal with the fact the built in dictionaries change in the collection
+                                        Dim PurKey As New List(Of String)
                                         For Each Objd In DocDic
                                             CantPur = False
                                             ' PurAll removes every entry of the named objects
@@ -618,13 +619,13 @@ Partial Public Class DwgProcess
                                                 ' upper-cased when the lists were built.
                                                 For Each FndStr In IncLst
                                                     If FndStr.StartsWith("*") AndAlso FndStr.EndsWith("*") Then
-                                                        FndStr = FndStr.Substring(1, FndStr.Length - 2)
+                                                        FndStr = FndStr.Substring(1, Math.Max(FndStr.Length - 2, 0))
                                                         If Objd.Key.ToString.ToUpper.Contains(FndStr) Then
                                                             CantPur = True
                                                             Exit For
                                                         End If
                                                     Else
-                                                        If System.Text.RegularExpressions.Regex.IsMatch(Objd.Key.ToString.ToUpper, FndStr) Then
+                                                        If FndStr.Length > 0 AndAlso System.Text.RegularExpressions.Regex.IsMatch(Objd.Key.ToString.ToUpper, FndStr) Then
                                                             CantPur = True
                                                             Exit For
                                                         End If
@@ -635,7 +636,7 @@ Partial Public Class DwgProcess
                                                 ' inclusion.
                                                 For Each RptStr In ExcLst
                                                     If RptStr.StartsWith("*") AndAlso RptStr.EndsWith("*") Then
-                                                        RptStr = RptStr.Substring(1, RptStr.Length - 2)
+                                                        RptStr = RptStr.Substring(1, Math.Max(RptStr.Length - 2, 0))
                                                         If Objd.Key.ToString.ToUpper.Contains(RptStr) Then
                                                             CantPur = False
                                                             Exit For
@@ -649,9 +650,12 @@ Partial Public Class DwgProcess
                                                 Next
                                             End If
                                             If CantPur = True Then
-                                                DocDic.Remove(Objd.Key)
+                                                PurKey.Add(Objd.Key.ToString)
                                                 WrtFlg = True
                                             End If
+                                        Next
+                                        For Each DelKey As String In PurKey
+                                            DocDic.Remove(DelKey)
                                         Next
                                     End If
 
@@ -1647,7 +1651,11 @@ Partial Public Class DwgProcess
                                                                 ' there as <state name>.las. If the drawing has no
                                                                 ' layer state dictionary, the Null id makes
                                                                 ' GetObject throw and the error is swallowed.
-                                                                lsm.ExportLayerState(err1.Key.ToString, SndDat1 & "\" & err1.Key.ToString & ".las")
+                                                                Try
+                                                                    lsm.ExportLayerState(err1.Key.ToString, SndDat1 & "\" & err1.Key.ToString & ".las")
+                                                                Catch ExpErr As System.Exception
+                                                                    SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Error Processing [" & System.IO.Path.GetFileNameWithoutExtension(DwgFil) & "] while exporting to [" & SndDat1 & "]", True)
+                                                                End Try
                                                             Next
                                                         End If
                                                     Catch errfe1

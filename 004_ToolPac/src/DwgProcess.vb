@@ -68,8 +68,9 @@ Partial Public Class DwgProcess
                 If PrcAct = False Then
                     ' PrcAct is read before each file, before each command and again inside Purge.
                     ' The DoEvents calls in this loop let a cancel click be handled between those
-                    ' checks. The jump skips the column resize, the final progress value and the
-                    ' IsProc reset below.
+                    ' checks. The jump skips the column resize and the final progress value, so
+                    ' IsProc is reset just before it.
+                    IsProc = False
                     GoTo ExitTheSub
                 End If
 
@@ -88,7 +89,7 @@ Partial Public Class DwgProcess
                     ' Checks run in order and the first failure sets the status. A skipped file
                     ' still shows its size and status below.
                     PrcSta = "Skipped, Drawing File Missing!"
-                ElseIf System.IO.File.Exists(Replace(DwgFil.ToLower, "dwg", "dwl")) = True Then
+                ElseIf System.IO.File.Exists(System.IO.Path.ChangeExtension(DwgFil, ".dwl")) = True Then
                     ' A .dwl file beside the drawing marks it as open in another session.
                     PrcSta = "Skipped, Drawing Lock Found!"
                 ElseIf (System.IO.File.GetAttributes(DwgFil) And System.IO.FileAttributes.ReadOnly) = System.IO.FileAttributes.ReadOnly Then
@@ -99,7 +100,7 @@ Partial Public Class DwgProcess
                 End If
 
                 'Get the file length
-                Dim DwgLenBfr As Long = FileSystem.FileLen(DwgFil)
+                Dim DwgLenBfr As Long = If(System.IO.File.Exists(DwgFil), FileSystem.FileLen(DwgFil), 0)
                 ' Starts equal to the size before processing, so skipped or unchanged files show
                 ' the same size in both columns.
                 Dim DwgLenAft As Long = DwgLenBfr
@@ -118,6 +119,8 @@ Partial Public Class DwgProcess
                     'Open the drawing in question
                     Dim DwgDat1 As New Database(False, True)
 
+                    Try
+
                     'Read the file in here
                     DwgDat1.ReadDwgFile(DwgFil, System.IO.FileShare.ReadWrite, False, Nothing)
 
@@ -133,11 +136,11 @@ Partial Public Class DwgProcess
                         'Fire up the linetype manager
                         Dim DwgLtpTblOpn As LinetypeTable = DwgDat1.LinetypeTableId.GetObject(OpenMode.ForRead)
 
+                        'Clear out the relock array
+                        LayerRelock.Clear()
+
                         'Cycle through the commands here
                         For Each DwgPrc As String In CmdAry
-
-                            'Clear out the relock array
-                            LayerRelock.Clear()
 
                             'Update the screen 
                             CmdLst.Text = DwgPrc
@@ -603,7 +606,7 @@ Partial Public Class DwgProcess
                                                 End If
                                             End If
                                             If String.IsNullOrEmpty(LayTyp) = False Then
-                                                DwgLtpTblOpn.UpgradeOpen()
+                                                If Not DwgLtpTblOpn.IsWriteEnabled Then DwgLtpTblOpn.UpgradeOpen()
                                                 If DwgLtpTblOpn.Has(LayTyp) = True Then
                                                     ' CONTINUOUS takes the drawing's built-in id. A
                                                     ' linetype the drawing lacks is loaded from
@@ -727,6 +730,9 @@ Partial Public Class DwgProcess
                                         'Let's see what we've got here, open the dictionary
                                         Dim DwgDicItm As DBDictionary = DwgTrn.GetObject(DwgDat1.NamedObjectsDictionaryId, OpenMode.ForWrite)
 
+                                        'Keys to remove once the walk is done
+                                        Dim PurKey As New List(Of String)
+
                                         'Cycle through the dictionary one item at a time
                                         For Each DicIte As DictionaryEntry In DwgDicItm
 
@@ -752,12 +758,12 @@ Partial Public Class DwgProcess
                                                         ' regular expression against the upper-cased key.
                                                         ' The first match ends the search.
                                                         If SpcInc.StartsWith("*") And SpcInc.EndsWith("*") Then
-                                                            SpcInc = SpcInc.Substring(1, SpcInc.Length - 2)
+                                                            SpcInc = SpcInc.Substring(1, Math.Max(SpcInc.Length - 2, 0))
                                                             If DicIte.Key.ToString.ToUpper.Contains(SpcInc) = True Then
                                                                 PurThs = True
                                                                 Exit For
                                                             End If
-                                                        ElseIf System.Text.RegularExpressions.Regex.IsMatch(DicIte.Key.ToString.ToUpper, SpcInc) Then
+                                                        ElseIf SpcInc.Length > 0 AndAlso System.Text.RegularExpressions.Regex.IsMatch(DicIte.Key.ToString.ToUpper, SpcInc) Then
                                                             PurThs = True
                                                             Exit For
                                                         End If
@@ -768,7 +774,7 @@ Partial Public Class DwgProcess
                                                         ' Exclusions run after inclusions and win. A key
                                                         ' that matches both is kept.
                                                         If SpcExc.StartsWith("*") And SpcExc.EndsWith("*") Then
-                                                            SpcExc = SpcExc.Substring(1, SpcExc.Length - 2)
+                                                            SpcExc = SpcExc.Substring(1, Math.Max(SpcExc.Length - 2, 0))
                                                             If DicIte.Key.ToString.ToUpper.Contains(SpcExc) = True Then
                                                                 PurThs = False
                                                                 Exit For
@@ -784,13 +790,18 @@ Partial Public Class DwgProcess
 
                                             'Did we have a match?
                                             If PurThs = True Then
-                                                'Excellent score, we can remove it here
-                                                DwgDicItm.Remove(DicIte.Key)
+                                                'Excellent score, we can queue it for removal here
+                                                PurKey.Add(DicIte.Key.ToString)
 
                                                 'Dictionary was modified
                                                 DwgUpd = True
                                             End If
 
+                                        Next
+
+                                        'Remove the matched entries now that the walk is over
+                                        For Each DicKey As String In PurKey
+                                            DwgDicItm.Remove(DicKey)
                                         Next
 
                                     End If
@@ -872,7 +883,7 @@ Partial Public Class DwgProcess
                                         Dim LayFltCol As LayerFilterCollection = LayFltTre.Root.NestedFilters
 
                                         'Cycle through these factors
-                                        For LayIde As Integer = LayFltCol.Count - 2 To 0 Step -1
+                                        For LayIde As Integer = LayFltCol.Count - 1 To 0 Step -1
 
                                             'Get the layer filter here
                                             LayLst = LayFltCol(LayIde)
@@ -2305,22 +2316,22 @@ Partial Public Class DwgProcess
                                                     Select Case DwgObj.GetType.Name
                                                         Case "Arc" : RpcKey = ArcRplDat
                                                         Case "Circle" : RpcKey = CirRplDat
-                                                        Case "Face" : RpcKey = ReplRplDat
+                                                        Case "Face" : RpcKey = FacRplDat
                                                         Case "Line" : RpcKey = LinRplDat
-                                                        Case "Mline" : RpcKey = ReplRplDat
+                                                        Case "Mline" : RpcKey = MliRplDat
                                                         Case "MText" : RpcKey = TxtRplDat
                                                         Case "DBPoint" : RpcKey = PntRplDat
                                                         Case "Polyline" : RpcKey = PlyRplDat
                                                         Case "Polyline2d" : RpcKey = LinRplDat2
                                                         Case "Polyline3d" : RpcKey = LinRplDat3
                                                         Case "RasterImage" : RpcKey = ImgRplDat
-                                                        Case "Ray" : RpcKey = ReplRplDat
+                                                        Case "Ray" : RpcKey = RayRplDat
                                                         Case "Solid" : RpcKey = SldRplDat
                                                         Case "Solid3d" : RpcKey = S3dRplDat
                                                         Case "Spline" : RpcKey = SplRplDat
                                                         Case "Table" : RpcKey = TblRplDat
                                                         Case "DBText" : RpcKey = TxsRplDat
-                                                        Case "Xline" : RpcKey = ReplRplDat
+                                                        Case "Xline" : RpcKey = XliRplDat
                                                         Case Else
                                                             ' Any type whose name contains Dimension, such as
                                                             ' RotatedDimension, uses the dimension rules.
@@ -2482,7 +2493,11 @@ Partial Public Class DwgProcess
                                                                 ' Writes one file per layer state into the argument
                                                                 ' folder; for example, the state PLAN goes to the
                                                                 ' folder plus "\PLAN.las".
-                                                                LayStaMgr.ExportLayerState(StcRec.Key.ToString, StcArg & "\" & StcRec.Key.ToString & ".las")
+                                                                Try
+                                                                    LayStaMgr.ExportLayerState(StcRec.Key.ToString, StcArg & "\" & StcRec.Key.ToString & ".las")
+                                                                Catch ex As Exception
+                                                                    SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Error Processing [" & System.IO.Path.GetFileNameWithoutExtension(DwgFil) & "] while exporting to [" & StcArg & "]", True)
+                                                                End Try
                                                             Next
                                                         End If
 
@@ -2755,7 +2770,7 @@ Partial Public Class DwgProcess
                                             Using TblStyObj As TableStyle = DwgTrn.GetObject(TblStyIte.Value, OpenMode.ForRead)
 
                                                 'Add this information to the record output
-                                                TablesDatLst.Add(String.Format("TableStyle¦{0}¦{1}¦{2}¦{3}¦{4}¦{5}¦{6}¦{7}", TblStyObj.Name, TblStyObj.FlowDirection.ToString, TblStyObj.HorizontalCellMargin.ToString, TblStyObj.IsHeaderSuppressed.ToString, TblStyObj.IsTitleSuppressed.ToString, TblStyObj.VerticalCellMargin.ToString, TblStyObj, TblStyObj.Description, DwgFil))
+                                                TablesDatLst.Add(String.Format("TableStyle¦{0}¦{1}¦{2}¦{3}¦{4}¦{5}¦{6}¦{7}", TblStyObj.Name, TblStyObj.FlowDirection.ToString, TblStyObj.HorizontalCellMargin.ToString, TblStyObj.IsHeaderSuppressed.ToString, TblStyObj.IsTitleSuppressed.ToString, TblStyObj.VerticalCellMargin.ToString, TblStyObj.Description, DwgFil))
 
                                             End Using
 
@@ -2923,8 +2938,14 @@ Partial Public Class DwgProcess
 
                     End Using
 
-                    'Release the drawing database
-                    DwgDat1.Dispose()
+                    Catch ex As Exception
+                        IsProc = False
+                        Throw
+                    Finally
+                        'Release the drawing database
+                        DwgDat1.Dispose()
+                        If PrcAct = False Then IsProc = False
+                    End Try
 
                 End If
 
@@ -2953,7 +2974,7 @@ Partial Public Class DwgProcess
             MsgBox("Nothing to Do!", MsgBoxStyle.Exclamation, Me.Text)
         End If
 
-' The target of the cancel jump between files. IsProc is not reset on this path.
+' The target of the cancel jump between files. IsProc is reset before the jump.
 ExitTheSub:
 
     End Sub
