@@ -147,7 +147,7 @@ Public Module FacCmdUtils
                                         If selRes.Status = PromptStatus.OK Then
                                             Dim objId As ObjectId
                                             For Each objId In selRes.Value.GetObjectIds
-                                                Dim Face As Face = acTrans.GetObject(objId, OpenMode.ForRead)
+                                                Dim Face As Face = acTrans.GetObject(objId, OpenMode.ForWrite)
                                                 ' All four edges are set, including a triangle's
                                                 ' repeated closing edge.
                                                 For i As Int16 = 0 To 3 : Face.MakeEdgeVisibleAt(i) : Next
@@ -161,7 +161,7 @@ Public Module FacCmdUtils
                                         If selRes.Status = PromptStatus.OK Then
                                             Dim objId As ObjectId
                                             For Each objId In selRes.Value.GetObjectIds
-                                                Dim Face As Face = acTrans.GetObject(objId, OpenMode.ForRead)
+                                                Dim Face As Face = acTrans.GetObject(objId, OpenMode.ForWrite)
                                                 For i As Int16 = 0 To 3 : Face.MakeEdgeInvisibleAt(i) : Next
                                             Next objId
                                         End If
