@@ -185,9 +185,9 @@ Public Module FldCmdUtils
                     Dim selObj As Entity = DirectCast(objTrans.GetObject(objID, OpenMode.ForWrite, False, True), Entity)
 
                     ' The switch uses the .NET type name, not the DXF name in the filter. INSERT
-                    ' arrives as "BlockReference" and TEXT arrives as "DBText".
+                    ' arrives as "BlockReference" or "MInsertBlock" and TEXT arrives as "DBText".
                     Select Case selObj.GetType.Name
-                        Case "BlockReference"
+                        Case "BlockReference", "MInsertBlock"
                             'cast to a blockref object
                             Dim objref As BlockReference = DirectCast(selObj, BlockReference)
                             'get the collection of attributes contained within the object

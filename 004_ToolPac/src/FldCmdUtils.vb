@@ -103,7 +103,7 @@ Public Module FldCmdUtils
                     ' The case is picked by runtime type name. The selection filter means anything
                     ' unmatched here is a dimension subtype such as RotatedDimension.
                     Select Case ToolPacObj.GetType().Name
-                        Case "BlockReference"
+                        Case "BlockReference", "MInsertBlock"
                             Dim ToolPacBlkRef As BlockReference = CType(ToolPacObj, BlockReference)
                             Dim ToolPacAttColl As AttributeCollection = ToolPacBlkRef.AttributeCollection
                             For Each ToolPacAttId As ObjectId In ToolPacAttColl
