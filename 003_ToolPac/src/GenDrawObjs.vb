@@ -493,7 +493,8 @@ Public Module GenDrawObjs
     End Function
     ''' <summary>
     ''' Builds closed polylines from saved points, adds boundary objects given by handle, and
-    ''' hatches them. It returns ObjectId.Null if no outer boundary is left or the hatch throws.
+    ''' hatches them. It returns ObjectId.Null if no outer boundary is left, and passes a hatch
+    ''' error on to the caller.
     ''' </summary>
     Private Function HatchAddX(ByRef DatBas As Database, ByRef TrnAct As Transaction, ByRef BlkRec As BlockTableRecord, WrkDat As GenTypeDef.DsHatchX) As ObjectId
         Dim HatObj As Hatch                                                     'working hatch object
@@ -642,6 +643,9 @@ Public Module GenDrawObjs
                 BlkRec.AppendEntity(HatObj)
                 TrnAct.AddNewlyCreatedDBObject(HatObj, True)
 
+                'set associativity
+                HatObj.Associative = WrkDat.UseAssoc
+
                 'add boundary if object found
                 For Each Bid As ObjectId In RtnOut
                     ' Each boundary object becomes its own loop. Outer loops are External and
@@ -657,9 +661,6 @@ Public Module GenDrawObjs
                         HatObj.AppendLoop(HatchLoopTypes.Default, RtnHat)
                     Next Bid
                 End If
-
-                'set associativity
-                HatObj.Associative = WrkDat.UseAssoc
 
                 'evaluate hatch
                 HatObj.EvaluateHatch(True)
@@ -680,9 +681,10 @@ Public Module GenDrawObjs
                 HatchAddX = HatObj.ObjectId
 
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
-                ' Only AutoCAD runtime exceptions are caught here. The hatch may already be
-                ' appended when one occurs.
+                ' Only AutoCAD runtime exceptions are caught here. The error is echoed and passed
+                ' on, since the hatch may already be appended when one occurs.
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, ex.ToString, True)
+                Throw
             End Try
 
         End If

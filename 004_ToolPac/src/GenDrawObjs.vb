@@ -34,6 +34,7 @@ Public Module GenDrawObjs
     ' The target database becomes the working one while entities are created, and it is restored
     ' after the transaction block.
     HostApplicationServices.WorkingDatabase = DatBas
+    Try
 
     'Start an AutoCAD-transaction
     Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
@@ -166,7 +167,9 @@ Public Module GenDrawObjs
 
     End Using 'Transaction
 
+    Finally
     HostApplicationServices.WorkingDatabase = TmpDbs  'Changes back to the active database
+    End Try
 
   End Function
 
@@ -401,6 +404,9 @@ Public Module GenDrawObjs
         BlkRec.AppendEntity(HchPrp)
         TrnAct.AddNewlyCreatedDBObject(HchPrp, True)
 
+        'Associate the hatch with the boundary, if requested
+        HchPrp.Associative = WrkDat.UseAssoc
+
         'get an outerboundary
         'Add OuterBoundaries (has to be framed as collection, even if only 1)
         For Each HchOut As ObjectId In TmpOut
@@ -419,9 +425,6 @@ Public Module GenDrawObjs
           Next HchInn
         End If
 
-        'Associate the hatch with the boundary, if requested
-        HchPrp.Associative = WrkDat.UseAssoc
-
         ' Evaluated only after all loops are appended.
         HchPrp.EvaluateHatch(True)
 
@@ -438,6 +441,7 @@ Public Module GenDrawObjs
 
       Catch ex As Autodesk.AutoCAD.Runtime.Exception
         EchoString(ActEdt(), ex.ToString(), True)
+        Throw
 
       End Try
 
