@@ -238,7 +238,7 @@ Partial Public Module GenOther
                             ' The offset shifts the text 0.1 along the line and 0.03125 below it,
                             ' to sit it in the gap after the dash.
                             LtpRec.SetShapeOffsetAt(0, New Vector2d(0.1, -0.03125))
-                            LtpRec.PatternLength = 0.625
+                            LtpRec.PatternLength = 3 + 0.185 * TxtStr.Length
                             LtpTbl.Add(LtpRec) : TrnAct.AddNewlyCreatedDBObject(LtpRec, True)
                         End Using
                     End Using

@@ -380,7 +380,7 @@ Partial Module GenOther
     Public Function LtypeAddTextX(ByVal TxtStr As String, Optional ByVal StyNam As String = "Standard") As Boolean
 
         LtypeAddTextX = False
-        Using DatBas As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
                 Using LinTab As LinetypeTable = DatBas.LinetypeTableId.GetObject(OpenMode.ForWrite)
                     Dim LinRcd As New LinetypeTableRecord
@@ -403,7 +403,7 @@ Partial Module GenOther
                             ' The text sits on the first dash at 1/8 scale, offset 0.1 along the
                             ' line and 1/32 below it.
                             LinRcd.SetShapeOffsetAt(0, New Vector2d(0.1, -1 / 32))
-                            LinRcd.PatternLength = 5 / 8
+                            LinRcd.PatternLength = 3.0 + 0.185 * TxtStr.Length
                             LinTab.Add(LinRcd)
                             TrnAct.AddNewlyCreatedDBObject(LinRcd, True)
                         End Using
@@ -413,7 +413,6 @@ Partial Module GenOther
 
                 TrnAct.Commit()
             End Using
-        End Using
 
     End Function ' Linetype add (for continuous text)
 
@@ -453,7 +452,7 @@ Partial Module GenOther
     ''' <returns></returns>
     Public Function LtypeListX(ByVal IncXrf As Boolean) As List(Of String)
         LtypeListX = New List(Of String)
-        Using DatBas As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction()
                 Using LyTips As LinetypeTable = DatBas.LinetypeTableId.GetObject(OpenMode.ForRead)
                     For Each LypLnk As ObjectId In LyTips
@@ -470,14 +469,13 @@ Partial Module GenOther
                 End Using
             End Using
 
-        End Using
     End Function ' List Linetypes
 #End Region
 
 #Region "Other"
     Public Function TableStyleListX(ByVal IncXrf As Boolean) As List(Of String)
         TableStyleListX = New List(Of String)
-        Using DatBas As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim DatBas As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
                 Dim objdict As DBDictionary = DirectCast(TrnAct.GetObject(DatBas.TableStyleDictionaryId, OpenMode.ForRead), DBDictionary)
                 ' The list holds each style's Name as read from the style object, not the
@@ -487,7 +485,6 @@ Partial Module GenOther
                     TableStyleListX.Add(trab.Name)
                 Next
             End Using
-        End Using
     End Function
 #End Region
 
