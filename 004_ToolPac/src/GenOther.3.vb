@@ -422,7 +422,7 @@ Partial Public Module GenOther
             Case AttachmentPoint.BottomCenter
                 PntCrn = PntPolarX(PntCrn, AngDir + 180.0, MtxObj.ActualWidth * 0.5)
             Case AttachmentPoint.BottomRight
-                PntCrn = PntPolarX(PntCrn, AngDir + 180.0, MtxObj.ActualWidth * 0.5)
+                PntCrn = PntPolarX(PntCrn, AngDir + 180.0, MtxObj.ActualWidth)
         End Select
         RetSqr.Add(PntCrn)
         PntCrn = PntPolarX(PntCrn, AngDir + 270.0, MtxObj.ActualHeight)
