@@ -148,7 +148,7 @@ Partial Public Module GenOther
         Dim DatBas As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
 
         Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
-            Dim ObjEnt As Entity = TrnAct.GetObject(DatBas.GetObjectId(False, New Handle(ObjHnd), 0), OpenMode.ForWrite)
+            Dim ObjEnt As Entity = TrnAct.GetObject(DatBas.GetObjectId(False, New Handle(ObjHnd), 0), OpenMode.ForRead)
             Try
                 Dim ObjCrv As Curve = ObjEnt
                 Dim ObjDBC As DBObjectCollection = ObjCrv.GetOffsetCurves(OfsDis)
@@ -168,6 +168,7 @@ Partial Public Module GenOther
                 ' The original is erased only when DelOrg is set and LayerLockedX does not report
                 ' its layer.
                 If DelOrg AndAlso Not LayerLockedX(ObjEnt.Layer) Then
+                    ObjEnt.UpgradeOpen()
                     ObjEnt.Erase()
                     ObjEnt.Dispose()
                 End If

@@ -36,7 +36,7 @@ Partial Public Module GenOther
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
                         Dim Lo1 As Layout = DirectCast(Tr.GetObject(entlo, 0), Layout)
                         Dim BlockTableRec As BlockTableRecord = DirectCast(Tr.GetObject(Lo1.BlockTableRecordId, 1), BlockTableRecord)
-                        BlockTableRec.AssumeOwnershipOf(OIdClo)
+                        BlockTableRec.AssumeOwnershipOf(New ObjectIdCollection(New ObjectId() {im.Item(ent.ObjectId).Value}))
                     End Using
                 End If
                 ' The IdMapping pairs each source id with its clone, which gives the new object's
@@ -238,7 +238,7 @@ Partial Public Module GenOther
         Dim Btr As BlockTableRecord
         Using Tr As Transaction = adb.TransactionManager.StartTransaction
             EntIdn = adb.GetObjectId(False, New Handle(ObjHnd), 0)
-            ent = DirectCast(Tr.GetObject(EntIdn, 1), Entity)
+            ent = DirectCast(Tr.GetObject(EntIdn, 0), Entity)
             Try
                 res = DirectCast(ent, Curve).GetOffsetCurves(OfsDis)
                 If res.Count > 0 Then
@@ -254,6 +254,7 @@ Partial Public Module GenOther
                 End If
                 If DelOrg Then
                     If Not LayerLockedX(ent.Layer) Then
+                        ent.UpgradeOpen()
                         ent.Erase()
                         ent.Dispose()
                     End If
