@@ -182,7 +182,7 @@ Partial Public Module GenOther
                     Next AlpEmf
                 End If
 
-                If ObjSpl.Closed Then RetPoi.Add(RetPoi(0))
+                If ObjSpl.Closed AndAlso RetPoi.Count > 0 Then RetPoi.Add(RetPoi(0))
 
             Case "DBText"
                 Dim ObjTxt As DBText = ObjEnt
