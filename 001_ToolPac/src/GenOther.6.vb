@@ -327,7 +327,7 @@ Partial Public Module GenOther
                 End If
 
                 ' This new record is used only when RecNam does not exist yet. Otherwise the
-                ' stored record is opened in its place.
+                ' stored record is opened and written, and this one is disposed unused.
                 Dim ObjRec As New BrxDat.Xrecord
                 Using DatBuf As New BrxDat.ResultBuffer
                     Dim ind As Integer
@@ -337,10 +337,9 @@ Partial Public Module GenOther
                         DatBuf.Add(New TypedValue(CInt(AddTyp(ind)), AddDat(ind)))
                     Next
                     If ObjDic.Contains(RecNam) Then
-                        ObjRec.Dispose()
-                        ObjRec = ThisTrans.GetObject(ObjDic.GetAt(RecNam), OpenMode.ForWrite)
+                        Dim ExiRec As BrxDat.Xrecord = ThisTrans.GetObject(ObjDic.GetAt(RecNam), OpenMode.ForWrite)
                         ' The existing data is replaced completely, not merged.
-                        ObjRec.Data = DatBuf
+                        ExiRec.Data = DatBuf
                     Else
                         ObjRec.Data = DatBuf
                         ObjDic.SetAt(RecNam, ObjRec)

@@ -437,8 +437,8 @@ Partial Public Module GenOther
 
                     If DicUsr.Contains(RecNam) Then
                         ' An existing record has its data replaced entirely, not appended to.
-                        DnwXrc = ActTrn.GetObject(DicUsr.GetAt(RecNam), OpenMode.ForWrite)
-                        DnwXrc.Data = AddBuf
+                        Dim ExiXrc As Xrecord = ActTrn.GetObject(DicUsr.GetAt(RecNam), OpenMode.ForWrite)
+                        ExiXrc.Data = AddBuf
                     Else
                         DnwXrc.Data = AddBuf : DicUsr.SetAt(RecNam, DnwXrc)
                         ActTrn.AddNewlyCreatedDBObject(DnwXrc, True)

@@ -265,17 +265,16 @@ Partial Public Module GenOther
                     NodDic.SetAt(DicNam, ActDic)
                     TrnAct.AddNewlyCreatedDBObject(ActDic, True)
                 End If
-                ' This new Xrecord is used only when RecNam is absent. Otherwise CurRec is
-                ' replaced by the existing record.
+                ' This new Xrecord is used only when RecNam is absent. Otherwise the existing
+                ' record is opened and written, and CurRec is disposed unused.
                 Dim CurRec As Xrecord = New Xrecord()
                 Using DatBuf As ResultBuffer = New ResultBuffer()
                     For I As Integer = 0 To UBound(AddTyp)
                         DatBuf.Add(New TypedValue(CInt(AddTyp(I)), AddDat(I)))
                     Next
                     If ActDic.Contains(RecNam) = True Then
-                        CurRec.Dispose()
-                        CurRec = CType(TrnAct.GetObject(ActDic.GetAt(RecNam), OpenMode.ForWrite), Xrecord)
-                        CurRec.Data = DatBuf
+                        Dim ExiRec As Xrecord = CType(TrnAct.GetObject(ActDic.GetAt(RecNam), OpenMode.ForWrite), Xrecord)
+                        ExiRec.Data = DatBuf
                     Else
                         ' Data is set before the record is added to the dictionary and the
                         ' transaction.

@@ -593,8 +593,8 @@ Partial Public Module GenOther
                     ' An existing record keeps its ObjectId and has its data replaced; otherwise
                     ' the new Xrecord is added under RecNam.
                     If DicAct.Contains(RecNam) = True Then
-                        AcXREC = TrnAct.GetObject(DicAct.GetAt(RecNam), OpenMode.ForWrite)
-                        AcXREC.Data = rbuf
+                        Dim ExiRec As Xrecord = TrnAct.GetObject(DicAct.GetAt(RecNam), OpenMode.ForWrite)
+                        ExiRec.Data = rbuf
                     Else
                         AcXREC.Data = rbuf
                         DicAct.SetAt(RecNam, AcXREC)
