@@ -524,7 +524,7 @@ Partial Public Module GenOther
         Value2Color = New Teigha.Colors.Color
         '
         If ColNum = 0 Then
-            Value2Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, 7)
+            Value2Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByBlock, 0)
         ElseIf ColNum = 0 Then
             Value2Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, 0)
         ElseIf ColNum = 256 Then

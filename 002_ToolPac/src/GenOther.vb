@@ -40,6 +40,7 @@ Partial Public Module GenOther
         End Select
 
         ' Opened for write unless the caller passes another mode.
+        If RecCid.IsNull Then Return Nothing
         Return TrnAct.GetObject(RecCid, OpnMod)
 
     End Function
@@ -397,14 +398,14 @@ Partial Public Module GenOther
     End Function
 
     ''' <summary>
-    ''' Reverses Color2Value, except that 0 gives ACI 7 rather than ByBlock.
+    ''' Reverses Color2Value.
     ''' </summary>
     Public Function Value2Color(ByVal ColNum As Long) As Teigha.Colors.Color
 
         Value2Color = New Teigha.Colors.Color
 
         If ColNum = 0 Then
-            Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 7)
+            Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByBlock, 0)
         ElseIf ColNum = 0 Then
             Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 0)
         ElseIf ColNum = 256 Then

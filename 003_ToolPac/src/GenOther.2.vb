@@ -20,8 +20,8 @@ Partial Public Module GenOther
         ' The value is read as a colour index (ACI) or a packed RGB number, depending on its
         ' range.
         Value2Color = New Autodesk.AutoCAD.Colors.Color()
-        ' Zero yields colour index 7, so the check just below it never returns.
-        If ColNum = 0 Then Return Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, 7)
+        ' Zero yields ByBlock, so the check just below it never returns.
+        If ColNum = 0 Then Return Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByBlock, 0)
         If ColNum = 0 Then Return Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, 0)
         ' 256 is kept as colour index 256 (ByLayer), not as a packed RGB number.
         If ColNum = 256 Then Return Autodesk.AutoCAD.Colors.Color.FromColorIndex(ColorMethod.ByAci, 256)

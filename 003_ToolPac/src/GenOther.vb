@@ -63,12 +63,13 @@ Partial Public Module GenOther
                         End If
                     End If
                 End While
-                ' If nothing matched, BlkTabRecId is still ObjectId.Null when the record is opened
-                ' below.
+                ' If nothing matched, BlkTabRecId is still ObjectId.Null and no record is
+                ' returned below.
                 BlkRecEnm.Dispose()
         End Select
 
         'get requested layout
+        If BlkTabRecId.IsNull Then Return Nothing
         GetBlockRecordX = DirectCast(TrnAct.GetObject(BlkTabRecId, OpnMod), BlockTableRecord)
 
     End Function

@@ -48,6 +48,7 @@ Partial Public Module GenOther
                 Next
         End Select
         '
+        If UseOid.IsNull Then Return Nothing
         Return TrnAct.GetObject(UseOid, OpnMod)
     End Function
     ''' <summary>
@@ -251,6 +252,9 @@ Partial Public Module GenOther
                 GrfVew.EraseAll()
                 GrfDev.Erase(GrfVew)
             End Using
+            GrfMod.Dispose()
+            GrfDev.Dispose()
+            GrfKrn.Dispose()
             TrnAct.Commit()
         End Using
         Return UseImg
@@ -441,7 +445,7 @@ Partial Public Module GenOther
             '
             '  Color is BYBLOCK.
             '
-            Value2Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 7)
+            Value2Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByBlock, 0)
         ElseIf ColNum = 0 Then
             '
             '  Color is BYLAYER.
