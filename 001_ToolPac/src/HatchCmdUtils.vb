@@ -118,13 +118,14 @@ Public Module HatchCmdUtils
                         End If
                     End Try
 
-                    ' After OFFSET, the last object is the offset copy. The BOUNDARY result in
+                    ' The offset copy is the only object that OFFSET adds. The BOUNDARY result in
                     ' OffsetId stays in the drawing.
-                    BoundId = LastObjectId(ActDbs)
+                    BoundaryIds = NewObjectIds(ActDbs, OffsetId, Nothing)
 
-                    ' Nothing is hatched when OFFSET made no copy, since the last object is then
-                    ' the boundary itself.
-                    If Not BoundId.Equals(OffsetId) Then
+                    ' Nothing is hatched when OFFSET made no copy, or split the outline into
+                    ' several.
+                    If BoundaryIds.Count = 1 Then
+                        BoundId = BoundaryIds(0)
                         ' The hatch is made non-associative because the offset copy it uses as an
                         ' edge is erased below; HPASSOC then gets its former value back.
                         Dim OldAssoc As Object = Application.GetSystemVariable("HPASSOC")

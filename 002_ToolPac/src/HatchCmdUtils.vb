@@ -126,9 +126,11 @@ Public Module HatchCmdUtils
                                     Call SupExtEditor.RunCommand(DsBuffer)
                                 End Using
                                 ' Get new object
-                                BufferObject = SupExtDatabase.LastObjectId(SupExtDatabase.ActDbs)
-                                ' Nothing to hatch when the offset produced no new object.
-                                If Not BufferObject.Equals(PreBoundary) Then
+                                LisEnts = SupExtDatabase.NewObjectIds(SupExtDatabase.ActDbs, PreBoundary, Nothing)
+                                ' Nothing to hatch when the offset produced no new object, or
+                                ' several.
+                                If LisEnts.Count = 1 Then
+                                BufferObject = LisEnts(0)
 
                                 ' Dismiss hatch association
                                 Dim PrevHpAssoc As Object = IntelliCAD.ApplicationServices.Core.Application.GetSystemVariable("HPASSOC")

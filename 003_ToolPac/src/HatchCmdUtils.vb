@@ -101,11 +101,13 @@ Public Module HatchCmdUtils
                         End Using
 
                         ''**** Hatch With assoc off
-                        Obj2 = SupExtDatabase.LastObjectId(SupExtDatabase.ActDbs)
-                        If Obj2 <> Obj1 Then
-                        ' Obj2 is the offset copy, the last object created. The hatch is made
+                        objIds = SupExtDatabase.NewObjectIds(SupExtDatabase.ActDbs, Obj1, Nothing)
+                        If objIds.Count = 1 Then
+                        Obj2 = objIds.Item(0)
+                        ' Obj2 is the offset copy, the one object OFFSET made. The hatch is made
                         ' non-associative so that erasing Obj2 afterwards leaves the hatch in
                         ' place.
+                        Dim OldAssoc As Object = AcadApp.GetSystemVariable("HPASSOC")
                         AcadApp.SetSystemVariable("HPASSOC", 0)
 
                         Using rbHatch As New ResultBuffer
@@ -127,7 +129,7 @@ Public Module HatchCmdUtils
                             rbHatch.Add(New TypedValue(Autodesk.AutoCAD.Runtime.LispDataType.Text, ""))
                             RunCommand(rbHatch)
                         End Using
-                        AcadApp.SetSystemVariable("HPASSOC", 1)
+                        AcadApp.SetSystemVariable("HPASSOC", OldAssoc)
                         ObjectErase(SupExtDatabase.ActDbs, Obj2)
                         End If
                     End If

@@ -82,11 +82,14 @@ Public Module HatchCmdUtils
                             NewBuffer.Add(New TypedValue(LispDataType.Text, ""))
                             RunCommand(NewBuffer)
                         End Using
-                        ' The offset copy is taken to be the newest object in the drawing.
-                        BufferId = LastObjectId(ActDbs)
+                        ' The offset copy is taken to be the only object that OFFSET adds.
+                        Dim BufferIds As List(Of ObjectId) = NewObjectIds(ActDbs, BoundaryId, Nothing)
+                        If BufferIds.Count = 1 Then
+                        BufferId = BufferIds.Item(0)
 
                         ' A non-associative hatch survives the erase of the offset copy below. The
                         ' boundary polyline itself stays in the drawing.
+                        Dim OldAssoc As Object = Application.GetSystemVariable("HPASSOC")
                         Application.SetSystemVariable("HPASSOC", 0)
                         Using NewBuffer As New ResultBuffer
                             NewBuffer.Add(New TypedValue(LispDataType.Text, "_-HATCH"))
@@ -107,9 +110,10 @@ Public Module HatchCmdUtils
                             NewBuffer.Add(New TypedValue(LispDataType.Text, ""))
                             RunCommand(NewBuffer)
                         End Using
-                        Application.SetSystemVariable("HPASSOC", 1)
+                        Application.SetSystemVariable("HPASSOC", OldAssoc)
 
                         ObjectErase(ActDbs, BufferId)
+                        End If
 
                     End If
                     Application.SetSystemVariable("CMDECHO", 1)
