@@ -166,7 +166,7 @@ Public Class ImgBindMul
                         Dim WrkBTR1 As BlockTableRecord = DirectCast(ActTrx.GetObject(ObjBTR, OpenMode.ForWrite), BlockTableRecord)
                         If WrkBTR1.IsLayout Then
                             For Each ObjId As ObjectId In WrkBTR1
-                                Dim ObjEnt As Entity = DirectCast(ActTrx.GetObject(ObjId, OpenMode.ForWrite), Entity)
+                                Dim ObjEnt As Entity = DirectCast(ActTrx.GetObject(ObjId, OpenMode.ForWrite, False, True), Entity)
                                 If ObjEnt.GetType.Name = "RasterImage" Then
                                     Dim ImgEnt As RasterImage = DirectCast(ObjEnt, RasterImage)
                                     If ImgDID = ImgEnt.ImageDefId Then

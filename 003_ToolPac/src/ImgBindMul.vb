@@ -195,9 +195,6 @@ Public Class ImgBindMul
                                 End If
                             End If
                         Next
-                        ' Progress is bumped once per pixel row here, as well as once per image
-                        ' below.
-                        SupExtEditor.ProgressBump(SupExtEditor.ActEdt)
                     Next
                     'Enumerate the all layout blocks
                     For Each CurBlkRecId As Autodesk.AutoCAD.DatabaseServices.ObjectId In CurBlkTbl
@@ -205,7 +202,7 @@ Public Class ImgBindMul
                         If CurBlkRec.IsLayout = True Then
                             'Enumerate all entity of the layout
                             For Each EntId As Autodesk.AutoCAD.DatabaseServices.ObjectId In CurBlkRec
-                                Dim CurEnt As Autodesk.AutoCAD.DatabaseServices.Entity = CurTrans.GetObject(EntId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
+                                Dim CurEnt As Autodesk.AutoCAD.DatabaseServices.Entity = CurTrans.GetObject(EntId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite, False, True)
                                 Dim CurObjNam As String = CurEnt.GetType.Name
                                 ' Exact type-name match, so only entities whose runtime type is
                                 ' RasterImage itself are replaced.

@@ -140,7 +140,7 @@ Public Partial Class ImgBindMul
 
 				SupExtEditor.EchoString(SupExtEditor.ActEdt(), "DS> Processing [" + SelName + "] ...", False)
 
-				Dim Bitmap As New SysDrw.Bitmap(SrcFileName)
+				Using Bitmap As New SysDrw.Bitmap(SrcFileName)
 				' Tiles are drawn downward from y = 0, so the base point is the image's lower-left
 				' corner. A 100-pixel-tall image spans y = 0 to -100, and its origin is at y =
 				' -100.
@@ -151,8 +151,8 @@ Public Partial Class ImgBindMul
 				For Row As Integer = 0 To Bitmap.Height - 1
 					For Col As Integer = 0 To Bitmap.Width - 1
 
-						' Pixels equal to Transparent become white so the white test skips them.
-						If Bitmap.GetPixel(Col, Row) = SysDrw.Color.Transparent Then
+						' Fully transparent pixels become white so the white test skips them.
+						If Bitmap.GetPixel(Col, Row).A = 0 Then
 							Bitmap.SetPixel(Col, Row, SysDrw.Color.White)
 						End If
 					Next
@@ -247,7 +247,6 @@ Public Partial Class ImgBindMul
 							Trans.AddNewlyCreatedDBObject(Solid, True)
 						End If
 					Next
-					SupExtEditor.ProgressBump(SupExtEditor.ActEdt())
 				Next
 				'
 				'	Cleanup
@@ -258,7 +257,7 @@ Public Partial Class ImgBindMul
 					If (Blq4.IsLayout = True) Then
 						'	Erase Image
 						For Each Id2 As ObjectId In Blq4
-							Dim Ent As Entity = Trans.GetObject(Id2, OpenMode.ForWrite)
+							Dim Ent As Entity = Trans.GetObject(Id2, OpenMode.ForWrite, False, True)
 							If (Ent.GetType().Name = "RasterImage") Then
 								Dim Ent2 As RasterImage = Ent
 
@@ -267,7 +266,7 @@ Public Partial Class ImgBindMul
 									Dim ImgOrigin As Point3d = Ent2.Orientation.Origin
 									Dim ImgWidth As Double = Ent2.Orientation.Xaxis.Length
 									Dim ImgHeight As Double = Ent2.Orientation.Yaxis.Length
-									Dim ImgAngle As Double = Ent2.Orientation.Xaxis.GetAngleTo(New Vector3d(1.0, 0.0, 0.0))
+									Dim ImgAngle As Double = Vector3d.XAxis.GetAngleTo(Ent2.Orientation.Xaxis, Vector3d.ZAxis)
 									' Maps pixel units to the image's drawing size. A
 									' 200-pixel-wide image placed 50 units wide gives 0.25.
 									Dim ScaleX As Double = ImgWidth / Bitmap.Width
@@ -295,7 +294,7 @@ Public Partial Class ImgBindMul
 
 				' Erased only after every placed image using it has been replaced.
 				ImageDef.Erase()
-				Bitmap.Dispose()
+				End Using
 				Blq3.Dispose()
 
 				SupExtEditor.ProgressBump(SupExtEditor.ActEdt())
