@@ -23,7 +23,8 @@ Public Class ImgBrowse
     End Sub
 
     Private Sub DocCreated(sender As Object, e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
-        AddHandler Core.Application.DocumentManager.MdiActiveDocument.Editor.PointMonitor, AddressOf HoverCallBack
+        Dim doc As Document = If(e IsNot Nothing, e.Document, Core.Application.DocumentManager.MdiActiveDocument)
+        AddHandler doc.Editor.PointMonitor, AddressOf HoverCallBack
     End Sub
 
     Private Sub DocToBeDestroyed(sender As Object, e As Autodesk.AutoCAD.ApplicationServices.DocumentCollectionEventArgs)
@@ -117,9 +118,11 @@ Public Class ImgBrowse
                             Else
                                 ' FileShare.ReadWrite lets the file open even while another
                                 ' program holds it for writing.
-                                Dim fs As New IO.FileStream(LnkStr, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-                                PicBox.Image = System.Drawing.Image.FromStream(fs)
-                                fs.Close()
+                                Using fs As New IO.FileStream(LnkStr, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+                                    Using img As System.Drawing.Image = System.Drawing.Image.FromStream(fs)
+                                        PicBox.Image = New System.Drawing.Bitmap(img)
+                                    End Using
+                                End Using
                             End If
 
                             FilLbl.Text = LnkStr
