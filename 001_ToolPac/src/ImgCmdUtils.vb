@@ -1127,7 +1127,7 @@ Public Module ImgCmdUtils
             Dim Extensions As String = "." & ChkExt
             Dim subPath As RegistryKey = Microsoft.Win32.Registry.ClassesRoot
             Dim openWithKey As RegistryKey = subPath.OpenSubKey(Extensions)
-            Dim progKey As String = openWithKey.GetValue(Nothing).ToString
+            Dim progKey As String = CStr(openWithKey.GetValue(Nothing))
             openWithKey.Close()
             ' Follows the extension's default value to its ProgID, then reads that ProgID's
             ' "edit" verb command. A missing key or verb throws, and the empty Catch then

@@ -328,7 +328,7 @@ Public Module ImgCmdUtils
             Dim ExtStr As String = "." & ChkExt
             Dim KeyReg As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot
             Dim ExtKey As Microsoft.Win32.RegistryKey = KeyReg.OpenSubKey(ExtStr)
-            Dim AppKey As String = ExtKey.GetValue(Nothing).ToString
+            Dim AppKey As String = CStr(ExtKey.GetValue(Nothing))
             ExtKey.Close()
             Dim CmdKey As Microsoft.Win32.RegistryKey = KeyReg.OpenSubKey(AppKey & "\shell\edit\command")
             Dim AppCmd As String = CmdKey.GetValue(Nothing).ToString

@@ -852,7 +852,7 @@ Public Module ImgCmdUtils
             Dim RegKey As Microsoft.Win32.RegistryKey = RegMng.OpenSubKey(TypKey)
             ' The default value of the ".ext" key under HKEY_CLASSES_ROOT names the class
             ' whose shell\edit\command key holds the command line.
-            Dim RegVal As String = RegKey.GetValue(Nothing).ToString
+            Dim RegVal As String = CStr(RegKey.GetValue(Nothing))
             RegKey.Close()
             Dim CmdKey As Microsoft.Win32.RegistryKey = RegMng.OpenSubKey(RegVal + "\shell\edit\command")
             Dim ComVal As String = CmdKey.GetValue(Nothing).ToString

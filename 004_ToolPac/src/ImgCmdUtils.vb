@@ -333,19 +333,21 @@ Module ImgCmdUtils
                 ' Every block record is scanned, model space, layouts and block definitions alike,
                 ' so no image is left pointing at a definition erased below.
                 For Each BtrId In BlkTab
-                    Dim BlkTyp As BlockTableRecord = AcTrans.GetObject(BtrId, OpenMode.ForWrite)
+                    Dim BlkTyp As BlockTableRecord = AcTrans.GetObject(BtrId, OpenMode.ForRead)
                     For Each EntId In BlkTyp
-                        Dim NewEnt As Entity = AcTrans.GetObject(EntId, OpenMode.ForWrite)
+                        Dim NewEnt As Entity = AcTrans.GetObject(EntId, OpenMode.ForRead)
                         If TypeOf NewEnt Is RasterImage Then
                             Dim RimEnt As RasterImage = NewEnt
                             Dim ImgDef As ObjectId = RimEnt.ImageDefId
                             ' An image with a null definition id is always erased, whatever was
                             ' chosen, and is counted separately as orphaned.
                             If ImgDef.IsNull Then
+                                RimEnt = AcTrans.GetObject(EntId, OpenMode.ForWrite, False, True)
                                 RimEnt.Erase()
                                 ExpImg += 1
                             Else
                                 If ObjIds.Contains(RimEnt.ImageDefId) Then
+                                    RimEnt = AcTrans.GetObject(EntId, OpenMode.ForWrite, False, True)
                                     RimEnt.Erase()
                                     ExpDic += 1
                                 End If
@@ -531,7 +533,7 @@ Module ImgCmdUtils
                             Dim YScFac As Double = CType(Trim$(WorCon(3)), Double)
                             Dim XTrans As Double = CType(Trim$(WorCon(4)), Double)
                             Dim YTrans As Double = CType(Trim$(WorCon(5)), Double)
-                            ' Any failure from here on skips this file without a message; it is
+                            ' Any failure from here on skips this file with a message; it is
                             ' not counted, and images added earlier stay in the transaction.
                             Try
                                 Dim MODELD As ObjectId = RasterImageDef.GetImageDictionary(MODELT)
@@ -552,10 +554,12 @@ Module ImgCmdUtils
                                     MapImgDef = New RasterImageDef
                                     MapImgDef.SourceFileName = ImgFil
                                     MapDefId = IMGDIC.SetAt(IRDNam, MapImgDef)
-                                    ' Loading is optional and only applies to a definition created
-                                    ' in this run.
-                                    If LodImg = "Yes" Then MapImgDef.Load()
+                                    ' The definition is loaded so its pixel size can be read; it is
+                                    ' unloaded again when loading was declined. This only applies
+                                    ' to a definition created in this run.
+                                    MapImgDef.Load()
                                     AcTrans.AddNewlyCreatedDBObject(MapImgDef, True)
+                                    If LodImg <> "Yes" Then MapImgDef.Unload(True)
                                 End If
                                 Using RasImg As New RasterImage
                                     RasImg.ImageDefId = MapDefId
@@ -614,6 +618,7 @@ Module ImgCmdUtils
                                     IMGCNT += 1
                                 End Using
                             Catch ex As Exception
+                                EchoString(ActEdt, "DS> [" & Path.GetFileNameWithoutExtension(ImgFil) & "] " & ex.Message, True)
                             End Try
                         Else
                             EchoString(ActEdt, "DS> [" & Path.GetFileNameWithoutExtension(ImgFil) & "] World File Not Found !!!", True)
@@ -717,9 +722,12 @@ Module ImgCmdUtils
                         End Using
                     End With
                     ' ----------------------------------------------------------------
-                    DbZoomExtents(BAKDWG)
-                    BAKDWG.SaveAs(NewDwg, DwgVersion.Current)
-                    BAKDWG.Dispose()
+                    Try
+                        DbZoomExtents(BAKDWG)
+                        BAKDWG.SaveAs(NewDwg, DwgVersion.Current)
+                    Finally
+                        BAKDWG.Dispose()
+                    End Try
                 End If
             Next
             EchoString(ActEdt, "DS> Total of (" & IMGCNT.ToString & ") drawings created from world files.", True)
@@ -762,12 +770,12 @@ Module ImgCmdUtils
                         ' Encoding.Default is the system ANSI code page; False overwrites the file
                         ' instead of appending.
                         Using OutFile As New StreamWriter(WorFil, False, System.Text.Encoding.Default)
-                            OutFile.WriteLine(CooSys.Xaxis.X.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Xaxis.Y.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Yaxis.X.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Yaxis.Y.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Origin.X.ToString("f16"))
-                            OutFile.WriteLine(CooSys.Origin.Y.ToString("f16"))
+                            OutFile.WriteLine(CooSys.Xaxis.X.ToString("f16", System.Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Xaxis.Y.ToString("f16", System.Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Yaxis.X.ToString("f16", System.Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Yaxis.Y.ToString("f16", System.Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Origin.X.ToString("f16", System.Globalization.CultureInfo.InvariantCulture))
+                            OutFile.WriteLine(CooSys.Origin.Y.ToString("f16", System.Globalization.CultureInfo.InvariantCulture))
                             OutFile.Close()
                         End Using
                         WOFICT += 1
@@ -797,7 +805,7 @@ Module ImgCmdUtils
             extensionKey = _baseKey.OpenSubKey(key)
             ' The default value of the extension key is the ProgID; a missing key gives Nothing
             ' and the exception falls into the empty Catch, returning "".
-            Dim progID As String = extensionKey.GetValue(Nothing).ToString
+            Dim progID As String = CStr(extensionKey.GetValue(Nothing))
             extensionKey.Close()
             ' -------------------------------------------------------------------------------
             Dim applicationKey As Microsoft.Win32.RegistryKey =
