@@ -519,8 +519,8 @@ Public Module InqCmdUtils
                       ' curve start, so the result follows the curve rather than the straight
                       ' chord. The snap modes set above are meant to keep both picks on the
                       ' object.
-                      Dim pParb As Double = lCurv.GetParameterAtPoint(PtrbS.Value)
-                      Dim pParn As Double = lCurv.GetParameterAtPoint(PtrnS.Value)
+                      Dim pParb As Double = lCurv.GetParameterAtPoint(lCurv.GetClosestPointTo(PtrbS.Value, False))
+                      Dim pParn As Double = lCurv.GetParameterAtPoint(lCurv.GetClosestPointTo(PtrnS.Value, False))
                       Dim dCurb As Double = lCurv.GetDistanceAtParameter(pParb)
                       Dim dCurn As Double = lCurv.GetDistanceAtParameter(pParn)
                       ' Taking the absolute value makes pick order irrelevant: picks 3.0 and 10.0
@@ -758,8 +758,8 @@ Public Module InqCmdUtils
             Dim pObj As Entity = pEtr.ObjectId.GetObject(OpenMode.ForRead)
             If IsLinear(pObj) Then
               Dim lCurv As Curve = pObj
-              Dim pDis1 As Double = lCurv.GetParameterAtPoint(Ptrl1.Value)
-              Dim pDis2 As Double = lCurv.GetParameterAtPoint(Ptrl2.Value)
+              Dim pDis1 As Double = lCurv.GetParameterAtPoint(lCurv.GetClosestPointTo(Ptrl1.Value, False))
+              Dim pDis2 As Double = lCurv.GetParameterAtPoint(lCurv.GetClosestPointTo(Ptrl2.Value, False))
               Dim pLen1 As Double = lCurv.GetDistanceAtParameter(pDis1)
               Dim pLen2 As Double = lCurv.GetDistanceAtParameter(pDis2)
               Dim pLen3 As Double = Math.Abs(Subtract(pLen2, pLen1))
@@ -909,7 +909,7 @@ Public Module InqCmdUtils
                     "LogFilePath", "MainDictionary", "MenuFile", "ObjectARXPath",
                     "PageSetupOverridesTemplateFile", "PlotLogFilePath", "PostScriptPrologFile",
                     "PrintFile", "PrintSpoolExecutable", "PrintSpoolerPath", "PrinterConfigPath",
-                    "PrinterDescPath", "PrinterStyleSheetPath", "PrintFile", "QNewTemplateFile",
+                    "PrinterDescPath", "PrinterStyleSheetPath", "QNewTemplateFile",
                     "SupportPath", "TempFilePath", "TempXrefPath", "TemplateDwgPath", "TextEditor",
                     "TextureMapPath", "ToolPalettePath", "WorkspacePath"})
     outputProps.Add("OpenSave", New List(Of String) From {"AutoAudit", "AutoSaveInterval",

@@ -345,9 +345,9 @@ Public Module InqCmdUtils
                 ' From point.
                 Dim DistVert As Double = resTo.Value.Z.Subtract(resFrom.Value.Z)
                 Dim DistSlope As Double = resFrom.Value.DistanceTo(resTo.Value)
-                ' With LUNITS 4 all three distances are divided by 12 before formatting, so 120
-                ' drawing units report as the string for 10.
-                Dim UnitFactor As Double = IIf(LinearUnits = 4, 12.0, 1.0)
+                ' Architectural formatting already reads drawing units as inches, so the
+                ' distances are formatted unscaled.
+                Dim UnitFactor As Double = 1.0
                 EchoString(ActEdt, "DS> Horz: " & Converter.DistanceToString(DistHorz.DivideBy(UnitFactor)), True)
                 EchoString(ActEdt, "DS> Vert: " & Converter.DistanceToString(DistVert.DivideBy(UnitFactor)), True)
                 EchoString(ActEdt, "DS> Slope: " & Converter.DistanceToString(DistSlope.DivideBy(UnitFactor)), True)
@@ -398,6 +398,7 @@ Public Module InqCmdUtils
                             ' or are cancelled.
                             Dim OsMode As Integer = Core.Application.GetSystemVariable("OSMODE")
                             Core.Application.SetSystemVariable("OSMODE", 544)
+                            Try
                             Dim optFirst As New PromptPointOptions(vbCrLf & "DS> Pick 1st Point on Object:")
                             Dim resFirst As PromptPointResult = ActEdt.GetPoint(optFirst)
                             If resFirst.Status = PromptStatus.OK Then
@@ -427,12 +428,18 @@ Public Module InqCmdUtils
                                     End Using
                                 End If
                             End If
-                            Core.Application.SetSystemVariable("OSMODE", OsMode)
+                            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                                EchoString(ActEdt, "DS> Picked Point Is Not On Object !!!", True)
+                            Finally
+                                Core.Application.SetSystemVariable("OSMODE", OsMode)
+                            End Try
                         End If
                     Case "Fragment"
                         Dim SegFilterList As New List(Of TypedValue)
                         SegFilterList.Add(New TypedValue(DxfCode.Start, "LWPOLYLINE"))
                         Dim optSegment As New PromptEntityOptions(vbLf & "DS> Select Polyline Segment to " & CalcMode & ":")
+                        optSegment.SetRejectMessage(vbCrLf & "Select only polylines !!!")
+                        optSegment.AddAllowedClass(GetType(Polyline), True)
                         Dim resSegment As PromptEntityResult = ActEdt.GetEntity(optSegment)
                         If resSegment.Status = PromptStatus.OK Then
                             Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
@@ -595,6 +602,7 @@ Public Module InqCmdUtils
             ' either pick is cancelled.
             Dim OsMode As Integer = Core.Application.GetSystemVariable("OSMODE")
             Core.Application.SetSystemVariable("OSMODE", 544)
+            Try
             Dim optFirst As New PromptPointOptions(vbCrLf & "DS> Pick 1st Point on Object:")
             Dim resFirst As PromptPointResult = ActEdt.GetPoint(optFirst)
             If resFirst.Status = PromptStatus.OK Then
@@ -616,7 +624,9 @@ Public Module InqCmdUtils
                     End Using
                 End If
             End If
-            Core.Application.SetSystemVariable("OSMODE", OsMode)
+            Finally
+                Core.Application.SetSystemVariable("OSMODE", OsMode)
+            End Try
         End If
     End Sub
 
@@ -704,7 +714,7 @@ Public Module InqCmdUtils
             Dim PointOff As GenTypeDef.PointXYZ = GenMath.PntPolarX(PointsAt.Item(1), Azimuth + 270.0, Offset)
             ' The point is sent as typed X,Y,Z text ending in a carriage return, so it answers
             ' whatever point prompt is active when the text arrives.
-            Dim CmdStr As String = PointOff.X.ToString & "," & PointOff.Y.ToString & "," & PointOff.Z.ToString & vbCr
+            Dim CmdStr As String = PointOff.X.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & PointOff.Y.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & PointOff.Z.ToString(System.Globalization.CultureInfo.InvariantCulture) & vbCr
             ActEdt.SendCommand(CmdStr, False, True, True)
         End If
     End Sub
@@ -715,7 +725,7 @@ Public Module InqCmdUtils
         PropList.Add("Application", New List(Of String)({"Caption", "FullName", "Name", "Path", "Version"}))
         PropList.Add("Display", New List(Of String)({"AutoTrackingVecColor", "CursorSize", "DisplayLayoutTabs", "DisplayScrollBars", "DisplayScreenMenu", "DockedVisibleLines", "GraphicsWinLayoutBackgrndColor", "GraphicsWinModelBackgrndColor", "ImageFrameHighlight", "LayoutCreateViewport", "LayoutDisplayMargins", "LayoutDisplayPaper", "LayoutDisplayPaperShadow", "LayoutShowPlotSetup", "HistoryLines", "MaxAutoCADWindow", "ModelCrosshairColor", "ShowRasterImage", "TextFont", "TextFontSize", "TextFontStyle", "TextWinBackgrndColor", "TextWinTextColor", "TrueColorImages", "XRefFadeIntensity"}))
         PropList.Add("Drafting", New List(Of String)({"AlignmentPointAcquisition", "AutoSnapMarker", "AutoSnapMagnet", "AutoSnapTooltip", "AutoSnapAperture", "AutoSnapMarkerColor", "AutoSnapMarkerSize", "AutoTrackToolTip", "FullScreenTrackingVector", "PolarTrackingVector"}))
-        PropList.Add("Files", New List(Of String)({"AltFontFile", "AltTabletMenuFile", "AutoSavePath", "ColorBookPath", "ConfigFile", "CustomDictionary", "DefaultInternetURL", "DriversPath", "FontFileMap", "HelpFilePath", "LogFilePath", "MainDictionary", "MenuFile", "ObjectARXPath", "PageSetupOverridesTemplateFile", "PlotLogFilePath", "PostScriptPrologFile", "PrintFile", "PrintSpoolExecutable", "PrintSpoolerPath", "PrinterConfigPath", "PrinterDescPath", "PrinterStyleSheetPath", "PrintFile", "QNewTemplateFile", "SupportPath", "TempFilePath", "TempXrefPath", "TemplateDwgPath", "TextEditor", "TextureMapPath", "ToolPalettePath", "WorkspacePath"}))
+        PropList.Add("Files", New List(Of String)({"AltFontFile", "AltTabletMenuFile", "AutoSavePath", "ColorBookPath", "ConfigFile", "CustomDictionary", "DefaultInternetURL", "DriversPath", "FontFileMap", "HelpFilePath", "LogFilePath", "MainDictionary", "MenuFile", "ObjectARXPath", "PageSetupOverridesTemplateFile", "PlotLogFilePath", "PostScriptPrologFile", "PrintFile", "PrintSpoolExecutable", "PrintSpoolerPath", "PrinterConfigPath", "PrinterDescPath", "PrinterStyleSheetPath", "QNewTemplateFile", "SupportPath", "TempFilePath", "TempXrefPath", "TemplateDwgPath", "TextEditor", "TextureMapPath", "ToolPalettePath", "WorkspacePath"}))
         PropList.Add("OpenSave", New List(Of String)({"AutoAudit", "AutoSaveInterval", "CreateBackup", "DemandLoadARXApp", "FullCRCValidation", "IncrementalSavePercent", "LogFileOn", "MRUNumber", "ProxyImage", "SaveAsType", "SavePreviewThumbnail", "ShowProxyDialogBox", "TempFileExtension", "XRefDemandLoad"}))
         PropList.Add("Output", New List(Of String)({"AutomaticPlotLog", "ContinuousPlotLog", "DefaultOutputDevice", "DefaultPlotToFilePath", "DefaultPlotStyleForLayer", "DefaultPlotStyleForObjects", "OLEQuality", "PlotLegacy", "PlotPolicy", "PrinterPaperSizeAlert", "PrinterSpoolAlert", "UseLastPlotSettings"}))
         PropList.Add("Selection", New List(Of String)({"DisplayGrips", "DisplayGripsWithinBlocks", "GripColorSelected", "GripColorUnselected", "GripSize", "PickAdd", "PickAuto", "PickBoxSize", "PickDrag", "PickFirst", "PickGroup"}))
