@@ -172,7 +172,7 @@ Public Module LayCmdUtils
                             Case 1
                                 LayRec.IsLocked = True
                             Case 2
-                                LayRec.IsFrozen = True
+                                If LayId <> TpSuppDbs.ActDbs().Clayer Then LayRec.IsFrozen = True
                             Case 3
                                 LayRec.IsOff = True
                         End Select

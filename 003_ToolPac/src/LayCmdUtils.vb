@@ -167,7 +167,7 @@ Public Module LayCmdUtils
                         EchoString(ActEdt(), "DS> Adding Layer [" & ActLay.Name & "] to List", True)
                         Select Case UseOpt
                             Case 1 : ActLay.IsLocked = True
-                            Case 2 : ActLay.IsFrozen = True
+                            Case 2 : If LayId <> ActDbs.Clayer Then ActLay.IsFrozen = True
                             Case 3 : ActLay.IsOff = True
                         End Select
                         If ActLayLit = True Then

@@ -121,7 +121,7 @@ Public Module LayCmdUtils
                             ' Only LayerId changes, and the emptied source layer record is kept.
                             ' Picking an object already on the destination layer re-assigns its
                             ' objects to the same layer.
-                            CType((Obj).GetObject(OpenMode.ForWrite), Entity).LayerId = Layer.LayerId
+                            CType((Obj).GetObject(OpenMode.ForWrite, False, True), Entity).LayerId = Layer.LayerId
                         Next
                         'End Transaction
                         Dbs.Commit()
@@ -280,7 +280,7 @@ Public Module LayCmdUtils
                             Case 1
                                 LayTbl.IsLocked = True
                             Case 2
-                                LayTbl.IsFrozen = True
+                                If LayID <> SupExtDatabase.ActDbs().Clayer Then LayTbl.IsFrozen = True
                             Case 3
                                 LayTbl.IsOff = True
                         End Select
