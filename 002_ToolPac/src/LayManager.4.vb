@@ -317,7 +317,7 @@ Partial Public Class LayManager
             Case PrcGrd.Columns("LayDes").Index
 
                 '-Description (multi line).
-                LayRec.Description = PrcGrd("LayDes", e.RowIndex).Value
+                LayRec.Description = Convert.ToString(PrcGrd("LayDes", e.RowIndex).Value)
 
             Case Else
 

@@ -274,7 +274,7 @@ Partial Public Class LayManager
             Case PrcGrd.Columns("LayNam").Index
 
 
-                Dim LayNamStr As String = PrcGrd("LayNam", e.RowIndex).Value   'Get Actual layer name
+                Dim LayNamStr As String = Convert.ToString(PrcGrd("LayNam", e.RowIndex).Value)   'Get Actual layer name
 
                 ' The comparison ignores case, so a rename that only changes case (e.g. "Walls" to
                 ' "WALLS") is treated as no change and is not applied.
@@ -331,7 +331,7 @@ Partial Public Class LayManager
 
                 ' Update layer description if changed
 
-                LayTblRec.Description = PrcGrd("LayDes", e.RowIndex).Value
+                LayTblRec.Description = Convert.ToString(PrcGrd("LayDes", e.RowIndex).Value)
 
 
         End Select
