@@ -215,6 +215,7 @@ Partial Public Class LayManager
                             Next
                         End Using
                     End If
+                    ResTmp.Dispose()
                 Next
             End Using
 

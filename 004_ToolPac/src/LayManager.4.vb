@@ -111,13 +111,14 @@ Partial Public Class LayManager
         ' This guard stops the handler from re-entering while row visibility is being changed.
         If IsBusy = False Then
             IsBusy = True
+            Try
             For Each Row As DataGridViewRow In PrcGrd.Rows
                 ' An empty filter shows every row.
                 If NamFlt.Text.Length = 0 Then
                     Row.Visible = True
                 Else
                     ' Option Compare Text makes this Like match case-insensitive. Wildcards * ? #
-                    ' and [ ] apply, and an unclosed [ raises an error.
+                    ' and [ ] apply; an unclosed [ leaves the rows as they are until it is closed.
                     If Row.Cells("LayNam").Value Like NamFlt.Text Then
                         Row.Visible = True
                     Else
@@ -125,7 +126,10 @@ Partial Public Class LayManager
                     End If
                 End If
             Next
-            IsBusy = False
+            Catch ex As ArgumentException
+            Finally
+                IsBusy = False
+            End Try
         End If
 
     End Sub
@@ -236,6 +240,7 @@ Partial Public Class LayManager
                             Next
                         End Using
                     End If
+                    ResIco.Dispose()
                 Next
             End Using
             ' This flag is set only after every block exists, so a failure part way through lets
@@ -373,9 +378,10 @@ Partial Public Class LayManager
                 Dim NamVal As Object = PrcGrd.Rows(PrcRow.Index).Tag
                 Dim LayOid As ObjectId = If(NamVal Is Nothing, Nothing, DirectCast(NamVal, ObjectId))
                 Dim LayRec As LayerTableRecord = TrnAct.GetObject(LayOid, OpenMode.ForWrite)
-                ' Seeding the extents at the origin means every view also encloses 0,0. A layer
-                ' with no model-space entities gets a zero-size view there.
+                ' The extents start at the origin and are replaced by the first entity's extents. A
+                ' layer with no model-space entities gets a zero-size view there.
                 Dim LayExt As New Extents3d(New Point3d(0, 0, 0), New Point3d(0, 0, 0))
+                Dim HasExt As Boolean = False
                 Using BlkTbl As BlockTable = TrnAct.GetObject(DatBas.BlockTableId, OpenMode.ForRead)
                     Dim MdlSpa As ObjectId = BlkTbl.Item(BlockTableRecord.ModelSpace)
                     Using BtrRec As BlockTableRecord = MdlSpa.GetObject(OpenMode.ForRead)
@@ -383,7 +389,10 @@ Partial Public Class LayManager
                             Using Ent As Entity = TrnAct.GetObject(ObjId, OpenMode.ForRead)
                                 ' Only model space is scanned, so entities in layouts do not
                                 ' affect the view.
-                                If Ent.LayerId = LayOid Then LayExt.AddExtents(Ent.GeometricExtents)
+                                If Ent.LayerId = LayOid Then
+                                    If HasExt Then LayExt.AddExtents(Ent.GeometricExtents) Else LayExt = Ent.GeometricExtents
+                                    HasExt = True
+                                End If
                             End Using
                         Next
                     End Using
