@@ -63,7 +63,7 @@ Partial Public Class LayManager
             OutDwg.Regenmode = True
             ' Replace lets same-named records from the source overwrite the defaults of the new
             ' drawing.
-            OutDwg.WblockCloneObjects(LayItem.Value, SymbolUtilityServices.GetBlockModelSpaceId(OutDwg), New IdMapping, DuplicateRecordCloning.Replace, False)
+            LayRcd.Database.WblockCloneObjects(LayItem.Value, SymbolUtilityServices.GetBlockModelSpaceId(OutDwg), New IdMapping, DuplicateRecordCloning.Replace, False)
             DbZoomExtents(OutDwg)
             ' File.Copy without overwrite throws if the target exists, so any old backup is
             ' deleted first. File.Delete does not throw when the file is missing. For example,

@@ -165,7 +165,7 @@ Partial Public Class LayManager
                         DatBas.Regenmode = True
                         ' Replace lets same-named records from the source, such as the layer and
                         ' its linetype, overwrite the defaults in the new drawing.
-                        DatBas.WblockCloneObjects(LayPar.Value, SymbolUtilityServices.GetBlockModelSpaceId(DatBas), New IdMapping, DuplicateRecordCloning.Replace, False)
+                        LayCur.Database.WblockCloneObjects(LayPar.Value, SymbolUtilityServices.GetBlockModelSpaceId(DatBas), New IdMapping, DuplicateRecordCloning.Replace, False)
                         DbZoomExtents(DatBas)
                         ' An existing file is kept as a .bak copy, so C:\Out\WALL.dwg is copied to
                         ' C:\Out\WALL.bak. Any older .bak is deleted first, because File.Copy will
@@ -247,7 +247,7 @@ Partial Public Class LayManager
             Dim FlrVal(1) As TypedValue
             ' Filtering on the layout name limits the selection to the current space, which
             ' matches the draw order table being changed.
-            FlrVal.SetValue(New TypedValue(DxfCode.LayerName, EdtPrc), 0)
+            FlrVal.SetValue(New TypedValue(DxfCode.LayerName, EscWld(EdtPrc)), 0)
             FlrVal.SetValue(New TypedValue(DxfCode.LayoutName, LayOut.LayoutName), 1)
             Dim UsrFlt As New SelectionFilter(FlrVal)
             PmpUsr = ActEdt.SelectAll(UsrFlt)
@@ -261,6 +261,15 @@ Partial Public Class LayManager
         Next
         ProgressStop(ActEdt)
     End Sub
+
+    Private Function EscWld(Nam As String) As String
+        Dim SbEsc As New System.Text.StringBuilder
+        For Each ChrNam As Char In Nam
+            If "#@.*?~[]-,`".IndexOf(ChrNam) >= 0 Then SbEsc.Append("`"c)
+            SbEsc.Append(ChrNam)
+        Next
+        Return SbEsc.ToString
+    End Function
 
     ''' <summary>
     ''' Writing XData that holds only the application name removes this application's data from the
