@@ -263,7 +263,7 @@ Partial Public Class LayManager
                 PrcGrd.FirstDisplayedScrollingRowIndex -= 1
             End If
             GrdMax = Me.PointToScreen(New Point(PrcGrd.Location.X + PrcGrd.Width, PrcGrd.Location.Y + PrcGrd.Height)).Y - 10
-            If (CurYpt >= GrdMax) Then
+            If (CurYpt >= GrdMax AndAlso PrcGrd.FirstDisplayedScrollingRowIndex < PrcGrd.RowCount - 1) Then
                 PrcGrd.FirstDisplayedScrollingRowIndex += 1
             End If
             Dim ClientPoint As Point = PrcGrd.PointToClient(New Point(e.X, e.Y))
