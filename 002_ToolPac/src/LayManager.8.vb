@@ -422,9 +422,8 @@ Partial Public Class LayManager
         Dim FltNam As String = TreVue.SelectedNode.Text
         Dim MyFltTre As LayerFilterTree = DatBas.LayerFilters
         Dim MyFltCol As LayerFilterCollection = MyFltTre.Root.NestedFilters
-        ' Only the first filter matching the selected node's text is handled, and the last nested
-        ' filter is never checked.
-        For IntElt As Integer = MyFltCol.Count - 2 To 0 Step -1
+        ' Only the first filter matching the selected node's text is handled.
+        For IntElt As Integer = MyFltCol.Count - 1 To 0 Step -1
             If MyFltCol.Item(IntElt).Name = FltNam Then
                 If MyFltCol.Item(IntElt).AllowDelete Then
                     MyFltCol.Remove(MyFltCol.Item(IntElt))

@@ -392,9 +392,9 @@ Partial Public Class LayManager
     Private Sub FltDea_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FltDea.Click
         Dim FltTre As LayerFilterTree = DatBas.LayerFilters
         Dim NstCol As LayerFilterCollection = FltTre.Root.NestedFilters
-        ' Walks backwards so removals don't shift the items still to visit. Starting at Count-2
-        ' means the last nested filter is never removed.
-        For i As Integer = NstCol.Count - 2 To 0 Step -1
+        ' Walks backwards so removals don't shift the items still to visit. Starting at Count-1
+        ' includes the last nested filter.
+        For i As Integer = NstCol.Count - 1 To 0 Step -1
             If NstCol.Item(i).AllowDelete Then
                 NstCol.Remove(NstCol.Item(i))
             End If
@@ -413,7 +413,7 @@ Partial Public Class LayManager
         DelFlt = TreVue.SelectedNode.Text
         Dim FltTre As LayerFilterTree = DatBas.LayerFilters
         NstCol = FltTre.Root.NestedFilters
-        For i As Integer = NstCol.Count - 2 To 0 Step -1
+        For i As Integer = NstCol.Count - 1 To 0 Step -1
             If NstCol.Item(i).Name = DelFlt Then
                 If NstCol.Item(i).AllowDelete Then
                     NstCol.Remove(NstCol.Item(i))

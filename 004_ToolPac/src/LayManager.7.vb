@@ -445,9 +445,9 @@ Partial Public Class LayManager
         Dim DataBas As Autodesk.AutoCAD.LayerManager.LayerFilterTree = DatBas.LayerFilters
         Dim CollSub As LayerFilterCollection = DataBas.Root.NestedFilters
 
-        ' Walks backwards so removals do not shift indexes not yet visited. The last nested filter
-        ' (Count - 1) is never touched.
-        For CurVal As Integer = CollSub.Count - 2 To 0 Step -1
+        ' Walks backwards so removals do not shift indexes not yet visited. Every nested filter,
+        ' the last one included, is visited.
+        For CurVal As Integer = CollSub.Count - 1 To 0 Step -1
             If CollSub(CurVal).AllowDelete Then
                 CollSub.Remove(CollSub(CurVal))
             End If
@@ -469,7 +469,7 @@ Partial Public Class LayManager
 
         ' Only the first filter whose name matches the selected node is considered. The tree node
         ' is removed only if the filter was deleted.
-        For CurNum As Integer = ColSub.Count - 2 To 0 Step -1
+        For CurNum As Integer = ColSub.Count - 1 To 0 Step -1
             If ColSub(CurNum).Name = CurFlt Then
                 If ColSub(CurNum).AllowDelete Then
                     ColSub.Remove(ColSub(CurNum))
