@@ -21,7 +21,7 @@ Partial Public Class LayManager
                 Dim RecId As ObjectId = DirectCast(PrcGrd.Rows(Row.Index).Tag, ObjectId)
                 Dim RecLay As LayerTableRecord = TrnAct.GetObject(RecId, OpenMode.ForWrite)
                 ' Only layers that are off get frozen; layers that are on stay as they are.
-                If RecLay.IsOff = True Then RecLay.IsFrozen = True
+                If RecLay.IsOff = True AndAlso RecLay.ObjectId <> DatBas.Clayer Then RecLay.IsFrozen = True
                 RowUpdate(Row.Index, RecLay, False)
             Next
         Else
