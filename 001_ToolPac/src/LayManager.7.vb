@@ -135,6 +135,8 @@ Final:
 
             For Each Mem As String In FltExt
 
+                ' A blank line, such as a trailing empty one, holds no filter and is skipped.
+                If Mem.Trim.Length = 0 Then Continue For
                 Dim fltFilPnt As String = ""
                 Dim fltFilKey As String = ""
                 Dim fltFilStr As String = ""

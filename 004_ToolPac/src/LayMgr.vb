@@ -81,6 +81,9 @@ Partial Public Class LayManager
                     ' Substring calls below throw. Example: "Walls<LayerGroup>\Ext<LayerFilter>¦V"
                     ' looks for the top-level "Walls", then creates "Ext" under it as a property
                     ' filter with expression "V".
+                    If FilStr.Trim.Length = 0 Then
+                        Continue For
+                    End If
                     CrdStr = New List(Of String)(FilStr.Split(CType("¦", Char)))
                     If Not CrdStr(0).Contains("\") Then
                         FilLst = FilTre.Root.NestedFilters
@@ -170,6 +173,7 @@ Partial Public Class LayManager
                     ' An unchanged name leaves the loop without renaming anything.
                     If DlgStr.IsValid And DlgStr <> TreTxt Then
                         FilObj.Name = DlgStr
+                        DatBas.LayerFilters = FilTre
                         TreVue.SelectedNode.Text = DlgStr
                         TreVue.Sort()
                         Exit Sub
@@ -241,9 +245,13 @@ Partial Public Class LayManager
             If StaDic.Count > 0 Then
                 ' This deletes every saved layer state in the drawing, not only the ones shown in
                 ' the tree.
+                Dim DelLst As New List(Of String)
                 For Each Del As DBDictionaryEntry In StaDic
-                    StaMgr.DeleteLayerState(Del.Key.ToString)
+                    DelLst.Add(Del.Key.ToString)
                 Next Del
+                For Each DelKey As String In DelLst
+                    StaMgr.DeleteLayerState(DelKey)
+                Next DelKey
                 StaTop.Nodes.Clear()
             End If
         End Using
@@ -273,8 +281,7 @@ Partial Public Class LayManager
         Dim PrfStr As String = EdtSup.Prefix(EdtObj)
         Using DlgObj As New FolderBrowserDialog
             DlgObj.SelectedPath = PrfStr
-            DlgObj.ShowDialog()
-            If DlgObj.SelectedPath.IsValid Then
+            If DlgObj.ShowDialog() = System.Windows.Forms.DialogResult.OK AndAlso DlgObj.SelectedPath.IsValid Then
                 PrfStr = DlgObj.SelectedPath
                 For Each TreNod As TreeNode In StaTop.Nodes
                     Dim LayNam As String = TreNod.Text
@@ -314,8 +321,10 @@ Partial Public Class LayManager
                         StaMgr.ImportLayerState(FilStr)
                     ElseIf FilExt = ".LAY" Then
                         MsgBox("Feature Not Implemented Yet", MsgBoxStyle.Information, Me.Text)
+                        Continue For
                     ElseIf FilExt = ".LSF" Then
                         MsgBox("Feature Not Implemented Yet", MsgBoxStyle.Information, Me.Text)
+                        Continue For
                     End If
                     StaTop.Nodes.Add(DateTimeKey(Nothing), StaNam, "StaItm", "StaItm")
                     StaStr = StaNam
