@@ -30,8 +30,8 @@ Public Class LinkDropJig
         'Allow user to drag Jig randomly
         'start with (0,0)
         BasPnt = New Point3d(0.0, 0.0, 0.0)
-        PmtRes = DwgEdt.Drag(Me)
         Do
+            PmtRes = DwgEdt.Drag(Me)
             Select Case PmtRes.Status
                 Case PromptStatus.Cancel 'Cancel
                     ' Callers get Nothing, not a result with Cancel status.
