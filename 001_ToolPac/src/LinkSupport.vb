@@ -834,9 +834,9 @@ Public Module LinkSupport
                         Else
                             Dim NewRow As DataRow = TmpDtb.NewRow
                             For i As Integer = 0 To TmpDtb.Columns.Count - 1
-                                ' Each row needs at least as many fields as the header; extra
+                                ' A row short of the header's fields leaves the rest empty; extra
                                 ' fields are dropped.
-                                NewRow(i) = NxtLin(i)
+                                NewRow(i) = If(i < NxtLin.Length, NxtLin(i), String.Empty)
                             Next
                             TmpDtb.Rows.Add(NewRow)
                         End If

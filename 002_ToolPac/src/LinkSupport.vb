@@ -763,9 +763,9 @@ Public Module LinkSupport
                         Else
                             Dim CurRow As DataRow = RetDtb.NewRow
                             ' Fields past the header count are dropped, and a line with fewer
-                            ' fields than the header fails.
+                            ' fields than the header leaves the rest empty.
                             For ColIdx As Integer = 0 To RetDtb.Columns.Count - 1
-                                CurRow(ColIdx) = CurFld(ColIdx)
+                                CurRow(ColIdx) = If(ColIdx < CurFld.Length, CurFld(ColIdx), String.Empty)
                             Next
                             RetDtb.Rows.Add(CurRow)
                         End If

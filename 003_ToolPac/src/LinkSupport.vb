@@ -462,8 +462,11 @@ Public Module LinkSupport
 
         If (FilExt = ".DOCX") OrElse (FilExt = ".ODT") Then
             Dim DocRed As New ZipDocRead(FilNam)
-            MtxObj.Contents = DocRed.GetMtextStr("")
-            DocRed.Dispose()
+            Try
+                MtxObj.Contents = DocRed.GetMtextStr("")
+            Finally
+                DocRed.Dispose()
+            End Try
         ElseIf (FilExt = ".RTF") Then
             Using TmpRtb As New RichTextBox
                 TmpRtb.LoadFile(FilNam)
@@ -720,7 +723,7 @@ Public Module LinkSupport
             TblObj.InsertColumns(ColNum - 1, 1, Math.Abs(ColDif))
             ColNum = ColNum + Math.Abs(ColDif)
         ElseIf (ColDif > 0) Then
-            TblObj.DeleteColumns(ColNum - 1, Math.Abs(ColDif))
+            TblObj.DeleteColumns(ColNum - Math.Abs(ColDif), Math.Abs(ColDif))
             ColNum = ColNum - Math.Abs(ColDif)
         End If
 
@@ -863,9 +866,9 @@ Public Module LinkSupport
                         Case Else
                             Dim ColNew As System.Data.DataRow = ReadTable.NewRow()
                             For CelIdx As Integer = 0 To ReadTable.Columns.Count - 1
-                                ' A row with fewer fields than columns raises
-                                ' IndexOutOfRangeException; extra fields are dropped.
-                                ColNew(CelIdx) = CurFld(CelIdx)
+                                ' A row with fewer fields than columns leaves the rest
+                                ' empty; extra fields are dropped.
+                                ColNew(CelIdx) = If(CelIdx < CurFld.Length, CurFld(CelIdx), String.Empty)
                             Next
                             ReadTable.Rows.Add(ColNew)
                     End Select
@@ -876,10 +879,13 @@ Public Module LinkSupport
 
         ElseIf (FilExt = ".ODS") OrElse (FilExt = ".XLSX") Then
             Dim SprRed As New ZipSprRead(FilNam)
-            Dim TmpSet As DataSet = SprRed.GetDataSet
-            ' Tables(AreNam) yields Nothing when no sheet has that name.
-            ReadTable = TmpSet.Tables(AreNam)
-            SprRed.Dispose()
+            Try
+                Dim TmpSet As DataSet = SprRed.GetDataSet
+                ' Tables(AreNam) yields Nothing when no sheet has that name.
+                ReadTable = TmpSet.Tables(AreNam)
+            Finally
+                SprRed.Dispose()
+            End Try
         ElseIf (FilExt = ".XML") Then
             Dim TmpSet As New DataSet
             Dim TmpSrc As String = FilNam

@@ -474,8 +474,11 @@ Public Module LinkSupport
         Select Case Path.GetExtension(FilNam).ToUpper
             Case Is = ".DOCX", ".ODT"
                 Dim OdtObj As New ZipDocRead(FilNam)
-                MtxObj.Contents = OdtObj.GetMtextStr("")
-                OdtObj.Dispose()
+                Try
+                    MtxObj.Contents = OdtObj.GetMtextStr("")
+                Finally
+                    OdtObj.Dispose()
+                End Try
 
             Case Is = ".RTF"
                 ' RTF is loaded through a RichTextBox and passed on as RTF for MText to convert.
@@ -596,7 +599,7 @@ Public Module LinkSupport
                                 Case 4 : AliOfX = 0.035 : AliOfY = CelHgt * 0.5
                                 Case 5 : AliOfX = CelWid * 0.5 : AliOfY = CelHgt * 0.5
                                 Case 6 : AliOfX = CelWid - 0.035 : AliOfY = CelHgt * 0.5
-                                Case 7 : AliOfX = 0.0 : AliOfY = CelHgt - 0.035
+                                Case 7 : AliOfX = 0.035 : AliOfY = CelHgt - 0.035
                                 Case 8 : AliOfX = CelWid * 0.5 : AliOfY = CelHgt - 0.035
                                 Case 9 : AliOfX = CelWid - 0.035 : AliOfY = CelHgt - 0.035
                             End Select
@@ -696,7 +699,7 @@ Public Module LinkSupport
             TblObj.InsertColumns(ActMxC - 1, 1.0, Math.Abs(ChgCol))
             ActMxC += Math.Abs(ChgCol)
         ElseIf ChgCol > 0 Then
-            TblObj.DeleteColumns(ActMxC - 1, Math.Abs(ChgCol))
+            TblObj.DeleteColumns(ActMxC - Math.Abs(ChgCol), Math.Abs(ChgCol))
             ActMxC -= Math.Abs(ChgCol)
         End If
 
@@ -794,8 +797,11 @@ Public Module LinkSupport
         Select Case Path.GetExtension(FilNam).ToUpper
             Case Is = ".ODS", ".XLSX"
                 Dim OdsSts As New ZipSprRead(FilNam)
-                SprDat = OdsSts.GetRangeCells(RngNam)
-                OdsSts.Dispose()
+                Try
+                    SprDat = OdsSts.GetRangeCells(RngNam)
+                Finally
+                    OdsSts.Dispose()
+                End Try
         End Select
         Return SprDat
 
@@ -827,7 +833,7 @@ Public Module LinkSupport
                             ' Only as many fields as there are header columns are copied; extra
                             ' fields in a record are dropped.
                             For Col As Integer = 0 To TblRes.Columns.Count - 1
-                                TmpRow(Col) = CType(TxtCur(Col), String)
+                                TmpRow(Col) = If(Col < TxtCur.Length, CType(TxtCur(Col), String), String.Empty)
                             Next
                             TblRes.Rows.Add(TmpRow)
                         End If
@@ -836,8 +842,11 @@ Public Module LinkSupport
                 End Using
             Case Is = ".ODS", ".XLSX"
                 Dim TmpOds As New ZipSprRead(FilNam)
-                TblRes = TmpOds.GetDataSet.Tables(AreNam)
-                TmpOds.Dispose()
+                Try
+                    TblRes = TmpOds.GetDataSet.Tables(AreNam)
+                Finally
+                    TmpOds.Dispose()
+                End Try
             Case Is = ".XML"
                 Dim DatSet As New sdtd.DataSet
                 Dim XmlPth As String = FilNam
