@@ -105,7 +105,7 @@ Module LyoCmdUtils
         'Convert views to viewports
         SetCommandHelp(ActEdt, "")
         Dim Views As New Dictionary(Of String, String)
-        Dim L2Views As New Dictionary(Of String, String)
+        Dim L2Views As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
             For Each Zed As ObjectId In ViwTbl

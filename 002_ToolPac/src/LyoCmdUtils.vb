@@ -160,7 +160,7 @@ Module LyoCmdUtils
 
         ' get views (sort of?)
         Dim ViewDictionary As New Dictionary(Of String, String)
-        Dim LayoutDictionary As New Dictionary(Of String, String)
+        Dim LayoutDictionary As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
             ' for each record
             ' add record to dictionary

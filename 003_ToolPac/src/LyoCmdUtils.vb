@@ -162,7 +162,7 @@ Module LyoCmdUtils
         Dim VieLis As New Dictionary(Of String, String)
         Dim VieArr As Dictionary(Of String, String)
         Dim SelVie, SelLay As String
-        VieArr = New Dictionary(Of String, String)
+        VieArr = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         '
         Using Trs As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction()
             '
@@ -219,8 +219,7 @@ Module LyoCmdUtils
                     Using Trs As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction()
                         '
                         For Each LayArc As String In VieSel
-                            ' This test is case-sensitive, while the view lookup below ignores
-                            ' case.
+                            ' This test ignores case, as the view lookup below does.
                             If Not VieArr.ContainsKey(LayArc) Then
                                 '
                                 Call LayoutManager.Current.CopyLayout(SelLay, LayArc)

@@ -103,7 +103,7 @@ Module LyoCmdUtils
     Public Sub ViewConvert()
         SetCommandHelp(ActEdt, "")
         Dim viwD As New Dictionary(Of String, String)
-        Dim netD As New Dictionary(Of String, String)
+        Dim netD As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Using trn As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim viewTable As ViewTable = CType(ActDbs.ViewTableId.GetObject(OpenMode.ForRead), ViewTable)
             For Each viewId As ObjectId In viewTable
