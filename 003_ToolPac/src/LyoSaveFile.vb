@@ -28,8 +28,12 @@ Public Class LyoSaveFile
                     ' written for that layout.
                     If LytExp.EngineStatus = 0 Then
                         SupportPac.SupExtEditor.EchoString(SupportPac.SupExtEditor.ActEdt(), "DS> Saving [" & LytLst & "] ... ", False)
-                        LytNew.SaveAs(DwgNam, SupportPac.SupExtEditor.DwgVersEnum(DwgFmt.Text))
-                        SupportPac.SupExtEditor.EchoString(SupportPac.SupExtEditor.ActEdt(), "DS> Saving [" & LytLst & "] ... Done.", True)
+                        Try
+                            LytNew.SaveAs(DwgNam, SupportPac.SupExtEditor.DwgVersEnum(DwgFmt.Text))
+                            SupportPac.SupExtEditor.EchoString(SupportPac.SupExtEditor.ActEdt(), "DS> Saving [" & LytLst & "] ... Done.", True)
+                        Catch ex As System.Exception
+                            SupportPac.SupExtEditor.EchoString(SupportPac.SupExtEditor.ActEdt(), "DS> Saving [" & LytLst & "] ... " & ex.Message, True)
+                        End Try
                         SupportPac.SupGenSystem.DoEvents()
                     Else
                         SupportPac.SupExtEditor.EchoString(SupportPac.SupExtEditor.ActEdt(), "DS> Layout [" & LytLst & "] " & LytExp.EngineStatus.ToString, True)

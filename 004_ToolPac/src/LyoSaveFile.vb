@@ -53,8 +53,12 @@ Public Class LyoSaveFile
                         ' DS> Echo Step
                         '
                         EchoString(ActEdt(), "DS> Saving [" & LyoIte & "] ... ", False)
-                        expdb.SaveAs(OutFIl, DwgVersEnum(DwgFmt.Text))
-                        EchoString(ActEdt(), "DS> Saving [" & LyoIte & "] ... Done.", True)
+                        Try
+                            expdb.SaveAs(OutFIl, DwgVersEnum(DwgFmt.Text))
+                            EchoString(ActEdt(), "DS> Saving [" & LyoIte & "] ... Done.", True)
+                        Catch ex As Exception
+                            EchoString(ActEdt(), "DS> Saving [" & LyoIte & "] ... " & ex.Message, True)
+                        End Try
                         DoEvents()
                     Else
                         '
