@@ -46,6 +46,8 @@ Partial Module MesCmdUtils
                         ColTria = Triangles(CType(SelObj, PolyFaceMesh))
                     ElseIf TypeOf SelObj Is SubDMesh Then
                         ColTria = Triangles(CType(SelObj, SubDMesh))
+                    Else
+                        Continue For
                     End If
 
                     For Each obj In ColTria
