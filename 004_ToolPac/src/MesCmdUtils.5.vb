@@ -35,6 +35,7 @@ Partial Module MesCmdUtils
                 EchoString(ActEdt, "DS> Importing Mesh Object ... ")
                 DoEvents()
 
+                Using DocLck As DocumentLock = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
                 Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction()
                     '-- Get Current Space Object
                     Dim ActSpc As BlockTableRecord = ModelSpace(ActDbs)
@@ -81,6 +82,7 @@ Partial Module MesCmdUtils
                     End If
                     '-- Commit Transaction
                     ActTrn.Commit()
+                End Using
                 End Using
 
                 '-- Terminate Progress Meter
