@@ -38,6 +38,7 @@ Friend Module MesCmdUtils
         prpContInt.AllowZero = False
         prpContInt.AllowNegative = False
         prpContInt.AllowNone = True
+        prpContInt.UseDefaultValue = True
         prpContInt.DefaultValue = RegGetValue("ToolPac", secReg, "ConInt", 1.0#)
         Dim prrContInt As PromptDoubleResult = ActEdt.GetDouble(prpContInt)
 

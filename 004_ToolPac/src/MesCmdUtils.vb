@@ -37,6 +37,7 @@ Partial Module MesCmdUtils
         ' Pressing Enter accepts the default, which is the interval saved by the last successful
         ' run, or 1.0 the first time.
         PrNum.AllowNone = True
+        PrNum.UseDefaultValue = True
         PrNum.DefaultValue = RegGetValue("ToolPac", RegKey, "ConInt", 1.0)
         Dim PrKey As PromptDoubleResult = ActEdt.GetDouble(PrNum)
         If PrKey.Status <> PromptStatus.OK Then Exit Sub
@@ -81,6 +82,8 @@ Partial Module MesCmdUtils
 
         ' Save the user's draw order setting so it can be put back after the join.
         Dim DwOCtl As Int16 = AcadApp.GetSystemVariable("DRAWORDERCTL")
+        Dim CmdEch As Int16 = AcadApp.GetSystemVariable("CMDECHO")
+        Try
         AcadApp.SetSystemVariable("CMDECHO", 0)
         AcadApp.SetSystemVariable("DRAWORDERCTL", 0)
         Using AcRes As New ResultBuffer
@@ -97,8 +100,10 @@ Partial Module MesCmdUtils
             AcRes.Add(New TypedValue(5005, ""))
             RunCommand(AcRes)
         End Using
+        Finally
         AcadApp.SetSystemVariable("DRAWORDERCTL", DwOCtl)
-        AcadApp.SetSystemVariable("CMDECHO", 1)
+        AcadApp.SetSystemVariable("CMDECHO", CmdEch)
+        End Try
 
     End Sub
 
