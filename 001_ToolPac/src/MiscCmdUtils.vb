@@ -687,7 +687,7 @@ Public Module MiscCmdUtils
                                             locVrtLin += "A " + locRadCrc.ToString("F3") + " " + locRadCrc.ToString("F3") + " "
                                             ' The large-arc flag is 1 when the bulge magnitude
                                             ' exceeds 1, an arc of more than half a circle.
-                                            locVrtLin &= "0 " & IIf(Math.Abs(locBulPrv) > 1, "1 ", "0 ") & IIf(locLwpVrt.Bulge > 0, "0 ", "1 ")
+                                            locVrtLin &= "0 " & IIf(Math.Abs(locBulPrv) > 1, "1 ", "0 ") & IIf(locBulPrv > 0, "0 ", "1 ")
                                             locVrtLin += locCdbBox.RelativeX(locLwpVrt.Point, False).ToString("F3") + " "
                                             locVrtLin += locCdbBox.RelativeY(locLwpVrt.Point, True).ToString("F3")
 

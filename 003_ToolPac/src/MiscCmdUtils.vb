@@ -551,8 +551,8 @@ Public Module MiscCmdUtils
                                 ' Straight-only ones go to the polygon/polyline branch below.
                                 If Vertex3dList.HasBulges(kVss) Then
 
-                                    ' Close just in case
-                                    kVss.Add(kVss(0))
+                                    ' Close a closed polyline back to its start
+                                    If kPln.Closed Then kVss.Add(kVss(0))
                                     ' A vertex's bulge describes the segment leaving it, so each
                                     ' segment uses the bulge carried over from the previous
                                     ' vertex. It starts at 0 because the opening M point has no

@@ -346,13 +346,12 @@ Public Module MiscCmdUtils
                     Next
                   End If
 
-                  Dim ViewBoxPort As String = "viewbox='"
+                  Dim ViewBoxPort As String = "viewBox='"
                   ModInt = ScaledBy(ModInt, 1.0#)
 
-                  ViewBoxPort &= ModInt.MinPoint.X.ToString("F3") & " " _
-                                 & ModInt.MinPoint.Y.ToString("F3") & " " _
-                                 & ModInt.MaxPoint.X.ToString("F3") & " " _
-                                 & ModInt.MaxPoint.Y.ToString("F3") & "'"
+                  ViewBoxPort &= "0 0 " _
+                                 & (ModInt.MaxPoint.X - ModInt.MinPoint.X).ToString("F3") & " " _
+                                 & (ModInt.MaxPoint.Y - ModInt.MinPoint.Y).ToString("F3") & "'"
 
                   Dim ModLst As New List(Of ObjectId)
                   For Each objId As ObjectId In PmtSSG.Value.GetObjectIds
@@ -389,7 +388,7 @@ Public Module MiscCmdUtils
 
                           doctxt &= "A " & .Radius.ToString("F3") & " "
                           doctxt &= .Radius.ToString("F3") & " "
-                          doctxt &= "0 0 0 " & RelativeX(ModInt, .EndPoint).ToString("F3") & " "
+                          doctxt &= "0 " & CStr(IIf(.TotalAngle > PI, "1 ", "0 ")) & "0 " & RelativeX(ModInt, .EndPoint).ToString("F3") & " "
                           doctxt &= RelativeY(ModInt, .EndPoint).ToString("F3")
 
                           doctxt &= "' stroke='" & htmlRGB & "' stroke-width='1' fill='none' />"
@@ -444,8 +443,9 @@ Public Module MiscCmdUtils
                           doctxt = "<ellipse "
                           doctxt &= "cx='" & RelativeX(ModInt, .Center).ToString("F3") & "' "
                           doctxt &= "cy='" & RelativeY(ModInt, .Center).ToString("F3") & "' "
-                          doctxt &= "rx='" & .MinorRadius.ToString("F3") & "' "
-                          doctxt &= "ry='" & .MajorRadius.ToString("F3") & "' "
+                          doctxt &= "rx='" & .MajorRadius.ToString("F3") & "' "
+                          doctxt &= "ry='" & .MinorRadius.ToString("F3") & "' "
+                          doctxt &= "transform='rotate(" & (-Atan2(.MajorAxis.Y, .MajorAxis.X) * 180.0# / PI).ToString("F3") & " " & RelativeX(ModInt, .Center).ToString("F3") & " " & RelativeY(ModInt, .Center).ToString("F3") & ")' "
 
                           doctxt &= "stroke='" & htmlRGB & "' stroke-width='1' fill='none' />"
                           SvgWriter.WriteLine(StrDup(2, " ") & doctxt.Replace("'", Chr(34)))
@@ -514,7 +514,7 @@ Public Module MiscCmdUtils
                           Dim vertices As List(Of Vertex3d) = GetData(curEnt)
 
                           If Vertex3dList.HasBulges(vertices) Then
-                            vertices.Add(vertices(0))
+                            If .Closed Then vertices.Add(vertices(0))
 
                             Dim oldbulge As Double = 0
                             doctxt = "<path d='"
@@ -540,7 +540,7 @@ Public Module MiscCmdUtils
                                 ' radius of 5.
                                 Dim radio As Double = Math.Abs(DistanceTo(vertices(i - 1).Point, vertices(i).Point) / 2 / Sin(Atan(Math.Abs(oldbulge)) * 2))
                                 doctxt &= "A " & CStr(radio.ToString("F3")) & " " & CStr(radio.ToString("F3")) & " "
-                                doctxt &= "0 0 " & CStr(IIf(vertices(i).Bulge > 0, "0 ", "1 "))
+                                doctxt &= "0 0 " & CStr(IIf(oldbulge > 0, "0 ", "1 "))
                                 doctxt &= RelativeX(ModInt, vertices(i).Point).ToString("F3") & " "
                                 doctxt &= RelativeY(ModInt, vertices(i).Point).ToString("F3")
                               End If
