@@ -505,6 +505,7 @@ Public Module MtxCmdUtils
                         angPrt.AllowZero = False
                         angPrt.AllowNegative = False
                         angPrt.AllowNone = True
+                        angPrt.UseDefaultValue = True
                         angPrt.DefaultValue = CDbl(RegGetValue("ToolPac", "AnnMtxMod", "RotAng", 90.0))
                         Dim angDbl As PromptDoubleResult = ActEdt.GetDouble(angPrt)
 
@@ -540,6 +541,7 @@ Public Module MtxCmdUtils
                         sclPrt.AllowZero = False
                         sclPrt.AllowNegative = False
                         sclPrt.AllowNone = True
+                        sclPrt.UseDefaultValue = True
                         sclPrt.DefaultValue = CDbl(RegGetValue("ToolPac", "AnnMtxMod", "SclFac", 1.0))
                         Dim sclDbl As PromptDoubleResult = ActEdt.GetDouble(sclPrt)
                         If sclDbl.Status = PromptStatus.OK Then

@@ -66,7 +66,7 @@ Public Module MtxCmdUtils
                 If Windows.Forms.DialogResult.OK = SavDlg.ShowDialog() Then
                     ' The current text is written first, overwriting any existing file of that
                     ' name, so the link starts out matching the object.
-                    IO.File.WriteAllText(SavDlg.FileName, CreTxt)
+                    IO.File.WriteAllText(SavDlg.FileName, CreTxt, System.Text.Encoding.UTF8)
                     Dim XdtTyp(1) As Short : Dim XdtVal(1) As Object
                     XdtTyp(0) = 1001 : XdtVal(0) = ExtApp
                     XdtTyp(1) = 1000 : XdtVal(1) = SavDlg.FileName
@@ -266,6 +266,8 @@ Public Module MtxCmdUtils
         If PrpRes.Status = PromptStatus.OK Then
 
             Dim EntOpt As PromptEntityOptions = New PromptEntityOptions(vbLf & "DS> Pick Base Mtext Object:")
+            EntOpt.SetRejectMessage(vbLf & "DS> Must be an MTEXT object.")
+            EntOpt.AddAllowedClass(GetType(MText), True)
             Dim TypVal As New List(Of TypedValue)
             TypVal.Add(New TypedValue(0, "MText"))
             Dim EntRes As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(EntOpt)
@@ -410,7 +412,7 @@ Public Module MtxCmdUtils
                         Dim OptAng As New PromptDoubleOptions(vbCrLf & "DS> Rotation Angle")
                         ' Zero and negative input is refused, so a clockwise turn must be entered
                         ' as its positive equivalent, such as 270 for -90.
-                        OptAng.AllowZero = False : OptAng.AllowNegative = False : OptAng.AllowNone = True
+                        OptAng.AllowZero = False : OptAng.AllowNegative = False : OptAng.AllowNone = True : OptAng.UseDefaultValue = True
                         OptAng.DefaultValue = CDbl(SupExtRegistry.RegGetValue("ToolPac", "AnnMtxMod", "RotAng", 90.0))
                         Dim AngRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(OptAng)
                         If AngRes.Status = PromptStatus.OK Then
@@ -431,7 +433,7 @@ Public Module MtxCmdUtils
                     Case "Scale"
 
                         Dim OptScl As New PromptDoubleOptions(vbCrLf & "DS> Scale Factor")
-                        OptScl.AllowZero = False : OptScl.AllowNegative = False : OptScl.AllowNone = True
+                        OptScl.AllowZero = False : OptScl.AllowNegative = False : OptScl.AllowNone = True : OptScl.UseDefaultValue = True
                         OptScl.DefaultValue = CDbl(SupExtRegistry.RegGetValue("ToolPac", "AnnMtxMod", "SclFac", 1.0))
                         Dim SclRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(OptScl)
                         If SclRes.Status = PromptStatus.OK Then
@@ -469,6 +471,8 @@ Public Module MtxCmdUtils
         ' nothing to paste.
         If System.Windows.Forms.Clipboard.ContainsText Then
             Dim EntOpt As PromptEntityOptions = New PromptEntityOptions(vbLf & "DS> DS> Select MTEXT object to update:")
+            EntOpt.SetRejectMessage(vbLf & "DS> Must be an MTEXT object.")
+            EntOpt.AddAllowedClass(GetType(MText), True)
             Dim TypVal As New List(Of TypedValue)
             TypVal.Add(New TypedValue(0, "MText"))
             Dim EntRes As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(EntOpt)
