@@ -278,7 +278,7 @@ Partial Public Module ObjCmdUtils
                                 ' The solid is appended to the current space and registered with
                                 ' the transaction before the IDs are swapped. SwapIdWith needs
                                 ' both objects in the database.
-                                Dim solidAc As Solid = acOwnBlkRec.AddSolid((p3lUnqPnts)) : acOwnBlkRec.AppendEntity(solidAc) : solidAc.SetPropertiesFrom(fceObjAc) : acTrans.AddNewlyCreatedDBObject(solidAc, True) : fceObjAc.SwapIdWith(solidAc.ObjectId, True, True)
+                                Dim solidAc As Solid = acOwnBlkRec.AddSolid((p3lUnqPnts)) : solidAc.SetPropertiesFrom(fceObjAc) : fceObjAc.SwapIdWith(solidAc.ObjectId, True, True)
                         End Select
                         ' The face is erased for every choice, including Extruded, where no ID
                         ' swap takes place.
@@ -402,7 +402,7 @@ Partial Public Module ObjCmdUtils
                                 Dim elpObjAc As Ellipse = acOwnBlkRec.AddEllipse(p3dCentroid, majorAxis, minorSemiAxisRatio)
                                 elpObjAc.SetPropertiesFrom(plnObjAc) : plnObjAc.SwapIdWith(elpObjAc.ObjectId, True, True)
                             Case "Face"
-                                If p3lPoints.Count < 4 Then Exit Select
+                                If p3lPoints.Count < 4 Then Call SupExtEditor.ProgressBump(SupExtEditor.ActEdt) : Continue For
                                 ' Only the first four vertices become face corners, and any
                                 ' further vertices are ignored.
                                 Dim fceObjAc As Face = acOwnBlkRec.AddFace(p3lPoints.Item(0), p3lPoints.Item(1), p3lPoints.Item(2), p3lPoints.Item(3)) : fceObjAc.SetPropertiesFrom(plnObjAc)
@@ -414,7 +414,7 @@ Partial Public Module ObjCmdUtils
                                 If plnObjAc.ConstantWidth > 0 Then mlnObjAc.Scale = plnObjAc.ConstantWidth
                                 plnObjAc.SwapIdWith(mlnObjAc.ObjectId, True, True)
                             Case "sOlid"
-                                If p3lPoints.Count < 4 Then Exit Select
+                                If p3lPoints.Count < 4 Then Call SupExtEditor.ProgressBump(SupExtEditor.ActEdt) : Continue For
                                 Dim solidAc As Solid = acOwnBlkRec.AddSolid(p3lPoints) : solidAc.SetPropertiesFrom(plnObjAc)
                                 plnObjAc.SwapIdWith(solidAc.ObjectId, True, True)
                             Case "Spline"
