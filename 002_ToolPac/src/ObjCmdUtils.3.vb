@@ -230,6 +230,8 @@ Partial Public Module ObjCmdUtils
                         ' 4, so the scale is 3.25.
                         Dim ratioH As Double = SupExtExtents3d.Height(ent.GeometricExtents) / SupExtExtents3d.Height(newIns.GeometricExtents)
                         Dim ratioW As Double = SupExtExtents3d.Width(ent.GeometricExtents) / SupExtExtents3d.Width(newIns.GeometricExtents)
+                        If Not (ratioH > 0.0) OrElse Double.IsInfinity(ratioH) Then ratioH = ratioW
+                        If Not (ratioW > 0.0) OrElse Double.IsInfinity(ratioW) Then ratioW = ratioH
                         Dim newSize As Double = SupGenDouble.MultiplyBy(SupGenDouble.Add(ratioH, ratioW), 0.5)
                         newIns.TransformBy(Matrix3d.Scaling(newSize, insPt))
                         newIns.ExplodeToOwnerSpace()

@@ -64,17 +64,26 @@ Partial Public Module ObjCmdUtils
                         Dim _entProps2 As List(Of PropertyInfo) = _entPropsRec(_idx)
 
                         '# recorrer propiedades
+                        Dim _same As Boolean = True
                         For _idx2 As Integer = 0 To _entProps1.Count - 1
                             Dim _pi1 As PropertyInfo = _entProps1.Item(_idx2)
                             Dim _pi2 As PropertyInfo = _entProps2.Item(_idx2)
 
-                            '# cause if 2 then erase it of objectErase
-                            If _pi1.Equals(_pi2) Then
-                                _stackErase.Add(_idx)
-                                retval = False
+                            Dim _val1 As Object = _pi1.GetValue(_ent1, Nothing)
+                            ' Values of reference types, such as collections, are new objects on
+                            ' every read, so only plain values are compared.
+                            If (_val1 Is Nothing OrElse _val1.GetType.IsValueType OrElse TypeOf _val1 Is String) AndAlso
+                                Not Object.Equals(_val1, _pi2.GetValue(_ent2, Nothing)) Then
+                                _same = False
                                 Exit For
                             End If
                         Next
+
+                        '# cause if 2 then erase it of objectErase
+                        If _same Then
+                            _stackErase.Add(_idx)
+                            retval = False
+                        End If
                     Next
 
                 End If
@@ -318,6 +327,7 @@ Partial Public Module ObjCmdUtils
         Dim _selfid As New List(Of ObjectId)(_ss.Value.GetObjectIds)
         ' One fixed temp file is overwritten for each selected object.
         Dim _tempfile As String = Path.GetTempPath & "tempfile.wmf"
+        Dim _doneIds As New List(Of ObjectId)
 
         Using _ts As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 
@@ -348,7 +358,15 @@ Partial Public Module ObjCmdUtils
                         ' give 4.5, so neither side then matches exactly.
                         Dim Scal1 As Double = SupExtExtents3d.Height(_ent.GeometricExtents) / SupExtExtents3d.Height(_bref.GeometricExtents)
                         Dim Scal2 As Double = SupExtExtents3d.Width(_ent.GeometricExtents) / SupExtExtents3d.Width(_bref.GeometricExtents)
-                        Dim Scal As Double = SupGenDouble.MultiplyBy(SupGenDouble.Add(Scal1, Scal2), 0.5)
+                        ' When one side is flat, only the other ratio is used.
+                        Dim Scal As Double
+                        If Not (Scal1 > 0) OrElse Double.IsInfinity(Scal1) Then
+                            Scal = Scal2
+                        ElseIf Not (Scal2 > 0) OrElse Double.IsInfinity(Scal2) Then
+                            Scal = Scal1
+                        Else
+                            Scal = SupGenDouble.MultiplyBy(SupGenDouble.Add(Scal1, Scal2), 0.5)
+                        End If
 
                         _bref.TransformBy(Matrix3d.Scaling(Scal, _pt))
                         ' The exploded parts are added to the reference's owner space. After that,
@@ -356,13 +374,14 @@ Partial Public Module ObjCmdUtils
                         _bref.ExplodeToOwnerSpace()
                         _bref.Erase()
                         _btr.Erase()
+                        _doneIds.Add(_id)
 
                     End If
                 End If
 
             Next
 
-            SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs, _selfid)
+            SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs, _doneIds)
 
             _ts.Commit()
 
