@@ -227,7 +227,7 @@ Partial Public Module ObjCmdUtils
                             p3.SwapIdWith(ent.ObjectId, True, True)
                             tol += 1
                         End If
-                        ent.UpgradeOpen()
+                        If Not ent.IsWriteEnabled Then ent.UpgradeOpen()
                         ent.Erase()
                     End If
                 Next

@@ -369,6 +369,7 @@ Partial Public Module ObjCmdUtils
                         For i As Integer = 0 To acX.NumberOfVertices - 1
                             myPnts.Add(New Vertex3d(acX.GetPoint3dAt(i), acX.GetBulgeAt(i)))
                         Next
+                        Dim bPnts As List(Of Point3d) = If(acX.HasBulges, SupExtEntity.Points(acX, -1.0), Nothing)
                         acX.Normal = New Vector3d(0.0, 0.0, 1.0)
                         For i As Integer = 0 To acX.NumberOfVertices - 1
                             acX.SetPointAt(i, SupExtPoint3d.To2D(myPnts(i).Point))
@@ -380,7 +381,7 @@ Partial Public Module ObjCmdUtils
                             acX.Elevation = SupGenDouble.RoundTo(myPnts(0).Point.Z, 2)
                         Else
                             If acX.HasBulges Then
-                                pnts = SupExtEntity.Points(acX, -1.0)
+                                pnts = bPnts
                             Else
                                 pnts = Vertex3dList.Points(myPnts)
                             End If
@@ -465,7 +466,7 @@ Partial Public Module ObjCmdUtils
                         pl3d.SwapIdWith(thEnt.ObjectId, True, True)
                         pCounter += 1
                     End If
-                    thEnt.UpgradeOpen()
+                    If Not thEnt.IsWriteEnabled Then thEnt.UpgradeOpen()
                     thEnt.Erase()
                 End If
             Next

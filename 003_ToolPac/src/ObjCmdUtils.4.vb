@@ -164,6 +164,7 @@ Partial Public Module ObjCmdUtils
                         For vtx = 0 To EntObj.NumberOfVertices - 1
                             vtcs.Add(New Vertex3d(EntObj.GetPoint3dAt(vtx), EntObj.GetBulgeAt(vtx)))
                         Next
+                        Dim bpts As List(Of Point3d) = If(EntObj.HasBulges, SupExtEntity.Points(EntObj, -1), Nothing)
                         EntObj.Normal = New Vector3d(0, 0, 1)
                         For y As Integer = 0 To EntObj.NumberOfVertices - 1
                             EntObj.SetPointAt(y, vtcs(y).Point.To2D)
@@ -176,7 +177,7 @@ Partial Public Module ObjCmdUtils
                         Else
                             'set flag to create a closed poly 3d only if vertex flat
                             If EntObj.HasBulges Then
-                                plpts = SupExtEntity.Points(EntObj, -1)
+                                plpts = bpts
                             Else
                                 plpts = vtcs.Points
                             End If
@@ -264,7 +265,7 @@ Partial Public Module ObjCmdUtils
                         ' Only 3D replacements are counted, matching the final message.
                         NumObjChanged = NumObjChanged + 1
                     End If
-                    objEnt.UpgradeOpen()
+                    If Not objEnt.IsWriteEnabled Then objEnt.UpgradeOpen()
                     objEnt.Erase()
 
                 End If

@@ -75,8 +75,11 @@ Partial Public Module ObjCmdUtils
                                 ' The position read before the normal change is written back, so
                                 ' the insertion point keeps its WCS location.
                                 objBlockReference.Position = iPoint3d
-                                ' This adds a quarter turn to the rotation.
-                                objBlockReference.Rotation += (Math.PI / 2)
+                                ' Flipping the normal mirrors the OCS, so the X and Z scales are mirrored
+                                ' and the rotation negated to keep the block's WCS geometry.
+                                Dim iScale As Scale3d = objBlockReference.ScaleFactors
+                                objBlockReference.ScaleFactors = New Scale3d(-iScale.X, iScale.Y, -iScale.Z)
+                                objBlockReference.Rotation = -objBlockReference.Rotation
                             End If
                             intCountEntI = intCountEntI + 1
                         End If
@@ -144,6 +147,7 @@ Partial Public Module ObjCmdUtils
                             For i = 0 To objPolyline.NumberOfVertices - 1
                                 BulgeVertex3ds.Add(New Vertex3d(objPolyline.GetPoint3dAt(i), objPolyline.GetBulgeAt(i)))
                             Next
+                            Dim BulgePoints3ds As List(Of Point3d) = If(objPolyline.HasBulges, SupExtEntity.Points(objPolyline, -1), Nothing)
                             objPolyline.Normal = New Vector3d(0, 0, 1)  ' Fix Z Invertion
                             For i = 0 To objPolyline.NumberOfVertices - 1
                                 ' With the normal set to Z, the 2D vertex equals the WCS X and Y;
@@ -155,7 +159,7 @@ Partial Public Module ObjCmdUtils
                                 objPolyline.Elevation = SupGenDouble.RoundTo(BulgeVertex3ds.Item(0).Point.Z, 2)
                             Else
                                 If objPolyline.HasBulges = True Then ' Conversion to 3dPolyline with Rounded Arcs  
-                                    PlinePointsI = SupExtEntity.Points(objPolyline, -1)
+                                    PlinePointsI = BulgePoints3ds
                                 Else ' Conversion to 3dPolyline 
                                     PlinePointsI = Vertex3dList.Points(BulgeVertex3ds)
                                 End If
@@ -254,7 +258,7 @@ Partial Public Module ObjCmdUtils
                         End If
                         ' The Polyline2d branch only reads its entity, so it must be opened for
                         ' write before Erase.
-                        objEntity.UpgradeOpen()
+                        If objEntity.IsWriteEnabled = False Then objEntity.UpgradeOpen()
                         objEntity.Erase()
                     End If
                 Next
