@@ -33,7 +33,7 @@ Partial Public Module ObjCmdUtils
             Dim lRemove As New List(Of DatabaseServices.ObjectId)
             Using Tx = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
                 For Each objId In lSelSet
-                    Dim ent As DatabaseServices.Entity = objId.GetObject(DatabaseServices.OpenMode.ForWrite)
+                    Dim ent As DatabaseServices.Entity = objId.GetObject(DatabaseServices.OpenMode.ForRead)
                     ' The property is found by name through reflection. An entity whose type has
                     ' no property named Normal is never removed by this check.
                     Dim prprt() As Reflection.PropertyInfo = ent.GetType.GetProperties
@@ -99,7 +99,7 @@ Partial Public Module ObjCmdUtils
                     Case "Circle"
                         Dim CirEnt As DatabaseServices.Circle = acEnt
                         CirEnt.Center = New Geometry.Point3d(CirEnt.Center.X, CirEnt.Center.Y, prDblres.Value)
-                    Case "Dimension", "RotatedDimension"
+                    Case "Dimension", "RotatedDimension", "AlignedDimension", "ArcDimension", "DiametricDimension", "LineAngularDimension2", "OrdinateDimension", "Point3AngularDimension", "RadialDimension", "RadialDimensionLarge"
                         Dim DimEnt As DatabaseServices.Dimension = acEnt
                         ' Select Case True runs only the first branch whose TypeOf test matches. A
                         ' more derived dimension type must therefore come before any base it
