@@ -54,18 +54,21 @@ Partial Public Module ObjCmdUtils
                 Dim basPnt As Point3d = pnr.Value.TransformBy(ActEdt.CurrentUserCoordinateSystem)
                 predx = New PromptDoubleOptions(vbNewLine & "DS> X-Scale Factor:")
                 predx.DefaultValue = RegGetValue("ToolPac", "ObjSclXyz", "HorDef", 1.0)
+                predx.UseDefaultValue = True
                 resx = ActEdt.GetDouble(predx)
                 If resx.Status <> PromptStatus.OK Then
                     Exit Sub
                 Else
                     predy = New PromptDoubleOptions(vbNewLine & "DS> Y-Scale Factor:")
                     predy.DefaultValue = RegGetValue("ToolPac", "ObjSclXyz", "VerDef", 1.0)
+                    predy.UseDefaultValue = True
                     resy = ActEdt.GetDouble(predy)
                     If resy.Status <> PromptStatus.OK Then
                         Exit Sub
                     Else
                         predz = New PromptDoubleOptions(vbNewLine & "DS> Z-Scale Factor:")
                         predz.DefaultValue = RegGetValue("ToolPac", "ObjSclXyz", "ElvDef", 1.0)
+                        predz.UseDefaultValue = True
                         resz = ActEdt.GetDouble(predz)
                         If resz.Status <> PromptStatus.OK Then
                             Exit Sub

@@ -32,6 +32,7 @@ Partial Public Module ObjCmdUtils
         Dim pdp As New Global.IntelliCAD.EditorInput.PromptDoubleOptions(vbCrLf & "DS> X-Scale Factor:")
         ' The last stored X factor becomes the default offered at the prompt.
         pdp.DefaultValue = CDbl(RegGetValue("ToolPac", "ObjSclXyz", "HorDef", 1.0))
+        pdp.UseDefaultValue = True
 
         Dim pdr As Global.IntelliCAD.EditorInput.PromptDoubleResult = ActEdt.GetDouble(pdp)
 
@@ -39,6 +40,7 @@ Partial Public Module ObjCmdUtils
 
         Dim pdpY As New Global.IntelliCAD.EditorInput.PromptDoubleOptions(vbCrLf & "DS> Y-Scale Factor:")
         pdpY.DefaultValue = CDbl(RegGetValue("ToolPac", "ObjSclXyz", "VerDef", 1.0))
+        pdpY.UseDefaultValue = True
 
         Dim pdrY As Global.IntelliCAD.EditorInput.PromptDoubleResult = ActEdt.GetDouble(pdpY)
 
@@ -46,6 +48,7 @@ Partial Public Module ObjCmdUtils
 
         Dim pdpZ As New Global.IntelliCAD.EditorInput.PromptDoubleOptions(vbCrLf & "DS> Z-Scale Factor:")
         pdpZ.DefaultValue = CDbl(RegGetValue("ToolPac", "ObjSclXyz", "ElvDef", 1.0))
+        pdpZ.UseDefaultValue = True
 
         Dim pdrZ As Global.IntelliCAD.EditorInput.PromptDoubleResult = ActEdt.GetDouble(pdpZ)
 

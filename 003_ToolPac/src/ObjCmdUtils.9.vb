@@ -59,6 +59,7 @@ Partial Public Module ObjCmdUtils
                 pdo = New PromptDoubleOptions(vbCrLf & "DS> X-Scale Factor:")
                 ' 1.0# is the fallback when no saved factor exists yet.
                 pdo.DefaultValue = RegGetValue("ToolPac", "ObjSclXyz", "HorDef", 1.0#)
+                pdo.UseDefaultValue = True
                 Dim pdr As PromptDoubleResult
                 pdr = ActEdt().GetDouble(pdo)
 
@@ -67,6 +68,7 @@ Partial Public Module ObjCmdUtils
                     Dim pdoV As PromptDoubleOptions
                     pdoV = New PromptDoubleOptions(vbCrLf & "DS> Y-Scale Factor:")
                     pdoV.DefaultValue = RegGetValue("ToolPac", "ObjSclXyz", "VerDef", 1.0#)
+                    pdoV.UseDefaultValue = True
                     Dim pdrV As PromptDoubleResult
                     pdrV = ActEdt().GetDouble(pdoV)
 
@@ -75,6 +77,7 @@ Partial Public Module ObjCmdUtils
                         Dim pdoE As PromptDoubleOptions
                         pdoE = New PromptDoubleOptions(vbCrLf & "DS> Z-Scale Factor:")
                         pdoE.DefaultValue = RegGetValue("ToolPac", "ObjSclXyz", "ElvDef", 1.0#)
+                        pdoE.UseDefaultValue = True
                         Dim pdrE As PromptDoubleResult
                         pdrE = ActEdt().GetDouble(pdoE)
 

@@ -29,16 +29,19 @@ Partial Public Module ObjCmdUtils
 
         xsfo = New acEdt.PromptDoubleOptions(vbLf & "DS> X-Scale Factor:")
         xsfo.DefaultValue = CDbl(RegGetValue("ToolPac", "ObjSclXyz", "HorDef", 1.0R))
+        xsfo.UseDefaultValue = True
         xsfr = ActEdt.GetDouble(xsfo)
         If xsfr.Status <> acStr.OK Then Return
 
         ysfo = New acEdt.PromptDoubleOptions(vbLf & "DS> Y-Scale Factor:")
         ysfo.DefaultValue = CDbl(RegGetValue("ToolPac", "ObjSclXyz", "VerDef", 1.0R))
+        ysfo.UseDefaultValue = True
         ysfr = ActEdt.GetDouble(ysfo)
         If ysfr.Status <> acStr.OK Then Return
 
         zsfo = New acEdt.PromptDoubleOptions(vbLf & "DS> Z-Scale Factor:")
         zsfo.DefaultValue = CDbl(RegGetValue("ToolPac", "ObjSclXyz", "ElvDef", 1.0R))
+        zsfo.UseDefaultValue = True
         zsfr = ActEdt.GetDouble(zsfo)
         If zsfr.Status <> acStr.OK Then Return
 
@@ -91,9 +94,9 @@ Partial Public Module ObjCmdUtils
                     Case "Ellipse"
                         Dim elIpse As Ellipse = ent
                         elIpse.Center = elIpse.Center.ScaleBy(baseR.Value, scXyz)
-                        ' RadiusRatio is a minor-to-major proportion, so the product has to stay
-                        ' at or below 1 for the setter to accept it.
-                        elIpse.RadiusRatio *= scXyz.Average2d
+                        ' RadiusRatio is a minor-to-major proportion, so it is kept and the
+                        ' ellipse is scaled uniformly about its new centre instead.
+                        elIpse.TransformBy(acGeo.Matrix3d.Scaling(scXyz.Average2d, elIpse.Center))
                     Case "Face"
                         Dim face As Face = ent
                         ' A Face always stores four corners, so all four are moved.
@@ -163,9 +166,9 @@ Partial Public Module ObjCmdUtils
                             ' is dropped here. Height is set by Elevation below.
                             pline.SetPointAt(ix, posN3d.To2D)
                         Next
-                        ' Elevation is multiplied by the Z factor alone and the base point's Z is
-                        ' not used. For example, 10 with a Z factor of 1.5 gives 15.
-                        pline.Elevation *= zsfr.Value
+                        ' Elevation is scaled by the Z factor about the base point's Z. For
+                        ' example, 10 with a base Z of 0 and a Z factor of 1.5 gives 15.
+                        pline.Elevation = baseR.Value.Z + (pline.Elevation - baseR.Value.Z) * zsfr.Value
                     Case "Polyline2d"
                         Dim poly2d As Polyline2d = ent
                         For Each vClId As ObjectId In poly2d
@@ -174,7 +177,7 @@ Partial Public Module ObjCmdUtils
                             Dim vCl2d As Vertex2d = un.GetObject(vClId, OpenMode.ForWrite)
                             vCl2d.Position = vCl2d.Position.ScaleBy(baseR.Value, scXyz)
                         Next
-                        poly2d.Elevation *= zsfr.Value
+                        poly2d.Elevation = baseR.Value.Z + (poly2d.Elevation - baseR.Value.Z) * zsfr.Value
                     Case "Polyline3d"
                         Dim poly3d As Polyline3d = ent
                         For Each vClId As ObjectId In poly3d
