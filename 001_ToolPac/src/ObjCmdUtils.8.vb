@@ -305,6 +305,8 @@ Partial Public Module ObjCmdUtils
 			If Pr1.Status = PromptStatus.OK Then
 
 				Dim ObjIds() As ObjectId = Pr0.Value.GetObjectIds
+				' The point is picked in the current UCS; the ends are written in world coordinates.
+				Dim PckPnt As Point3d = Pr1.Value.TransformBy(ActEdt.CurrentUserCoordinateSystem)
 				Dim ActDbs As Database = Application.DocumentManager.MdiActiveDocument.Database
 
 				'→∂∂∂
@@ -328,13 +330,13 @@ Partial Public Module ObjCmdUtils
 
 								' On a tie the end point moves. Closed shapes in the branches
 								' below are skipped because they have no free end.
-								If DistanceTo(Pr1.Value, LnObj.StartPoint, False) < _
-										DistanceTo(Pr1.Value, LnObj.EndPoint, False) Then
+								If DistanceTo(PckPnt, LnObj.StartPoint, False) < _
+										DistanceTo(PckPnt, LnObj.EndPoint, False) Then
 
-									LnObj.StartPoint = Pr1.Value
+									LnObj.StartPoint = PckPnt
 
 								Else
-									LnObj.EndPoint = Pr1.Value
+									LnObj.EndPoint = PckPnt
 
 								End If
 
@@ -346,13 +348,13 @@ Partial Public Module ObjCmdUtils
 								'→∂∂∂∂→
 								If MLn.IsClosed = False Then
 
-									If DistanceTo(Pr1.Value, MLn.VertexAt(0), False) < _
-											DistanceTo(Pr1.Value, MLn.VertexAt(MLn.NumberOfVertices - 1), False) Then
+									If DistanceTo(PckPnt, MLn.VertexAt(0), False) < _
+											DistanceTo(PckPnt, MLn.VertexAt(MLn.NumberOfVertices - 1), False) Then
 
-										MLn.MoveVertexAt(0, Pr1.Value)
+										MLn.MoveVertexAt(0, PckPnt)
 
 									Else
-										MLn.MoveVertexAt(MLn.NumberOfVertices - 1, Pr1.Value)
+										MLn.MoveVertexAt(MLn.NumberOfVertices - 1, PckPnt)
 
 									End If
 									MLn.Visible = False : MLn.Visible = True
@@ -368,15 +370,15 @@ Partial Public Module ObjCmdUtils
 								'→∂∂∂∂→
 								If LWP.Closed = False Then
 
-									If DistanceTo(Pr1.Value, LWP.StartPoint, False) < _
-											DistanceTo(Pr1.Value, LWP.EndPoint, False) Then
+									If DistanceTo(PckPnt, LWP.StartPoint, False) < _
+											DistanceTo(PckPnt, LWP.EndPoint, False) Then
 
 										' A lightweight polyline keeps only X and Y, so the Z of
 										' the picked point is dropped.
-										LWP.SetPointAt(0, New Point2d(Pr1.Value.X, Pr1.Value.Y))
+										LWP.SetPointAt(0, New Point2d(PckPnt.X, PckPnt.Y))
 
 									Else
-										LWP.SetPointAt(LWP.NumberOfVertices - 1, New Point2d(Pr1.Value.X, Pr1.Value.Y))
+										LWP.SetPointAt(LWP.NumberOfVertices - 1, New Point2d(PckPnt.X, PckPnt.Y))
 
 									End If
 
@@ -393,8 +395,8 @@ Partial Public Module ObjCmdUtils
 								'→∂∂∂∂→
 								If Pline2d.Closed = False Then
 
-									If DistanceTo(Pr1.Value, Pline2d.StartPoint, False) < _
-											DistanceTo(Pr1.Value, Pline2d.EndPoint, False) Then
+									If DistanceTo(PckPnt, Pline2d.StartPoint, False) < _
+											DistanceTo(PckPnt, Pline2d.EndPoint, False) Then
 
 										AddStart = True
 
@@ -424,14 +426,14 @@ Partial Public Module ObjCmdUtils
 
 										'→∂∂∂∂→→→
 										If AddStart And CtrCnt = 0 Then
-											Vrt2d.Position = Pr1.Value
+											Vrt2d.Position = PckPnt
 											Exit For
 										End If
 										'√∂∂∂∂→→→
 
 										'→∂∂∂∂→→→
 										If Not AddStart And CtrCnt = Idx - 1 Then
-											Vrt2d.Position = Pr1.Value
+											Vrt2d.Position = PckPnt
 											Exit For
 										End If
 										'√∂∂∂∂→→→
@@ -454,8 +456,8 @@ Partial Public Module ObjCmdUtils
 								'→∂∂∂∂→
 								If Pline3d.Closed = False Then
 
-									If DistanceTo(Pr1.Value, Pline3d.StartPoint, False) < _
-											DistanceTo(Pr1.Value, Pline3d.EndPoint, False) Then
+									If DistanceTo(PckPnt, Pline3d.StartPoint, False) < _
+											DistanceTo(PckPnt, Pline3d.EndPoint, False) Then
 
 										AddStart = True
 
@@ -483,14 +485,14 @@ Partial Public Module ObjCmdUtils
 
 										'→∂∂∂∂→→→
 										If AddStart And CtrCnt = 0 Then
-											Vrt3d.Position = Pr1.Value
+											Vrt3d.Position = PckPnt
 											Exit For
 										End If
 										'√∂∂∂∂→→→
 
 										'→∂∂∂∂→→→
 										If Not AddStart And CtrCnt = Idx - 1 Then
-											Vrt3d.Position = Pr1.Value
+											Vrt3d.Position = PckPnt
 											Exit For
 										End If
 										'√∂∂∂∂→→→
@@ -511,23 +513,23 @@ Partial Public Module ObjCmdUtils
 								'→∂∂∂∂→
 								If Splne.Closed = False Then
 
-									If DistanceTo(Pr1.Value, Splne.StartPoint, False) < _
-											DistanceTo(Pr1.Value, Splne.EndPoint, False) Then
+									If DistanceTo(PckPnt, Splne.StartPoint, False) < _
+											DistanceTo(PckPnt, Splne.EndPoint, False) Then
 
 										' The first or last fit point is moved, or the control
 										' point when the spline has no fit points.
 										If Splne.NumFitPoints > 0 Then
-											Splne.SetFitPointAt(0, Pr1.Value)
+											Splne.SetFitPointAt(0, PckPnt)
 										Else
-											Splne.SetControlPointAt(0, Pr1.Value)
+											Splne.SetControlPointAt(0, PckPnt)
 										End If
 
 									Else
 
 										If Splne.NumFitPoints > 0 Then
-											Splne.SetFitPointAt(Splne.NumFitPoints - 1, Pr1.Value)
+											Splne.SetFitPointAt(Splne.NumFitPoints - 1, PckPnt)
 										Else
-											Splne.SetControlPointAt(Splne.NumControlPoints - 1, Pr1.Value)
+											Splne.SetControlPointAt(Splne.NumControlPoints - 1, PckPnt)
 										End If
 									End If
 

@@ -206,11 +206,15 @@ Partial Public Module ObjCmdUtils
             Dim ptTarg As Point3d
             Using tr As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim curSpc As BlockTableRecord = ModelSpace(ActDbs, OpenMode.ForWrite)
+                Dim extFst As Boolean = True
                 For Each itemID As ObjectId In psr.Value.GetObjectIds
-                    Dim itm As Entity = itemID.GetObject(OpenMode.ForWrite)
+                    Dim itm As Entity = itemID.GetObject(OpenMode.ForRead)
                     ' Only model space objects add to the extents. Selected objects from other
                     ' spaces are ignored.
-                    If itm.OwnerId = curSpc.ObjectId Then ext.AddExtents(itm.GeometricExtents()) 'if in model space
+                    If itm.OwnerId = curSpc.ObjectId Then 'if in model space
+                        If extFst Then ext = itm.GeometricExtents() Else ext.AddExtents(itm.GeometricExtents())
+                        extFst = False
+                    End If
                 Next
                 ' Grow the extents by a factor of 1.1 so the temporary rectangle stays clear of
                 ' the selected objects and the boundary trace finds a gap between them.

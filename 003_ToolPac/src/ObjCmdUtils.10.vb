@@ -258,7 +258,10 @@ Partial Public Module ObjCmdUtils
                 ' run the boundary command
                 ' get the current last object Id
                 Dim mLastObjId As ObjectId = LastObjectId(ActDbs)
+                ' CMDECHO is put back to the user's value afterwards, even when the command fails.
+                Dim mOldEcho As Object = Core.Application.GetSystemVariable("CMDECHO")
                 Core.Application.SetSystemVariable("CMDECHO", 0)
+                Try
                 Using mresbuf As New ResultBuffer
                     ' Codes 5005 and 5009 carry a string and a 3D point to the command line. The
                     ' trailing empty string acts as Enter and ends the point picking.
@@ -267,8 +270,9 @@ Partial Public Module ObjCmdUtils
                     mresbuf.Add(New TypedValue(5005, ""))
                     RunCommand(mresbuf)
                 End Using
-                ' CMDECHO is always set back to 1 afterwards, whatever it was before.
-                Core.Application.SetSystemVariable("CMDECHO", 1)
+                Finally
+                    Core.Application.SetSystemVariable("CMDECHO", mOldEcho)
+                End Try
                 ' get new object IDs
                 Dim mlos As List(Of ObjectId) =
                     NewObjectIds(ActDbs, mLastObjId, Nothing)

@@ -228,6 +228,7 @@ Partial Public Module ObjCmdUtils
     If Sset.Status = PromptStatus.OK Then
 
       Dim Bext As New Extents3d
+      Dim Bfst As Boolean = True
 
       Dim Sidp As ObjectId = ObjectId.Null
 
@@ -236,10 +237,15 @@ Partial Public Module ObjCmdUtils
         Dim Dbms As BlockTableRecord = ModelSpace(ActDbs, OpenMode.ForWrite)
 
         For Each Soid As ObjectId In Sset.Value.GetObjectIds()              ' Loop Through Selected Objects
-          Dim Sobj As Entity = Soid.GetObject(OpenMode.ForWrite)
+          Dim Sobj As Entity = Soid.GetObject(OpenMode.ForRead)
           ' Only model space objects add to the extents; objects from other spaces are ignored.
           If Sobj.OwnerId = Dbms.ObjectId Then
-            Bext.AddExtents(Sobj.GeometricExtents)
+            If Bfst Then
+              Bext = Sobj.GeometricExtents
+              Bfst = False
+            Else
+              Bext.AddExtents(Sobj.GeometricExtents)
+            End If
           End If
         Next
 
@@ -275,7 +281,9 @@ Partial Public Module ObjCmdUtils
         ' found afterwards.
         Dim Idat As ObjectId = ActDbs.LastObjectId
         ' Keeps the scripted command from echoing its prompts to the command line.
+        Dim Cech As Object = Application.GetSystemVariable("CMDECHO")
         Application.SetSystemVariable("CMDECHO", 0)
+        Try
         Using Rb As New ResultBuffer
           ' The underscore and hyphen call the English command-line form of BOUNDARY, so no dialog
           ' opens.
@@ -284,7 +292,9 @@ Partial Public Module ObjCmdUtils
           Rb.Add(New TypedValue(5005, ""))       ' End Point Selection
           RunCommand(Rb)                         ' Run Command
         End Using
-        Application.SetSystemVariable("CMDECHO", 1)
+        Finally
+          Application.SetSystemVariable("CMDECHO", Cech)
+        End Try
         Dim Boid As List(Of ObjectId) = NewObjectIds(ActDbs, Idat, Nothing)        ' Get Output ObjectIds
         Dim Poln As Polyline = Sidp.GetObject(OpenMode.ForWrite)         ' Open Polyline For Write
         For Each Id As ObjectId In Boid
@@ -328,6 +338,8 @@ Partial Public Module ObjCmdUtils
       If Pntr.Status = PromptStatus.OK Then
 
         Dim Osl() As ObjectId = Prer.Value.GetObjectIds
+        ' The point is picked in the current UCS; the ends are written in world coordinates.
+        Dim Wpnt As Point3d = Pntr.Value.TransformBy(ActEdt.CurrentUserCoordinateSystem)
 
         Using Tr As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
           ProgressInit(ActEdt, "Evaluating: ", Osl.Length)
@@ -339,18 +351,18 @@ Partial Public Module ObjCmdUtils
               Case "Line"
                 Dim Lne As Line = Ent
                 ' The nearer end moves; on a tie the end point moves.
-                If DistanceTo(Pntr.Value, Lne.StartPoint, False) < DistanceTo(Pntr.Value, Lne.EndPoint, False) Then
-                  Lne.StartPoint = Pntr.Value
+                If DistanceTo(Wpnt, Lne.StartPoint, False) < DistanceTo(Wpnt, Lne.EndPoint, False) Then
+                  Lne.StartPoint = Wpnt
                 Else
-                  Lne.EndPoint = Pntr.Value
+                  Lne.EndPoint = Wpnt
                 End If
               Case "Mline"
                 Dim Mln As Mline = Ent
                 If Mln.IsClosed = False Then
-                  If DistanceTo(Pntr.Value, Mln.VertexAt(0), False) < DistanceTo(Pntr.Value, Mln.VertexAt(Mln.NumberOfVertices - 1), False) Then
-                    Mln.MoveVertexAt(0, Pntr.Value)
+                  If DistanceTo(Wpnt, Mln.VertexAt(0), False) < DistanceTo(Wpnt, Mln.VertexAt(Mln.NumberOfVertices - 1), False) Then
+                    Mln.MoveVertexAt(0, Wpnt)
                   Else
-                    Mln.MoveVertexAt(Mln.NumberOfVertices - 1, Pntr.Value)
+                    Mln.MoveVertexAt(Mln.NumberOfVertices - 1, Wpnt)
                   End If
                   ' Toggling visibility makes the multiline redraw with its moved vertex.
                   Mln.Visible = False
@@ -359,19 +371,19 @@ Partial Public Module ObjCmdUtils
               Case "Polyline"
                 Dim Pol As Polyline = Ent
                 If Pol.Closed = False Then
-                  If DistanceTo(Pntr.Value, Pol.StartPoint, False) < DistanceTo(Pntr.Value, Pol.EndPoint, False) Then
+                  If DistanceTo(Wpnt, Pol.StartPoint, False) < DistanceTo(Wpnt, Pol.EndPoint, False) Then
                     ' Only X and Y of the picked point are used; the polyline keeps its own
                     ' elevation.
-                    Pol.SetPointAt(0, New Point2d(Pntr.Value.X, Pntr.Value.Y))
+                    Pol.SetPointAt(0, New Point2d(Wpnt.X, Wpnt.Y))
                   Else
-                    Pol.SetPointAt(Pol.NumberOfVertices - 1, New Point2d(Pntr.Value.X, Pntr.Value.Y))
+                    Pol.SetPointAt(Pol.NumberOfVertices - 1, New Point2d(Wpnt.X, Wpnt.Y))
                   End If
                 End If
               Case "Polyline2d"
                 Dim Pol As Polyline2d = Ent
                 Dim Frst As Boolean = False
                 If Pol.Closed = False Then
-                  If DistanceTo(Pntr.Value, Pol.StartPoint, False) < DistanceTo(Pntr.Value, Pol.EndPoint, False) Then
+                  If DistanceTo(Wpnt, Pol.StartPoint, False) < DistanceTo(Wpnt, Pol.EndPoint, False) Then
                     Frst = True
                   Else
                     Frst = False
@@ -388,10 +400,10 @@ Partial Public Module ObjCmdUtils
                   For Each Vid As ObjectId In Pol
                     Dim Vtx As Vertex2d = Tr.GetObject(Vid, OpenMode.ForWrite)
                     If Frst = True And Indx = 0 Then
-                      Vtx.Position = Pntr.Value
+                      Vtx.Position = Wpnt
                       Exit For
                     ElseIf Frst = False And Indx = Vcnt - 1 Then
-                      Vtx.Position = Pntr.Value
+                      Vtx.Position = Wpnt
                       Exit For
                     End If
                     Indx += 1
@@ -402,7 +414,7 @@ Partial Public Module ObjCmdUtils
                 Dim Pol As Polyline3d = Ent
                 Dim Frst As Boolean = False
                 If Pol.Closed = False Then
-                  If DistanceTo(Pntr.Value, Pol.StartPoint, False) < DistanceTo(Pntr.Value, Pol.EndPoint, False) Then
+                  If DistanceTo(Wpnt, Pol.StartPoint, False) < DistanceTo(Wpnt, Pol.EndPoint, False) Then
                     Frst = True
                   Else
                     Frst = False
@@ -417,10 +429,10 @@ Partial Public Module ObjCmdUtils
                   For Each Vid As ObjectId In Pol
                     Dim Vtx As PolylineVertex3d = Tr.GetObject(Vid, OpenMode.ForWrite)
                     If Frst = True And Indx = 0 Then
-                      Vtx.Position = Pntr.Value
+                      Vtx.Position = Wpnt
                       Exit For
                     ElseIf Frst = False And Indx = Vcnt - 1 Then
-                      Vtx.Position = Pntr.Value
+                      Vtx.Position = Wpnt
                       Exit For
                     End If
                     Indx += 1
@@ -431,10 +443,16 @@ Partial Public Module ObjCmdUtils
                 Dim Spl As Spline = Ent
                 If Spl.Closed = False Then
                   If Spl.Closed = False Then
-                    If DistanceTo(Pntr.Value, Spl.StartPoint, False) < DistanceTo(Pntr.Value, Spl.EndPoint, False) Then
-                      Spl.SetFitPointAt(0, Pntr.Value)
+                    If Spl.HasFitData = False Then
+                      If DistanceTo(Wpnt, Spl.StartPoint, False) < DistanceTo(Wpnt, Spl.EndPoint, False) Then
+                        Spl.SetControlPointAt(0, Wpnt)
+                      Else
+                        Spl.SetControlPointAt(Spl.NumControlPoints - 1, Wpnt)
+                      End If
+                    ElseIf DistanceTo(Wpnt, Spl.StartPoint, False) < DistanceTo(Wpnt, Spl.EndPoint, False) Then
+                      Spl.SetFitPointAt(0, Wpnt)
                     Else
-                      Spl.SetFitPointAt(Spl.NumFitPoints - 1, Pntr.Value)
+                      Spl.SetFitPointAt(Spl.NumFitPoints - 1, Wpnt)
                     End If
                   End If
                 End If
