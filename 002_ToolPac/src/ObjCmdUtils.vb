@@ -113,8 +113,8 @@ Partial Public Module ObjCmdUtils
                 Dim Stp As Double = Dst / IntRes.Value
                 ' Stopping one step short of the end gives 9 break points (10 to 90) and 10
                 ' pieces, with no point at the curve's end.
-                For d As Double = Stp To Dst - Stp Step Stp
-                    PntLst.Add(ObjCrv.GetPointAtDist(d))
+                For d As Integer = 1 To IntRes.Value - 1
+                    PntLst.Add(ObjCrv.GetPointAtDist(d * Stp))
                 Next
                 ' The original is erased only when Break returned pieces; otherwise it is left as
                 ' it was.

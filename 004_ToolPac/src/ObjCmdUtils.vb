@@ -96,8 +96,8 @@ Public Module ObjCmdUtils
                         Dim Gap As Double = SegEntLen / PIntRes.Value
                         ' Produces the N-1 interior points, not the two ends; e.g. length
                         ' 100 in 4 segments gives Gap 25 and points at 25, 50 and 75.
-                        For Index As Double = Gap To SegEntLen - Gap Step Gap
-                            BrkPnts.Add(BrkCrv.GetPointAtDist(Index))
+                        For Index As Integer = 1 To PIntRes.Value - 1
+                            BrkPnts.Add(BrkCrv.GetPointAtDist(Index * Gap))
                         Next
                         If Break(BrkEnt, BrkPnts, False).Count > 0 Then
                             BrkEnt.Erase()
