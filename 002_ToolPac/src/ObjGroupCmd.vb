@@ -59,7 +59,7 @@ Public Module ObjGroupCmd
                             ' in the header and StrDup(MxLgth - Key.Length) in each row are never
                             ' negative.
                             Dim MxLgth As Integer = 4
-                            Dim MxDlgth As Integer = 0
+                            Dim MxDlgth As Integer = 11
                             Dim Lrec As LstRec = Nothing
                             Dim Lstd As New Dictionary(Of String, LstRec)
                             Using AllGrp As DBDictionary = Trans.GetObject(Dbs.GroupDictionaryId, OpenMode.ForWrite)
@@ -93,7 +93,7 @@ Public Module ObjGroupCmd
                                                     & "  A  S  Items  Description")
                                 ' The 15 extra dashes cover the fixed columns "  A  S  Items  "
                                 ' (2+1+2+1+2+5+2). For example, a longest name of 8 and a longest
-                                ' description of 10 give 33 dashes.
+                                ' description of 20 give 43 dashes.
                                 ActEdt.WriteMessage(vbLf & StrDup(15 + MxLgth + MxDlgth, "-"))
                                 For Each Klst As KeyValuePair(Of String, LstRec) In Lstd
                                     ActEdt.WriteMessage(vbLf & Klst.Key & StrDup(MxLgth - Klst.Key.Length, " ") _

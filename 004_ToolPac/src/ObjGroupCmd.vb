@@ -55,7 +55,7 @@ Public Module ObjGroupCmd
                     ' Starts at 4, the width of the "Name" header, so NamSpc - 4 in the header
                     ' padding is never negative.
                     Dim NamSpc As Integer = 4
-                    Dim DesSpc As Integer = 0
+                    Dim DesSpc As Integer = 11
                     Dim lrec As LstRec
                     Dim lstlst As New Dictionary(Of String, LstRec)
                     Using adbdict As DBDictionary = Tr.GetObject(AcDocDb.GroupDictionaryId, OpenMode.ForWrite)
@@ -121,7 +121,7 @@ Public Module ObjGroupCmd
                                 AcOpt3.AllowNone = False
                                 Dim AcRes3 As PromptResult = ActEdt.GetKeywords(AcOpt3)
                                 ' Only an explicit "Yes" erases the old group. On "No" or a cancel
-                                ' the code still continues to SetAt below under the same name.
+                                ' Create ends and the existing group is left as it was.
                                 If AcRes3.Status = PromptStatus.OK AndAlso AcRes3.StringResult = "Yes" Then
                                     If AcDbdic.Contains(GpNam) Then
                                         Using AcGrp As Group = Tr.GetObject(AcDbdic(GpNam), OpenMode.ForWrite)
@@ -129,6 +129,8 @@ Public Module ObjGroupCmd
                                         End Using
                                     End If
 
+                                Else
+                                    Exit Select
                                 End If
                             End If
                             ' Description the group
