@@ -382,15 +382,17 @@ Public Module ObjGroupCom
                         For Each TypEnt As TypedValue In AppDat
                             If TypEnt.TypeCode = 1000 Then
                                 Dim GrpNam As String = CStr(TypEnt.Value)
-                                If AnoNam.ContainsKey(GrpNam) Then GrpNam = AnoNam(GrpNam)
-                                If DboDik.Contains(GrpNam) = False Then
+                                If AnoNam.ContainsKey(GrpNam) Then
+                                    GrpNam = AnoNam(GrpNam)
+                                ElseIf DboDik.Contains(GrpNam) = False OrElse AnoNam.ContainsValue(GrpNam) Then
                                     Using GrpObj As New Group("", True)
                                         ' A name starting with "*" marks an anonymous group.
                                         ' Storing under "*" lets the database assign a fresh
                                         ' anonymous name, and GrpNam takes that name so the lookup
                                         ' below finds the new group. The new name is kept, so the
                                         ' other entities that saved the same anonymous name join
-                                        ' that group.
+                                        ' that group, and a saved name that a new group took
+                                        ' gets a group of its own.
                                         If GrpNam.StartsWith("*") Then
                                             DboDik.SetAt("*", GrpObj)
                                             AnoNam(GrpNam) = GrpObj.Name

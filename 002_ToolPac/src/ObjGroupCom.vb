@@ -287,10 +287,12 @@ Public Module ObjGroupCom
                             Dim GrpExd As TypedValue = dpb
                             If GrpExd.TypeCode = DxfCode.ExtendedDataAsciiString Then
                                 Dim GrpNam As String = GrpExd.Value
-                                If AnoMap.ContainsKey(GrpNam) Then GrpNam = AnoMap(GrpNam)
-                                ' A stored group that no longer exists is recreated as an empty,
-                                ' selectable group, and the object is then appended to it.
-                                If GrpDic.Contains(GrpNam) = False Then
+                                ' A stored group that no longer exists, or whose anonymous name a
+                                ' group made here took, is recreated as an empty, selectable
+                                ' group, and the object is then appended to it.
+                                If AnoMap.ContainsKey(GrpNam) Then
+                                    GrpNam = AnoMap(GrpNam)
+                                ElseIf GrpDic.Contains(GrpNam) = False OrElse AnoMap.ContainsValue(GrpNam) Then
                                     Using Grp As New Group("", True)
                                         ' Names beginning with "*" are anonymous. Adding under "*"
                                         ' makes the dictionary generate a fresh unique name, and

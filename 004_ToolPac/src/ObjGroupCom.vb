@@ -379,6 +379,7 @@ Public Module ObjGroupCom
         ' Process
 
         Using DboDik As DBDictionary = TrnAct.GetObject(DatBas.GroupDictionaryId, OpenMode.ForWrite)
+            Dim AnoMap As New Dictionary(Of String, String)
             Using IdnSet As New ObjectIdCollection(ObjSst.GetObjectIds)
                 For Each ElmId As ObjectId In IdnSet
                     Dim ElmEnt As Entity = TrnAct.GetObject(ElmId, OpenMode.ForWrite)
@@ -387,17 +388,21 @@ Public Module ObjGroupCom
                         For Each TypEnt As TypedValue In AppDat
                             If TypEnt.TypeCode = 1000 Then
                                 Dim GrpNam As String = CStr(TypEnt.Value)
-                                If DboDik.Contains(GrpNam) = False Then
+                                If GrpNam.StartsWith("*") AndAlso AnoMap.ContainsKey(GrpNam) Then
+                                    GrpNam = AnoMap(GrpNam)
+                                ElseIf DboDik.Contains(GrpNam) = False OrElse
+                                       (GrpNam.StartsWith("*") AndAlso AnoMap.ContainsValue(GrpNam)) Then
                                     Using GrpObj As New Group("", True)
                                         ' A name starting with "*" marks an anonymous group.
                                         ' Storing under "*" lets the database assign a fresh
                                         ' anonymous name, and GrpNam takes that name so the lookup
-                                        ' below finds the new group. Each entity whose saved
-                                        ' anonymous name no longer exists therefore gets its own
-                                        ' new group.
+                                        ' below finds the new group. Entities that share a saved
+                                        ' anonymous name that no longer exists share one new group.
                                         If GrpNam.StartsWith("*") Then
+                                            Dim SavNam As String = GrpNam
                                             DboDik.SetAt("*", GrpObj)
                                             GrpNam = GrpObj.Name
+                                            AnoMap(SavNam) = GrpNam
                                         Else
                                             DboDik.SetAt(GrpNam, GrpObj)
                                         End If
