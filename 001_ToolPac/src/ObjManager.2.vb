@@ -9,6 +9,10 @@ Partial Public Class ObjManager
         ' The commit comes before the UCS and View commands so those commands run against the
         ' saved result of this dialog's erasures and style changes.
         TrnAct.Commit()
+        ' The layout manager works outside TrnAct, so deactivated layouts are deleted only here.
+        For Each LytNam As String In LyoDel
+            BrxDat.LayoutManager.Current.DeleteLayout(LytNam)
+        Next
         DialogResult = System.Windows.Forms.DialogResult.OK
         If SupExtStrings.IsValid(NewUcs) Then
             ' Restores the UCS only if its node is still in the tree. A UCS made current and then
@@ -142,9 +146,9 @@ Partial Public Class ObjManager
                     If TvwItm.ForeColor <> DisCol Then
                         Dim LytNam As String
                         LytNam = TvwItm.Text
-                        ' Layouts are deleted by name through the layout manager, not erased
-                        ' through TrnAct.
-                        BrxDat.LayoutManager.Current.DeleteLayout(LytNam)
+                        ' Layouts are deleted by name through the layout manager on Accept, not
+                        ' erased through TrnAct.
+                        LyoDel.Add(LytNam)
                         DelNod.Add(TvwItm)
                     End If
                 Next
@@ -281,7 +285,7 @@ Partial Public Class ObjManager
                 If TreVue.SelectedNode.ForeColor <> DisCol Then
                     Dim LytNam As String
                     LytNam = TreVue.SelectedNode.Text
-                    BrxDat.LayoutManager.Current.DeleteLayout(LytNam)
+                    LyoDel.Add(LytNam)
                     TreVue.Nodes.Remove(TreVue.SelectedNode)
                 End If
                 PrcGrd_ShowRecord(Nothing, Nothing)

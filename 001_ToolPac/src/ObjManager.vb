@@ -106,6 +106,7 @@ Partial Public Class ObjManager : Inherits System.Windows.Forms.Form
     Dim AllTop As New List(Of TreeNode) From {AppTop, BlkTop, DimTop, GrpTop, ImgTop, LayTop, LyoTop,
                                               LtpTop, MatTop, StyTop, TblTop, UcsTop, VueTop, XrfTop, DicTop}
     Dim IsInit As Boolean = True
+    Dim LyoDel As New List(Of String)
     ''' <summary>
     ''' This colour is fully opaque (alpha 255), with red, green and blue all at 196.
     ''' </summary>

@@ -41,11 +41,16 @@ Partial Public Class ObjManager
     Private DisCol As System.Drawing.Color                'Display color of default Layout
     Private NewUcs As String                              'Name of UCS to be made current
     Private NewVue As String                              'Name of view to be made current
+    Private LyoDel As New List(Of String)                 'Layouts to be deleted on Accept
 #End Region
 
 #Region "Accept and Cancel"
     Private Sub Accept_Click(sender As Object, e As EventArgs)
         Call TrnAct.Commit()
+        ' The layout manager works outside TrnAct, so deactivated layouts are deleted only here.
+        For Each LyoNam As String In LyoDel
+            LayoutManager.Current.DeleteLayout(LyoNam)
+        Next
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         ' The name is applied only if its node still exists, so a UCS erased after being chosen is
         ' skipped. The command runs after the commit.
@@ -169,7 +174,7 @@ Partial Public Class ObjManager
                 For Each Nod As TreeNode In LyoTop.Nodes
                     If Nod.ForeColor <> DisCol Then   'Layouts shown in DisCol (working layout or hidden "model" space layout) cannot be deleted
                         Dim LyoNam As String = Nod.Text
-                        LayoutManager.Current.DeleteLayout(LyoNam)
+                        LyoDel.Add(LyoNam)
                         LyoNoDel.Add(Nod)
                     End If
                 Next

@@ -96,9 +96,9 @@ Partial Public Class ObjManager
                 ' refreshed either way.
                 If TreVue.SelectedNode.ForeColor <> DisCol Then
                     Dim LyoNam As String = TreVue.SelectedNode.Text
-                    ' The layout is deleted by its name as shown in the tree, not by the id in the
-                    ' Tag.
-                    LayoutManager.Current.DeleteLayout(LyoNam)
+                    ' The layout is deleted on Accept by its name as shown in the tree, not by the
+                    ' id in the Tag.
+                    LyoDel.Add(LyoNam)
                     TreVue.Nodes.Remove(TreVue.SelectedNode)
                 End If
                 PrcGrd_ShowRecord(Nothing, Nothing)
