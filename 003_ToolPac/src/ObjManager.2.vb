@@ -382,9 +382,9 @@ Partial Public Class ObjManager
     End Sub
 
     Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        ' The transaction is disposed before the database whose objects it holds.
+        ' The transaction is disposed; the database is the open drawing's own and stays open.
         TrnAct.Dispose()
-        DatBas.Dispose()
+        DatBas = Nothing
         ' Purge level and splitter width are stored only on OK; Cancel keeps the previously saved
         ' values. PurLvl is saved as the raw zero-based index, not the purge level.
         If Me.DialogResult = System.Windows.Forms.DialogResult.OK Then

@@ -279,7 +279,7 @@ Partial Public Class ObjManager
     Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         Call CType(TrnAct, IDisposable).Dispose()
-        Call CType(DatBas, IDisposable).Dispose()
+        DatBas = Nothing
         ' The purge level and the splitter position are stored only when the dialog closes with
         ' OK.
         If DialogResult = DialogResult.OK Then
