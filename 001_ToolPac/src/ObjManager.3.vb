@@ -335,6 +335,7 @@ Partial Public Class ObjManager
                 ' A failed removal is skipped, and its id stays in the result.
                 Try
                     NamObjDic.Remove(ItmOid)
+                    TrnAct.GetObject(ItmOid, OpenMode.ForWrite).Erase()
                     DictionaryPurge.Remove(ItmOid)
                 Catch ex As Exception
                 End Try

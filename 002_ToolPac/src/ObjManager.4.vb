@@ -97,9 +97,10 @@ Partial Public Class ObjManager
         CType(TrnAct.GetObject(DatBas.NamedObjectsDictionaryId, OpenMode.ForWrite), DBDictionary)
       For Each objid As ObjectId In OidCol
         Try
-          ' This only unlinks the entry from the named objects dictionary. An id that Remove
-          ' rejects is skipped silently and stays in the result.
+          ' The entry is unlinked from the named objects dictionary and erased. An id that
+          ' Remove rejects is skipped silently and stays in the result.
           NoDict.Remove(objid)
+          TrnAct.GetObject(objid, OpenMode.ForWrite).Erase()
           DictionaryPurge.Remove(objid)
         Catch ex As Exception
         End Try

@@ -490,6 +490,7 @@ Partial Public Class ObjManager
             For Each PurOid As ObjectId In OidCol
                 Try
                     UseDbd.Remove(PurOid)
+                    TrnAct.GetObject(PurOid, OpenMode.ForWrite).Erase()
                     UseOid.Remove(PurOid)
                 Catch Exc As Exception
                 End Try

@@ -49,7 +49,8 @@ Partial Public Class ObjManager
                     Case "Point3d", "Vector3d"
                         ' Three comma-separated parts are needed, e.g. "0,0,1".
                         Dim StrLst As New List(Of String)(ValStr.Split(","))
-                        Dim NewVal As New Point3d(StrLst(0), StrLst(1), StrLst(2))
+                        Dim NewVal As Object = New Point3d(StrLst(0), StrLst(1), StrLst(2))
+                        If FldInf.PropertyType.Name = "Vector3d" Then NewVal = New Vector3d(StrLst(0), StrLst(1), StrLst(2))
                         CallByName(PrcObj, FldStr, CallType.Set, NewVal)
                     Case "String"
                         CallByName(PrcObj, FldStr, CallType.Set, ValStr)
@@ -358,6 +359,7 @@ Partial Public Class ObjManager
                 Try
                     ' Entries that fail to be removed are kept in the returned collection.
                     ObjDic.Remove(PrgOid)
+                    TrnAct.GetObject(PrgOid, OpenMode.ForWrite).Erase()
                     CloCol.Remove(PrgOid)
                 Catch ex As Exception
 
