@@ -140,13 +140,13 @@ Partial Public Class ObjManager    'all objects
             DatBas.Clayer = DatBas.LayerZero
         End If
         Dim ReLock As New List(Of ObjectId)
-        ' Every selected layer is unlocked, whether or not it was locked. The ones that survive
-        ' the purge are locked again at the end.
+        ' Every selected layer is unlocked, whether or not it was locked. The ones that were locked
+        ' and survive the purge are locked again at the end.
         Using Lt1 As LayerTable = DatBas.LayerTableId.GetObject(0, False)
             For Each Lid As ObjectId In Lt1
                 Dim Lyr1 As LayerTableRecord = TrnAct.GetObject(Lid, 1, False)
                 If OidCol.Contains(Lyr1.ObjectId) Then
-                    ReLock.Add(Lyr1.ObjectId)
+                    If Lyr1.IsLocked Then ReLock.Add(Lyr1.ObjectId)
                     Lyr1.IsLocked = False
                 End If
             Next
