@@ -18,7 +18,8 @@ Partial Public Class ObjManager
             DlgBox.Multiselect = True
 
             If (DlgBox.ShowDialog = DialogResult.OK) Then
-                If SupExtStrings.IsValid(AcdApp.PmtGetKeyWord("DS> Set Paths to ", "Absolute Relative", "Relative", False)) Then
+                Dim DlgOpt As String = AcdApp.PmtGetKeyWord("DS> Set Paths to ", "Absolute Relative", "Relative", False)
+                If SupExtStrings.IsValid(DlgOpt) Then
 
                     Dim InsPnt As New GenTypeDef.PointXYZ()
                     Dim InsScl As Double = 1.0
@@ -70,6 +71,12 @@ Partial Public Class ObjManager
                                     Case "OVERLAY"
                                         NewRef = DatBas.OverlayXref(XrfDwg, XrfNam)
                                 End Select
+
+                                ' Relative paths are computed against the full name of the active drawing.
+                                If (DlgOpt = "Relative") AndAlso (Not NewRef.IsNull) Then
+                                    Dim XrfDef As BlockTableRecord = TrnAct.GetObject(NewRef, OpenMode.ForWrite)
+                                    XrfDef.PathName = SupGenSystem.GetRelativePath(SupExtEditor.FullName(SupExtEditor.ActEdt()), XrfDwg)
+                                End If
 
                                 ' The node key is the ObjectId as text and the Tag holds the
                                 ' ObjectId itself. Every other handler reads the id back from Tag.
