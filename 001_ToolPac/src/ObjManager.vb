@@ -169,7 +169,7 @@ Partial Public Class ObjManager : Inherits System.Windows.Forms.Form
                                             "ObliquingAngle", "Overlined", "Strikethrough", "TextSize",
                                             "Underlined", "UpsideDown", "Vertical"}
     Dim TblLst As New List(Of String) From {"Name", "Description", "HorizontalCellMargin", "IsHeaderSuppressed",
-                                            "IsTitleSuppressed", "VerticalMargin"}
+                                            "IsTitleSuppressed", "VerticalCellMargin"}
     Dim UcsLst As New List(Of String) From {"Name", "Origin", "XAxis", "YAxis"}
     Dim VueLst As New List(Of String) From {"Name", "CenterPoint", "Height", "Target", "ViewDirection", "Width"}
     Dim XrfLst As New List(Of String) From {"Name", "Comments", "PathName", "IsFromOverlayReference", "IsUnloaded"}

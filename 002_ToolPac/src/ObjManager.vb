@@ -87,7 +87,7 @@ Partial Public Class ObjManager
     Private StyLst As New List(Of String)({
         "Name", "Backward", "BigFontName", "FileName", "Font", "ObliquingAngle", "Overlined",
         "Strikethrough", "TextSize", "Underlined", "UpsideDown", "Vertical"})
-    Private TblLst As New List(Of String)({"Name", "Description", "HorizontalCellMargin", "IsHeaderSuppressed", "IsTitleSuppressed", "VerticalMargin"})
+    Private TblLst As New List(Of String)({"Name", "Description", "HorizontalCellMargin", "IsHeaderSuppressed", "IsTitleSuppressed", "VerticalCellMargin"})
     Private UcsLst As New List(Of String)({"Name", "Origin", "XAxis", "YAxis"})
     Private VueLst As New List(Of String)({"Name", "CenterPoint", "Height", "Target", "ViewDirection", "Width"})
     Private XrfLst As New List(Of String)({"Name", "Comments", "PathName", "IsFromOverlayReference", "IsUnloaded"})

@@ -138,7 +138,7 @@ Partial Public Class ObjManager
                                                 "HorizontalCellMargin",
                                                 "IsHeaderSuppressed",
                                                 "IsTitleSuppressed",
-                                                "VerticalMargin"}
+                                                "VerticalCellMargin"}
     Private UcsLst As New List(Of String) From {"Name", "Origin", "XAxis", "YAxis"}
 
     Private VueLst As New List(Of String) From {"Name", "CenterPoint", "Height",

@@ -184,7 +184,7 @@ Partial Public Class ObjManager
 
     Private TblLst As List(Of String) = New List(Of String) From {
         "Name", "Description", "HorizontalCellMargin", "IsHeaderSuppressed", "IsTitleSuppressed",
-        "VerticalMargin"}
+        "VerticalCellMargin"}
 
     Private UcsLst As List(Of String) = New List(Of String) From {
         "Name", "Origin", "XAxis", "YAxis"}
