@@ -184,10 +184,10 @@ Public Module PathCmdUtils
                     Using traVar As Transaction = ActDbs.TransactionManager.StartTransaction
                         Dim edbEnt As Ent = thsId.GetObject(OpenMode.ForRead)
                         Dim edbCrv As Wt.Curve = edbEnt
-                        ' Break points are placed every step up to Length2D, with the end included
-                        ' when it lands exactly. Example: length 100 and step 30 break at 30, 60
-                        ' and 90.
-                        For ediDou As Double = disDouRes.Value To SupExtCurve.Length2D(edbCrv) Step disDouRes.Value
+                        ' Break points are placed every step up to the length along the figure,
+                        ' with the end included when it lands exactly. Example: length 100 and
+                        ' step 30 break at 30, 60 and 90.
+                        For ediDou As Double = disDouRes.Value To edbCrv.GetDistanceAtParameter(edbCrv.EndParam) Step disDouRes.Value
                             brkPnt3dLst.Add(edbCrv.GetPointAtDist(ediDou))
                         Next
                         SupExtEntity.Break(edbEnt, brkPnt3dLst, True)

@@ -162,10 +162,10 @@ Public Module PathCmdUtils
                     Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
                         Dim FigObj As Entity = FigId.GetObject(OpenMode.ForRead)
                         Dim FigCrv As Curve = CType(FigObj, Curve)
-                        ' The loop bound is the 2D length and the step is the break distance. For
-                        ' example, a distance of 25 on a figure with a 2D length of 60 breaks at
-                        ' 25 and 50.
-                        For BrkDst = DblRes.Value To FigCrv.Length2D Step DblRes.Value
+                        ' The loop bound is the length along the figure and the step is the break
+                        ' distance. For example, a distance of 25 on a figure with a length of 60
+                        ' breaks at 25 and 50.
+                        For BrkDst = DblRes.Value To FigCrv.GetDistanceAtParameter(FigCrv.EndParam) Step DblRes.Value
                             CrvLst.Add(FigCrv.GetPointAtDist(BrkDst))
                         Next
                         FigObj.Break(CrvLst, True)
@@ -922,8 +922,8 @@ Public Module PathCmdUtils
                     Dim RecCnt2 As Integer = 0 'matched
                     ' RecCnt1 points at the first point of the current run of equal points, and
                     ' RecCnt2 counts how many more followed it. A run is recorded once, when a
-                    ' different point ends it. For example, A,A,A,B records A a single time, when
-                    ' B is reached.
+                    ' different point or the end of the list ends it. For example, A,A,A,B records
+                    ' A a single time, when B is reached.
                     For RecLst1 = 1 To FigAll.Count - 1
                         Dim RecFlg As Boolean = False
                         If FigAll(RecLst1).X = FigAll(RecCnt1).X Then
@@ -936,6 +936,7 @@ Public Module PathCmdUtils
                             RecCnt1 = RecLst1 : RecCnt2 = 0 ' save the current record for future comparisons
                         End If
                     Next 'figure point counter
+                    If RecCnt2 > 0 Then NewPnt.Add(FigAll(RecCnt1)) ' last run was matched, so save it
                 Case "Elevation"
                     Dim ElvOpt As New PromptDoubleOptions(vbCrLf & "DS> Elevation:")
                     Dim ElvRes As PromptDoubleResult = ActEdt.GetDouble(ElvOpt)
