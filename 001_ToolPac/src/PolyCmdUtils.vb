@@ -303,10 +303,10 @@ Public Module PolyCmdUtils
                     'Define next draw point
                     If SrcDat.Type < 3 Then
                         CmdNam = "PLINE"
-                        NxtCmd = String.Format("{0},{1}", ComPnt.X, ComPnt.Y)
+                        NxtCmd = String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", ComPnt.X, ComPnt.Y)
                     Else
                         CmdNam = "3DPOLY"
-                        NxtCmd = String.Format("{0},{1},{2}", ComPnt.X, ComPnt.Y, ComPnt.Z)
+                        NxtCmd = String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1},{2}", ComPnt.X, ComPnt.Y, ComPnt.Z)
                     End If
 
                     If NxtBul = 0.0 Then
@@ -325,7 +325,7 @@ Public Module PolyCmdUtils
                             Dim InsPnt As PointXYZ = GenMath.PntPolarX(ComPnt, _
                                                             GenMath.AzimuthX(AcArcObj.IntPnt, ComPnt), _
                                                             10)
-                            Dim InsCmd As String = String.Format("{0},{1}", InsPnt.X, InsPnt.Y)
+                            Dim InsCmd As String = String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", InsPnt.X, InsPnt.Y)
 
                             'Define next draw command
                             TmpCmd = "_PLINE" & vbCr & NxtCmd & vbCr & "_A _D " & InsCmd
@@ -1434,6 +1434,7 @@ Public Module PolyCmdUtils
                             ' vertices 3→4 and 2→3 shift up, and the new point goes in at 2.
                             For InsCnt As Integer = PlnVrtCnt To InsInd + 1 Step -1
                                 PolDat.VtxPts(InsCnt) = PolDat.VtxPts(InsCnt - 1)
+                                PolDat.HorBul(InsCnt) = PolDat.HorBul(InsCnt - 1)
                             Next
                             InsXyz.Z = InsElv
                             PolDat.VtxPts(InsInd + 1) = InsXyz

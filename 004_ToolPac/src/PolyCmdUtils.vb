@@ -308,10 +308,10 @@ Public Module PolyCmdUtils
 
             If temPly.Type < 3 Then
                 CmdNam = "PLINE"
-                strCom = String.Format("{0},{1}", ComPnt.X, ComPnt.Y)
+                strCom = String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", ComPnt.X, ComPnt.Y)
             Else
                 CmdNam = "3DPOLY"
-                strCom = String.Format("{0},{1},{2}", ComPnt.X, ComPnt.Y, ComPnt.Z)
+                strCom = String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1},{2}", ComPnt.X, ComPnt.Y, ComPnt.Z)
             End If
 
             If dblBlg = 0 Then
@@ -323,7 +323,7 @@ Public Module PolyCmdUtils
                     ' The point lies 10 units from ComPnt along the azimuth from IntPnt to ComPnt.
                     ' The _D option uses only its direction.
                     Dim TmpPnt = PntPolarX(ComPnt, AzimuthX(temCrv.IntPnt, ComPnt), 10)
-                    Dim PtsStr As String = String.Format("{0},{1}", TmpPnt.X, TmpPnt.Y)
+                    Dim PtsStr As String = String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", TmpPnt.X, TmpPnt.Y)
 
                     Dim strTmp As String = "_PLINE" & vbCr & strCom & vbCr & "_A _D " & PtsStr
 
@@ -1113,6 +1113,7 @@ Public Module PolyCmdUtils
                         ' it has been moved.
                         For IX As Integer = tmpCnt To pind + 1 Step -1
                             tmpPly.VtxPts(IX) = tmpPly.VtxPts(IX - 1)
+                            tmpPly.HorBul(IX) = tmpPly.HorBul(IX - 1)
                         Next
                         tmpPnt.Z = vtxEle
                         tmpPly.VtxPts(pind + 1) = tmpPnt
