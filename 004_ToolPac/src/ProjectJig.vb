@@ -87,9 +87,9 @@ Public Class ProjectJig
             PrjLstPnt = PrjPtrRes.Value
 
             Dim TxtStr As String : TxtStr = ""
-            TxtStr &= "H: " & PrjRefPnt.DistanceTo(PtrObj, False).ToString("0.0000") & "   "
-            TxtStr &= "V: " & SupGenDouble.Subtract(PtrObj.Z, PrjRefPnt.Z).ToString("0.0000") & "   "
-            TxtStr &= "S: " & PrjRefPnt.DistanceTo(PtrObj, True).ToString("0.0000")
+            TxtStr &= "H: " & PrjRefPnt.DistanceTo(PrjUsePnt, False).ToString("0.0000") & "   "
+            TxtStr &= "V: " & SupGenDouble.Subtract(PrjUsePnt.Z, PrjRefPnt.Z).ToString("0.0000") & "   "
+            TxtStr &= "S: " & PrjRefPnt.DistanceTo(PrjUsePnt, True).ToString("0.0000")
             Call Core.Application.SetSystemVariable("MODEMACRO", TxtStr)
 
         End If
