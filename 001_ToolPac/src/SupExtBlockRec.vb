@@ -312,7 +312,7 @@ Public Module SupExtBlockRec
         TR1.AddNewlyCreatedDBObject(AcIns, True)
         If InsRec.HasAttributeDefinitions = True Then
             For Each AttOid As ObjectId In InsRec
-                Dim OscEnt As Entity = TR1.GetObject(AttOid, OpenMode.ForWrite)
+                Dim OscEnt As Entity = TR1.GetObject(AttOid, OpenMode.ForRead)
                 If TypeOf OscEnt Is AttributeDefinition Then
                     Dim AcAtt As AttributeDefinition = OscEnt
                     Dim AcAtr As New AttributeReference
@@ -1240,6 +1240,7 @@ Public Module SupExtBlockRec
             BlkVie.ZoomExtents(BoxExt.MinPoint, BoxExt.MaxPoint)
             ' A factor below 1 leaves a margin. The default 0.95 leaves about 5%.
             BlkVie.Zoom(ZomFac)
+            BlkBmp.Dispose()
             BlkBmp = BlkVie.GetSnapshot(BoxRec)
             BlkVie.EraseAll()
             BmpDev.Erase(BlkVie)

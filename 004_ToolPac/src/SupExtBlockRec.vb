@@ -267,11 +267,11 @@ Public Module SupExtBlockRec
         BlkRef.Normal = Vector3d.ZAxis
         SpcRec.AppendEntity(BlkRef)
         TopTrn.AddNewlyCreatedDBObject(BlkRef, True)
-        ' Only attribute definitions produce attribute references, although every entity in InsRec
-        ' is opened for write.
+        ' Only attribute definitions produce attribute references. Every entity in InsRec is
+        ' opened for read.
         If InsRec.HasAttributeDefinitions Then
             For Each AttOid As ObjectId In InsRec
-                Dim AttObj As Entity = TopTrn.GetObject(AttOid, OpenMode.ForWrite)
+                Dim AttObj As Entity = TopTrn.GetObject(AttOid, OpenMode.ForRead)
                 If TypeOf AttObj Is AttributeDefinition Then
                     Dim AttNew As AttributeDefinition = AttObj
                     Dim AttRef As New AttributeReference()
@@ -310,7 +310,7 @@ Public Module SupExtBlockRec
             MttObj.Location = PntPolar(EndPnt, 0.0, MttObj.TextHeight * 0.5, Double.MinValue)
         Else
             MttObj.Attachment = AttachmentPoint.MiddleRight
-            MttObj.Location = PntPolar(EndPnt, Math.PI / 2, MttObj.TextHeight * 0.5, Double.MinValue)
+            MttObj.Location = PntPolar(EndPnt, 270.0, MttObj.TextHeight * 0.5, Double.MinValue)
         End If
         SetContents(MttObj, ConStr)
         ' A width of zero means the text does not wrap.
@@ -505,7 +505,7 @@ Public Module SupExtBlockRec
             Dim PlyObj As New Polyline(PntLst.Count)
             PlyObj.SetDatabaseDefaults()
             For X As Integer = 0 To PntLst.Count - 1
-                PlyObj.AddVertexAt(X, To2D(PntLst.Item(X)), 0.0, 0.0, 0.0)
+                PlyObj.AddVertexAt(X, To2D(PntLst.Item(X)), BulLst(X), 0.0, 0.0)
             Next
             PlyObj.Closed = ClsBol
             PlyObj.Elevation = PntLst(0).Z
@@ -555,7 +555,7 @@ Public Module SupExtBlockRec
         Dim PlyObj As New Polyline(PntLst.Count)
         PlyObj.SetDatabaseDefaults()
         For X As Integer = 0 To PntLst.Count - 1
-            PlyObj.AddVertexAt(X, To2D(PntLst(X)), 0.0, 0.0, 0.0)
+            PlyObj.AddVertexAt(X, To2D(PntLst(X)), BulLst(X), 0.0, 0.0)
         Next
         PlyObj.Closed = ClsBol
         ' Elevation comes from the first point only.
@@ -679,9 +679,9 @@ Public Module SupExtBlockRec
                     Dim SldThk As Double = (CDbl(ObjLst(5)) - CDbl(ObjLst(4))) * 0.5
                     Using PolObj As New Polyline(2)
                         PolObj.SetDatabaseDefaults()
-                        PolObj.AddVertexAt(0, New Point2d(SldPnt.X, (SldPnt.Y - CDbl(ObjLst.Item(4) - SldThk * 0.5))),
+                        PolObj.AddVertexAt(0, New Point2d(SldPnt.X, (SldPnt.Y - (CDbl(ObjLst.Item(4)) * 0.5 + SldThk * 0.5))),
                                            SldVal, 0.0, 0.0)            '20140324
-                        PolObj.AddVertexAt(0, New Point2d(SldPnt.X, (SldPnt.Y + CDbl(ObjLst.Item(4) - SldThk * 0.5))),
+                        PolObj.AddVertexAt(0, New Point2d(SldPnt.X, (SldPnt.Y + (CDbl(ObjLst.Item(4)) * 0.5 + SldThk * 0.5))),
                                            SldVal, 0.0, 0.0)            '20140324
                         PolObj.ConstantWidth = SldThk
                         PolObj.ColorIndex = ToInteger(ObjLst.Item(1))
@@ -1042,10 +1042,13 @@ Public Module SupExtBlockRec
         BlkView.ZoomExtents(BoxExt.MinPoint, BoxExt.MaxPoint)
         ' A ZomFac below 1 shows a margin around the extents.
         BlkView.Zoom(ZomFac)
+        BlmReg.Dispose()
         BlmReg = BlkView.GetSnapshot(BitBox)
         BlkView.EraseAll()
         DirDev.Erase(BlkView)
         BlkView.Dispose()
+        ModObj.Dispose()
+        DirDev.Dispose()
         Return BlmReg
     End Function
 
