@@ -106,6 +106,7 @@ Public Module SupExtBlockRef
                 ' Nested blocks compose their own transform after the parent's, so any depth lands
                 ' in world position.
                 ExplodedRecursive(CpyBlkRef, CpyBlkRef.BlockTransform.PreMultiplyBy(UseMat), AppLst)
+                CpyBlkRef.Dispose()
             ElseIf TypeOf CpyEnt Is AttributeDefinition Then
                 'with single attribute (like with only one char @ N you have not to create a set of block)
                 Try
@@ -139,6 +140,8 @@ Public Module SupExtBlockRef
                     Next
                     AppLst.Add(DbTxt)
                 Catch ex As Exception
+                Finally
+                    CpyEnt.Dispose()
                 End Try
             Else
                 ' Invisible entities are left out of the result.
@@ -146,6 +149,8 @@ Public Module SupExtBlockRef
                     CpyEnt.TransformBy(UseMat)
                     CpyEnt.SetPropertiesFrom(BlkRef)
                     AppLst.Add(CpyEnt)
+                Else
+                    CpyEnt.Dispose()
                 End If
             End If
         Next

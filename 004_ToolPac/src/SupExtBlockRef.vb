@@ -65,7 +65,7 @@ Public Module SupExtBlockRef
             ' capture all the sobjects recursively from block itself
             ExplodedRecursive(BlkRef, BlkRef.BlockTransform, AppLst)
             If DelOld Then
-                BlkRef.UpgradeOpen()
+                If Not BlkRef.IsWriteEnabled Then BlkRef.UpgradeOpen()
                 BlkRef.Erase()
             End If
             xTrans.Commit()
@@ -84,6 +84,7 @@ Public Module SupExtBlockRef
                     ' end up in the outer block's space. Their entities take their properties from
                     ' the nested reference.
                     ExplodedRecursive(tBR, tBR.BlockTransform.PreMultiplyBy(UseMat), AppLst)
+                    tBR.Dispose()
                 Case TypeOf tmpEnt Is AttributeDefinition
                     ' some is needed in order to get same result texts in exploded than in original block
                     Try
@@ -96,7 +97,7 @@ Public Module SupExtBlockRef
                         tmpTxt.Position = tmpAtr.Position
                         tmpTxt.HorizontalMode = tmpAtr.HorizontalMode
                         tmpTxt.VerticalMode = tmpAtr.VerticalMode
-                        If Not tmpTxt.VerticalMode = 0 AndAlso Not tmpTxt.HorizontalMode = 0 Then
+                        If Not tmpTxt.VerticalMode = 0 OrElse Not tmpTxt.HorizontalMode = 0 Then
                             tmpTxt.AlignmentPoint = tmpAtr.AlignmentPoint
                         End If
                         tmpTxt.Height = tmpAtr.Height
@@ -112,6 +113,8 @@ Public Module SupExtBlockRef
                         AppLst.Add(tmpTxt)
                     Catch ex As Exception
                         ' nothing to do
+                    Finally
+                        tmpEnt.Dispose()
                     End Try
                 ' This is a Case True select on a boolean, so invisible entities match no case and
                 ' are dropped.
@@ -119,6 +122,8 @@ Public Module SupExtBlockRef
                     tmpEnt.TransformBy(UseMat)
                     tmpEnt.SetPropertiesFrom(BlkRef)
                     AppLst.Add(tmpEnt)
+                Case Else
+                    tmpEnt.Dispose()
             End Select
         Next
     End Sub
