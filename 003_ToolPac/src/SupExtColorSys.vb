@@ -18,9 +18,9 @@ Public Module SupExtColorSys
 
 			If AdjFac > 1 Then
 				' Black cannot be scaled up, so it becomes the grey (AdjFac - 1) × 255; 1.2 gives
-				' 51. Tmp is a Byte, so this needs an AdjFac of 2 or less.
+				' 51. Tmp is a Byte, so the grey is held at 255.
 				If R = 0 And G = 0 And B = 0 Then
-					Dim Tmp As Byte : Tmp = (AdjFac - 1) * 255
+					Dim Tmp As Byte : Tmp = Math.Min((AdjFac - 1) * 255, 255)
 					R = Tmp : G = Tmp : B = Tmp
 				Else
 					R = R * AdjFac

@@ -119,8 +119,8 @@ Public Module SupExtColorSys
       If AdjFac > 1 Then
         If Val_R = 0 AndAlso Val_G = 0 AndAlso Val_B = 0 Then
           ' Black has no channel to scale, so brightening yields grey, e.g. 1.2 gives 51. Above 2
-          ' the product exceeds 255 and CByte throws.
-          Dim Grey As Byte = CByte((AdjFac - 1) * 255)
+          ' the product is held at 255.
+          Dim Grey As Byte = CByte(Math.Min((AdjFac - 1) * 255, 255))
           Val_R = Grey : Val_G = Grey : Val_B = Grey
         Else : Val_R = Val_R * AdjFac : Val_G = Val_G * AdjFac : Val_B = Val_B * AdjFac
         End If
