@@ -158,10 +158,10 @@ Partial Public Module ObjCmdUtils
                         Dim PntCllD As New List(Of Point3d)
 
                         Dim crvTmp As Curve = objTmp
-                        Dim dLen As Double = SupExtCurve.Length2D(crvTmp)
+                        Dim dLen As Double = crvTmp.GetDistanceAtParameter(crvTmp.EndParam)
                         Dim dIntLen As Double = dLen / resultInt.Value
 
-                        ' Each step is one nth of the 2D length, and the loop stops one step short
+                        ' Each step is one nth of the length, and the loop stops one step short
                         ' of the end, giving n-1 interior break points; e.g. length 100 with 4
                         ' segments gives points at 25, 50 and 75.
                         For ii As Integer = 1 To resultInt.Value - 1
@@ -230,9 +230,9 @@ Partial Public Module ObjCmdUtils
                         Dim PntCllD As New List(Of Point3d)
 
                         Dim crvTmp As Curve = objTmp
-                        Dim dLen As Double = SupExtCurve.Length2D(crvTmp)
+                        Dim dLen As Double = crvTmp.GetDistanceAtParameter(crvTmp.EndParam)
 
-                        ' Break points fall at every multiple of the segment length up to the 2D
+                        ' Break points fall at every multiple of the segment length up to the
                         ' length; e.g. length 100 with segments of 30 gives points at 30, 60 and
                         ' 90. A segment length longer than the object gives no points.
                         For dd As Double = resultDbl.Value To dLen Step resultDbl.Value

@@ -323,12 +323,12 @@ Public Module SupExtCurve
     Public Function Length2D(ByVal CrvObj As Curve) As Double
         Length2D = 0.0
 
-        If CrvObj.IsPlanar = True Then
+        If CrvObj.IsPlanar = True AndAlso CrvObj.GeometricExtents.MinPoint.Z = CrvObj.GeometricExtents.MaxPoint.Z Then
             Length2D = CrvObj.GetDistanceAtParameter(CrvObj.EndParam)
 
         Else
-            ' As in Area2D, a non-planar curve is measured by its projection onto the WCS XY
-            ' plane.
+            ' As in Area2D, a non-planar or sloped curve is measured by its projection onto the
+            ' WCS XY plane.
             Dim Nrm As New Vector3d(0.0, 0.0, 1.0)
             Dim Org As New Point3d(0.0, 0.0, 0.0)
             Dim Pln As New Plane(Org, Nrm)

@@ -92,7 +92,7 @@ Public Module ObjCmdUtils
                         ' Only reached after IsLinear passed, so the entity is treated as
                         ' a curve here.
                         Dim BrkCrv As Curve = BrkEnt
-                        Dim SegEntLen As Double = BrkCrv.Length2D
+                        Dim SegEntLen As Double = BrkCrv.GetDistanceAtParameter(BrkCrv.EndParam)
                         Dim Gap As Double = SegEntLen / PIntRes.Value
                         ' Produces the N-1 interior points, not the two ends; e.g. length
                         ' 100 in 4 segments gives Gap 25 and points at 25, 50 and 75.
@@ -132,7 +132,7 @@ Public Module ObjCmdUtils
                     If IsLinear(BrkEnt) Then
                         Dim BrkPnts As New List(Of Point3d)
                         Dim BrkCrv As Curve = BrkEnt
-                        Dim BrkCrvLen As Double = BrkCrv.Length2D
+                        Dim BrkCrvLen As Double = BrkCrv.GetDistanceAtParameter(BrkCrv.EndParam)
                         ' Points run from one segment length up to the full length, so the
                         ' last piece holds the remainder; e.g. length 25 with step 10
                         ' gives 10 and 20, leaving a 5 long end piece. A point landing

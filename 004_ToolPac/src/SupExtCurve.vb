@@ -122,7 +122,7 @@ Public Module SupExtCurve
 		Dim CrvPntDic As New SortedDictionary(Of Double, Point3d)
 		For ParVal As Double = FltCrv.StartParam To FltCrv.EndParam Step 1.0
 			Dim FltDisVal As Double = FltCrv.GetDistanceAtParameter(ParVal)
-			Dim CrvDisVal As Double = CrvObj.GetDistanceAtParameter(ParVal)
+			Dim CrvDisVal As Double = FltDisVal
 			If Not FltPntDic.ContainsKey(FltDisVal) Then
 				FltPntDic.Add(FltDisVal, FltCrv.GetPointAtParameter(ParVal))
 			End If
@@ -175,27 +175,30 @@ Public Module SupExtCurve
 	Public Function DirectionAtPoint(ByVal CrvObj As Curve, ByVal ChkPnt As Point3d, _
 	 Optional ByVal SegFac As Double = 0.01) As Double
 		DirectionAtPoint = Double.NaN
+		Dim FltCrv As Curve = Nothing
 		If Not CrvObj.IsPlanar Then
 			' Only the local reference is replaced; the caller's curve is not changed.
-			CrvObj = CrvObj.Flattened
+			FltCrv = CrvObj.Flattened
+			CrvObj = FltCrv
 		End If
 		Dim ClsPnt As Point3d = CrvObj.GetClosestPointTo(ChkPnt, False)
 		Dim ClsPar As Double = CrvObj.GetParameterAtPoint(ClsPnt)
-		' At the start the direction looks ahead from ChkPnt. At the end it looks back, with the
+		' At the start the direction looks ahead from the closest point. At the end it looks back, with the
 		' argument order reversed so the azimuth still follows the curve direction.
 		If FuzzEqual(ClsPar, 0.0, 0.00000001) Then
 			Dim BehPar As Double = ClsPar + SegFac
 			Dim BehPnt As Point3d = CrvObj.GetPointAtParameter(BehPar)
-			Return SupGenMath.Azimuth(ChkPnt, BehPnt)
+			DirectionAtPoint = SupGenMath.Azimuth(ClsPnt, BehPnt)
 		ElseIf FuzzEqual(ClsPar, CrvObj.EndParam, 0.00000001) Then
 			Dim BefPar As Double = ClsPar - SegFac
 			Dim BefPnt As Point3d = CrvObj.GetPointAtParameter(BefPar)
-			Return SupGenMath.Azimuth(BefPnt, ChkPnt)
+			DirectionAtPoint = SupGenMath.Azimuth(BefPnt, ClsPnt)
 		Else
 			Dim AftPar As Double = ClsPar + SegFac
 			Dim AftPnt As Point3d = CrvObj.GetPointAtParameter(AftPar)
-			Return SupGenMath.Azimuth(ChkPnt, AftPnt)
+			DirectionAtPoint = SupGenMath.Azimuth(ClsPnt, AftPnt)
 		End If
+		If FltCrv IsNot Nothing Then FltCrv.Dispose()
 	End Function
 
 	<System.Runtime.CompilerServices.Extension()> _
@@ -260,13 +263,13 @@ Public Module SupExtCurve
 	<System.Runtime.CompilerServices.Extension()> _
 	Public Function Length2D(ByVal CrvObj As Curve) As Double
 		Length2D = 0.0
-		If CrvObj.IsPlanar = True Then
+		If CrvObj.IsPlanar = True AndAlso CrvObj.GeometricExtents.MinPoint.Z = CrvObj.GeometricExtents.MaxPoint.Z Then
 			Length2D = CrvObj.GetDistanceAtParameter(CrvObj.EndParam)
 		Else
 			Dim NorVec As New Vector3d(0.0, 0.0, 1.0)
 			Dim OriPnt As New Point3d(0.0, 0.0, 0.0)
 			Dim CrvPln As New Autodesk.AutoCAD.Geometry.Plane(OriPnt, NorVec)
-			' A non-planar curve is measured on its projection along Z onto the XY plane.
+			' A non-planar or sloped curve is measured on its projection along Z onto the XY plane.
 			Using PrjCrv As Curve = CrvObj.GetProjectedCurve(CrvPln, NorVec)
 				Length2D = PrjCrv.GetDistanceAtParameter(PrjCrv.EndParam)
 			End Using
@@ -483,6 +486,7 @@ Public Module SupExtCurve
 	Public Function Segment(ByVal CrvObj As Curve, ByVal ChkPnt As Point3d) As Double
 		Dim ClsPnt As Point3d
 		Dim ClsPar As Double
+		Dim PrjCln As Curve = Nothing
 		' When Z varies, the curve is replaced by its plan projection, so the returned parameter
 		' belongs to that projection.
 		If CrvObj.GeometricExtents.MinPoint.Z <> CrvObj.GeometricExtents.MaxPoint.Z Then
@@ -490,13 +494,15 @@ Public Module SupExtCurve
 			Dim OriPnt As New Point3d(0.0, 0.0, 0.0)
 			Using CrvPln As New Autodesk.AutoCAD.Geometry.Plane(OriPnt, NorVec)
 				Using PrjCrv As Curve = CrvObj.GetProjectedCurve(CrvPln, NorVec)
-					CrvObj = DirectCast(PrjCrv.Clone, Curve)
+					PrjCln = DirectCast(PrjCrv.Clone, Curve)
+					CrvObj = PrjCln
 				End Using
 			End Using
 
 		End If
 		ClsPnt = CrvObj.GetClosestPointTo(ChkPnt, False)
 		ClsPar = CrvObj.GetParameterAtPoint(ClsPnt)
+		If PrjCln IsNot Nothing Then PrjCln.Dispose()
 		Return ClsPar
 	End Function
 
