@@ -711,7 +711,7 @@ Public Module SupExtDatabase
         Dim DicObj As DBDictionary = DatBas.NamedObjectsDictionaryId.GetObject(OpenMode.ForRead)
         If DicObj.Contains(DicNam) Then
             Dim TmpDic As DBDictionary = DicObj.GetAt(DicNam).GetObject(OpenMode.ForRead)
-            For Each DicRes As DictionaryEntry In TmpDic
+            For Each DicRes As DBDictionaryEntry In TmpDic
                 RecLst.Add(DicRes.Key)
             Next
         End If
@@ -874,7 +874,7 @@ Public Module SupExtDatabase
 
         Dim TmpDic As New Dictionary(Of String, ObjectId)
         Dim DicTbl As DBDictionary = DatBas.TableStyleDictionaryId.GetObject(OpenMode.ForRead)
-        For Each DicObj As DictionaryEntry In DicTbl
+        For Each DicObj As DBDictionaryEntry In DicTbl
 
             Dim TstSty As TableStyle = DicObj.Value.GetObject(OpenMode.ForRead)
             If Not TstSty.IsErased Then
@@ -974,13 +974,11 @@ Public Module SupExtDatabase
         Dim ViwTbl As ViewTable = DatBas.ViewTableId.GetObject(OpenMode.ForRead)
         For Each ViwIdd As ObjectId In ViwTbl
             Dim ViwTblRec As ViewTableRecord = ViwIdd.GetObject(OpenMode.ForRead)
-            Using ViwTblRec
-                ' The match ignores case. Nothing is returned when no view matches.
-                If ViwTblRec.Name.ToUpper = VueNam.ToUpper Then
-                    ViewByName = ViwIdd.GetObject(OpenMode.ForRead)
-                    Exit For
-                End If
-            End Using
+            ' The match ignores case. Nothing is returned when no view matches.
+            If ViwTblRec.Name.ToUpper = VueNam.ToUpper Then
+                ViewByName = ViwTblRec
+                Exit For
+            End If
         Next
 
     End Function

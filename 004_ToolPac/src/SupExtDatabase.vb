@@ -538,7 +538,7 @@ Public Module SupExtDatabase
     LtpTbl = LtpTblId.GetObject(OpenMode.ForRead)
     For Each LtpId As ObjectId In LtpTbl
       Dim LtpTblRcd As LinetypeTableRecord = LtpId.GetObject(OpenMode.ForRead, False)
-      ltsrt.Add(LtpTblRcd.Name, LtpTblRcd.Comments)
+      If IncXrf OrElse InStr(LtpTblRcd.Name, "|") = 0 Then ltsrt.Add(LtpTblRcd.Name, LtpTblRcd.Comments)
     Next
     Dim LtpDct As New Dictionary(Of String, String)
     For Each Lty As KeyValuePair(Of String, String) In ltsrt
@@ -730,7 +730,7 @@ Public Module SupExtDatabase
     Dim NamDct As DBDictionary = DatBas.NamedObjectsDictionaryId.GetObject(OpenMode.ForRead)
     If NamDct.Contains(DicNam) = True Then
       Dim TipDct As DBDictionary = NamDct.GetAt(DicNam).GetObject(OpenMode.ForRead)
-      For Each XDidEnt As DictionaryEntry In TipDct
+      For Each XDidEnt As DBDictionaryEntry In TipDct
         XRecordKeys.Add(XDidEnt.Key)
       Next
     End If
@@ -860,7 +860,7 @@ Public Module SupExtDatabase
     Dim TblDct As DBDictionary
     TblIdi = DatBas.TableStyleDictionaryId
     TblDct = TblIdi.GetObject(OpenMode.ForRead)
-    For Each TblEnt As DictionaryEntry In TblDct
+    For Each TblEnt As DBDictionaryEntry In TblDct
       Dim TabLes As TableStyle = TblEnt.Value.GetObject(OpenMode.ForRead)
       If TabLes.IsErased = False Then
         Dim AdiLst As Boolean = True
@@ -948,18 +948,17 @@ Public Module SupExtDatabase
   ''' </summary>
   Public Function ViewByName(ByRef DatBas As Database, VueNam As String) As ViewTableRecord
     '=== Retorna la ViewTableRecord cuyo Name es igual que la que pasamos como parametro
-    '=== usamos un Using para liberar en memoria el TableRecord
+    '=== el TableRecord queda a cargo de la transaccion activa
     Dim VueTblRcd As ViewTableRecord = Nothing
     Dim VueTbl As ViewTable
     Dim VueTblId As ObjectId = DatBas.ViewTableId
     VueTbl = VueTblId.GetObject(OpenMode.ForRead)
     For Each VueId As ObjectId In VueTbl
-      Using VueRcd As ViewTableRecord = VueId.GetObject(OpenMode.ForRead)
-        If VueRcd.Name.ToUpper = VueNam.ToUpper Then
-          VueTblRcd = VueRcd
-          Exit For
-        End If
-      End Using
+      Dim VueRcd As ViewTableRecord = VueId.GetObject(OpenMode.ForRead)
+      If VueRcd.Name.ToUpper = VueNam.ToUpper Then
+        VueTblRcd = VueRcd
+        Exit For
+      End If
     Next
     Return VueTblRcd
   End Function
