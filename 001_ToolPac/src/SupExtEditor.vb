@@ -207,10 +207,11 @@ Public Module SupExtEditor
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function CurrExtents(CurEdt As Editor) As Extents3d
-        Dim RetVal As New Extents3d
+        Dim WinPnt As List(Of Point3d) = CurrWindow(ActEdt)
+        Dim RetVal As New Extents3d(WinPnt(0), WinPnt(0))
         Dim WrkPnt As Point3d
         ' The box spans the four window corners from CurrWindow, all at Z 0.
-        For Each WrkPnt In CurrWindow(ActEdt)
+        For Each WrkPnt In WinPnt
             RetVal.AddPoint(WrkPnt)
         Next
         Return RetVal
@@ -1751,10 +1752,9 @@ Public Module SupExtEditor
         '
         'Get the current setting in the editor
         SupPth = SupportPath(ActEdt)
-        ' This is a substring test, so a path contained in an existing entry counts as already
-        ' present. Example: "C:\Lib" is not added when "C:\Lib\Blocks" is listed. True is returned
-        ' in both cases.
-        If Not SupPth.ToUpper.Contains(PthStr.ToUpper) Then                         'Does not exist
+        ' Each entry is compared whole, ignoring case. Example: "C:\Lib" is added when only
+        ' "C:\Lib\Blocks" is listed. True is returned in both cases.
+        If Not SupportPaths(ActEdt).Exists(Function(PthItm) String.Equals(PthItm, PthStr, StringComparison.OrdinalIgnoreCase)) Then 'Does not exist
             'Add the new path
             SupPth &= IIf(SupPth.EndsWith(";") = False, ";", "")
             SupPth &= PthStr

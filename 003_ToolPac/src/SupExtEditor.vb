@@ -209,8 +209,9 @@ Public Module SupExtEditor
   End Function
 
   Public Function CurrExtents(ByVal CurEdt As Editor) As Extents3d
-    Dim DsbLst As New Extents3d
-    For Each Pnt As Point3d In CurrWindow(ActEdt)
+    Dim WinPnt As List(Of Point3d) = CurrWindow(ActEdt)
+    Dim DsbLst As New Extents3d(WinPnt(0), WinPnt(0))
+    For Each Pnt As Point3d In WinPnt
       DsbLst.AddPoint(Pnt)
     Next
     Return DsbLst
@@ -1078,10 +1079,12 @@ Public Module SupExtEditor
   Public Function Extents(ByVal CurEdt As Editor, ByVal OidLst As List(Of ObjectId)) As Extents3d
     Dim RtnLst As New Extents3d
     Dim DwgEnt As Entity
+    Dim HasExt As Boolean = False
     For Each DwgOid As ObjectId In OidLst
       ' Erased entities are opened too. An empty list returns a default Extents3d.
       DwgEnt = CType(DwgOid.GetObject(OpenMode.ForRead, False, True), Entity)
-      RtnLst.AddExtents(DwgEnt.GeometricExtents)
+      If HasExt Then RtnLst.AddExtents(DwgEnt.GeometricExtents) Else RtnLst = DwgEnt.GeometricExtents
+      HasExt = True
     Next
     Return RtnLst
   End Function
@@ -1852,9 +1855,9 @@ Public Module SupExtEditor
     Dim RtnVal As Boolean = False
     Dim SrcPth As String
     SrcPth = SupportPath(ActEdt)
-    ' The check is a case-insensitive substring match. For example, "C:\Lib" counts as present
-    ' when "C:\Lib2" is on the path. The result is True whether or not the path was added.
-    If Not SrcPth.ToUpper.Contains(PthStr.ToUpper) Then
+    ' Each entry is compared whole, ignoring case. For example, "C:\Lib" is added when only
+    ' "C:\Lib2" is on the path. The result is True whether or not the path was added.
+    If Not SupportPaths(ActEdt).Exists(Function(PthItm) String.Equals(PthItm, PthStr, StringComparison.OrdinalIgnoreCase)) Then
       SrcPth &= IIf(Not SrcPth.EndsWith(";"), ";", "")
       SrcPth &= PthStr
       Autodesk.AutoCAD.ApplicationServices.Application.Preferences.Files.SupportPath = SrcPth
@@ -1938,6 +1941,9 @@ Public Module SupExtEditor
     ' world. The input Z is ignored and the result Z is forced to 0.
     acedTrans(ptcoord, rbFrom.UnmanagedObject, rbTo.UnmanagedObject, 0, ptcoord)
     acedTrans(ptcoord, rbTo.UnmanagedObject, rbOrtho.UnmanagedObject, 0, ptcoord)
+    rbFrom.Dispose()
+    rbTo.Dispose()
+    rbOrtho.Dispose()
     Return New Point3d(ptcoord(0), ptcoord(1), 0.0)
   End Function
 

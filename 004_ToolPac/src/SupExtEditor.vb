@@ -170,8 +170,9 @@ Public Module SupExtEditor
    ' --- Current Drawing Extents
    Public Function CurrExtents(ByVal CurEdt As Editor) As Extents3d
       ' Returns the extents of the current window area
-      Dim RetVal As New Extents3d()                                ' New extents
-      For Each Loc As Point3d In CurrWindow(ActEdt)
+      Dim WinPnt As List(Of Point3d) = CurrWindow(ActEdt)          ' Window corners
+      Dim RetVal As New Extents3d(WinPnt(0), WinPnt(0))            ' New extents
+      For Each Loc As Point3d In WinPnt
          RetVal.AddPoint(Loc)
       Next
       Return RetVal
@@ -304,7 +305,7 @@ Public Module SupExtEditor
    Public Sub DrawCircle(ByVal CurEdt As Editor, ByVal CenPnt As Point3d, ByVal RadDis As Double, Optional ByVal DrwCol As Integer = 7)
       ' Draw a Circle on the screen
       Dim NewCir As Circle                                                                              ' Circle on Screen
-      NewCir = New Circle(CenPnt, New Vector3d, RadDis)
+      NewCir = New Circle(CenPnt, New Vector3d(0, 0, 1), RadDis)
       NewCir.ColorIndex = DrwCol                                                                        ' Set to requested Color
       DrawAdd(ActEdt, NewCir)
    End Sub
@@ -564,6 +565,7 @@ Public Module SupExtEditor
       Dim RetVal As Boolean = False                                                                     ' Drawing not found
       Dim RetDwg As Object                                                                              ' Return Value Drawing
       RetDwg = Application.AcadApplication.Documents.Open(DwgNam, False)
+      If RetDwg IsNot Nothing Then RetVal = True                                                        ' Drawing opened
       If SetAct Then Activate(ActEdt, DwgNam)                                                           ' Set the drawing active
       Return RetVal
    End Function
@@ -957,9 +959,15 @@ Public Module SupExtEditor
       ' Returns objects extents
       Dim RetVal As New Extents3d()
       Dim CurEnt As Entity
+      Dim FstExt As Boolean = True
       For Each Oid As ObjectId In OidLst
          CurEnt = CType(Oid.GetObject(OpenMode.ForRead, False, True), Entity)
-         RetVal.AddExtents(CurEnt.GeometricExtents)
+         If FstExt Then
+            RetVal = CurEnt.GeometricExtents
+            FstExt = False
+         Else
+            RetVal.AddExtents(CurEnt.GeometricExtents)
+         End If
       Next
       Return RetVal
    End Function
@@ -1711,7 +1719,7 @@ Public Module SupExtEditor
 
       Dim RetVal As Boolean = False
       Dim CurPth As String = SupportPath(ActEdt)                                                        ' Current Support Paths
-      If Not CurPth.ToUpper.Contains(PthStr.ToUpper) Then                                               ' Compares Case Insensitive, Paths exists, do nothing
+      If Not SupportPaths(ActEdt).Exists(Function(PthItm) String.Equals(PthItm, PthStr, StringComparison.OrdinalIgnoreCase)) Then   ' Compares Case Insensitive, Paths exists, do nothing
          CurPth &= IIf(Not CurPth.EndsWith(";"), ";", "")                                               ' Paths need to be separated by ";"
          CurPth &= PthStr                                                                               ' Add the path location
          Application.Preferences.Files.SupportPath = CurPth                                              ' Write the path string
@@ -1792,6 +1800,9 @@ Public Module SupExtEditor
       CovArr(1) = PapPnt.Y
       acedTrans(CovArr, FrmWlt.UnmanagedObject, FrmUlt.UnmanagedObject, 0, CovArr)                   ' Convert PSDCS to DCS
       acedTrans(CovArr, FrmUlt.UnmanagedObject, FrmDlt.UnmanagedObject, 0, CovArr)                   ' Convert DCS to WCS
+      FrmWlt.Dispose()
+      FrmUlt.Dispose()
+      FrmDlt.Dispose()
 
       Return New Point3d(CovArr(0), CovArr(1), 0)
    End Function
