@@ -669,10 +669,11 @@ Public Module SupExtEntity
             NewDim.DimensionText = TxtStr
         ElseIf TypeOf AnnEnt Is Leader Then
             Dim ChkLdr As Leader = CType(AnnEnt, Leader)
-            ' Unlike GetText, this does not check Annotation.IsValid, so the leader must already
-            ' have an MText annotation.
-            Dim LdrMlt As MText = CType(ChkLdr.Annotation.GetObject(OpenMode.ForWrite), MText)
-            LdrMlt.Contents = TxtStr
+            ' As in GetText, a leader without an annotation is left as it is.
+            If ChkLdr.Annotation.IsValid Then
+                Dim LdrMlt As MText = CType(ChkLdr.Annotation.GetObject(OpenMode.ForWrite), MText)
+                LdrMlt.Contents = TxtStr
+            End If
         ElseIf TypeOf AnnEnt Is MText Then
             Dim NewMlt As MText = CType(AnnEnt, MText)
             NewMlt.Contents = TxtStr
@@ -1129,9 +1130,11 @@ Public Module SupExtEntity
 
     Public Function Extents(ChkLst As List(Of Entity)) As Extents3d
         Extents = New Extents3d
+        Dim HasExt As Boolean = False
         For Each RowEnt As Entity In ChkLst
-            ' An empty list returns a default Extents3d.
-            Extents.AddExtents(RowEnt.GeometricExtents)
+            ' An empty list returns a default Extents3d. The first entity's box starts the result.
+            If HasExt Then Extents.AddExtents(RowEnt.GeometricExtents) Else Extents = RowEnt.GeometricExtents
+            HasExt = True
         Next
     End Function
 

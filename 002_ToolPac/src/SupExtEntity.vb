@@ -784,8 +784,10 @@ Public Module SupExtEntity
             CType(AnnEnt, Dimension).DimensionText = TxtStr
         ElseIf TypeOf AnnEnt Is Leader Then
             Dim LdrEnt As Leader = AnnEnt
-            Dim LdrTxt As MText = LdrEnt.Annotation.GetObject(OpenMode.ForWrite)
-            LdrTxt.Contents = TxtStr
+            If LdrEnt.Annotation.IsValid Then
+                Dim LdrTxt As MText = LdrEnt.Annotation.GetObject(OpenMode.ForWrite)
+                LdrTxt.Contents = TxtStr
+            End If
         ElseIf TypeOf AnnEnt Is MText Then
             CType(AnnEnt, MText).Contents = TxtStr
         ElseIf TypeOf AnnEnt Is DBText Then

@@ -768,10 +768,12 @@ Public Module SupExtEntity
         Else
             If TypeOf AnnEnt Is cDb.Leader Then
                 Dim LdrEnt As cDb.Leader = AnnEnt
-                ' The leader must have an annotation, opened for write here within the current
+                ' An annotation, when there is one, is opened for write here within the current
                 ' transaction.
-                Dim TxtEnt As cDb.MText = LdrEnt.Annotation.GetObject(cDb.OpenMode.ForWrite)
-                TxtEnt.Contents = TxtStr
+                If LdrEnt.Annotation.IsValid Then
+                    Dim TxtEnt As cDb.MText = LdrEnt.Annotation.GetObject(cDb.OpenMode.ForWrite)
+                    TxtEnt.Contents = TxtStr
+                End If
             ElseIf TypeOf AnnEnt Is cDb.MText Then
                 Dim MTxEnt As cDb.MText = AnnEnt
                 MTxEnt.Contents = TxtStr

@@ -44,6 +44,7 @@ Public Module SupExtEntity
                 oField.Evaluate()
                 ' If the evaluated contents are not numeric, the result stays at -1.
                 If IsNumeric(DatMte.Contents) Then Area2D = CDbl(DatMte.Contents)
+                DatMte.Erase()
             End Using
         ElseIf TypeOf ChkEnt Is Region Then
             Area2D = CType(ChkEnt, Region).Area
@@ -312,7 +313,7 @@ Public Module SupExtEntity
                 Points.Add(ObjLin.StartPoint)
                 If TarSeg > 0 Then
                     Dim NewSeg As Double = ObjLin.Length / CInt(ObjLin.Length / TarSeg)
-                    For TrgDst As Double = NewSeg To ObjLin.Length Step NewSeg
+                    For TrgDst As Double = NewSeg To ObjLin.Length - NewSeg / 2 Step NewSeg
                         TmpPnt = ObjLin.GetPointAtDist(TrgDst)
                         Points.Add(TmpPnt)
                     Next
@@ -352,7 +353,7 @@ Public Module SupExtEntity
                             ' 5.
                             Dim GrbDst As Double = NxtDst - PrvDst
                             Dim NewSeg As Double = GrbDst / CInt(GrbDst / TarSeg)
-                            For TrgDst As Double = PrvDst + NewSeg To PrvDst + GrbDst Step NewSeg
+                            For TrgDst As Double = PrvDst + NewSeg To PrvDst + GrbDst - NewSeg / 2 Step NewSeg
                                 TmpPnt = ObjPol.GetPointAtDist(TrgDst)
                                 Points.Add(TmpPnt)
                             Next
@@ -454,14 +455,14 @@ Public Module SupExtEntity
                         Dim NewSeg As Double = BndDst / 100
                         If TarSeg > 0 Then NewSeg = TarSeg
                         Points.Add(ObjSpl.StartPoint)
-                        For DegDst As Double = 0 To BndDst - NewSeg Step NewSeg
+                        For DegDst As Double = NewSeg To BndDst - NewSeg Step NewSeg
                             Dim TmpPnt2 As Point3d = ObjSpl.GetPointAtDist(DegDst)
                             Points.Add(New Point3d(TmpPnt2.X, TmpPnt2.Y, TmpPnt2.Z))
                         Next
                         Points.Add(ObjSpl.EndPoint)
                     End If
                 End If
-                If ObjSpl.Closed Then Points.Add(Points.Item(0))
+                If ObjSpl.Closed AndAlso Points.Count > 0 Then Points.Add(Points.Item(0))
             Case "DBText"
                 Dim ObjTxt As DBText = CType(ChkEnt, DBText)
                 Points.Add(ObjTxt.Position)
@@ -520,6 +521,8 @@ Public Module SupExtEntity
             Else
                 RtnCol = EntityColor.LookUpAci(ObjLay.Color.Red, ObjLay.Color.Green, ObjLay.Color.Blue)
             End If
+        Else
+            RtnCol = ChkEnt.ColorIndex
         End If
         Return RtnCol
     End Function
@@ -529,7 +532,11 @@ Public Module SupExtEntity
         If ChkEnt.ColorIndex = 256 Then
             Dim ObjLay As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             TrueColor = ObjLay.Color.ColorValue
-            If ChkEnt.Transparency.IsByAlpha Then TrueColor = System.Drawing.Color.FromArgb(ObjLay.Transparency.Alpha, TrueColor.R, TrueColor.G, TrueColor.B)
+            If ChkEnt.Transparency.IsByAlpha Then
+                TrueColor = System.Drawing.Color.FromArgb(ChkEnt.Transparency.Alpha, TrueColor.R, TrueColor.G, TrueColor.B)
+            ElseIf ChkEnt.Transparency.IsByLayer AndAlso ObjLay.Transparency.IsByAlpha Then
+                TrueColor = System.Drawing.Color.FromArgb(ObjLay.Transparency.Alpha, TrueColor.R, TrueColor.G, TrueColor.B)
+            End If
         Else
             TrueColor = ChkEnt.Color.ColorValue
             If ChkEnt.Transparency.IsByAlpha Then TrueColor = System.Drawing.Color.FromArgb(ChkEnt.Transparency.Alpha, TrueColor.R, TrueColor.G, TrueColor.B)
@@ -685,8 +692,10 @@ Public Module SupExtEntity
             CType(AnnEnt, Dimension).DimensionText = CStr(TxtStr)
         ElseIf TypeOf AnnEnt Is Leader Then
             Dim AnnLea As Leader = CType(AnnEnt, Leader)
-            Dim OrgTxt As MText = CType(AnnLea.Annotation.GetObject(OpenMode.ForWrite), MText)
-            OrgTxt.Contents = CStr(TxtStr)
+            If AnnLea.Annotation.IsValid Then
+                Dim OrgTxt As MText = CType(AnnLea.Annotation.GetObject(OpenMode.ForWrite), MText)
+                OrgTxt.Contents = CStr(TxtStr)
+            End If
         ElseIf TypeOf AnnEnt Is MText Then
             Dim OrgTxt As MText = CType(AnnEnt, MText)
             OrgTxt.Contents = CStr(TxtStr)
@@ -903,6 +912,7 @@ Public Module SupExtEntity
                         VtxLen += 1
                     End If
                 Next
+                SetPoints = True
             Case "Polyline"
                 Dim ObjPol As Polyline = CType(ChkEnt, Polyline)
                 For Vtx As Integer = 0 To PntLst.Count - 1
@@ -921,10 +931,10 @@ Public Module SupExtEntity
                         Using PlyVtx As Vertex2d = CType(PlyIdc.GetObject(OpenMode.ForWrite), Vertex2d)
                             PlyVtx.Position = PntLst(VtxLen)
                         End Using
+                        ' The counter skips erased vertices, as GetPoints does, so PntLst
+                        ' positions match its list.
+                        VtxLen += 1
                     End If
-                    ' The counter moves past erased vertices too, so PntLst positions match the
-                    ' full vertex list.
-                    VtxLen += 1
                 Next
                 ObjPoL.ConstantWidth *= AvgScl
                 SetPoints = True
@@ -1140,6 +1150,7 @@ Public Module SupExtEntity
             If Not RecDic.Contains(DicKey) Then
                 Dim SglXrc As Xrecord = New Xrecord With {.Data = ResBuf}
                 RecDic.SetAt(DicKey, SglXrc)
+                EntDic.Database.TransactionManager.AddNewlyCreatedDBObject(SglXrc, True)
             End If
             XRecordSet = True
         End If
@@ -1149,10 +1160,16 @@ Public Module SupExtEntity
     <System.Runtime.CompilerServices.Extension()>
     Public Function Extents(ByVal ChkLst As List(Of Entity)) As Extents3d
         Extents = New Extents3d
+        Dim HasExt As Boolean = False
         For Each TmpEnt As Entity In ChkLst
-            ' Each entity's extents enlarge the box, so the result covers every entity in the
-            ' list.
-            Extents.AddExtents(TmpEnt.GeometricExtents)
+            ' The first entity's extents start the box and each later one enlarges it, so the
+            ' result covers every entity in the list.
+            If HasExt Then
+                Extents.AddExtents(TmpEnt.GeometricExtents)
+            Else
+                Extents = TmpEnt.GeometricExtents
+                HasExt = True
+            End If
         Next
     End Function
 
