@@ -155,9 +155,9 @@ Public Module SupExtFace
         '********************************************************************************************
         '
         Dim mRes As New List(Of Double)
-        Dim mPnts As New List(Of Integer)(New Integer() {0, 1, 2, 0})
+        Dim mPnts As New List(Of Integer)(New Integer() {0, 1, 2, 3, 0})
         For i As Integer = 0 To mPnts.Count - 2
-            Dim mDst As Double = SupGenMath.Distance(FacObj.GetVertexAt(i + 0), FacObj.GetVertexAt(i + 1), False)
+            Dim mDst As Double = SupGenMath.Distance(FacObj.GetVertexAt(mPnts(i + 0)), FacObj.GetVertexAt(mPnts(i + 1)), False)
             ' A zero length comes from two equal vertices, which is how a triangle is stored
             ' in a four-vertex face.
             If mDst > 0 Then
@@ -319,23 +319,26 @@ Public Module SupExtFace
         '
         Dim mPnts As New List(Of Point3d)
         Dim mLen As Double = SupGenMath.Distance(FacObj.GetVertexAt(1), FacObj.GetVertexAt(2), False)
+        ' An upright edge has no plan length, so its true length is stepped along instead.
+        If SupGenMath.PntEqual(FacObj.GetVertexAt(1), FacObj.GetVertexAt(2), False) Then mLen = SupGenMath.Distance(FacObj.GetVertexAt(1), FacObj.GetVertexAt(2), True)
         Dim mSeg As Double = mLen / NumDiv
         Dim mDis As Double = 0
         Do
             mPnts.Add(SupGenMath.PntOnLine(FacObj.GetVertexAt(1), FacObj.GetVertexAt(2), mDis))
             mDis = mDis + mSeg
-        Loop Until mDis > mLen + (mSeg * 0.1)
+        Loop Until mPnts.Count > NumDiv
         '
         '* get the points on the other side of the quadrilateral
         '
         Dim mSpts As New List(Of Point3d)
         mLen = SupGenMath.Distance(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), False)
+        If SupGenMath.PntEqual(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), False) Then mLen = SupGenMath.Distance(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), True)
         mSeg = mLen / NumDiv
         mDis = 0
         Do
             mSpts.Add(SupGenMath.PntOnLine(FacObj.GetVertexAt(0), FacObj.GetVertexAt(3), mDis))
             mDis = mDis + mSeg
-        Loop Until mDis > mLen + (mSeg * 0.1)
+        Loop Until mSpts.Count > NumDiv
         '
         '* create the array of points
         '
@@ -348,6 +351,7 @@ Public Module SupExtFace
                 Dim mPt1 As Point3d = mSpts(i)
                 Dim mPt2 As Point3d = mPnts(i)
                 mLen = SupGenMath.Distance(mPt1, mPt2, False)
+                If SupGenMath.PntEqual(mPt1, mPt2, False) Then mLen = SupGenMath.Distance(mPt1, mPt2, True)
                 mSeg = mLen / NumDiv
                 mDis = 0
                 mOff = 0
@@ -355,7 +359,7 @@ Public Module SupExtFace
                     mArr(i, mOff) = SupGenMath.PntOnLine(mPt1, mPt2, mDis)
                     mDis = mDis + mSeg
                     mOff = mOff + 1
-                Loop Until mDis > mLen + (mSeg * 0.1)
+                Loop Until mOff > NumDiv
             Next
         End If
         '
