@@ -26,9 +26,9 @@ Public Module SupExtImage
         LoadByStream = Nothing
         ' Reading all bytes first releases the file handle before decoding.
         Dim imgdat As Byte() = IO.File.ReadAllBytes(ImgFil)
-        Using Stream As New IO.MemoryStream(imgdat)
-            LoadByStream = CType(Bitmap.FromStream(Stream), Bitmap)
-        End Using
+        ' The bitmap keeps reading from this stream, so it stays open for the bitmap's lifetime.
+        Dim Stream As New IO.MemoryStream(imgdat)
+        LoadByStream = CType(Bitmap.FromStream(Stream), Bitmap)
     End Function
 
     <Runtime.CompilerServices.Extension>
@@ -84,8 +84,10 @@ Public Module SupExtImage
     End Function
 
     Public Function ImageDownload(ImgUrl As String) As Bitmap
-        Dim wc As New Net.WebClient
-        Dim bytes As Byte() = wc.DownloadData(ImgUrl)
+        Dim bytes As Byte()
+        Using wc As New Net.WebClient
+            bytes = wc.DownloadData(ImgUrl)
+        End Using
         Dim ms As New MemoryStream(bytes)
         ImageDownload = New System.Drawing.Bitmap(ms)
     End Function
@@ -112,8 +114,9 @@ Public Module SupExtImage
         ImageSize = Nothing
         Dim imgdat As Byte() = IO.File.ReadAllBytes(ImgFil)
         Using Stream As New IO.MemoryStream(imgdat)
-            Dim bmp As Bitmap = CType(Bitmap.FromStream(Stream), Bitmap)
-            ImageSize = New Size(bmp.Width, bmp.Height)
+            Using bmp As Bitmap = CType(Bitmap.FromStream(Stream), Bitmap)
+                ImageSize = New Size(bmp.Width, bmp.Height)
+            End Using
         End Using
     End Function
 
@@ -177,16 +180,16 @@ Public Module SupExtImage
                 numval = CInt(SrcDbl * denom)
             Case Else
                 Try
-                    If SrcDbl > 1.0 Then
+                    If Math.Abs(SrcDbl) > 1.0 Then
                         ' Subtracting 1 keeps SrcDbl * denom below Int32.MaxValue. For example,
                         ' 3.14159 gives denom of about 683.5 million and numval just under
                         ' MaxValue.
-                        denom = CInt(System.Int32.MaxValue / SrcDbl - 1)
+                        denom = CInt(System.Int32.MaxValue / Math.Abs(SrcDbl) - 1)
                     Else
                         denom = Int32.MaxValue
                     End If
-                    ' For values at or below -1, this multiplication overflows. The error is
-                    ' swallowed, leaving numval 0 with denom already set.
+                    ' Scaling by the magnitude keeps this product within Int32 range for
+                    ' negative values as well.
                     numval = CInt(SrcDbl * denom)
                 Catch Exc As Exception
                 End Try
