@@ -17,9 +17,9 @@ Public Module SupExtLayer
     Public Function GetObjects(ByVal LayObj As LayerTableRecord) As List(Of ObjectId)
         Dim ObjLst As New List(Of ObjectId)
         Dim FilLst As New List(Of TypedValue)
-        ' Layer-name filter values are wildcard patterns, so a name holding characters such as *
-        ' or # can match other layers too.
-        FilLst.Add(New TypedValue(DxfCode.LayerName, LayObj.Name))
+        ' Layer-name filter values are wildcard patterns, so characters such as * or # in the
+        ' name are escaped to match only this layer.
+        FilLst.Add(New TypedValue(DxfCode.LayerName, EscWld(LayObj.Name)))
         Dim Filter As New SelectionFilter(FilLst.ToArray())
         Dim Rslt As PromptSelectionResult = SupExtEditor.ActEdt().SelectAll(Filter)
         ' When nothing matches, SelectAll does not return OK, so the list comes back empty.
@@ -27,6 +27,14 @@ Public Module SupExtLayer
             ObjLst.AddRange(Rslt.Value.GetObjectIds())
         End If
         Return ObjLst
+    End Function
+    Private Function EscWld(ByVal Txt As String) As String
+        Dim Sb As New System.Text.StringBuilder()
+        For Each Ch As Char In Txt
+            If "#@.*?~[]-,`".IndexOf(Ch) >= 0 Then Sb.Append("`"c)
+            Sb.Append(Ch)
+        Next
+        Return Sb.ToString()
     End Function
     ''' <summary>
     ''' Highlights a code layer object...
@@ -92,10 +100,10 @@ Public Module SupExtLayer
         ' unlocked layers
         For Each LayOid As ObjectId In LayTbl
             ' Entities on locked layers cannot be changed, so each requested layer is unlocked
-            ' before the scan. LayLocLst holds every requested layer, not just the locked ones.
+            ' before the scan. LayLocLst holds only the requested layers that were locked.
             Dim LayTblRcd As LayerTableRecord = LayOid.GetObject(OpenMode.ForWrite, False)
             If OidLst.Contains(LayTblRcd.ObjectId) Then
-                LayLocLst.Add(LayTblRcd.ObjectId)
+                If LayTblRcd.IsLocked Then LayLocLst.Add(LayTblRcd.ObjectId)
                 LayTblRcd.IsLocked = False
             End If
         Next
@@ -168,7 +176,7 @@ Public Module SupExtLayer
         If LayLocLst.Count > 0 Then
             For Each Oid As ObjectId In LayLocLst
                 ' Opening an erased layer with openErased False fails, so purged layers are
-                ' skipped. Every requested layer that remains ends up locked.
+                ' skipped. Every originally locked layer that remains is locked again.
                 If Not Oid.IsErased Then
                     Dim LayObj As LayerTableRecord = Oid.GetObject(OpenMode.ForWrite, False)
                     LayObj.IsLocked = True
