@@ -47,13 +47,15 @@ Public Module SupExtLine
         Dim U As Double = Math.Pow(LinObj.EndPoint.Y - LinObj.StartPoint.Y, 2) + Math.Pow(LinObj.EndPoint.X - LinObj.StartPoint.X, 2)
         Dim Dist As Double = D / U
         ' Example: line (0,0)-(10,0) with point (3,4) gives D = -40, U = 100 and Dist = -0.4, so
-        ' the result is (3,0). The point is not clamped to the segment.
+        ' the result is (3,0). A point beyond either end is then held at that end.
         Dim Xn = PrjPnt.X - Dist * (LinObj.EndPoint.Y - LinObj.StartPoint.Y) : Dim Yn = PrjPnt.Y + Dist * (LinObj.EndPoint.X - LinObj.StartPoint.X)
         Dim ProjPoint3d As New Point3d(Xn, Yn, 0)
 
         'Remaining is just a simple interpolation, at least where you have the 3D space
         Dim Length1 As Double = Distance(LinObj.StartPoint, ProjPoint3d, False) * Math.Sign((Xn - LinObj.StartPoint.X) * (LinObj.EndPoint.X - LinObj.StartPoint.X) + (Yn - LinObj.StartPoint.Y) * (LinObj.EndPoint.Y - LinObj.StartPoint.Y))
         Dim Length2 As Double = Distance(LinObj.StartPoint, LinObj.EndPoint, False)
+        Length1 = Math.Max(0.0, Math.Min(Length2, Length1))
+        Xn = LinObj.StartPoint.X + (Length1 / Length2) * (LinObj.EndPoint.X - LinObj.StartPoint.X) : Yn = LinObj.StartPoint.Y + (Length1 / Length2) * (LinObj.EndPoint.Y - LinObj.StartPoint.Y)
         ' Z is interpolated by the XY distance ratio. For example, start Z 0, end Z 10 and a
         ' projected point 3 along a line of length 10 give Z = 3.
         Dim Z = LinObj.StartPoint.Z + ((Length1 / Length2) * (LinObj.EndPoint.Z - LinObj.StartPoint.Z))

@@ -44,8 +44,10 @@ Public Module SupExtLine
         Dim Prm = ((LinObj.EndPoint.Y - LinObj.StartPoint.Y) * (PrjPnt.X - LinObj.StartPoint.X) - (LinObj.EndPoint.X - LinObj.StartPoint.X) * (PrjPnt.Y - LinObj.StartPoint.Y)) / (Math.Pow(LinObj.EndPoint.Y - LinObj.StartPoint.Y, 2) + Math.Pow(LinObj.EndPoint.X - LinObj.StartPoint.X, 2))
         Dim CalX = PrjPnt.X - Prm * (LinObj.EndPoint.Y - LinObj.StartPoint.Y)
         Dim CalY = PrjPnt.Y + Prm * (LinObj.EndPoint.X - LinObj.StartPoint.X)
-        Dim Dst1 = SupGenMath.Distance(LinObj.StartPoint, New Point3d(CalX, CalY, 0), False)
         Dim Dst2 = SupGenMath.Distance(LinObj.StartPoint, LinObj.EndPoint, False)
+        Dim Dst1 = Math.Max(0.0, Math.Min(Dst2, ((CalX - LinObj.StartPoint.X) * (LinObj.EndPoint.X - LinObj.StartPoint.X) + (CalY - LinObj.StartPoint.Y) * (LinObj.EndPoint.Y - LinObj.StartPoint.Y)) / Dst2))
+        CalX = LinObj.StartPoint.X + (Dst1 / Dst2) * (LinObj.EndPoint.X - LinObj.StartPoint.X)
+        CalY = LinObj.StartPoint.Y + (Dst1 / Dst2) * (LinObj.EndPoint.Y - LinObj.StartPoint.Y)
         ' Z is interpolated by the ratio of the distance from the start to the line length.
         Dim CalZ = LinObj.StartPoint.Z + (Dst1 / Dst2) * (LinObj.EndPoint.Z - LinObj.StartPoint.Z)
         ' The model space X, Y and Z calculated value represnet the minimum distance between the projected point 
