@@ -39,7 +39,7 @@ Public Module SupExtMesh
                     Triangles.Add(New Triangle(TgtPnts(0), TgtPnts(1), TgtPnts(2)))
                 ElseIf TgtPnts.Count = 4 Then
                     Triangles.Add(New Triangle(TgtPnts(0), TgtPnts(1), TgtPnts(2)))
-                    Triangles.Add(New Triangle(TgtPnts(1), TgtPnts(2), TgtPnts(3)))
+                    Triangles.Add(New Triangle(TgtPnts(0), TgtPnts(2), TgtPnts(3)))
                 End If
             End If
         Next
@@ -130,7 +130,7 @@ Public Module SupExtMesh
         ' flattening.
         Dim Fcr = MesObj.FaceArray
         Dim Vrt = SupExtPntCollection.ToList3D(MesObj.Vertices)
-        Vrt = SupExtPoint3d.Flattened(Vrt, 0)
+        Vrt = SupExtPoint3d.Flattened(Vrt, NewElv)
         MesObj.SetSubDMesh(SupExtPntCollection.ToCollection(Vrt), Fcr, 0)
     End Sub
 
@@ -201,7 +201,7 @@ Public Module SupExtMesh
                 Triangles.Add(New Triangle(Vtx(Fcr(Idx + 1)), _
                                            Vtx(Fcr(Idx + 2)), _
                                            Vtx(Fcr(Idx + 3))))
-                Triangles.Add(New Triangle(Vtx(Fcr(Idx + 2)), _
+                Triangles.Add(New Triangle(Vtx(Fcr(Idx + 1)), _
                                            Vtx(Fcr(Idx + 3)), _
                                            Vtx(Fcr(Idx + 4))))
             End If
