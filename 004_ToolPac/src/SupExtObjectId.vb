@@ -89,7 +89,7 @@ Public Module SupExtObjectId
     ''' <remarks>Get the integer value of an ObjectId</remarks>
     <System.Runtime.CompilerServices.Extension()> Public Function ToInteger(ByVal PrcOid As ObjectId) As Integer
         'Convert the ObjectId to an integer
-        Return Convert.ToInt32(PrcOid)
+        Return PrcOid.OldIdPtr.ToInt32()
     End Function
     ''' <summary>
     ''' Convert a decimal Handle value to the ObjectId value as a long
