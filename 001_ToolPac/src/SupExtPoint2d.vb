@@ -72,9 +72,9 @@ Public Module SupExtPoint2d
 					BasVal = PrcPnt
 				End If
 			Next
-			' ChkPts is replaced only when duplicates were found. Otherwise it keeps its original
-			' instance and order, whatever KepOrd is.
-			If RpaLst.Count < SrtLst.Count Then
+			' ChkPts is replaced when duplicates were found or when KepOrd is False. With KepOrd
+			' True and no duplicates it keeps its original instance and order.
+			If RpaLst.Count < SrtLst.Count OrElse KepOrd = False Then
 				If KepOrd Then
 					'Create a Variable to hold the Correct order
 					Dim NewOrdLst As New List(Of Point2d)(RpaLst.Count)

@@ -61,10 +61,10 @@ Public Module SupExtPoint2d
                     PrvPnt = CurPnt
                 End If
             Next
-            'Test if there are duplicates
-            If SrtDup.Count < SrtLst.Count Then
-                ' ChkPts is replaced only when duplicates were found. Without duplicates the
-                ' caller's list stays as it was, and it stays unsorted even when KepOrd is False.
+            'Test if there are duplicates or the list must be sorted
+            If SrtDup.Count < SrtLst.Count OrElse KepOrd = False Then
+                ' ChkPts is replaced when duplicates were found or when KepOrd is False. With
+                ' KepOrd True and no duplicates the caller's list stays as it was.
                 If KepOrd = True Then
                     'Make a new list to return
                     Dim RetLst As New List(Of Point2d)(SrtDup.Count)
