@@ -1655,7 +1655,7 @@ Public Module SupExtPoint3d
                 If KepOrd Then
                     Dim TrdLst As New List(Of Point3d)(SecLst.Count)
                     For Each BasPnt As Point3d In ChkPts
-                        If SecLst.Contains(BasPnt) Then TrdLst.Add(BasPnt)
+                        If SecLst.Remove(BasPnt) Then TrdLst.Add(BasPnt)
                     Next
                     ChkPts = TrdLst
                 Else
@@ -2142,7 +2142,7 @@ Public Module SupExtPoint3d
             ' slice runs in rising X and -1 when it runs in falling X. Xor with -1 flips the
             ' comparison below, so one search serves both sort directions.
             Dim OrdDir As Long = CLng(ChkPts(CInt(FstPos)).X > ChkPts(CInt(LstPos)).X)
-            FndPnt = FstPos - 1
+            FndPnt = -1
             Do
                 ' This binary search only holds if ChkPts is sorted by X, rising or falling,
                 ' between FstPos and LstPos. It narrows on X alone and matches X within 1e-8.
@@ -2152,7 +2152,7 @@ Public Module SupExtPoint3d
                 ' point.
                 If Math.Abs(ChkPts(CInt(MidPnt)).X - ChkPnt.X) < 0.00000001 Then
                     '--------------------------------------------------------------------------Find which ever way
-                    FndPnt = PntArrIndex(ChkPnt, ChkPts, False, False, FstPos, LstPos)
+                    FndPnt = PntArrIndex(ChkPnt, ChkPts, False, ConElv, FstPos, LstPos)
                     Exit Do
                 Else
                     ' With rising X, a mid X below the target gives -1 Xor 0 = -1, which is true,
