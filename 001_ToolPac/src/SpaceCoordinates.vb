@@ -156,7 +156,7 @@ Public Module SupExtPolyline
 
     ''' <summary>
     ''' The caller's variable is replaced by a reversed clone, and the passed object is left as it
-    ''' was. The clone is then rotated so it starts at the vertex nearest the old start point.
+    ''' was. A closed clone is then rotated so it starts at the vertex nearest the old start point.
     ''' </summary>
     Public Sub Reverse(ByRef PlnObj As Polyline)
         Dim CrnSta As Point3d
@@ -164,7 +164,7 @@ Public Module SupExtPolyline
         CrnSta = PlnObj.StartPoint
         PlnObj = PlnObj.Clone
         PlnObj.ReverseCurve()
-        SetOrigin(PlnObj, CrnSta)
+        If PlnObj.Closed Then SetOrigin(PlnObj, CrnSta)
     End Sub
 
     ''' <summary>

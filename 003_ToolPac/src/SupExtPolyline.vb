@@ -124,14 +124,14 @@ Public Module SupExtPolyline
     End Sub
     ''' <summary>
     ''' The caller's reference is replaced by a reversed clone, and the original object is not
-    ''' changed. The old start point is then restored as vertex 0. Example: A,B,C,D reverses to
-    ''' D,C,B,A, and resetting the origin to A gives A,D,C,B.
+    ''' changed. For a closed polyline the old start point is then restored as vertex 0. Example:
+    ''' A,B,C,D reverses to D,C,B,A, and resetting the origin to A gives A,D,C,B.
     ''' </summary>
     Public Sub Reverse(ByRef PlnObj As Polyline)
         Dim PntOrg As Geometry.Point3d = PlnObj.StartPoint
         PlnObj = PlnObj.Clone
         PlnObj.ReverseCurve()
-        SetOrigin(PlnObj, PntOrg)
+        If PlnObj.Closed Then SetOrigin(PlnObj, PntOrg)
     End Sub
     ''' <summary>
     ''' Returns the curve parameter at ChkPnt, or -1 when the point is farther than TolVal from the

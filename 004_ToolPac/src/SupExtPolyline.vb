@@ -141,13 +141,13 @@ Public Module SupExtPolyline
 
     ''' <summary>
     ''' The caller's reference is replaced by a clone, which is not in the database. The reversed
-    ''' copy is then rotated so it starts at the original start point again.
+    ''' copy of a closed polyline is then rotated so it starts at the original start point again.
     ''' </summary>
     Public Sub Reverse(ByRef PlnObj As Polyline)
         Dim StrPnt As Point3d = PlnObj.StartPoint
         PlnObj = DirectCast(PlnObj.Clone, Polyline)
         PlnObj.ReverseCurve()
-        SetOrigin(PlnObj, StrPnt)
+        If PlnObj.Closed Then SetOrigin(PlnObj, StrPnt)
     End Sub
 
     ''' <summary>
@@ -231,7 +231,8 @@ Public Module SupExtPolyline
             Dim AziTwo As Double = SupGenMath.Azimuth(PntOne, PntTwo)
             Dim SegLen As Double = SupGenMath.Distance(PntOne, PntTwo, False)
 
-            If Math.Abs(AziTwo - AziOne) >= DefAng Then
+            Dim TrnAng As Double = Math.Abs(AziTwo - AziOne) Mod 360
+            If Math.Min(TrnAng, 360 - TrnAng) >= DefAng Then
                 If SegLen >= MinDis Then
                     KepVexLst.Add(Idx)
                     AziOne = AziTwo
@@ -244,6 +245,7 @@ Public Module SupExtPolyline
             End If
 
         Next
+        KepVexLst.Add(PlnObj.NumberOfVertices - 1)
 
         Dim DlVexLst As List(Of Integer) = New List(Of Integer)
         For Idx As Integer = 0 To PlnObj.NumberOfVertices - 1
