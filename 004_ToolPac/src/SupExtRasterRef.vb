@@ -107,7 +107,7 @@ Public Module SupExtRasterRef
 
                 ' Without cropping, the output keeps the full image size on white, with only the
                 ' rectangle copied at its original pixel position.
-                Dim RctDfn As Rectangle = New Rectangle(StrCrd.X, StrCrd.Y, SavLng, SavHgt)
+                Dim RctDfn As Rectangle = New Rectangle(StrCrd.X, EndCrd.Y, SavLng, SavHgt)
 
                 Using SavBmp As Bitmap = New Bitmap(CInt(ImgRef.ImageWidth), CInt(ImgRef.ImageHeight))
                     Using Graphic As Graphics = Graphics.FromImage(SavBmp)
@@ -133,7 +133,7 @@ Public Module SupExtRasterRef
             ModLst.Add(PixelCoord(ImgRef, ModPnt))
         Next
 
-        Dim Flipper As GraphicsPath = New GraphicsPath()
+        Using Flipper As GraphicsPath = New GraphicsPath()
         Flipper.AddPolygon(ModLst.ToArray)
 
         Using BldBmp As Bitmap = New Bitmap(ImageFile(ImgRef))
@@ -145,6 +145,7 @@ Public Module SupExtRasterRef
                 End Using
                 SavBmp.Save(FilNam, SupExtImage.FormatByExt(IO.Path.GetExtension(FilNam)))
             End Using
+        End Using
         End Using
 
     End Sub
