@@ -14,8 +14,11 @@ Public Module SupExtRegion
     Dim Complete As Boolean
     Dim i, ArcCnt, j, PlnCnt As Integer
 
-    CrvObj = TryCast(CrvSet1(0), Curve)
-    Plane = New Plane(CrvObj.StartPoint, RegObj.Normal)
+    For Each FirstObj As DBObject In CrvSet1
+      CrvObj = TryCast(FirstObj, Curve)
+      If CrvObj IsNot Nothing Then Exit For
+    Next
+    Plane = New Plane(If(CrvObj Is Nothing, Point3d.Origin, CrvObj.StartPoint), RegObj.Normal)
     Using Plane
       Complete = False
 
