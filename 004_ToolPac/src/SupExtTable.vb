@@ -76,11 +76,11 @@ Public Module SupExtTable
         End If
     End Function
     Public Function HeaderRow(TblObj As Table) As Integer
-        HeaderRow = 0
+        HeaderRow = -1
         Dim TblSty As ObjectId = TblObj.TableStyle
         If TblSty.IsValid Then
             Dim TblStyObj As TableStyle = CType(TblObj.TableStyle.GetObject(OpenMode.ForRead), TableStyle)
-            If CBool(TblStyObj.IsTitleSuppressed) = False Then HeaderRow += 1
+            If CBool(TblStyObj.IsTitleSuppressed) = False AndAlso CBool(TblStyObj.IsHeaderSuppressed) = False Then HeaderRow += 1
             If CBool(TblStyObj.IsHeaderSuppressed) = False Then HeaderRow += 1
         End If
     End Function
