@@ -276,10 +276,10 @@ WdgOut:
         'GET THE SCALE FACTOR
         Dim FrgWdt As Double = MtxFrg.Extents.X
         Dim FrgHgt As Double = MtxFrg.Extents.Y
-        ' The fragment diagonal is passed to FontPaths as its scale argument. For example, extents
-        ' of 3 by 4 give 5.
+        ' The fragment width is passed to FontPaths as its width argument. For example, extents
+        ' of 3 by 4 give 3.
         Dim FrgVct As New Vector2d(FrgWdt, FrgHgt)
-        Dim FrgLgt As Double = FrgVct.Length
+        Dim FrgLgt As Double = FrgVct.X
 
         'STEP: GET POLYLINE
         Dim AggLst As List(Of Polyline)

@@ -142,8 +142,8 @@ Public Module SupExtText
         If (Str.StartsWith("%<") AndAlso Str.EndsWith(">%")) Then
             Str = Str.Substring(2, Str.Length - 4)
         End If
-        ' The width is the length of the extents vector, so extents of 3 by 4 give 5.
-        Dim Wth As Double = New Vector2d(MtxFrg.Extents.X, MtxFrg.Extents.Y).Length
+        ' The width is the X of the extents vector, so extents of 3 by 4 give 3.
+        Dim Wth As Double = New Vector2d(MtxFrg.Extents.X, MtxFrg.Extents.Y).X
         Dim FntLst As List(Of Polyline) = FontPaths(Str, MtxFrg.Location, MtxFrg.CapsHeight, Wth, CurMtxRot, 7)
         PlnLst.AddRange(FntLst.ToArray)
         ' Continue lets every fragment of the text be processed.
@@ -248,7 +248,7 @@ Public Module SupExtText
                 ' A height of 2.5 gives -0.3125 along Azi + 270, so the text moves down.
                 VerOfs = -MtxObj.ActualHeight * 0.125 ' to align with baseline
             Case Else ' base line and bottom!!!
-                ' Other horizontal modes here leave Attachment unset and keep Position.
+                ' Other horizontal modes here attach at the bottom left and keep Position.
                 Select Case TxtObj.HorizontalMode
                     Case TextHorizontalMode.TextLeft
                         MtxObj.Attachment = AttachmentPoint.BottomLeft
@@ -258,6 +258,8 @@ Public Module SupExtText
                     Case TextHorizontalMode.TextRight
                         MtxObj.Attachment = AttachmentPoint.BottomRight
                         MtxObj.Location = TxtObj.AlignmentPoint
+                    Case Else
+                        MtxObj.Attachment = AttachmentPoint.BottomLeft
                 End Select
 
         End Select
@@ -335,7 +337,9 @@ Public Module SupExtText
                                         Dim BlkRef As BlockReference = Enty
                                         For Each Oid2 As ObjectId In BlkRef.AttributeCollection
                                             Dim Atr As AttributeReference = Oid2.GetObject(OpenMode.ForRead)
-                                            CelLst.Add(Distance(Pt1, Atr.Position, False), Atr.TextString)
+                                            ' Attributes at the same distance share one entry, one line each.
+                                            Dim AtrDst As Double = Distance(Pt1, Atr.Position, False)
+                                            If CelLst.ContainsKey(AtrDst) Then CelLst(AtrDst) &= vbCrLf & Atr.TextString Else CelLst.Add(AtrDst, Atr.TextString)
                                             RotLst.Add(ToDegrees(Atr.Rotation))
                                         Next
                                     ElseIf (TypeOf (Enty) Is MText) Then
@@ -481,17 +485,18 @@ Public Module SupExtText
                     ProLst1 = (RefLst.Count = 0)
                 End While
 
-                Dim YTxtDic As New SortedDictionary(Of Double, ObjectId)
+                Dim YTxtDic As New SortedDictionary(Of Double, List(Of ObjectId))
                 For Each PlnOid As ObjectId In ClsLst
                     Dim PlnQdr As Quadrangle = QdrDic.Item(PlnOid)
                     Dim QdrCtr As Point3d = PlnQdr.Centroid
-                    ' Two members with equal centroid Y make Add throw. The list is reversed
+                    ' Members with equal centroid Y share one entry. The list is reversed
                     ' afterwards so the highest text comes first.
-                    YTxtDic.Add(QdrCtr.Y, PlnOid)
+                    If Not YTxtDic.ContainsKey(QdrCtr.Y) Then YTxtDic.Add(QdrCtr.Y, New List(Of ObjectId))
+                    YTxtDic(QdrCtr.Y).Add(PlnOid)
                 Next
                 Dim TxtLst2 As New List(Of ObjectId)
-                For Each YTxtKvp As KeyValuePair(Of Double, ObjectId) In YTxtDic
-                    TxtLst2.Add(YTxtKvp.Value)
+                For Each YTxtKvp As KeyValuePair(Of Double, List(Of ObjectId)) In YTxtDic
+                    TxtLst2.AddRange(YTxtKvp.Value)
                 Next
                 TxtLst2.Reverse()
                 RetLst.Add(TxtLst2)

@@ -132,9 +132,9 @@ Partial Public Module SupExtText
         ' Removes the field delimiters, e.g. "%<x>%" has length 5, so Substring(2, 1) gives "x".
         If FrgTxt.StartsWith("%<") AndAlso FrgTxt.EndsWith(">%") Then FrgTxt = FrgTxt.Substring(2, FrgTxt.Length - 4) 'Removes the field delimiters
         Dim FrgWid As Double
-        ' The fragment width is the length of the Extents vector, e.g. Extents (3, 4) gives 5.
+        ' The fragment width is the X component of the Extents vector, e.g. Extents (3, 4) gives 3.
         Dim WdtVec As Vector2d = New Vector2d(MtxFrg.Extents.X, MtxFrg.Extents.Y)
-        FrgWid = WdtVec.Length
+        FrgWid = WdtVec.X
         Dim ConTxf As List(Of Polyline)
         ConTxf = SupVectFont.FontPaths(FrgTxt, MtxFrg.Location, MtxFrg.CapsHeight, FrgWid, CurMtxRot, 7)
         ' PlnLst arrives as Object, so AddRange is resolved late-bound. It must be the List(Of
@@ -181,7 +181,9 @@ Partial Public Module SupExtText
         Dim TxcBnd As New List(Of Point3d)
         ' Works through a temporary MText built by ToMtext, so it uses the same corner order as
         ' the MText overload.
-        TxcBnd = Boundary(ToMtext(TxtObj))
+        Using TmpMtx As MText = ToMtext(TxtObj)
+            TxcBnd = Boundary(TmpMtx)
+        End Using
         Return TxcBnd
     End Function
 
@@ -243,6 +245,8 @@ Partial Public Module SupExtText
                     Case TextHorizontalMode.TextRight
                         ToMtext.Attachment = AttachmentPoint.BottomRight
                         ToMtext.Location = TxtObj.AlignmentPoint
+                    Case Else
+                        ToMtext.Attachment = AttachmentPoint.BottomLeft
                 End Select
         End Select
         ' Only the middle vertical mode sets Hgt, so the other modes are never shifted.
@@ -314,9 +318,14 @@ Partial Public Module SupExtText
                                         Dim DbkRef As BlockReference = TxtEnt
                                         For Each AtrOid As ObjectId In DbkRef.AttributeCollection
                                             Dim TxcTxt As AttributeReference = AtrOid.GetObject(OpenMode.ForRead)
-                                            ' SortedDictionary.Add throws when two texts lie at
-                                            ' exactly the same distance from StrPnt.
-                                            TxcStr.Add(SupGenMath.Distance(StrPnt, TxcTxt.Position, False), TxcTxt.TextString)
+                                            ' Attributes at exactly the same distance from StrPnt
+                                            ' share one entry, one line each.
+                                            Dim AtrDst As Double = SupGenMath.Distance(StrPnt, TxcTxt.Position, False)
+                                            If TxcStr.ContainsKey(AtrDst) Then
+                                                TxcStr(AtrDst) = TxcStr(AtrDst) & vbCrLf & TxcTxt.TextString
+                                            Else
+                                                TxcStr.Add(AtrDst, TxcTxt.TextString)
+                                            End If
                                             TxcAng.Add(SupGenDouble.ToDegrees(TxcTxt.Rotation))
                                         Next
                                     ElseIf TypeOf TxtEnt Is MText Then
@@ -458,15 +467,16 @@ Partial Public Module SupExtText
                     Next
                     ClsCkd = (ClsFrs.Count = 0)
                 Loop
-                Dim YtrDct As New SortedDictionary(Of Double, ObjectId)
+                Dim YtrDct As New SortedDictionary(Of Double, List(Of ObjectId))
                 For Each ClsOid As ObjectId In TxcCls
                     Dim ClsCtr As Point3d = DicQdr(ClsOid).Centroid
-                    ' Two members of a cluster with the same centroid Y make Add throw.
-                    YtrDct.Add(ClsCtr.Y, ClsOid)
+                    ' Members of a cluster with the same centroid Y share one entry.
+                    If Not YtrDct.ContainsKey(ClsCtr.Y) Then YtrDct.Add(ClsCtr.Y, New List(Of ObjectId))
+                    YtrDct(ClsCtr.Y).Add(ClsOid)
                 Next
                 Dim ClsLst As New List(Of ObjectId)
-                For Each SrtSet As KeyValuePair(Of Double, ObjectId) In YtrDct
-                    ClsLst.Add(SrtSet.Value)
+                For Each SrtSet As KeyValuePair(Of Double, List(Of ObjectId)) In YtrDct
+                    ClsLst.AddRange(SrtSet.Value)
                 Next
                 ' Reversed so that each cluster lists its texts from top to bottom.
                 ClsLst.Reverse()
