@@ -551,10 +551,10 @@ Public Module GenMath
       Dim IntCnt As UInt32 = 0
       For Cnt As UInt32 = 0 To CType(CkkPts.Count - 2, UInt32)
         IntVal = CType(PntIntDirDirX(ChkPnt, EndPnt, CkkPts(CType(Cnt, Integer)), CkkPts(CType(Cnt + 1, Integer)), IntPnt), UInt32)
-        ' Code 4 counts an edge whose end lies exactly on the ray. Code 3 is not counted, so a
-        ' shared vertex is counted once. A closing duplicate in BndLst adds a zero-length edge,
-        ' which returns 0.
-        If IntVal = 1 Or IntVal = 4 Then
+        ' Codes 3 and 4 count an edge whose start or end lies exactly on the ray only when its
+        ' other end lies above the ray, so a crossing vertex counts once and a touching vertex
+        ' evenly. A closing duplicate in BndLst adds a zero-length edge, which returns 0.
+        If IntVal = 1 Or (IntVal = 3 AndAlso CkkPts(CType(Cnt + 1, Integer)).Y > ChkPnt.Y) Or (IntVal = 4 AndAlso CkkPts(CType(Cnt, Integer)).Y > ChkPnt.Y) Then
           'First One, This coordinate frame has the ChkPnt as the base and the outside point as the projection, 4th returned value is if the intersect point is the same as the projected point which we know is correct
           IntCnt += 1UI
         End If

@@ -487,7 +487,9 @@ Public Module SupGenMath
             'Run it through the boundary
             For Cnt1 As UInteger = 0 To WrkLst.Count - 2
                 LinInt = PntIntDirDir(ChkPnt, EndPnt, WrkLst(Cnt1), WrkLst(Cnt1 + 1), PntInt)
-                If LinInt = 1 Or LinInt = 4 Then
+                ' A vertex hit (3 or 4) counts only when the edge's other end lies above the ray,
+                ' so a crossing vertex counts once and a touching vertex evenly.
+                If LinInt = 1 Or (LinInt = 3 AndAlso WrkLst(Cnt1 + 1).Y > ChkPnt.Y) Or (LinInt = 4 AndAlso WrkLst(Cnt1).Y > ChkPnt.Y) Then
                     InrCnt += 1
                 End If
             Next

@@ -338,7 +338,9 @@ Public Module SupGenMath
             UseOneWit = New acGm.Point3d(BndExt.MaxPoint.X + 10, ChkPnt.Y, 0)
             For X As UInteger = 0 To BndPntLst.Count - 2
                 IntTyp = PntIntDirDir(ChkPnt, UseOneWit, BndPntLst(X), BndPntLst(X + 1), UseIntPnt)
-                If IntTyp = 1 Or IntTyp = 4 Then
+                ' A vertex hit (3 or 4) counts only when the edge's other end lies above the ray,
+                ' so a crossing vertex counts once and a touching vertex evenly.
+                If IntTyp = 1 Or (IntTyp = 3 AndAlso BndPntLst(X + 1).Y > ChkPnt.Y) Or (IntTyp = 4 AndAlso BndPntLst(X).Y > ChkPnt.Y) Then
                     NewCnt += 1
                 End If
             Next

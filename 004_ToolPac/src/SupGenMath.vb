@@ -82,7 +82,7 @@ Public Module SupGenMath
     Public Function ArcSin(ByVal InVal As Double) As Double
         Dim Denom As Double = Math.Sqrt(-InVal * InVal + 1)
         If Math.Abs(Denom) = 0 Then
-            Return Math.PI / 2
+            Return If(InVal < 0, -Math.PI / 2, Math.PI / 2)
         Else
             Return Math.Atan(InVal / Denom)
         End If
@@ -330,9 +330,11 @@ Public Module SupGenMath
         HorPnt = New Point3d(BndExt.MaxPoint.X + 10.0, ChkPnt.Y, 0.0)
         For PlgSid = 0 To PolPts.Count - 2
             IntTyp = PntIntDirDir(ChkPnt, HorPnt, PolPts(PlgSid), PolPts(PlgSid + 1), SidPnt)
-            ' Only codes 1 and 4 are counted. A vertex shared by two edges is the end of one edge
-            ' (4) and the start of the next (3), so it is counted once and not twice.
-            If IntTyp = 1 Or IntTyp = 4 Then IntCnt += 1
+            ' Code 1 is counted. A vertex hit (3 or 4) is counted only when the edge's other end
+            ' lies above the ray, so a crossing vertex counts once and a touching vertex evenly.
+            If IntTyp = 1 Then IntCnt += 1
+            If IntTyp = 3 AndAlso PolPts(PlgSid + 1).Y > ChkPnt.Y Then IntCnt += 1
+            If IntTyp = 4 AndAlso PolPts(PlgSid).Y > ChkPnt.Y Then IntCnt += 1
         Next
         If (IntCnt Mod 2) = 1 Then
             Return True
@@ -495,7 +497,7 @@ Public Module SupGenMath
         Dim U As Double = ((EndPnt.Y - BegPnt.Y) * (PrjPnt.X - BegPnt.X) - (EndPnt.X - BegPnt.X) * (PrjPnt.Y - BegPnt.Y)) / ((EndPnt.Y - BegPnt.Y) ^ 2 + (EndPnt.X - BegPnt.X) ^ 2)
         Dim X As Double = PrjPnt.X - U * (EndPnt.Y - BegPnt.Y)
         Dim Y As Double = PrjPnt.Y + U * (EndPnt.X - BegPnt.X)
-        Dim PrjDis As Double = Distance(BegPnt, PrjPnt)
+        Dim PrjDis As Double = Distance(BegPnt, New Point3d(X, Y, 0.0))
         Dim BasDis As Double = Distance(BegPnt, EndPnt)
         Dim NewEle As Double = BegPnt.Z + PrjDis / BasDis * (EndPnt.Z - BegPnt.Z)
         PntPerpendicular = New Point3d(X, Y, NewEle)
