@@ -237,10 +237,10 @@ Module SupVectFont
         '
         For Each Gpl As Polyline In OutPls
           '
-          Dim OldDis As Double = SupExtPoint3d.DistanceTo(BoxExt.MinPoint, Gpl.GeometricExtents.MinPoint, False)
+          Dim OldDis As Double = Gpl.GeometricExtents.MinPoint.X - BoxExt.MinPoint.X
           ' Each polyline is only moved along X and never resized. Strokes keep their shape, and
           ' only the gaps between them grow or shrink. With FctWid 1.5, a polyline whose minimum
-          ' lies 4 units from the box minimum shifts 2 units right.
+          ' lies 4 units right of the box minimum shifts 2 units right.
           Dim NewDis As Double = OldDis * FctWid
           Dim FinVec As New Vector3d(NewDis - OldDis, 0, 0)
           Gpl.TransformBy(Matrix3d.Displacement(FinVec))
@@ -378,7 +378,7 @@ Module SupVectFont
         RetVal.Add("{", "3,24 2,22 2,20 3,18 4,17 5,15 5,13 4,11 0,9 4,7 5,5 5,3 4,1 3,0 2,-2 2,-4 3,-6 *")
         RetVal.Add("|", "0,25 0,-7 *")
         RetVal.Add("}", "2,24 3,22 3,20 2,18 1,17 0,15 0,13 1,11 5,9 1,7 0,5 0,3 1,1 2,0 3,-2 3,-4 2,-6 *")
-        RetVal.Add("~", "0,-2 21,-2 *")
+        RetVal.Add("~", "0,6 0,8 1,11 3,12 5,12 7,11 11,8 13,7 15,7 17,8 18,10 * 0,8 1,10 3,11 5,11 7,10 11,7 13,6 15,6 17,7 18,10 18,12 *")
         RetVal.Add("ø", "0,-2 21,-2 *")
     End Select
     Return RetVal

@@ -160,12 +160,12 @@ Module SupVectFont
             End If
             '
             If Not HzScale = 1 Then
-                ' Each polyline is only moved along X, by (HzScale - 1) times its distance from
-                ' the overall minimum corner. Stroke shapes keep their size, so a wider target
-                ' spreads the strokes apart rather than stretching them. With HzScale 2, a stroke
-                ' 3 units from the corner moves 3 units further right.
+                ' Each polyline is only moved along X, by (HzScale - 1) times its horizontal
+                ' distance from the overall minimum corner. Stroke shapes keep their size, so a
+                ' wider target spreads the strokes apart rather than stretching them. With HzScale
+                ' 2, a stroke 3 units right of the corner moves 3 units further right.
                 For Each ent As Polyline In FontPaths
-                    Dim StaDis As Double = SupExtPoint3d.DistanceTo(CharExt.MinPoint, ent.GeometricExtents.MinPoint, False)
+                    Dim StaDis As Double = ent.GeometricExtents.MinPoint.X - CharExt.MinPoint.X
                     Dim OrigDis As Double = StaDis
                     StaDis *= HzScale
                     Dim MovVect As New Vector3d(StaDis - OrigDis, 0, 0)
@@ -241,7 +241,7 @@ Module SupVectFont
                 GetFont.Add("?", "0,16 0,17 1,19 2,20 4,21 8,21 10,20 11,19 12,17 12,15 11,13 10,12 6,10 6,7 * 6,2 5,1 6,0 7,1 6,2 *")
                 '
                 GetFont.Add("@", "14,8 13,6 11,5 8,5 6,6 5,8 5,11 6,14 7,15 9,16 12,16 14,15 15,13 15,10 14,8 14,6 16,5 18,5 20,7 21,10 " & _
-                            "21,12 20,15 19,17 17,19 15,20 12,21 9,21 6,20 4,19 2,17 1,15 0,12 0,9 1,6 2,4 4,26,1 9,0 12,0 15,1 17,2 18,3 *")
+                            "21,12 20,15 19,17 17,19 15,20 12,21 9,21 6,20 4,19 2,17 1,15 0,12 0,9 1,6 2,4 4,2 6,1 9,0 12,0 15,1 17,2 18,3 *")
                 '
                 GetFont.Add("A", "0,0 8,21 16,0 * 3,7 13,7 *")
                 GetFont.Add("Ã", "0,0 8,17 16,0 * 4,8 12,8 * 3,19 5,21, 7,21, 9,19 11,19 13,21 *")
@@ -312,7 +312,8 @@ Module SupVectFont
                 GetFont.Add("{", "3,24 2,22 2,20 3,18 4,17 5,15 5,13 4,11 0,9 4,7 5,5 5,3 4,1 3,0 2,-2 2,-4 3,-6 *")
                 GetFont.Add("|", "0,25 0,-7 *")
                 GetFont.Add("}", "2,24 3,22 3,20 2,18 1,17 0,15 0,13 1,11 5,9 1,7 0,5 0,3 1,1 2,0 3,-2 3,-4 2,-6 *")
-                GetFont.Add("~", "0,-2 21,-2 *")
+                GetFont.Add("~", "0,6 0,8 1,11 3,12 5,12 7,11 11,8 13,7 15,7 17,8 18,10 * 0,8 1,10 3,11 5,11 7,10 11,7 13,6 15,6 17,7 " & _
+                            "18,10 18,12 *")
                 GetFont.Add("ø", "0,-2 21,-2 *")
                 '
         End Select
