@@ -48,6 +48,7 @@ Module SurCmdUtils
             Dim SUR As Autodesk.AutoCAD.DatabaseServices.Surface = PER.ObjectId.GetObject(OpenMode.ForRead)
             For Each OBI As ObjectId In PRS.Value.GetObjectIds
                 Dim ENT As Entity = OBI.GetObject(OpenMode.ForRead)
+                LIS.Clear()
 
                 Dim PLP As List(Of Point3d) = Vertex3dList.Points(SupExtFigures.GetData(ENT))
 
