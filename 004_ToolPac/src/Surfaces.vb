@@ -17,7 +17,7 @@ Public Module Surfaces
         If SubEnt.Length > 0 Then
             ' The line is never added to the database, so Using disposes it here.
             Using BlcLin As New Line(PriPnt, SecPnt)
-                Intersection = CType(BlcLin, Curve).GetPointAtParameter(doubScl(0))
+                Intersection = CType(BlcLin, Curve).GetPointAtParameter(doubScl(0) * BlcLin.Length)
             End Using
         End If
     End Function
@@ -45,6 +45,13 @@ Public Module Surfaces
                                                MshDatCol.VertexArray(MshDatCol.FaceArray(intVtxCnt + 3)),
                                                MshDatCol.VertexArray(MshDatCol.FaceArray(intVtxCnt + 4)), 0))
                     intVtxCnt += 5
+                Case Else
+                    For intFanIdx As Integer = 2 To MshDatCol.FaceArray(intVtxCnt) - 1
+                        Triangles.Add(New Triangle(MshDatCol.VertexArray(MshDatCol.FaceArray(intVtxCnt + 1)),
+                                                   MshDatCol.VertexArray(MshDatCol.FaceArray(intVtxCnt + intFanIdx)),
+                                                   MshDatCol.VertexArray(MshDatCol.FaceArray(intVtxCnt + intFanIdx + 1)), 0))
+                    Next
+                    intVtxCnt += MshDatCol.FaceArray(intVtxCnt) + 1
             End Select
         End While
     End Function
