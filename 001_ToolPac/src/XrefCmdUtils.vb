@@ -262,7 +262,8 @@ Public Module XrefCmdUtils
         Dim MyDbs As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
         Using MyTrx As Transaction = MyDbs.TransactionManager.StartTransaction
             Dim MyTbl As BlockTable = MyDbs.BlockTableId.GetObject(OpenMode.ForRead)
-            ' If there are no inserts, the list stays empty and every xref definition is detached.
+            ' If there are no inserts, the list stays empty and every xref definition without an
+            ' insert nested in another block is detached.
             If (nSet.Count > 0) Then
                 For Each MyAri As Long In nSet
                     Dim MyBid As ObjectId = MyDbs.GetObjectId(False, New Handle(MyAri), 0)
@@ -277,7 +278,7 @@ Public Module XrefCmdUtils
             For Each MyOid As ObjectId In MyTbl
                 Dim MyXrf As BlockTableRecord = MyOid.GetObject(OpenMode.ForRead)
                 Try
-                    If (MyXrf.IsFromExternalReference AndAlso Not MyLst.Contains(MyXrf.ObjectId)) Then
+                    If (MyXrf.IsFromExternalReference AndAlso Not MyLst.Contains(MyXrf.ObjectId) AndAlso MyXrf.GetBlockReferenceIds(True, False).Count = 0) Then
                         Call EchoString(ActEdt, "DS> Xref [" & MyXrf.Name & "] Unreferenced ... Detaching", True)
                         MyDbs.DetachXref(MyXrf.ObjectId)
                     End If

@@ -256,7 +256,7 @@ Public Module XrefCmdUtils
                 For Each _eachId As ObjectId In blockTable
                     Using btr As BlockTableRecord = _eachId.GetObject(OpenMode.ForRead)
                         If (btr.IsFromExternalReference = True) Then
-                            If Not referenced.Contains(btr.ObjectId) Then
+                            If Not referenced.Contains(btr.ObjectId) AndAlso btr.GetBlockReferenceIds(True, False).Count = 0 Then
                                 SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Xref [" + btr.Name + "] Unreferenced ... Detaching", True)
                                 .DetachXref(btr.ObjectId)
                             End If

@@ -48,7 +48,7 @@ Public Module XrefCmdUtils
                         Dim bUpgrade As Boolean = False 'Upgrade flag
 
                         'Open the file into a new session
-                        Dim db As New Database(False, True)
+                        Using db As New Database(False, True)
                         ' The drawing is read into a separate database, never opened as a
                         ' document, so it is edited and saved without appearing in the editor.
                         db.ReadDwgFile(df, IO.FileShare.ReadWrite, False, Nothing)
@@ -130,6 +130,7 @@ Public Module XrefCmdUtils
                                 ' C:\work\a.dwg to C:\work\a.tmp. If SaveAs throws, the original
                                 ' and its backup stay untouched.
                                 Dim tmp As String = System.IO.Path.GetDirectoryName(df) + "\" + System.IO.Path.GetFileNameWithoutExtension(df) + ".tmp"
+                                db.CloseInput(True)
                                 db.SaveAs(tmp, DwgVersion.Current)
 
                                 'Overwrite drawing with upgraded file
@@ -137,6 +138,7 @@ Public Module XrefCmdUtils
 
                             End If
 
+                        End Using
                         End Using
 
                     Catch ex As System.Exception
@@ -358,7 +360,7 @@ Public Module XrefCmdUtils
                 Using br As BlockTableRecord = bid.GetObject(OpenMode.ForRead)
 
                     'Is block external reference
-                    If br.IsFromExternalReference AndAlso Not xrList.Contains(br.ObjectId) Then
+                    If br.IsFromExternalReference AndAlso Not br.IsNested AndAlso Not xrList.Contains(br.ObjectId) AndAlso br.GetBlockReferenceIds(True, False).Count = 0 Then
 
                         'Unreferenced xref
                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Xref [" & br.Name & "] Unreferenced ... Detaching", True)
