@@ -230,6 +230,8 @@ Partial Public Module ObjCmdUtils
                         ' 4, so the scale is 3.25.
                         Dim ratioH As Double = SupExtExtents3d.Height(ent.GeometricExtents) / SupExtExtents3d.Height(newIns.GeometricExtents)
                         Dim ratioW As Double = SupExtExtents3d.Width(ent.GeometricExtents) / SupExtExtents3d.Width(newIns.GeometricExtents)
+                        If Not (ratioH > 0.0) OrElse Double.IsInfinity(ratioH) Then ratioH = ratioW
+                        If Not (ratioW > 0.0) OrElse Double.IsInfinity(ratioW) Then ratioW = ratioH
                         Dim newSize As Double = SupGenDouble.MultiplyBy(SupGenDouble.Add(ratioH, ratioW), 0.5)
                         newIns.TransformBy(Matrix3d.Scaling(newSize, insPt))
                         newIns.ExplodeToOwnerSpace()
@@ -367,6 +369,7 @@ Partial Public Module ObjCmdUtils
                         For i As Integer = 0 To acX.NumberOfVertices - 1
                             myPnts.Add(New Vertex3d(acX.GetPoint3dAt(i), acX.GetBulgeAt(i)))
                         Next
+                        Dim bPnts As List(Of Point3d) = If(acX.HasBulges, SupExtEntity.Points(acX, -1.0), Nothing)
                         acX.Normal = New Vector3d(0.0, 0.0, 1.0)
                         For i As Integer = 0 To acX.NumberOfVertices - 1
                             acX.SetPointAt(i, SupExtPoint3d.To2D(myPnts(i).Point))
@@ -378,7 +381,7 @@ Partial Public Module ObjCmdUtils
                             acX.Elevation = SupGenDouble.RoundTo(myPnts(0).Point.Z, 2)
                         Else
                             If acX.HasBulges Then
-                                pnts = SupExtEntity.Points(acX, -1.0)
+                                pnts = bPnts
                             Else
                                 pnts = Vertex3dList.Points(myPnts)
                             End If
@@ -463,7 +466,7 @@ Partial Public Module ObjCmdUtils
                         pl3d.SwapIdWith(thEnt.ObjectId, True, True)
                         pCounter += 1
                     End If
-                    thEnt.UpgradeOpen()
+                    If Not thEnt.IsWriteEnabled Then thEnt.UpgradeOpen()
                     thEnt.Erase()
                 End If
             Next

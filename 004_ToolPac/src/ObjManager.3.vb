@@ -96,9 +96,9 @@ Partial Public Class ObjManager
                 ' refreshed either way.
                 If TreVue.SelectedNode.ForeColor <> DisCol Then
                     Dim LyoNam As String = TreVue.SelectedNode.Text
-                    ' The layout is deleted by its name as shown in the tree, not by the id in the
-                    ' Tag.
-                    LayoutManager.Current.DeleteLayout(LyoNam)
+                    ' The layout is deleted on Accept by its name as shown in the tree, not by the
+                    ' id in the Tag.
+                    LyoDel.Add(LyoNam)
                     TreVue.Nodes.Remove(TreVue.SelectedNode)
                 End If
                 PrcGrd_ShowRecord(Nothing, Nothing)
@@ -279,7 +279,7 @@ Partial Public Class ObjManager
     Private Sub MainForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         Call CType(TrnAct, IDisposable).Dispose()
-        Call CType(DatBas, IDisposable).Dispose()
+        DatBas = Nothing
         ' The purge level and the splitter position are stored only when the dialog closes with
         ' OK.
         If DialogResult = DialogResult.OK Then
