@@ -6,7 +6,7 @@ Imports ToolPac
 Public Class DwgTests6
 
     ''' Opens the batch processor with only the task named, runs body on the shown form, then disposes the pages its Load took off.
-    Private Shared Sub WithProcess(task As String, body As Action(Of DwgProcess))
+    Friend Shared Sub WithProcess(task As String, body As Action(Of DwgProcess))
         AppSupport.FrmOpt = task
         Using f As New DwgProcess()
             Dim pages = Ctl(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()

@@ -8,29 +8,12 @@ Public Class DwgTests7
         "DBDictionary|A|0|Keys=ACAD_GROUP;ACAD_LAYOUT;MYAPP_DATA;OTHER_DATA|Values=14;15;80;81",
         "DBDictionary|80|A", "DBDictionary|81|A"}
 
-    ''' Opens the batch processor with only the task named, runs body on the shown form, then disposes the pages its Load took off.
-    Private Shared Sub WithProcess(task As String, body As Action(Of DwgProcess))
-        AppSupport.FrmOpt = task
-        Using f As New DwgProcess()
-            Dim pages = Ctl(Of TabControl)(f, "TabCon").TabPages.Cast(Of TabPage)().ToList()
-            Try
-                f.Show()
-                Ctl(Of CheckBox)(f, "DwgBak").Checked = False
-                body(f)
-            Finally
-                For Each p In pages
-                    p.Dispose()
-                Next
-            End Try
-        End Using
-    End Sub
-
     ''' Purges the named-object dictionary entries that the include and exclude lists pick, and returns the keys left.
     Private Shared Function PurgeDictionaries(include As String, exclude As String) As String()
         Using s As New HostSession(Dictionaries)
             Dim dwg = Path.Combine(s.Folder, "job.dwg")
             File.Copy(Path.Combine(s.Folder, "test.dwg"), dwg)
-            WithProcess("Purge", Sub(f)
+            DwgTests6.WithProcess("Purge", Sub(f)
                                      For Each c In Ctl(Of TableLayoutPanel)(f, "PurTbl").Controls.OfType(Of CheckBox)()
                                          c.Checked = (c.Name = "PurDic")
                                      Next
@@ -75,7 +58,7 @@ Public Class DwgTests7
             End Using
             s.Database.SaveAs(dwg, DwgVersion.Current)
             Dim missing = Path.Combine(s.Folder, "missing")
-            WithProcess("States", Sub(f)
+            DwgTests6.WithProcess("States", Sub(f)
                                       Ctl(Of DataGridView)(f, "StaGrd").Rows.Add("Export", missing)
                                       Dim grid = Ctl(Of DataGridView)(f, "PrcLst")
                                       grid.Rows.Add(dwg, "", "", "")
@@ -89,7 +72,7 @@ Public Class DwgTests7
     <Fact>
     Public Sub SetVariablesReadsAPointVariableAsItsCoordinates()
         Using s As New HostSession({"LayerTableRecord|31|2|Name=Walls"})
-            WithProcess("SetVar", Sub(f)
+            DwgTests6.WithProcess("SetVar", Sub(f)
                                       Dim grid = Ctl(Of DataGridView)(f, "VarGrd")
                                       grid.CurrentCell = grid(0, grid.Rows.Add("LIMMAX", ""))
                                       Dim seen = DialogAnswers.RunAnswering(Sub() Ctl(Of ToolStripButton)(f, "VarGet").PerformClick())
