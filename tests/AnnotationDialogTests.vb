@@ -6,7 +6,7 @@ Imports ToolPac
 
 ''' Issue 4, second part: the annotation, field, dimension-style, MText link and table file commands,
 ''' each run through its own code behind the licence gate against a drawing written here.
-Public Class AnnotationTests2
+Public Class AnnotationDialogTests
 
     Private Shared Function Obj(Of T As DBObject)(db As Database, tr As Transaction, handle As Long) As T
         Return DirectCast(tr.GetObject(db.GetObjectId(False, New Handle(handle), 0), OpenMode.ForRead, True), T)

@@ -4,7 +4,7 @@ Imports Teigha.Geometry
 Imports ToolPac
 
 ''' Find with line, handle paste, multiple edit and purging unused xrefs (issue 48).
-Public Class AnnotationTests4
+Public Class AnnotationFindPasteEditTests
 
     <Fact>
     Public Sub AnnFndLinMatchesTheFindStringAsPlainText()

@@ -5,7 +5,7 @@ Imports Teigha.Geometry
 Imports ToolPac
 
 ''' Spreadsheet links, mesh explode, text encryption, find and replace and the keynote palette (issue 44).
-Public Class AnnotationTests3
+Public Class KeynoteSpreadsheetTests
 
     Private Shared ReadOnly Plain As String() = {"Line|30||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"}
 
