@@ -7,7 +7,7 @@ Imports ToolPac
 
 ''' Block and attribute dialogs of issue 5: each dialog is built (as AppCommands opens it behind the
 ''' licence gate) on a drawing written here, its controls are set and its OK/Apply does the work.
-Public Class BlockTests2
+Public Class BlockDialogTests
 
     ''' DOOR (described "Entry") holds a line and the attribute definitions NUM and SIZE; inserts 50 and 53
     ''' of DOOR carry NUM 2/4 and SIZE A/B; insert 56 of WINDOW has none; line 62 runs from 0,5 to 10,5.

@@ -4,7 +4,7 @@ Imports ToolPac
 
 ''' Block and conversion commands of the mends of issue 40, called behind the licence gate as
 ''' AppCommands calls them, against stand-in drawings written here.
-Public Class BlockTests3
+Public Class BlockConversionTests
 
     ''' DOOR holds a line and is also placed inside WINDOW (insert 46); insert 50 of DOOR and 56 of WINDOW are in model space.
     Private Shared ReadOnly Drawing As String() = {
