@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' The batch processor's dictionary purge patterns, layer state export and variable read (issue 48).
-Public Class DwgTests7
+Public Class DwgProcessPurgeStateVariableTests
     Private Shared ReadOnly Dictionaries As String() = {
         "DBDictionary|A|0|Keys=ACAD_GROUP;ACAD_LAYOUT;MYAPP_DATA;OTHER_DATA|Values=14;15;80;81",
         "DBDictionary|80|A", "DBDictionary|81|A"}
@@ -13,7 +13,7 @@ Public Class DwgTests7
         Using s As New HostSession(Dictionaries)
             Dim dwg = Path.Combine(s.Folder, "job.dwg")
             File.Copy(Path.Combine(s.Folder, "test.dwg"), dwg)
-            DwgTests6.WithProcess("Purge", Sub(f)
+            DwgMultiDrawingTests.WithProcess("Purge", Sub(f)
                                      For Each c In Ctl(Of TableLayoutPanel)(f, "PurTbl").Controls.OfType(Of CheckBox)()
                                          c.Checked = (c.Name = "PurDic")
                                      Next
@@ -58,7 +58,7 @@ Public Class DwgTests7
             End Using
             s.Database.SaveAs(dwg, DwgVersion.Current)
             Dim missing = Path.Combine(s.Folder, "missing")
-            DwgTests6.WithProcess("States", Sub(f)
+            DwgMultiDrawingTests.WithProcess("States", Sub(f)
                                       Ctl(Of DataGridView)(f, "StaGrd").Rows.Add("Export", missing)
                                       Dim grid = Ctl(Of DataGridView)(f, "PrcLst")
                                       grid.Rows.Add(dwg, "", "", "")
@@ -72,7 +72,7 @@ Public Class DwgTests7
     <Fact>
     Public Sub SetVariablesReadsAPointVariableAsItsCoordinates()
         Using s As New HostSession({"LayerTableRecord|31|2|Name=Walls"})
-            DwgTests6.WithProcess("SetVar", Sub(f)
+            DwgMultiDrawingTests.WithProcess("SetVar", Sub(f)
                                       Dim grid = Ctl(Of DataGridView)(f, "VarGrd")
                                       grid.CurrentCell = grid(0, grid.Rows.Add("LIMMAX", ""))
                                       Dim seen = DialogAnswers.RunAnswering(Sub() Ctl(Of ToolStripButton)(f, "VarGet").PerformClick())

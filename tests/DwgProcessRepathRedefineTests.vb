@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' More drawing-file commands (Dwg*, Dis*), called behind the licence gate as AppCommands calls them.
-Public Class DwgTests2
+Public Class DwgProcessRepathRedefineTests
     Private Shared ReadOnly TwoLines As String() = {"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0", "Line|21||Layer=0|StartPoint=0,0,0|EndPoint=0,5,0"}
 
     Private Shared Function OpenNames() As String()

@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' The batch processor (DwgProcess) on listed drawings: lock checks, Replace runs and its rename list files.
-Public Class DwgTests5
+Public Class DwgProcessRenameReplaceTests
 
     ''' Runs the batch processor opened as the command opens it (FrmOpt = task) on one drawing, setup filling the task's page,
     ''' and returns the status it shows for it; disposes the task pages its Load took off the form.

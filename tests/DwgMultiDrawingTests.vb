@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' The multi-drawing editor, multiple insert and batch processor on an unreadable drawing, same-named underlays, block lists and leader rules (issue 44).
-Public Class DwgTests6
+Public Class DwgMultiDrawingTests
 
     ''' Opens the batch processor with only the task named, runs body on the shown form, then disposes the pages its Load took off.
     Friend Shared Sub WithProcess(task As String, body As Action(Of DwgProcess))

@@ -6,7 +6,7 @@ Imports Application = Bricscad.ApplicationServices.Application
 Imports System.Windows.Forms
 
 ''' More drawing-file and display commands (Dwg*, Dis*), most behind file or folder dialogs, called behind the licence gate as AppCommands calls them.
-Public Class DwgTests3
+Public Class DwgDialogTests
     Private Shared ReadOnly TwoLines As String() = {"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0", "Line|21||Layer=0|StartPoint=0,0,0|EndPoint=0,5,0"}
 
     Private Shared Function ModelSpace(db As Database, tr As Transaction) As List(Of DBObject)

@@ -4,7 +4,7 @@ Imports ToolPac
 Imports System.Windows.Forms
 
 ''' Drawing comparison and multi-drawing editing (DwgCmpDet, DwgCmpMul, DwgEdtMul), called behind the licence gate as AppCommands calls them.
-Public Class DwgTests4
+Public Class DwgCompareEditTests
     Private Shared ReadOnly TwoLines As String() = {"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0", "Line|21||Layer=0|StartPoint=0,0,0|EndPoint=0,5,0"}
 
     Private Shared Function Rows(grid As DataGridView) As String()
