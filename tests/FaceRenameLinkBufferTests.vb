@@ -5,7 +5,7 @@ Imports ToolPac
 
 ''' Issue 46, group 1: face merging, drawing renaming, field links and the hatch buffer, each run through its own
 ''' code behind the licence gate against a drawing written here.
-Public Class GeneralTests3
+Public Class FaceRenameLinkBufferTests
 
     ' SurFacCon, Merge: two triangles that share an edge become one four-sided face
     <Fact>
