@@ -5,7 +5,7 @@ Imports Teigha.Geometry
 Imports ToolPac
 
 ''' Mends of issue 46 (image binding and graphic import), each through its command as AppCommands calls it behind the licence gate.
-Public Class ImageInquiryTests2
+Public Class ImageBindGraphicImportTests
 
     ''' The entities of the block that the one insert in model space shows.
     Private Shared Function BlockOfInsert(db As Database) As List(Of Entity)

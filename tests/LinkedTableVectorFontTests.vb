@@ -4,7 +4,7 @@ Imports ToolPac
 
 ''' Jobs that run through the linked-table and vector-font helpers mended by issue 48 (LinkSupport, SupVectFont),
 ''' each as AppCommands calls it behind the licence gate, on the input that showed the fault.
-Public Class ImageInquiryTests3
+Public Class LinkedTableVectorFontTests
 
     ''' The strokes that the SVG export writes for one text: each polyline's points as x,y pairs.
     Private Shared Function TextStrokes(text As String) As List(Of Double()())
