@@ -5,7 +5,7 @@ Imports Teigha.Geometry
 Imports ToolPac
 
 ''' Image commands (issue 42): world files on a comma-decimal locale, the image editor's drawing and its dialogs' entries.
-Public Class ImageTests3
+Public Class ImageEditorEntryTests
 
     ''' Writes a w x h white image of the given format into the session's folder.
     Private Shared Function Picture(s As HostSession, name As String, w As Integer, h As Integer, format As Imaging.ImageFormat) As String

@@ -5,7 +5,7 @@ Imports Teigha.Geometry
 Imports ToolPac
 
 ''' Image and inquiry commands (issue 8), the second set: dialogs driven as a user would, files made by the test.
-Public Class ImageTests2
+Public Class ImageDialogTests
 
     ''' Writes a w x h image, red with its last column blue, into the session's folder.
     Private Shared Function Picture(s As HostSession, name As String, w As Integer, h As Integer, Optional format As Imaging.ImageFormat = Nothing) As String
