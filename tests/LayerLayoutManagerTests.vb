@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' The layer manager, the layout manager and linked tables (issue 46).
-Public Class LayerTests2
+Public Class LayerLayoutManagerTests
 
     Private Shared ReadOnly Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
 

@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' The layout commands and the SVG export of the layer group mended by issue 48.
-Public Class LayerTests3
+Public Class LayoutFilterSvgTests
 
     <Fact>
     Public Sub LyoVueCnvSkipsAViewNamedAsALayoutInOtherLetterCaseAndMakesTheRest()
