@@ -3,7 +3,7 @@ Imports System.Threading
 Imports ToolPac
 
 ''' Mesh files as a user converts them (issue 46).
-Public Class ObjectTests5
+Public Class MeshFileTests
 
     Private Shared Function Vertices(stl As String) As String()
         Return File.ReadAllLines(stl).Select(Function(l) l.Trim()).Where(Function(l) l.StartsWith("vertex")).ToArray()

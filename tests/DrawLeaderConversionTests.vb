@@ -4,7 +4,7 @@ Imports ToolPac
 
 ''' Drawing, leader and conversion commands (Drw*, Cnv*, Obj*), called behind the licence gate as
 ''' AppCommands calls them, against stand-in drawings written here.
-Public Class ObjectTests2
+Public Class DrawLeaderConversionTests
     Private Shared Function Obj(s As HostSession, handle As Long) As DBObject
         Using tr = s.Database.TransactionManager.StartTransaction()
             Return tr.GetObject(s.Database.GetObjectId(False, New Handle(handle), 0), OpenMode.ForRead, True)

@@ -4,7 +4,7 @@ Imports Teigha.Geometry
 Imports ToolPac
 
 ''' Scale XYZ in a user coordinate system and the data manager's import and record save (issue 46).
-Public Class ObjectTests6
+Public Class UcsScaleDataManagerTests
     Private Shared ReadOnly Texts As String() = {
         "DBText|40||Layer=0|TextString=old|Position=0,0,0|Height=1",
         "DBText|41||Layer=0|TextString=other|Position=0,5,0|Height=1"}

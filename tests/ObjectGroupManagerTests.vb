@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' Object groups, hyperlinks, the data manager, the object manager and ShrinkWrap as a user runs them (issue 44).
-Public Class ObjectTests4
+Public Class ObjectGroupManagerTests
     Private Shared ReadOnly Lines As String() = {
         "Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0",
         "Line|21||Layer=0|StartPoint=0,5,0|EndPoint=10,5,0"}

@@ -4,7 +4,7 @@ Imports Teigha.Geometry
 Imports ToolPac
 
 ''' The dictionary purge of the object manager, the group list and the snap of ends in a user coordinate system (issue 48).
-Public Class ObjectTests7
+Public Class ObjectManagerGroupSnapTests
 
     <Fact>
     Public Sub ObjMgrDiaErasesTheDictionaryThatItPurges()

@@ -5,7 +5,7 @@ Imports ToolPac
 
 ''' Object, drawing and general commands whose work runs behind a dialog or a file (Obj*, Drw*, Gen*),
 ''' called behind the licence gate as AppCommands calls them.
-Public Class ObjectTests3
+Public Class ObjectDialogFileTests
     Private Shared Function Obj(s As HostSession, handle As Long) As DBObject
         Using tr = s.Database.TransactionManager.StartTransaction()
             Return tr.GetObject(s.Database.GetObjectId(False, New Handle(handle), 0), OpenMode.ForRead, True)
