@@ -3,7 +3,7 @@ Imports ToolPac
 
 ''' Path and polyline commands on a zero break distance, an ordinary MText picked as a tag, a pick off the vertices,
 ''' a closed polyline picked on its closing segment and a committed polyline's layer (issue 46).
-Public Class PathTests2
+Public Class PathEdgeCaseTests
 
     Private Shared Function Ent(Of T As Entity)(s As HostSession, handle As Long) As T
         Return DirectCast(s.Database.GetObjectId(False, New Handle(handle), 0).GetObject(OpenMode.ForRead), T)

@@ -3,7 +3,7 @@ Imports Teigha.Geometry
 Imports ToolPac
 
 ''' Figure and polyline jobs on sloped figures and arc segments (issue 48).
-Public Class PathTests3
+Public Class SlopedPathTests
 
     ' a figure that climbs and falls is 150 long along its path but only 90 in plan
     <Fact>
