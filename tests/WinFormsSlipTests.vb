@@ -7,7 +7,7 @@ Imports ToolPac
 
 ''' Slips and Mono WinForms differences of issue 18 (from ImgPikEdt on), each through its command's body as AppCommands
 ''' calls it behind the licence gate.
-Public Class SlipTests2
+Public Class WinFormsSlipTests
 
     ''' Presses and releases of the left button at p (c's client coordinates) as the display hands them on: the pointer moves
     ''' there, and each press's window messages go to the topmost visible control at that point. A press is &H201, or &H203
