@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' The quick keys editor and the grid and table helpers (SupExtDataGrid, SupExtDataTable), run from the dialogs that use them (issue 44).
-Public Class SupportTests3
+Public Class QuickKeyGridTests
     Private Shared ReadOnly PlugInFolder As String = Path.GetDirectoryName(GetType(QuickKeys).Assembly.Location)
     Private Shared ReadOnly UserList As String = Path.Combine(PlugInFolder, "quikusr.dat")
     Private Shared ReadOnly RunFile As String = Path.Combine(PlugInFolder, "quikrun.lsp")

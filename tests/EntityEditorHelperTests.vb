@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' Jobs that run through the entity and editor helpers mended by issue 48 (SupExtEntity, SupExtEditor) (issue 48).
-Public Class SupportTests7
+Public Class EntityEditorHelperTests
 
     ' a leader without text among the selection is passed over, and the multileader is relabelled
     <Fact>

@@ -5,7 +5,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' Jobs that run through the string and database helpers mended by issue 44 (SupExtStrings, SupGenDatabase) (issue 44).
-Public Class SupportTests4
+Public Class StringDatabaseHelperTests
 
     Private Shared Function Fld(Of T)(f As Object, name As String) As T
         Return DirectCast(f.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(f), T)

@@ -2,7 +2,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' Jobs that run through the grid and face helpers mended by issue 46 (SupExtDataGrid, SupExtFace).
-Public Class SupportTests5
+Public Class GridFaceHelperTests
 
     <Fact>
     Public Sub TblExpFilKeepsTheFirstRowOfATableStyleWithoutTitle()

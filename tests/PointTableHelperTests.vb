@@ -4,7 +4,7 @@ Imports Teigha.Geometry
 Imports ToolPac
 
 ''' Jobs that run through the point and table helpers mended by issue 46 (SupExtPoint3d, TblSortRows) (issue 46).
-Public Class SupportTests6
+Public Class PointTableHelperTests
 
     ' the node at 5,-5 adds up to 0 but is not the origin
     <Fact>

@@ -5,7 +5,7 @@ Imports ToolPac
 
 ''' Jobs that run through the helper modules mended by issue 40 (SupExtLayer, SupExtMesh, SupExtFace,
 ''' SupExtRichTextBox), called behind the licence gate as AppCommands calls them.
-Public Class SupportTests2
+Public Class LayerMeshFaceHelperTests
     ''' The entities of model space of a given type, other than those of the given handles.
     Private Shared Function Made(Of T As Entity)(s As HostSession, ParamArray skip As Long()) As List(Of T)
         Return ModelSpace(s.Database).OfType(Of T)().Where(Function(e) Not e.IsErased AndAlso Not skip.Contains(e.Handle.Value)).ToList()
