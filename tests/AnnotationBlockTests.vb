@@ -37,7 +37,7 @@ Public Class AnnotationBlockTests
         Return RunAnswering(Sub() HostProgram.RunCommand(commandLine))
     End Function
 
-    ' ---- issue 4: annotation
+    ' ---- annotation
 
     <Fact>
     Public Sub AnnChgCasChangesSelectedTextToUpperCase()
@@ -56,7 +56,7 @@ Public Class AnnotationBlockTests
         End Using
     End Sub
 
-    ' ---- issue 5: blocks
+    ' ---- blocks
 
     <Fact>
     Public Sub BlkCntInsCountsTheInsertsOfThePickedBlock()
@@ -66,7 +66,7 @@ Public Class AnnotationBlockTests
         End Using
     End Sub
 
-    ' ---- issue 8: inquiry
+    ' ---- inquiry
 
     <Fact>
     Public Sub InqCntLayCountsEntitiesPerLayerAndType()
@@ -77,7 +77,7 @@ Public Class AnnotationBlockTests
         End Using
     End Sub
 
-    ' ---- issue 10: the command table at the host's prompt
+    ' ---- the command table at the host's prompt
 
     <Fact>
     Public Sub GatedCommandAsksForTheLicenceCodeAndRefusesWithoutOne()

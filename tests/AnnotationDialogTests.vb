@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Issue 4, second part: the annotation, field, dimension-style, MText link and table file commands,
+''' The annotation, field, dimension-style, MText link and table file commands,
 ''' each run through its own code behind the licence gate against a drawing written here.
 Public Class AnnotationDialogTests
 

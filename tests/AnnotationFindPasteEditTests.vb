@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Find with line, handle paste, multiple edit and purging unused xrefs (issue 48).
+''' Find with line, handle paste, multiple edit and purging unused xrefs.
 Public Class AnnotationFindPasteEditTests
 
     <Fact>

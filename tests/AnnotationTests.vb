@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Issue 4: the annotation, dimension, field, MText, table and hatch commands, each run through its own
+''' The annotation, dimension, field, MText, table and hatch commands, each run through its own
 ''' code behind the licence gate against a drawing written here, answers on standard input.
 Public Class AnnotationTests
 

@@ -2,7 +2,7 @@ Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' The start-up reactors' save log and variables file, and leaders converted whatever their annotation (issue 44).
+''' The start-up reactors' save log and variables file, and leaders converted whatever their annotation.
 Public Class AttributeTests
 
     Private Shared ReadOnly Plain As String() = {"Line|30||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"}

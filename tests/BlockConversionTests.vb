@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Block and conversion commands of the mends of issue 40, called behind the licence gate as
+''' Block and conversion commands, called behind the licence gate as
 ''' AppCommands calls them, against stand-in drawings written here.
 Public Class BlockConversionTests
 

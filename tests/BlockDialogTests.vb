@@ -5,7 +5,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Block and attribute dialogs of issue 5: each dialog is built (as AppCommands opens it behind the
+''' Block and attribute dialogs: each dialog is built (as AppCommands opens it behind the
 ''' licence gate) on a drawing written here, its controls are set and its OK/Apply does the work.
 Public Class BlockDialogTests
 

@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Block, attribute and xref commands (issue 5): each runs its own code behind the licence gate
+''' Block, attribute and xref commands: each runs its own code behind the licence gate
 ''' against a drawing written here, with prompt answers on standard input.
 Public Class BlockTests
 

@@ -3,7 +3,7 @@ Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' The command table of issue 10: palettes, LISP functions, settings dialogs and the ungated
+''' The command table: palettes, LISP functions, settings dialogs and the ungated
 ''' commands, each run through its own code (behind the licence gate where there is one).
 Public Class CommandTableTests
 

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Application = Bricscad.ApplicationServices.Application
 Imports ToolPac
 
-''' Issue 24, the block, drawing, image and link dialogs and the floating palettes.
+''' The block, drawing, image and link dialogs and the floating palettes.
 Partial Public Class DialogLayoutTests
 
     ''' Builds a palette as its command does, shows it, and checks it as it opens (after prepare, the user's first click).

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Application = Bricscad.ApplicationServices.Application
 Imports ToolPac
 
-''' Issue 24: each dialog and palette, opened as its command opens it, shows every control that its job uses inside its
+''' Each dialog and palette, opened as its command opens it, shows every control that its job uses inside its
 ''' client area at its opening size.
 Public Class DialogLayoutTests
 

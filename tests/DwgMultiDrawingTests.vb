@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' The multi-drawing editor, multiple insert and batch processor on an unreadable drawing, same-named underlays, block lists and leader rules (issue 44).
+''' The multi-drawing editor, multiple insert and batch processor on an unreadable drawing, same-named underlays, block lists and leader rules.
 Public Class DwgMultiDrawingTests
 
     ''' Opens the batch processor with only the task named, runs body on the shown form, then disposes the pages its Load took off.

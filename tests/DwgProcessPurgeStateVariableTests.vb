@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' The batch processor's dictionary purge patterns, layer state export and variable read (issue 48).
+''' The batch processor's dictionary purge patterns, layer state export and variable read.
 Public Class DwgProcessPurgeStateVariableTests
     Private Shared ReadOnly Dictionaries As String() = {
         "DBDictionary|A|0|Keys=ACAD_GROUP;ACAD_LAYOUT;MYAPP_DATA;OTHER_DATA|Values=14;15;80;81",

@@ -2,7 +2,7 @@ Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Jobs that run through the entity and editor helpers mended by issue 48 (SupExtEntity, SupExtEditor) (issue 48).
+''' Jobs that run through the entity and editor helpers (SupExtEntity, SupExtEditor).
 Public Class EntityEditorHelperTests
 
     ' a leader without text among the selection is passed over, and the multileader is relabelled

@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Issue 46, group 1: face merging, drawing renaming, field links and the hatch buffer, each run through its own
+''' Face merging, drawing renaming, field links and the hatch buffer, each run through its own
 ''' code behind the licence gate against a drawing written here.
 Public Class FaceRenameLinkBufferTests
 

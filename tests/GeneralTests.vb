@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Issue 42, group 3: drawing renaming, field labels and insert scales, each run through its own code behind the
+''' Drawing renaming, field labels and insert scales, each run through its own code behind the
 ''' licence gate against a drawing written here.
 Public Class GeneralTests
 

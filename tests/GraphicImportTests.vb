@@ -2,7 +2,7 @@ Imports System.IO
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Mends of issue 40, each through its command as AppCommands calls it behind the licence gate.
+''' The graphic import (ImpGraFil), through its command as AppCommands calls it behind the licence gate.
 Public Class GraphicImportTests
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Jobs that run through the grid and face helpers mended by issue 46 (SupExtDataGrid, SupExtFace).
+''' Jobs that run through the grid and face helpers (SupExtDataGrid, SupExtFace).
 Public Class GridFaceHelperTests
 
     <Fact>

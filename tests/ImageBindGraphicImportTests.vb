@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Mends of issue 46 (image binding and graphic import), each through its command as AppCommands calls it behind the licence gate.
+''' Image binding and graphic import, each through its command as AppCommands calls it behind the licence gate.
 Public Class ImageBindGraphicImportTests
 
     ''' The entities of the block that the one insert in model space shows.

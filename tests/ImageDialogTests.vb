@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Image and inquiry commands (issue 8), the second set: dialogs driven as a user would, files made by the test.
+''' Image and inquiry commands whose dialogs are driven as a user would, files made by the test.
 Public Class ImageDialogTests
 
     ''' Writes a w x h image, red with its last column blue, into the session's folder.

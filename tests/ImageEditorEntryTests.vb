@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Image commands (issue 42): world files on a comma-decimal locale, the image editor's drawing and its dialogs' entries.
+''' Image commands: world files on a comma-decimal locale, the image editor's drawing and its dialogs' entries.
 Public Class ImageEditorEntryTests
 
     ''' Writes a w x h white image of the given format into the session's folder.

@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Mends of issue 42 (images, imports and inquiries), each through its command as AppCommands calls it behind the licence gate.
+''' Images, imports and inquiries, each through its command as AppCommands calls it behind the licence gate.
 Public Class ImageInquiryTests
 
     <Fact>

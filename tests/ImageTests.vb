@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Image commands (issue 8): each runs its own code behind the licence gate against a drawing written here
+''' Image commands: each runs its own code behind the licence gate against a drawing written here
 ''' holding a small image file made by the test.
 Public Class ImageTests
 

@@ -3,7 +3,7 @@ Imports Teigha.Geometry
 Imports System.Windows.Forms
 Imports ToolPac
 
-''' Inquiry commands (issue 8): each runs its own code behind the licence gate against a drawing written here.
+''' Inquiry commands: each runs its own code behind the licence gate against a drawing written here.
 Public Class InquiryTests
 
     Private Shared ReadOnly Lines As String() = {

@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Spreadsheet links, mesh explode, text encryption, find and replace and the keynote palette (issue 44).
+''' Spreadsheet links, mesh explode, text encryption, find and replace and the keynote palette.
 Public Class KeynoteSpreadsheetTests
 
     Private Shared ReadOnly Plain As String() = {"Line|30||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"}

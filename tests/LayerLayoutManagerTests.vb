@@ -3,7 +3,7 @@ Imports Bricscad.ApplicationServices
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' The layer manager, the layout manager and linked tables (issue 46).
+''' The layer manager, the layout manager and linked tables.
 Public Class LayerLayoutManagerTests
 
     Private Shared ReadOnly Hidden As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic

@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Jobs that run through the helper modules mended by issue 40 (SupExtLayer, SupExtMesh, SupExtFace,
+''' Jobs that run through the helper modules (SupExtLayer, SupExtMesh, SupExtFace,
 ''' SupExtRichTextBox), called behind the licence gate as AppCommands calls them.
 Public Class LayerMeshFaceHelperTests
     ''' The entities of model space of a given type, other than those of the given handles.

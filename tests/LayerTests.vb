@@ -2,7 +2,7 @@ Imports Teigha.DatabaseServices
 Imports System.Windows.Forms
 Imports ToolPac
 
-''' Layer dialogs and the plot-style list (issue 42).
+''' Layer dialogs and the plot-style list.
 Public Class LayerTests
 
     <Fact>

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' The layout commands and the SVG export of the layer group mended by issue 48.
+''' The layout commands and the SVG export of the layer group.
 Public Class LayoutFilterSvgTests
 
     <Fact>

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' General helpers behind the layout and image dialogs (issue 42): jobs run as a user runs them.
+''' General helpers behind the layout and image dialogs: jobs run as a user runs them.
 Public Class LayoutImageDialogTests
 
     ' LyoBatPrc, Copy Objects: the picked object stays in model space and its copy goes to the ticked layout

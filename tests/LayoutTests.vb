@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' The layout panel, the SVG export and the flatten and scale commands of issue 42, each through its
+''' The layout panel, the SVG export and the flatten and scale commands, each through its
 ''' command or panel as AppCommands calls it behind the licence gate, on the input that showed the fault.
 Public Class LayoutTests
 

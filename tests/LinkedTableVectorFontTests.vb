@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Jobs that run through the linked-table and vector-font helpers mended by issue 48 (LinkSupport, SupVectFont),
+''' Jobs that run through the linked-table and vector-font helpers (LinkSupport, SupVectFont),
 ''' each as AppCommands calls it behind the licence gate, on the input that showed the fault.
 Public Class LinkedTableVectorFontTests
 

@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports System.Threading
 Imports ToolPac
 
-''' Mesh files as a user converts them (issue 46).
+''' Mesh files as a user converts them.
 Public Class MeshFileTests
 
     Private Shared Function Vertices(stl As String) As String()

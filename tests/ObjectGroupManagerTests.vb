@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Object groups, hyperlinks, the data manager, the object manager and ShrinkWrap as a user runs them (issue 44).
+''' Object groups, hyperlinks, the data manager, the object manager and ShrinkWrap as a user runs them.
 Public Class ObjectGroupManagerTests
     Private Shared ReadOnly Lines As String() = {
         "Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0",

@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' The dictionary purge of the object manager, the group list and the snap of ends in a user coordinate system (issue 48).
+''' The dictionary purge of the object manager, the group list and the snap of ends in a user coordinate system.
 Public Class ObjectManagerGroupSnapTests
 
     <Fact>

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports ToolPac
 
-''' Documents, links and folders handed to the system (issue 22): Mono 6.8 can't start them, so the plug-in hands them to
+''' Documents, links and folders handed to the system: Mono 6.8 can't start them, so the plug-in hands them to
 ''' the desktop's opener, xdg-open, by name. Here xdg-open is a script first on PATH that writes down what it is given;
 ''' each job runs behind the licence gate, or as AppCommands runs it where it has none.
 Public Class OpenerTests

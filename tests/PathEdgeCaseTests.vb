@@ -2,7 +2,7 @@ Imports Teigha.DatabaseServices
 Imports ToolPac
 
 ''' Path and polyline commands on a zero break distance, an ordinary MText picked as a tag, a pick off the vertices,
-''' a closed polyline picked on its closing segment and a committed polyline's layer (issue 46).
+''' a closed polyline picked on its closing segment and a committed polyline's layer.
 Public Class PathEdgeCaseTests
 
     Private Shared Function Ent(Of T As Entity)(s As HostSession, handle As Long) As T

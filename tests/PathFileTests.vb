@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' File paths under Mono (issue 17): each job that builds a path with the separator, or reads a data file shipped
+''' File paths under Mono: each job that builds a path with the separator, or reads a data file shipped
 ''' beside the plug-in, runs through its own code (behind the licence gate, or from the host's prompt where
 ''' AppCommands runs it without one) and is checked on the files it reads or writes.
 Public Class PathFileTests

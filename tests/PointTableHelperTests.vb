@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Jobs that run through the point and table helpers mended by issue 46 (SupExtPoint3d, TblSortRows) (issue 46).
+''' Jobs that run through the point and table helpers (SupExtPoint3d, TblSortRows).
 Public Class PointTableHelperTests
 
     ' the node at 5,-5 adds up to 0 but is not the origin

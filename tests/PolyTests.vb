@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Nudge, path, PDF import and polyline editing jobs with input that they refuse or must keep apart (issue 44).
+''' Nudge, path, PDF import and polyline editing jobs with input that they refuse or must keep apart.
 Public Class PolyTests
 
     Private Shared ReadOnly Plate As String = "Surface|90||Vertices=-100,-100,0;100,-100,0;100,100,0;-100,100,0|FaceArray=4;0;1;2;3"

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' The quick keys editor and the grid and table helpers (SupExtDataGrid, SupExtDataTable), run from the dialogs that use them (issue 44).
+''' The quick keys editor and the grid and table helpers (SupExtDataGrid, SupExtDataTable), run from the dialogs that use them.
 Public Class QuickKeyGridTests
     Private Shared ReadOnly PlugInFolder As String = Path.GetDirectoryName(GetType(QuickKeys).Assembly.Location)
     Private Shared ReadOnly UserList As String = Path.Combine(PlugInFolder, "quikusr.dat")

@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' The slips of issues 18 and 29 (wrong results), each through its command as AppCommands calls it behind the
+''' Slips (wrong results), each through its command as AppCommands calls it behind the
 ''' licence gate, on the input that showed the fault.
 Public Class SlipTests
 
@@ -223,7 +223,7 @@ Public Class SlipTests
         End Using
     End Sub
 
-    ' ---- issue 29
+    ' ---- palette and dialog controls
 
     ''' A press and release of the left button on the middle of c, as the display hands them on.
     Private Shared Sub ClickOn(c As Control)

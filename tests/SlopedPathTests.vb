@@ -2,7 +2,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Figure and polyline jobs on sloped figures and arc segments (issue 48).
+''' Figure and polyline jobs on sloped figures and arc segments.
 Public Class SlopedPathTests
 
     ' a figure that climbs and falls is 150 long along its path but only 90 in plan

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Jobs that run through the string and database helpers mended by issue 44 (SupExtStrings, SupGenDatabase) (issue 44).
+''' Jobs that run through the string and database helpers (SupExtStrings, SupGenDatabase).
 Public Class StringDatabaseHelperTests
 
     Private Shared Function Fld(Of T)(f As Object, name As String) As T

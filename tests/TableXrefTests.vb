@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports ToolPac
 
-''' Units, xref attach and linked documents: local survey units, relative inserts and named ODT list styles (issue 44).
+''' Units, xref attach and linked documents: local survey units, relative inserts and named ODT list styles.
 Public Class TableXrefTests
 
     Private Shared ReadOnly Plain As String() = {"Line|30||Layer=0|StartPoint=0,0,0|EndPoint=1,0,0"}

@@ -3,7 +3,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Scale XYZ in a user coordinate system and the data manager's import and record save (issue 46).
+''' Scale XYZ in a user coordinate system and the data manager's import and record save.
 Public Class UcsScaleDataManagerTests
     Private Shared ReadOnly Texts As String() = {
         "DBText|40||Layer=0|TextString=old|Position=0,0,0|Height=1",

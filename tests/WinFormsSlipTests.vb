@@ -5,7 +5,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Slips and Mono WinForms differences of issue 18 (from ImgPikEdt on), each through its command's body as AppCommands
+''' Slips and Mono WinForms differences, each through its command's body as AppCommands
 ''' calls it behind the licence gate.
 Public Class WinFormsSlipTests
 

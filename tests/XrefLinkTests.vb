@@ -4,7 +4,7 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports ToolPac
 
-''' Xref, link and import commands (issues 5 and 10): each runs its own code (behind the licence gate, or from
+''' Xref, link and import commands: each runs its own code (behind the licence gate, or from
 ''' the host's prompt where AppCommands runs it without one) against drawings written here.
 Public Class XrefLinkTests
 
@@ -39,7 +39,7 @@ Public Class XrefLinkTests
         Return found
     End Function
 
-    ' ---- xrefs (issue 5)
+    ' ---- xrefs
 
     <Fact>
     Public Sub XrfPthTypMakesRelativeXrefPathsAbsoluteAndKeepsABackup()
@@ -179,7 +179,7 @@ Public Class XrefLinkTests
         End Using
     End Sub
 
-    ' ---- links (issue 10: run from the host's prompt without the licence gate)
+    ' ---- links (run from the host's prompt without the licence gate)
 
     ''' A text linked to note.txt (relative to the drawing) as LinkSupport stores it, with the source time given.
     Private Shared Function LinkedText(time As String) As String()
@@ -411,7 +411,7 @@ Public Class XrefLinkTests
         End Using
     End Sub
 
-    ' ---- import and export (issue 5)
+    ' ---- import and export
 
     ''' ImpCmdUtils is a Friend module: its bodies are called as AppCommands calls them, by name.
     Private Shared Sub RunImport(name As String, file As String)
