@@ -560,7 +560,7 @@ Public Class AnnotationTests
             Assert.Equal("SECRET", Text(s.Database, &H30))
             Using tr = s.Database.TransactionManager.StartTransaction()
                 Dim xd = Obj(Of DBText)(s.Database, tr, &H30).GetXDataForApplication("DSTP_ANNENCRYPT").AsArray()
-                Assert.Equal(CInt(1071), CInt(xd(2).TypeCode))
+                Assert.Equal(1071, CInt(xd(2).TypeCode))
                 Assert.True(CInt(xd(2).Value) > 0)
             End Using
         End Using
