@@ -70,11 +70,11 @@ Public Class ImgBrowse
 
                     Else
                         ' ziskani dat z xdat    
-                        If CType(ent, DBObject).XData IsNot Nothing Then
+                        If ent.XData IsNot Nothing Then
                             ' This branch runs only when the entity has no hyperlinks at all. An
                             ' entity whose hyperlinks hold no image never has its xdata read.
-                            If CType(ent, DBObject).XData.ToString.Contains(RegNam) Then
-                                Dim myArray As Array = CType(ent, DBObject).GetXDataForApplication(RegNam).AsArray
+                            If ent.XData.ToString.Contains(RegNam) Then
+                                Dim myArray As Array = ent.GetXDataForApplication(RegNam).AsArray
                                 If myArray.Length > 0 Then
                                     For Each tv As TypedValue In myArray
                                         ' Group code 1000 marks an xdata string. The first string

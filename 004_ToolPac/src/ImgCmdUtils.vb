@@ -681,7 +681,7 @@ Module ImgCmdUtils
                             ' The definition is always loaded here before Size is read below.
                             MapImgDef.Load()
                             ' The dictionary was opened for read, so it is upgraded before SetAt.
-                            DirectCast(IMGDIC, DBObject).UpgradeOpen()
+                            IMGDIC.UpgradeOpen()
                             MODELD = IMGDIC.SetAt(IRDNam, MapImgDef)
                             AcTrans.AddNewlyCreatedDBObject(MapImgDef, True)
                             RasImg.ImageDefId = MODELD

@@ -372,7 +372,7 @@ Public Module SupExtCurve
 
 							Using AccPolLin3d As New Polyline3d(Poly3dType.SimplePoly, AdjPntLst.ToCollection, CrvObj.Closed)
 								AccPolLin3d.SetDatabaseDefaults()
-								AccPolLin3d.SetPropertiesFrom(DirectCast(CrvObj, Entity))
+								AccPolLin3d.SetPropertiesFrom(CrvObj)
 								CurBlkTbl.AppendEntity(AccPolLin3d)
 								CurTopTrn.AddNewlyCreatedDBObject(AccPolLin3d, True)
 								Offsets.Add(AccPolLin3d.ObjectId)
@@ -574,7 +574,7 @@ Public Module SupExtCurve
 		' length.
 		BulLst.Add(0.0)
 		Dim LwpQP As New Polyline(PntLst.Count)
-		LwpQP.SetPropertiesFrom(DirectCast(CrvObj, Entity))
+		LwpQP.SetPropertiesFrom(CrvObj)
 		For Par As Integer = 0 To PntLst.Count - 1
 			LwpQP.AddVertexAt(Par, PntLst.Item(Par).To2d, BulLst.Item(Par), 0.0, 0.0)
 		Next Par

@@ -622,12 +622,12 @@ Public Module SupExtEditor
 
                      Dim CreHig As UInteger = ReaDwg.ReadUInt32
                      Dim CreLow As UInteger = ReaDwg.ReadUInt32
-                     Dim CreDat As Date = CType(New Date(((CLng(CreHig) - 1721426) * TimeSpan.TicksPerDay + CLng(CreLow) * TimeSpan.TicksPerMillisecond)), DateTime)
+                     Dim CreDat As Date = New Date(((CLng(CreHig) - 1721426) * TimeSpan.TicksPerDay + CLng(CreLow) * TimeSpan.TicksPerMillisecond))
                      SumInf.Created = CreDat.ToLocalTime.ToString
 
                      Dim ModHig As UInteger = ReaDwg.ReadUInt32
                      Dim ModLow As UInteger = ReaDwg.ReadUInt32
-                     Dim ModDat As Date = CType(New Date(((CLng(ModHig) - 1721426) * TimeSpan.TicksPerDay + CLng(ModLow) * TimeSpan.TicksPerMillisecond)), Date)
+                     Dim ModDat As Date = New Date(((CLng(ModHig) - 1721426) * TimeSpan.TicksPerDay + CLng(ModLow) * TimeSpan.TicksPerMillisecond))
                      SumInf.Modified = ModDat.ToLocalTime.ToString
 
                      Dim PrpCnt As Int16 = ReaDwg.ReadInt16

@@ -79,11 +79,11 @@ Public Module SupExtEntity
                         For Each Cur As Entity In SptCrv
                             ' Each piece takes the original's XData and its layer, color, linetype
                             ' and other common properties.
-                            If CType(ChkEnt, DBObject).XData IsNot Nothing Then CType(Cur, DBObject).XData = CType(ChkEnt, DBObject).XData
+                            If ChkEnt.XData IsNot Nothing Then Cur.XData = ChkEnt.XData
                             Cur.SetPropertiesFrom(ChkEnt)
                             _SpaBtr.AppendEntity(Cur)
                             myTrn.AddNewlyCreatedDBObject(Cur, True)
-                            Break.Add(CType(Cur, DBObject).ObjectId)
+                            Break.Add(Cur.ObjectId)
                         Next
                         ObjEnt.Dispose()
                         ' The original is erased only when DelOrg is set and the split gave at

@@ -17,7 +17,7 @@ Public Module Surfaces
         If SubEnt.Length > 0 Then
             ' The line is never added to the database, so Using disposes it here.
             Using BlcLin As New Line(PriPnt, SecPnt)
-                Intersection = CType(BlcLin, Curve).GetPointAtParameter(doubScl(0) * BlcLin.Length)
+                Intersection = BlcLin.GetPointAtParameter(doubScl(0) * BlcLin.Length)
             End Using
         End If
     End Function
