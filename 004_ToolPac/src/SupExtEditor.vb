@@ -1863,8 +1863,7 @@ Public Module SupExtEditor
       Dim IniSta As Integer = CInt(Application.MainWindow.DeviceIndependentLocation.X)
       Dim IniWid As Integer = CInt(Application.MainWindow.DeviceIndependentSize.Width)
       Dim IniHig As Integer = CInt(Application.MainWindow.DeviceIndependentSize.Height)
-      Dim RectSiz As System.Drawing.Rectangle = New Drawing.Rectangle(IniSta, IniPos, IniWid, IniHig)
-      Return RectSiz
+      Return New Drawing.Rectangle(IniSta, IniPos, IniWid, IniHig)
    End Function
 
    ' --- Zoom Combined Zoom Services
