@@ -56,7 +56,7 @@ Public Module SupExtColorAcd
     String2Index = 7
     If IsValid(ColStr) Then
       Select Case ColStr.ToUpper
-        Case "BYBLOCK" : String2Index = 0
+        Case "BYBLOCK" : String2Index = ColorByBlock
         Case "RED" : String2Index = 1
         Case "YELLOW" : String2Index = 2
         Case "GREEN" : String2Index = 3
