@@ -228,7 +228,7 @@ Public Module SupExtEditor
       Dim Resp As PromptPointResult                                                                             ' Drag Response
       NewLoc = BasPnt                                                                                           ' Set to center location
       Resp = ActEdt.Drag(SelSet, vbLf & "DS> Copy Location: ", AddressOf DragMoveCallback)                      ' Get the location
-      If Resp.Status = 5100 Then
+      If Resp.Status = PromptStatus.OK Then
          Dim BasMtx As Matrix3d = Matrix3d.Displacement(NewLoc.GetVectorTo(Resp.Value))                         ' New Location matrix
 
          For Each Oid As ObjectId In SelSet.GetObjectIds
@@ -249,7 +249,7 @@ Public Module SupExtEditor
       Dim Resp As PromptPointResult                                                                               ' Drag response
       NewLoc = BasPnt                                                                                             ' DragMove Group
       Resp = ActEdt.Drag(SelSet, vbLf & "DS> New Location: ", AddressOf DragMoveCallback)                         ' Drag to new location
-      If Resp.Status = 5100 Then
+      If Resp.Status = PromptStatus.OK Then
          Dim Dis As Vector3d = BasPnt.GetVectorTo(Resp.Value)                                                     ' Move the distance
          For Each CurOid As ObjectId In SelSet.GetObjectIds
             Dim CurDbo As Entity = CurOid.GetObject(OpenMode.ForWrite)                                            ' Obtain the Entity in Write Mode
@@ -1184,7 +1184,7 @@ Public Module SupExtEditor
       TmpCir.Center = BasPnt
       TmpCir.Radius = 1
       Dim CirJig As New CircleJig(TmpCir)
-      If ActEdt.Drag(CirJig).Status = 5100 Then RetVal = TmpCir.Radius
+      If ActEdt.Drag(CirJig).Status = PromptStatus.OK Then RetVal = TmpCir.Radius
       TmpCir.Dispose()
       Application.SetSystemVariable("MODEMACRO", "")                                                    ' Clear the status bar
       Application.SetSystemVariable("OSMODE", OsmVal)                                                   ' Restore the snap modes

@@ -305,7 +305,7 @@ Partial Public Module SupExtText
                         StrPnt = New Point3d(XLst(ColPos + 0), YLst(RowPos + 0), 0)
                         EndPnt = New Point3d(XLst(ColPos + 1), YLst(RowPos + 1), 0)
                         Dim DbnRes As PromptSelectionResult = SupExtEditor.ActEdt.SelectCrossingWindow(StrPnt, EndPnt, EntFlt)
-                        If DbnRes.Status = 5100 Then 'PromptStatus.OK = 5100
+                        If DbnRes.Status = PromptStatus.OK Then
                             Dim TxcAng As New List(Of Double)
                             Dim TxcStr As New SortedDictionary(Of Double, String)
                             For Each TxcOid As ObjectId In DbnRes.Value.GetObjectIds
