@@ -14,7 +14,7 @@ Partial Public Module GenOther
         Dim adb As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using Tr As Transaction = adb.TransactionManager.StartTransaction
             Dim entid As ObjectId = adb.GetObjectId(False, New Handle(ObjHnd), 0)
-            Dim ent As Entity = DirectCast(Tr.GetObject(entid, 0), Entity)
+            Dim ent As Entity = DirectCast(Tr.GetObject(entid, OpenMode.ForRead), Entity)
             If TypeOf ent Is Viewport Then
                 EchoString(ActEdt, "DS> Unable to clone viewport object !!!", True)
                 ' Leaving before Commit lets disposal abort the transaction, so the result stays
@@ -34,15 +34,15 @@ Partial Public Module GenOther
                         ' off here.
                         Dim entlo As ObjectId = LyoMan.GetLayoutId(LyoNam)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-                        Dim Lo1 As Layout = DirectCast(Tr.GetObject(entlo, 0), Layout)
-                        Dim BlockTableRec As BlockTableRecord = DirectCast(Tr.GetObject(Lo1.BlockTableRecordId, 1), BlockTableRecord)
+                        Dim Lo1 As Layout = DirectCast(Tr.GetObject(entlo, OpenMode.ForRead), Layout)
+                        Dim BlockTableRec As BlockTableRecord = DirectCast(Tr.GetObject(Lo1.BlockTableRecordId, OpenMode.ForWrite), BlockTableRecord)
                         BlockTableRec.AssumeOwnershipOf(New ObjectIdCollection(New ObjectId() {im.Item(ent.ObjectId).Value}))
                     End Using
                 End If
                 ' The IdMapping pairs each source id with its clone, which gives the new object's
                 ' id.
                 EntClo = im.Item(ent.ObjectId).Value
-                Dim EntEnt As Entity = DirectCast(Tr.GetObject(EntClo, 0), Entity)
+                Dim EntEnt As Entity = DirectCast(Tr.GetObject(EntClo, OpenMode.ForRead), Entity)
                 ObjCloneX = EntEnt.Handle.Value
             End Using
             Tr.Commit()
@@ -57,7 +57,7 @@ Partial Public Module GenOther
         Using Tr As Transaction = adb.TransactionManager.StartTransaction
             Try
                 Dim entid As ObjectId = adb.GetObjectId(False, New Handle(ObjHnd), 0)
-                Dim ent As Entity = DirectCast(Tr.GetObject(entid, 0), Entity)
+                Dim ent As Entity = DirectCast(Tr.GetObject(entid, OpenMode.ForRead), Entity)
                 If Not LayerLockedX(ent.Layer) Then
                     ' The entity was opened for read (0), so it must be upgraded before Erase.
                     ent.UpgradeOpen()
@@ -87,7 +87,7 @@ Partial Public Module GenOther
         Using Tr As Transaction = adb.TransactionManager.StartTransaction
             Try
                 Dim entid As ObjectId = adb.GetObjectId(False, New Handle(ObjHnd), 0)
-                Dim cur As Curve = DirectCast(Tr.GetObject(entid, 0), Curve)
+                Dim cur As Curve = DirectCast(Tr.GetObject(entid, OpenMode.ForRead), Curve)
                 ' A 3D polyline is flattened onto the XY plane through the origin, along Z, so
                 ' distance and offset are measured in plan.
                 If TypeOf (cur) Is Polyline3d Then
@@ -139,13 +139,13 @@ Partial Public Module GenOther
         Dim adb As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using Tr As Transaction = adb.TransactionManager.StartTransaction
             Dim ent_id As ObjectId = adb.GetObjectId(False, New Handle(ObjHnd), 0)
-            Dim ent As Entity = DirectCast(Tr.GetObject(ent_id, 0), Entity)
+            Dim ent As Entity = DirectCast(Tr.GetObject(ent_id, OpenMode.ForRead), Entity)
             ' The field must sit under the key "TEXT" in the entity's ACAD_FIELD extension
             ' dictionary. GetAt throws if either key is absent.
             If ent.HasFields Then
-                Dim dbd As DBDictionary = DirectCast(Tr.GetObject(ent.ExtensionDictionary, 0), DBDictionary)
-                Dim dbb As DBDictionary = DirectCast(Tr.GetObject(dbd.GetAt("ACAD_FIELD"), 0), DBDictionary)
-                Dim dbf As Field = DirectCast(Tr.GetObject(dbb.GetAt("TEXT"), 1), Field)
+                Dim dbd As DBDictionary = DirectCast(Tr.GetObject(ent.ExtensionDictionary, OpenMode.ForRead), DBDictionary)
+                Dim dbb As DBDictionary = DirectCast(Tr.GetObject(dbd.GetAt("ACAD_FIELD"), OpenMode.ForRead), DBDictionary)
+                Dim dbf As Field = DirectCast(Tr.GetObject(dbb.GetAt("TEXT"), OpenMode.ForWrite), Field)
                 dbf.Evaluate()
             End If
             Tr.Commit()
@@ -159,7 +159,7 @@ Partial Public Module GenOther
         Dim adb As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using Tr As Transaction = adb.TransactionManager.StartTransaction
             Dim ent_id As ObjectId = adb.GetObjectId(False, New Handle(ObjHnd), 0)
-            Dim ent As Entity = DirectCast(Tr.GetObject(ent_id, 0), Entity)
+            Dim ent As Entity = DirectCast(Tr.GetObject(ent_id, OpenMode.ForRead), Entity)
             If ShoLit Then
                 ent.Highlight()
             Else
@@ -179,7 +179,7 @@ Partial Public Module GenOther
             Dim entid As ObjectId = adb.GetObjectId(False, New Handle(ObjHnd), 0)
             ' The entity is opened for write so the line can be flattened in place. With no
             ' Commit, that change is rolled back.
-            Dim ent As Entity = DirectCast(Tr.GetObject(entid, 1), Entity)
+            Dim ent As Entity = DirectCast(Tr.GetObject(entid, OpenMode.ForWrite), Entity)
             If Not Use3D Then
                 If TypeOf ent Is Line Then
                     Using Li2 As Line = ent
@@ -191,7 +191,7 @@ Partial Public Module GenOther
                     Using P3 As Polyline3d = ent
                         Using Pl3 As New Polyline
                             For Each objid As ObjectId In P3
-                                Dim Pvn As PolylineVertex3d = Tr.GetObject(objid, 0)
+                                Dim Pvn As PolylineVertex3d = Tr.GetObject(objid, OpenMode.ForRead)
                                 ' Only the XY of each vertex is kept, with zero bulge and width,
                                 ' so segments stay straight.
                                 Pl3.AddVertexAt(Pl3.NumberOfVertices, New Point2d(Pvn.Position.X, Pvn.Position.Y), 0, 0, 0)
@@ -213,7 +213,7 @@ Partial Public Module GenOther
             Try
                 Dim entid As ObjectId = adb.GetObjectId(False, New Handle(ObjHnd), 0)
                 ' The last argument forces the entity open even on a locked layer.
-                Dim ent As Entity = DirectCast(Tr.GetObject(entid, 1, False, True), Entity)
+                Dim ent As Entity = DirectCast(Tr.GetObject(entid, OpenMode.ForWrite, False, True), Entity)
                 Dim Vet As New Vector3d(OfsVec.X, OfsVec.Y, OfsVec.Z)
                 ent.TransformBy(Matrix3d.Displacement(Vet))
                 ObjMoveX = True
@@ -238,13 +238,13 @@ Partial Public Module GenOther
         Dim Btr As BlockTableRecord
         Using Tr As Transaction = adb.TransactionManager.StartTransaction
             EntIdn = adb.GetObjectId(False, New Handle(ObjHnd), 0)
-            ent = DirectCast(Tr.GetObject(EntIdn, 0), Entity)
+            ent = DirectCast(Tr.GetObject(EntIdn, OpenMode.ForRead), Entity)
             Try
                 res = DirectCast(ent, Curve).GetOffsetCurves(OfsDis)
                 If res.Count > 0 Then
                     Btr = Nothing
                     ' New curves go into the same owner block as the source.
-                    Btr = DirectCast(Tr.GetObject(ent.BlockId, 1), BlockTableRecord)
+                    Btr = DirectCast(Tr.GetObject(ent.BlockId, OpenMode.ForWrite), BlockTableRecord)
                     For Each dObj As DBObject In res
                         Btr.AppendEntity(DirectCast(dObj, Entity))
                         Tr.AddNewlyCreatedDBObject(dObj, True)
@@ -270,7 +270,7 @@ Partial Public Module GenOther
         Dim adb As Database = Application.DocumentManager.MdiActiveDocument.Database
         Using Tr As Transaction = adb.TransactionManager.StartTransaction
             Dim ent_id As ObjectId = adb.GetObjectId(False, New Handle(ObjHnd), 0)
-            Dim cur As Curve = DirectCast(Tr.GetObject(ent_id, 0), Curve)
+            Dim cur As Curve = DirectCast(Tr.GetObject(ent_id, OpenMode.ForRead), Curve)
             ' A distance outside 0 to the curve length throws, and no exception is caught here.
             For Each DisItm As Double In DisLst
                 ObjPointsAtDistX.Add(P3D2XYZ(cur.GetPointAtDist(DisItm)))

@@ -40,11 +40,11 @@ Partial Public Class ObjManager    'all objects
         Dim DimID As New ObjectId
         DimID = ObjectId.Null
         Dim DimStytbl As DimStyleTable = _
-           DatBas.DimStyleTableId.GetObject(0, False)
+           DatBas.DimStyleTableId.GetObject(OpenMode.ForRead, False)
         ' Records from attached xrefs are skipped, so only this drawing's own Standard style
         ' becomes the replacement.
         For Each DimStyOid As ObjectId In DimStytbl
-            Dim DimRec As DimStyleTableRecord = TrnAct.GetObject(DimStyOid, 0)
+            Dim DimRec As DimStyleTableRecord = TrnAct.GetObject(DimStyOid, OpenMode.ForRead)
             If Not DimRec.IsDependent Then
                 If DimRec.Name = "Standard" Then
                     DimID = DimRec.ObjectId
@@ -58,11 +58,11 @@ Partial Public Class ObjManager    'all objects
         ' At level 1 nothing is reassigned, so styles still used by dimensions survive Purge and
         ' come back in the result.
         If UseLev > 1 Then
-            Dim BlkTbl As BlockTable = TrnAct.GetObject(DatBas.BlockTableId, 0, False)
+            Dim BlkTbl As BlockTable = TrnAct.GetObject(DatBas.BlockTableId, OpenMode.ForRead, False)
             For Each BTR As ObjectId In BlkTbl
-                Dim BtrRec As BlockTableRecord = TrnAct.GetObject(BTR, 0, False, True)
+                Dim BtrRec As BlockTableRecord = TrnAct.GetObject(BTR, OpenMode.ForRead, False, True)
                 For Each EntId As ObjectId In BtrRec
-                    Dim Ent As Entity = TrnAct.GetObject(EntId, 0, False, True)
+                    Dim Ent As Entity = TrnAct.GetObject(EntId, OpenMode.ForRead, False, True)
                     If TypeOf Ent Is Dimension Then
                         Dim Dim1 As Dimension = Ent
                         If OidCol.Contains(Dim1.DimensionStyle) Then
@@ -77,8 +77,7 @@ Partial Public Class ObjManager    'all objects
         ' referenced.
         DatBas.Purge(OidCol)
         For Each Sid As ObjectId In OidCol
-            ' 1 is OpenMode.ForWrite; the 0 passed elsewhere is ForRead.
-            Dim SRec As DimStyleTableRecord = TrnAct.GetObject(Sid, 1)
+            Dim SRec As DimStyleTableRecord = TrnAct.GetObject(Sid, OpenMode.ForWrite)
             SRec.Erase()
             OidColPur.Remove(Sid)
         Next
@@ -98,10 +97,10 @@ Partial Public Class ObjManager    'all objects
         Dim OidColPur As New ObjectIdCollection
         OidColPur = GenOther.OidCollectionCloneX(OidCol)
         Dim GroupDic As DBDictionary =
-            TrnAct.GetObject(DatBas.GroupDictionaryId, 0)
+            TrnAct.GetObject(DatBas.GroupDictionaryId, OpenMode.ForRead)
         For Each Record As DictionaryEntry In GroupDic
             Dim Delete2 As Boolean = False
-            Dim Gr1 As Group = TrnAct.GetObject(Record.Value, 0)
+            Dim Gr1 As Group = TrnAct.GetObject(Record.Value, OpenMode.ForRead)
             If OidCol.Contains(Gr1.ObjectId) Then
                 Select Case UseLev
                     Case = 2 'if empty
@@ -142,28 +141,28 @@ Partial Public Class ObjManager    'all objects
         Dim ReLock As New List(Of ObjectId)
         ' Every selected layer is unlocked, whether or not it was locked. The ones that were locked
         ' and survive the purge are locked again at the end.
-        Using Lt1 As LayerTable = DatBas.LayerTableId.GetObject(0, False)
+        Using Lt1 As LayerTable = DatBas.LayerTableId.GetObject(OpenMode.ForRead, False)
             For Each Lid As ObjectId In Lt1
-                Dim Lyr1 As LayerTableRecord = TrnAct.GetObject(Lid, 1, False)
+                Dim Lyr1 As LayerTableRecord = TrnAct.GetObject(Lid, OpenMode.ForWrite, False)
                 If OidCol.Contains(Lyr1.ObjectId) Then
                     If Lyr1.IsLocked Then ReLock.Add(Lyr1.ObjectId)
                     Lyr1.IsLocked = False
                 End If
             Next
         End Using
-        Dim Btab As BlockTable = TrnAct.GetObject(DatBas.BlockTableId, 0, False)
+        Dim Btab As BlockTable = TrnAct.GetObject(DatBas.BlockTableId, OpenMode.ForRead, False)
         For Each BtrId As ObjectId In Btab
-            Dim Btr As BlockTableRecord = TrnAct.GetObject(BtrId, 0, False, True)
+            Dim Btr As BlockTableRecord = TrnAct.GetObject(BtrId, OpenMode.ForRead, False, True)
             For Each EntId As ObjectId In Btr
-                Using Ent As Entity = TrnAct.GetObject(EntId, 0, False, True)
+                Using Ent As Entity = TrnAct.GetObject(EntId, OpenMode.ForRead, False, True)
                     ' Attribute references belong to their block reference, not to the block table
                     ' record, so the outer loop never reaches them.
                     If TypeOf Ent Is BlockReference Then
-                        Dim Blk As BlockReference = EntId.GetObject(0, False, True)
+                        Dim Blk As BlockReference = EntId.GetObject(OpenMode.ForRead, False, True)
                         If Blk.AttributeCollection.Count > 0 Then
                             For Each AId As ObjectId In Blk.AttributeCollection
                                 Dim Att As AttributeReference =
-                               TrnAct.GetObject(AId, 0, False, True)
+                               TrnAct.GetObject(AId, OpenMode.ForRead, False, True)
                                 If OidCol.Contains(Att.LayerId) Then
                                     If Not ObjDic.ContainsKey(Att.LayerId) Then
                                         ObjDic.Add(Att.LayerId, New ObjectIdCollection)
@@ -199,7 +198,7 @@ Partial Public Class ObjManager    'all objects
         ' This runs after the entities are moved or erased, so they no longer hold the layers.
         DatBas.Purge(OidCol)
         For Each Sid As ObjectId In OidCol
-            Dim SRec As LayerTableRecord = TrnAct.GetObject(Sid, 1)
+            Dim SRec As LayerTableRecord = TrnAct.GetObject(Sid, OpenMode.ForWrite)
             SRec.Erase()
             OidColPur.Remove(Sid)
         Next
@@ -208,7 +207,7 @@ Partial Public Class ObjManager    'all objects
                 ' Erased layers are skipped because they can no longer be opened for write.
                 If Not TOid.IsErased Then
                     Dim Lyr1 As LayerTableRecord =
-                    TrnAct.GetObject(TOid, 1, False)
+                    TrnAct.GetObject(TOid, OpenMode.ForWrite, False)
                     Lyr1.IsLocked = True
                 End If
             Next
@@ -229,7 +228,7 @@ Partial Public Class ObjManager    'all objects
         OidColPur = GenOther.OidCollectionCloneX(OidCol)
         Dim ContId As New ObjectId
         ContId = ObjectId.Null
-        Dim TypeTabl As LinetypeTable = DatBas.LinetypeTableId.GetObject(0, False)
+        Dim TypeTabl As LinetypeTable = DatBas.LinetypeTableId.GetObject(OpenMode.ForRead, False)
         For Each LTOid As ObjectId In TypeTabl
             Dim LTRec As LinetypeTableRecord = _
                TrnAct.GetObject(LTOid, OpenMode.ForRead)
@@ -242,11 +241,11 @@ Partial Public Class ObjManager    'all objects
         Next
         If OidCol.Contains(DatBas.Celtype) Then DatBas.Celtype = ContId
         If UseLev > 1 Then
-            Dim BlkTbl As BlockTable = TrnAct.GetObject(DatBas.BlockTableId, 0, False)
+            Dim BlkTbl As BlockTable = TrnAct.GetObject(DatBas.BlockTableId, OpenMode.ForRead, False)
             For Each BTR As ObjectId In BlkTbl
-                Dim BtrRec As BlockTableRecord = TrnAct.GetObject(BTR, 0, False, True)
+                Dim BtrRec As BlockTableRecord = TrnAct.GetObject(BTR, OpenMode.ForRead, False, True)
                 For Each EntId As ObjectId In BtrRec
-                    Dim Ent As Entity = TrnAct.GetObject(EntId, 0, False, True)
+                    Dim Ent As Entity = TrnAct.GetObject(EntId, OpenMode.ForRead, False, True)
                     If OidCol.Contains(Ent.LinetypeId) Then
                         Ent.UpgradeOpen()
                         Ent.LinetypeId = ContId
@@ -257,7 +256,7 @@ Partial Public Class ObjManager    'all objects
         DatBas.Purge(OidCol)
         For Each Sid As ObjectId In OidCol
             Dim SRec As LinetypeTableRecord =
-           TrnAct.GetObject(Sid, 1)
+           TrnAct.GetObject(Sid, OpenMode.ForWrite)
             SRec.Erase()
             OidColPur.Remove(Sid)
         Next
@@ -279,9 +278,9 @@ Partial Public Class ObjManager    'all objects
         Next
         Dim Mlid As New ObjectId
         Mlid = ObjectId.Null
-        Dim MatDic As DBDictionary = TrnAct.GetObject(DatBas.MaterialDictionaryId, 0)
+        Dim MatDic As DBDictionary = TrnAct.GetObject(DatBas.MaterialDictionaryId, OpenMode.ForRead)
         For Each MatRec As DictionaryEntry In MatDic
-            Dim Ml1 As Material = TrnAct.GetObject(MatRec.Value, 0)
+            Dim Ml1 As Material = TrnAct.GetObject(MatRec.Value, OpenMode.ForRead)
             If Ml1.Name = "ByLayer" Then
                 Mlid = Ml1.ObjectId
                 Exit For
@@ -289,12 +288,12 @@ Partial Public Class ObjManager    'all objects
         Next
         If UseLev > 1 Then
             Dim BlkTbl As BlockTable =
-                TrnAct.GetObject(DatBas.BlockTableId, 0, False)
+                TrnAct.GetObject(DatBas.BlockTableId, OpenMode.ForRead, False)
             For Each BTR As ObjectId In BlkTbl
                 Dim BtrRec As BlockTableRecord =
-                    TrnAct.GetObject(BTR, 0, False, True)
+                    TrnAct.GetObject(BTR, OpenMode.ForRead, False, True)
                 For Each EntId As ObjectId In BtrRec
-                    Dim Ent As Entity = TrnAct.GetObject(EntId, 0, False, True)
+                    Dim Ent As Entity = TrnAct.GetObject(EntId, OpenMode.ForRead, False, True)
                     If OidCol.Contains(Ent.MaterialId) Then
                         Ent.UpgradeOpen()
                         Ent.MaterialId = Mlid
@@ -305,7 +304,7 @@ Partial Public Class ObjManager    'all objects
         DatBas.Purge(OidCol)
         For Each Sid As ObjectId In OidCol
             Dim SRec As Material =
-                TrnAct.GetObject(Sid, 1)
+                TrnAct.GetObject(Sid, OpenMode.ForWrite)
             SRec.Erase()
             OidColPur.Remove(Sid)
         Next

@@ -925,7 +925,7 @@ Public Module PolyCmdUtils
                     ' The last argument opens the entity even when it is on a locked layer,
                     ' matching the option set above.
                     Dim selEnt As Entity = actTrn.GetObject(polRes.ObjectId, OpenMode.ForWrite, True, True)
-                    Dim pljObj As Curve = actTrn.GetObject(polRes.ObjectId, 0)
+                    Dim pljObj As Curve = actTrn.GetObject(polRes.ObjectId, OpenMode.ForRead)
 
                     ' A 3D polyline is projected onto the XY plane so that the closest point and
                     ' its parameter follow the plan-view pick whatever the vertex elevations are.
