@@ -545,7 +545,7 @@ Public Module DrawCmdUtils
         Using LtrDbs As Transaction = ActDbs.TransactionManager.StartTransaction()
 
             'TRACK THE ORIGINAL
-            Dim LdbLn1 As Double = CType(SupGenMath.Distance(LprFirs.Value, LprSeco.Value, False), Double)
+            Dim LdbLn1 As Double = SupGenMath.Distance(LprFirs.Value, LprSeco.Value, False)
 
             'TRACK THE PARTIAL
             Dim LdbLn2 As Double = SupGenDouble.DivideBy(SupExtInteger.ToDouble(LpiRpre.Value), SupExtInteger.ToDouble(LpiRpre1.Value))
@@ -615,7 +615,7 @@ Public Module DrawCmdUtils
         ' The direction runs from the recovered end to the snapped end. Picking nearer the other
         ' half can snap the other end and reverse the label direction.
         Dim LazdTst As Double = SupGenMath.Azimuth(LpoxPsa, LpoePsa)
-        Dim LsdDis As Double = CType(SupGenMath.Distance(LpoxPsa, LpoePsa, False), Double)
+        Dim LsdDis As Double = SupGenMath.Distance(LpoxPsa, LpoePsa, False)
         Dim LndRnd As Integer = SupExtEditor.Decimals(SupExtEditor.ActEdt)
         ' LabOpt "B" selects the bearing text. Any other value selects the DMS angle.
         Dim LsdBea As String = SupGenFormat.FmtDmsAng(LazdTst, 0)
@@ -1013,17 +1013,17 @@ Public Module DrawCmdUtils
         If LprObj.Status <> PromptStatus.OK Then Exit Sub
 
         'ITERATE TO EVERY MEASURE POINT REQUIRED
-        Dim LblCon As Boolean = CType(False, Boolean)
+        Dim LblCon As Boolean = False
         ' The loop repeats until a prompt returns anything but OK. With AllowNone set, Enter ends
         ' it.
         While LblCon = False
 
             'PROMPT THE DISTANCE.
             Dim LpdGetter As PromptDoubleOptions = New PromptDoubleOptions(ControlChars.CrLf + "DS> Percent Distance (0.0 to 100.0):")
-            LpdGetter.AllowNone = CType(True, Boolean)
+            LpdGetter.AllowNone = True
             Dim LprGetDist As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(LpdGetter)
             If LprGetDist.Status <> PromptStatus.OK Then
-                LblCon = CType(True, Boolean)
+                LblCon = True
             Else
 
                 'START DBASE TRANSACTION
@@ -1089,7 +1089,7 @@ Public Module DrawCmdUtils
             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing ... Please Wait", True)
             'ARRANGE FOR MINIUM ANGLE.
             'DEF.AS BINGO A PASS IN WHICH NO POINT OF CONTOUR IS PICKED.
-            Dim LblBng As Boolean = CType(False, Boolean)
+            Dim LblBng As Boolean = False
             'RPS CONTAINS THE POINTS OF CONTOUR.
             'RPS LENGTH IS DEFINED BY BINGO SO IT IS DYNAMIC.
             Dim LlpRps As New List(Of GenTypeDef.PointXYZ)
@@ -1133,12 +1133,12 @@ Public Module DrawCmdUtils
                         LpsBas = LlpRps(LlpRps.Count - 1)
                         LlpRps.Add(LpsaSmb(CInt(LilNxt)))
                     Else
-                        LblBng = CType(True, Boolean)
+                        LblBng = True
                     End If
                 Else
                     ' No candidate was found, for example when every node coincides with the
                     ' current vertex or the base, so the walk stops with what it has.
-                    LblBng = CType(True, Boolean)
+                    LblBng = True
                 End If
 
             Loop While LblBng = False
@@ -1151,7 +1151,7 @@ Public Module DrawCmdUtils
                 LdpPl2.Color = CInt(SupExtEditor.ActiveColor)
                 GenPolyline.PolylineResizeX(LdpPl2, LlpRps.Count, True)
                 LdpPl2.VtxPts = LlpRps.ToArray
-                LdpPl2.Closed = CType(True, Boolean)
+                LdpPl2.Closed = True
                 GenOther.PolyAddX("Model", LdpPl2)
             End If
 
@@ -1166,9 +1166,9 @@ Public Module DrawCmdUtils
         SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
         ' Azimuths here count clockwise from north, as the keywords show: North 0, East 90, South
         ' 180, West 270. The traverse therefore starts heading north.
-        Dim LdbAzm As Double = CType(0.0, Double)
-        Dim LitRes As Integer = CType(-1, Integer)
-        Dim LblExt As Boolean = CType(False, Boolean)
+        Dim LdbAzm As Double = 0.0
+        Dim LitRes As Integer = -1
+        Dim LblExt As Boolean = False
         '
         'GET THE STARTING POINT
         Dim LpoBeg As PromptPointOptions = New PromptPointOptions(ControlChars.CrLf + "DS> Starting Point:")
@@ -1183,7 +1183,7 @@ Public Module DrawCmdUtils
         Using LtrDbs As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
             'GET A DISTANCE OR AN ANGLE POINT.
             '
-            While LblExt = CType(False, Boolean)
+            While LblExt = False
 
                 '[SELECT THE DISTANCE OR ANGLE RESPONSE]
                 Dim LpdTrv As PromptDistanceOptions = New PromptDistanceOptions(ControlChars.CrLf + "DS> Enter Distance or :")
@@ -1199,7 +1199,7 @@ Public Module DrawCmdUtils
                 ' Undo is offered only once a segment exists. Removing the last point then always
                 ' leaves at least the starting point, so LpoCur can be read back.
                 If LlpPts.Count > 1 Then LpdTrv.Keywords.Add("Undo")
-                LpdTrv.AllowNone = CType(True, Boolean)
+                LpdTrv.AllowNone = True
                 '
                 Dim LprDis As PromptDoubleResult = SupExtEditor.ActEdt.GetDistance(LpdTrv)
                 ' Transient graphics are cleared and every committed segment is redrawn on each
@@ -1219,18 +1219,18 @@ Public Module DrawCmdUtils
                         Case "ANGLE"
                             Dim LpaAng As PromptAngleOptions = New PromptAngleOptions(ControlChars.CrLf + "DS> Enter or Pick Two Points for New Angle Direction:")
                             LpaAng.BasePoint = LpoCur
-                            LpaAng.UseBasePoint = CType(True, Boolean)
+                            LpaAng.UseBasePoint = True
                             ' GetAngle returns a math angle. It is converted so that it matches
                             ' the azimuth convention of the other keywords.
                             Dim LprAng As PromptDoubleResult = SupExtEditor.ActEdt.GetAngle(LpaAng)
                             If LprAng.Status = PromptStatus.OK Then LdbAzm = SupGenMath.Math2Azimuth(LprAng.Value)
 
                         Case "CLOSE"
-                            LblExt = CType(True, Boolean)
-                            LitRes = CType(1, Integer)
+                            LblExt = True
+                            LitRes = 1
 
                         Case "EAST"
-                            LdbAzm = CDbl(90.0)
+                            LdbAzm = 90.0
 
                         Case "FLIP"
                             LdbAzm = LdbAzm + 180.0
@@ -1239,13 +1239,13 @@ Public Module DrawCmdUtils
                             LdbAzm = LdbAzm - 90.0
 
                         Case "NORTH"
-                            LdbAzm = CDbl(0.0)
+                            LdbAzm = 0.0
 
                         Case "RIGHT"
                             LdbAzm = LdbAzm + 90.0
 
                         Case "SOUTH"
-                            LdbAzm = CDbl(180.0)
+                            LdbAzm = 180.0
 
                         Case "UNDO"
                             If LlpPts.Count > 0 Then
@@ -1260,11 +1260,11 @@ Public Module DrawCmdUtils
                             End If
 
                         Case "WEST"
-                            LdbAzm = CDbl(270.0)
+                            LdbAzm = 270.0
 
                     End Select
 
-                    If LblExt = CType(False, Boolean) Then
+                    If LblExt = False Then
                         ' Keeps the azimuth inside 0..360. Left from 0 gives -90, which becomes
                         ' 270; Flip from 270 gives 450, which becomes 90. Keyword steps of ±90 or
                         ' +180 from an in-range value need at most one wrap.
@@ -1277,7 +1277,7 @@ Public Module DrawCmdUtils
 
                     '[COMPUTE END POINT, CREATE THE LINE, RE-DRAW THE POINTER]
                 ElseIf LprDis.Status = PromptStatus.OK Then
-                    Dim LdbDst As Double = CType(LprDis.Value, Double)
+                    Dim LdbDst As Double = LprDis.Value
                     ' The next point lies at the entered distance along the current azimuth from
                     ' the current point. Each accepted distance extends the list by one vertex.
                     Dim LpoEnd As Point3d = SupGenMath.PntPolar(LpoCur, LdbAzm, LdbDst, Double.MinValue)
@@ -1289,15 +1289,15 @@ Public Module DrawCmdUtils
                     'EXIT LOOP ON ESC WITHOUT CREATING THE POLYLINE.
                 ElseIf LprDis.Status = PromptStatus.Cancel Then
                     ' Esc sets LitRes to -1, which discards the traverse. No polyline is created.
-                    LblExt = CType(True, Boolean)
-                    LitRes = CType(-1, Integer)
+                    LblExt = True
+                    LitRes = -1
 
                     'EXIT LOOP ON ENTER CREATING AN OPEN POLYLINE.
                 Else
                     ' Enter or any other non-keyword status ends with LitRes 0, which gives an
                     ' open polyline. The Close keyword sets 1, which gives a closed one.
-                    LblExt = CType(True, Boolean)
-                    LitRes = CType(0, Integer)
+                    LblExt = True
+                    LitRes = 0
                 End If
 
                 '[RE-DRAW THE POINTER]
@@ -1317,9 +1317,9 @@ Public Module DrawCmdUtils
                     'GET THE MODELSPACE
                     Dim LbtRec As BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, OpenMode.ForWrite)
                     'CREATE POLYLINE.
-                    Using LpyNew As New Polyline(CType(LlpPts.Count, Integer))
+                    Using LpyNew As New Polyline(LlpPts.Count)
                         LpyNew.SetDatabaseDefaults()
-                        Dim LitIdx As Integer = CType(0, Integer)
+                        Dim LitIdx As Integer = 0
                         ' Vertices are flattened to 2D, so the polyline takes its elevation from
                         ' the database defaults, not from the picked Z values.
                         For LitIdx = 0 To LlpPts.Count - 1
@@ -1328,7 +1328,7 @@ Public Module DrawCmdUtils
                         Next
                         ' Plinegen makes the linetype pattern run continuously across vertices
                         ' instead of restarting at each one.
-                        LpyNew.Plinegen = CType(True, Boolean)
+                        LpyNew.Plinegen = True
                         LpyNew.Closed = CType(IIf(LitRes = 1, True, False), Boolean)
                         LbtRec.AppendEntity(LpyNew)
                         LtrPly.AddNewlyCreatedDBObject(LpyNew, True)
