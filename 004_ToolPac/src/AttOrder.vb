@@ -49,7 +49,7 @@ Public Class AttOrder
                     ' inserts that carry attributes.
                     SelByr.Add(New TypedValue(0, "INSERT"))
                     SelByr.Add(New TypedValue(2, BlockNames(BlkLst.Text)))
-                    SelByr.Add(New TypedValue(66, CInt(1)))
+                    SelByr.Add(New TypedValue(66, 1))
                     Dim SelFil As New SelectionFilter(SelByr.ToArray)
                     Dim PmtRes As PromptSelectionResult = ActEdt.SelectAll(SelFil)
                     If PmtRes.Status = PromptStatus.OK Then
@@ -161,7 +161,7 @@ Public Class AttOrder
         Dim SelByr As New List(Of TypedValue)
         SelByr.Add(New TypedValue(0, "INSERT"))
         SelByr.Add(New TypedValue(2, BlockNames(BlkLst.Text)))
-        SelByr.Add(New TypedValue(66, CInt(1)))
+        SelByr.Add(New TypedValue(66, 1))
         Dim SelFil As New SelectionFilter(SelByr.ToArray)
         Dim PmtRes As PromptSelectionResult = ActEdt.GetSelection(SelFil)
         If PmtRes.Status = PromptStatus.OK Then

@@ -293,7 +293,7 @@ Partial Public Class ObjManager
 
         ' With no stored value, the list falls back to index 0 and the splitter to the current
         ' panel width.
-        PurLvl.SelectedIndex = CInt(SupExtRegistry.RegGetValue("ToolPac", ObjKey, "PurLvl", CInt(0)))
+        PurLvl.SelectedIndex = CInt(SupExtRegistry.RegGetValue("ToolPac", ObjKey, "PurLvl", 0))
         SplCon.SplitterDistance = CInt(SupExtRegistry.RegGetValue("ToolPac", ObjKey, "SplCon", SplCon.Panel1.Width))
 
         ' The dialog always works on the document that is active when it loads.
