@@ -927,7 +927,7 @@ Public Module LinkSupport
         Dim RegDoc As RegAppTable = CType(TrnAct.GetObject(DatBas.RegAppTableId, OpenMode.ForWrite), RegAppTable)
         If Not RegDoc.Has(RegNam) Then
             Dim TmpReg As New RegAppTableRecord With {.Name = RegNam}
-            RegDoc.Add(CType(TmpReg, SymbolTableRecord))
+            RegDoc.Add(TmpReg)
             TrnAct.AddNewlyCreatedDBObject(TmpReg, True)
         End If
     End Sub
