@@ -905,7 +905,7 @@ Public Module LinkSupport
         Dim FilLst(1) As TypedValue
         ' Matches entities of any type that carry extended data under RegNam.
         FilLst.SetValue(New TypedValue(DxfCode.Start, "*"), 0)
-        FilLst.SetValue(New TypedValue(1001, RegNam), 1)
+        FilLst.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, RegNam), 1)
         Dim SelFlt = New SelectionFilter(FilLst)
         Dim ActEdt As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim PmtSel As PromptSelectionResult = Nothing

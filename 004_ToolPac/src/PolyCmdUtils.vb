@@ -127,7 +127,7 @@ Public Module PolyCmdUtils
             'Select and Save Point Entities ---------------------------------------------------------------------------------------------------------
             Using TmpTrn As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 Dim ActEdr As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-                Dim PntFlt() As TypedValue = {New TypedValue(0, "POINT")}
+                Dim PntFlt() As TypedValue = {New TypedValue(DxfCode.Start, "POINT")}
                 Dim FltSet As New SelectionFilter(PntFlt)
                 ' All POINT entities in the drawing are used, not just a user selection.
                 Dim SelRes As PromptSelectionResult = ActEdr.SelectAll(FltSet)
