@@ -336,7 +336,7 @@ Public Module FacCmdUtils
                                         Using newFace As Face = acFace.Clone
                                             ' The offset copy goes on the current layer with color
                                             ' ByLayer, whatever the source face used.
-                                            newFace.LayerId = SupExtDatabase.ActDbs.Clayer : newFace.ColorIndex = 256 'ByLayer
+                                            newFace.LayerId = SupExtDatabase.ActDbs.Clayer : newFace.ColorIndex = ColorByLayer
                                             Dim acNrm As Vector3d = SupExtFace.Normal(acFace)
                                             acNrm = acNrm.MultiplyBy(pDbleRes.Value)
                                             ' The copy is moved along the face normal by the

@@ -221,7 +221,7 @@ Partial Public Module ObjCmdUtils
                 End If
 
                 pEnt.LayerId = pDic.Item(pNam)
-                pEnt.ColorIndex = 256
+                pEnt.ColorIndex = ColorByLayer
 
             Next
 

@@ -98,8 +98,7 @@ Partial Public Class ObjManager
                             ' Database defaults are applied first so they do not overwrite the
                             ' color, rotation and scale set below.
                             XrfRef.SetDatabaseDefaults(DatBas)
-                            ' Color index 256 is ByLayer.
-                            XrfRef.ColorIndex = 256
+                            XrfRef.ColorIndex = ColorByLayer
                             XrfRef.Rotation = InsRot
                             XrfRef.ScaleFactors = New Scale3d(InsScl, InsScl, InsScl)
 

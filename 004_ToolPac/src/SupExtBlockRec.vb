@@ -260,8 +260,7 @@ Public Module SupExtBlockRec
         Dim BlkRef As New BlockReference(InsPnt, InsRec.ObjectId)
         BlkRef.SetDatabaseDefaults()
         BlkRef.Rotation = RotAng
-        ' Color index 0 is ByBlock.
-        BlkRef.ColorIndex = 0
+        BlkRef.ColorIndex = ColorByBlock
         ' The same scale factor applies on all three axes.
         BlkRef.ScaleFactors = New Scale3d(SclFac, SclFac, SclFac)
         BlkRef.Normal = Vector3d.ZAxis

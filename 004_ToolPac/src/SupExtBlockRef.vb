@@ -278,7 +278,7 @@ Public Module SupExtBlockRef
                     myPlt.SetPropertiesFrom(xObj)
                     ' A ByLayer colour is replaced by the layer's index colour so the polyline
                     ' keeps its look wherever it goes. Layers with a true colour leave it ByLayer.
-                    If myPlt.ColorIndex = 256 Then
+                    If myPlt.ColorIndex = ColorByLayer Then
                         Dim xlay = DirectCast(xLayTbl(myPlt.Layer).GetObject(OpenMode.ForRead), LayerTableRecord)
                         If xlay.Color.ColorMethod = Autodesk.AutoCAD.Colors.ColorMethod.ByAci Then
                             myPlt.ColorIndex = xlay.Color.ColorIndex

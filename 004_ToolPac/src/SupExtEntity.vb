@@ -514,7 +514,7 @@ Public Module SupExtEntity
         Dim RtnCol As Integer = 256
         ' Index 256 means ByLayer and is resolved through the layer. A true-color layer is
         ' converted to an ACI index from its RGB value.
-        If ChkEnt.Color.ColorIndex = 256 Then
+        If ChkEnt.Color.ColorIndex = ColorByLayer Then
             Dim ObjLay As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             If ObjLay.Color.ColorMethod = ColorMethod.ByAci Then
                 RtnCol = ObjLay.Color.ColorIndex
@@ -529,7 +529,7 @@ Public Module SupExtEntity
 
     <System.Runtime.CompilerServices.Extension()>
     Public Function TrueColor(ByVal ChkEnt As Entity) As System.Drawing.Color
-        If ChkEnt.ColorIndex = 256 Then
+        If ChkEnt.ColorIndex = ColorByLayer Then
             Dim ObjLay As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             TrueColor = ObjLay.Color.ColorValue
             If ChkEnt.Transparency.IsByAlpha Then
