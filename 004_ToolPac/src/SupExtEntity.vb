@@ -79,11 +79,11 @@ Public Module SupExtEntity
                         For Each Cur As Entity In SptCrv
                             ' Each piece takes the original's XData and its layer, color, linetype
                             ' and other common properties.
-                            If CType(ChkEnt, DBObject).XData IsNot Nothing Then CType(Cur, DBObject).XData = CType(ChkEnt, DBObject).XData
+                            If ChkEnt.XData IsNot Nothing Then Cur.XData = ChkEnt.XData
                             Cur.SetPropertiesFrom(ChkEnt)
                             _SpaBtr.AppendEntity(Cur)
                             myTrn.AddNewlyCreatedDBObject(Cur, True)
-                            Break.Add(CType(Cur, DBObject).ObjectId)
+                            Break.Add(Cur.ObjectId)
                         Next
                         ObjEnt.Dispose()
                         ' The original is erased only when DelOrg is set and the split gave at
@@ -514,7 +514,7 @@ Public Module SupExtEntity
         Dim RtnCol As Integer = 256
         ' Index 256 means ByLayer and is resolved through the layer. A true-color layer is
         ' converted to an ACI index from its RGB value.
-        If ChkEnt.Color.ColorIndex = 256 Then
+        If ChkEnt.Color.ColorIndex = ColorByLayer Then
             Dim ObjLay As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             If ObjLay.Color.ColorMethod = ColorMethod.ByAci Then
                 RtnCol = ObjLay.Color.ColorIndex
@@ -529,7 +529,7 @@ Public Module SupExtEntity
 
     <System.Runtime.CompilerServices.Extension()>
     Public Function TrueColor(ByVal ChkEnt As Entity) As System.Drawing.Color
-        If ChkEnt.ColorIndex = 256 Then
+        If ChkEnt.ColorIndex = ColorByLayer Then
             Dim ObjLay As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             TrueColor = ObjLay.Color.ColorValue
             If ChkEnt.Transparency.IsByAlpha Then
