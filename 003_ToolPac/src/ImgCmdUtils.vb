@@ -877,8 +877,7 @@ Public Module ImgCmdUtils
     Private Function PolarPoint(ByVal BasPnt As Point3d, ByVal UseAng As Double, ByVal HorDis As Double) As Point3d
         Dim DltHor As Double = HorDis * Cos(UseAng)
         Dim DltVer As Double = HorDis * Sin(UseAng)
-        Dim FndPnt As Point3d = New Point3d(BasPnt.X + DltHor, BasPnt.Y + DltVer, BasPnt.Z)
-        Return FndPnt
+        Return New Point3d(BasPnt.X + DltHor, BasPnt.Y + DltVer, BasPnt.Z)
     End Function
 
     ''' <summary>
@@ -887,8 +886,7 @@ Public Module ImgCmdUtils
     ''' </summary>
     Private Function AngleFromX(ByVal BegPnt As Point3d, ByVal EndPnt As Point3d) As Double
         Dim PlnNul As New Plane(New Point3d(0.0, 0.0, 0.0), New Vector3d(0, 0, 1))
-        Dim AngXrz As Double = (EndPnt - BegPnt).AngleOnPlane(PlnNul)
-        Return AngXrz
+        Return (EndPnt - BegPnt).AngleOnPlane(PlnNul)
     End Function
 
     ''' <summary>

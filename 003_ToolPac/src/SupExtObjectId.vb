@@ -101,8 +101,7 @@ Public Module SupExtObjectId
     Public Function ObjVal2Oid(OidInt As Integer) As ObjectId '22-3-17
         ' The number is the in-memory id, so it is only meaningful when taken from a live ObjectId
         ' in this session.
-        Dim RtnVal = New ObjectId(New IntPtr(OidInt))
-        Return RtnVal
+        Return New ObjectId(New IntPtr(OidInt))
     End Function
 
     <CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")>
