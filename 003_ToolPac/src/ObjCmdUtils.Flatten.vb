@@ -31,12 +31,12 @@ Partial Public Module ObjCmdUtils
         ' Copied into a List so that ids can be removed after the optional check.
         Dim IdSet As New List(Of ObjectId)(psour.Value.GetObjectIds)
 
-        Dim pKyWuks = New PromptKeywordOptions(vbCrLf & "DS> Evaluate for UCS Problems:")
-        pKyWuks.Keywords.Add("Yes")
-        pKyWuks.Keywords.Add("No")
-        pKyWuks.Keywords.Default = "No"
+        Dim pKyOpt = New PromptKeywordOptions(vbCrLf & "DS> Evaluate for UCS Problems:")
+        pKyOpt.Keywords.Add("Yes")
+        pKyOpt.Keywords.Add("No")
+        pKyOpt.Keywords.Default = "No"
 
-        Dim pKyRez As PromptResult = SupExtEditor.ActEdt.GetKeywords(pKyWuks)
+        Dim pKyRez As PromptResult = SupExtEditor.ActEdt.GetKeywords(pKyOpt)
 
         ' Only a StringResult of exactly "Yes" runs the check, so any other accepted result skips
         ' it. Any other status, such as a cancel, ends the command without a message.
@@ -102,11 +102,11 @@ Partial Public Module ObjCmdUtils
             ' "No Objects Selected" message below is shown.
             If IdSet.Count > 0 Then
 
-                Dim pDblWuks As New ADSK.EditorInput.PromptDoubleOptions(vbCrLf & "DS> Flatten to Elevation:")
-                pDblWuks.DefaultValue = 0
-                pDblWuks.UseDefaultValue = True
+                Dim pDblOpt As New ADSK.EditorInput.PromptDoubleOptions(vbCrLf & "DS> Flatten to Elevation:")
+                pDblOpt.DefaultValue = 0
+                pDblOpt.UseDefaultValue = True
 
-                Dim pDblRez As ADSK.EditorInput.PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(pDblWuks)
+                Dim pDblRez As ADSK.EditorInput.PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(pDblOpt)
 
                 ' No write transaction exists yet, so an Escape here changes nothing.
                 If pDblRez.Status <> PromptStatus.OK Then Exit Sub
