@@ -102,7 +102,7 @@ Partial Public Class DwgProcess
             Dim lay As LayerTableRecord
             Dim entSam As Entity
             Dim entX As MText
-            Dim ghs1 As Curve
+            Dim PurCrv As Curve
             Dim TstErr1 As Exception
             Dim GblLst As DBDictionary
             Dim Gcr As DictionaryEntry
@@ -773,8 +773,8 @@ Partial Public Class DwgProcess
                                                                         ' curve, and the error is swallowed, so only curves
                                                                         ' are tested. The length runs from the start to the
                                                                         ' end parameter and must be exactly zero.
-                                                                        ghs1 = DirectCast(entSam, Curve)
-                                                                        If ghs1.GetDistanceAtParameter(ghs1.EndParam) = 0 Then
+                                                                        PurCrv = DirectCast(entSam, Curve)
+                                                                        If PurCrv.GetDistanceAtParameter(PurCrv.EndParam) = 0 Then
                                                                             entSam.UpgradeOpen()
                                                                             entSam.Erase()
                                                                             WrtFlg = True
