@@ -173,7 +173,7 @@ Public Class AnnFindReplace
                                 Pol.Closed = True
                                 Pol.Layer = LayNam
                                 ' ACI 256 is ByLayer, so the outline takes the layer's colour 1.
-                                Pol.Color = Color.FromColorIndex(ColorMethod.ByAci, 256)
+                                Pol.Color = Color.FromColorIndex(ColorMethod.ByAci, SupExtColorAcd.ColorByLayer)
                                 BlkRec.AppendEntity(Pol)
                                 Trans.AddNewlyCreatedDBObject(Pol, True)
                             End Using

@@ -223,8 +223,8 @@ Public Class BlkDefManager
                         ' unchanged. The same holds for linetype and lineweight.
                         Select Case ClnCol.Text
                             ' Color index 0 means ByBlock and 256 means ByLayer.
-                            Case "ColorByBlock" : BlkObj.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 0)
-                            Case "ColorByLayer" : BlkObj.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, 256)
+                            Case "ColorByBlock" : BlkObj.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByBlock)
+                            Case "ColorByLayer" : BlkObj.Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByLayer)
                         End Select
                         Select Case ClnLtp.Text
                             Case "LinetypeByBlock" : BlkObj.Linetype = "BYBLOCK"
