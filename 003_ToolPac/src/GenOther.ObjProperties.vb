@@ -29,7 +29,7 @@ Partial Public Module GenOther
             ' The 0 opens for read. Assigning the result to Entity is an implicit narrowing, so a
             ' handle that names a non-entity object, such as a layer record, fails here with an
             ' InvalidCastException.
-            ent = tr.GetObject(id, 0) 'OpenForRead
+            ent = tr.GetObject(id, OpenMode.ForRead)
             ' Add common properties to dictionary
             OPDict.Add("Type", ent.GetType().Name)
             ' The color index is stored negated, so color index 1 is written as "-1" and index 256
@@ -38,12 +38,12 @@ Partial Public Module GenOther
             OPDict.Add("Layer", ent.Layer.ToString)
             OPDict.Add("Linetype", ent.Linetype.ToString)
             ' Check for Layout property
-            Dim btr As BlockTableRecord = tr.GetObject(ent.BlockId, 0)
+            Dim btr As BlockTableRecord = tr.GetObject(ent.BlockId, OpenMode.ForRead)
             ' Only entities owned by model space or a paper space layout get a "Layout" key.
             ' Entities inside a block definition get none.
             If btr.IsLayout Then
                 Dim currentLayoutId As ObjectId = btr.LayoutId
-                Dim lay As Layout = tr.GetObject(currentLayoutId, 0)
+                Dim lay As Layout = tr.GetObject(currentLayoutId, OpenMode.ForRead)
                 OPDict.Add("Layout", lay.LayoutName)
             End If
             ' Properties determined by object type
@@ -89,7 +89,7 @@ Partial Public Module GenOther
                         Dim blkDef As BlockTableRecord =
                             tr.GetObject(
                                 blkRef.BlockTableRecord,
-                                0 'OpenForRead
+                                OpenMode.ForRead
                             )
                         OPDict.Add("Name", blkDef.Name)
                         ' "EffectiveName" is added only for dynamic definitions, so non-dynamic
@@ -101,7 +101,7 @@ Partial Public Module GenOther
                             Dim EffBlkDef As BlockTableRecord =
                                 tr.GetObject(
                                     blkRef.DynamicBlockTableRecord,
-                                    0, 'OpenForRead
+                                    OpenMode.ForRead,
                                     False)
                             OPDict.Add("EffectiveName", EffBlkDef.Name)
                             OPDict.Add("IsDynamic", "True")
@@ -127,7 +127,7 @@ Partial Public Module GenOther
                             ' positions 0 through Count - 1.
                             For i As Long = 1 To attCol.Count
                                 Dim attRef As AttributeReference =
-                                    attCol(i - 1).GetObject(0)    ' OpenForRead
+                                    attCol(i - 1).GetObject(OpenMode.ForRead)
                                 ' A line break goes before a value only when IsValid accepts the
                                 ' text built so far, so values are joined with CRLF and no break
                                 ' leads the result.
@@ -169,10 +169,10 @@ Partial Public Module GenOther
                     Try
                         OPDict.Add("Measurement", aDim.Measurement.ToString)
                         ' Get text override
-                        Dim dBTR As BlockTableRecord = tr.GetObject(aDim.DimBlockId, 0) 'OpenForRead
+                        Dim dBTR As BlockTableRecord = tr.GetObject(aDim.DimBlockId, OpenMode.ForRead)
                         Try
                             For Each objID As ObjectId In dBTR
-                                Dim ent2 As Entity = tr.GetObject(objID, 0) 'OpenForRead
+                                Dim ent2 As Entity = tr.GetObject(objID, OpenMode.ForRead)
                                 Try
                                     If ent2.GetType().Name = "MText" Then
                                         Dim aMT As MText = ent2
@@ -368,7 +368,7 @@ Partial Public Module GenOther
                     Dim aRstrImg As RasterImage = ent
                     Try
                         Dim aRstrImgDef As RasterImageDef =
-                            tr.GetObject(aRstrImg.ImageDefId, 0, True) ' OpenForRead
+                            tr.GetObject(aRstrImg.ImageDefId, OpenMode.ForRead, True)
                         Try
                             OPDict.Add("Elevation", aRstrImg.Orientation.Origin.Z.ToString)
                             OPDict.Add("OriginX", aRstrImg.Orientation.Origin.X.ToString)
