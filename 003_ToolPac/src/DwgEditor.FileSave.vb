@@ -153,7 +153,7 @@ Partial Public Class DwgEditor
                                             Dim myAttLabs$ = InsGrd(6, J).Value
                                             ' Attribute lines are split on CR, and the LF is
                                             ' stripped per line below. Each line is "TAG=value".
-                                            Dim AttLabsList As New List(Of String)(myAttLabs.Split(CType(ControlChars.Cr, Char)))
+                                            Dim AttLabsList As New List(Of String)(myAttLabs.Split(ControlChars.Cr))
                                             Dim myAttCol As AttributeCollection = myInsRef.AttributeCollection
                                             For Each AttId As ObjectId In myAttCol
                                                 Dim myAttRef As AttributeReference = AttId.GetObject(OpenMode.ForWrite)
@@ -162,11 +162,11 @@ Partial Public Class DwgEditor
                                                 For Each myAttLabs In AttLabsList ' line loop
                                                     Dim myAttLabAry$() = myAttLabs.Replace(ControlChars.Lf, "").Split(CType("=", Char))
                                                     If myAttRef.Tag = myAttLabAry(0) Then
-                                                        CType(myAttRef, DBText).TextString = myAttLabAry(1)
+                                                        myAttRef.TextString = myAttLabAry(1)
                                                         ' validate insert and set datamodel before adjusting alignenent
                                                         Dim curDb As Database = HostApplicationServices.WorkingDatabase
                                                         HostApplicationServices.WorkingDatabase = DwgFiDb
-                                                        CType(myAttRef, DBText).AdjustAlignment(DwgFiDb)
+                                                        myAttRef.AdjustAlignment(DwgFiDb)
                                                         HostApplicationServices.WorkingDatabase = curDb
                                                         Exit For
                                                     End If
@@ -253,7 +253,7 @@ Partial Public Class DwgEditor
                                         Dim myVerLst$ = PlnGrd(1, J).Value
                                         ' Lines rejected by IsValid are dropped before the vertex
                                         ' count is compared.
-                                        Dim myVerLstAry As New List(Of String)(myVerLst.Split(CType(ControlChars.Cr, Char)))
+                                        Dim myVerLstAry As New List(Of String)(myVerLst.Split(ControlChars.Cr))
                                         Dim mySetLstAry As New List(Of String)
                                         For Each pnt As String In myVerLstAry
                                             If IsValid(pnt) Then mySetLstAry.Add(pnt)
