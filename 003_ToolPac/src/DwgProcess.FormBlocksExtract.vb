@@ -334,7 +334,7 @@ Partial Public Class DwgProcess
         BlocksDetGrd.Columns.Clear()
         For Each Cade As String In BlocksDatLst
             Dim BloDat() As String = Cade.Split(CType("¦", Char))
-            Dim BloNam As String = CType(BloDat(0), String)
+            Dim BloNam As String = BloDat(0)
             If BloNam = BlocksDetSel.Text Then
                 If Not BlocksDetGrd.Columns.Contains("_BlockName") Then
                     BlocksDetGrd.Columns.Add("_BlockName", "BlockName")
