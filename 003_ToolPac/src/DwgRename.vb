@@ -281,10 +281,10 @@ Public Class DwgRename
         Dim sDefDir As String = Application.GetSystemVariable("MYDOCUMENTSPREFIX")
         Dim sDefPrp As String = "[Author] - [Subject] - [Revision]"
         '/// Retrieve Settings
-        OptBlk.Checked = RegGetValue("ToolPac", ObjKey, "OptBlk", CBool(False))
-        OptPrp.Checked = RegGetValue("ToolPac", ObjKey, "OptPrp", CBool(True))
-        TarRen.Checked = RegGetValue("ToolPac", ObjKey, "TarRen", CBool(False))
-        TarCpy.Checked = RegGetValue("ToolPac", ObjKey, "TarCpy", CBool(True))
+        OptBlk.Checked = RegGetValue("ToolPac", ObjKey, "OptBlk", False)
+        OptPrp.Checked = RegGetValue("ToolPac", ObjKey, "OptPrp", True)
+        TarRen.Checked = RegGetValue("ToolPac", ObjKey, "TarRen", False)
+        TarCpy.Checked = RegGetValue("ToolPac", ObjKey, "TarCpy", True)
         FolNam.Text = RegGetValue("ToolPac", ObjKey, "FolNam", sDefDir)
         PrpTxt.Text = RegGetValue("ToolPac", ObjKey, "PrpTxt", sDefPrp)
         '/// Initialize Form
