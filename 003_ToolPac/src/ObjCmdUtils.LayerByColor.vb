@@ -39,7 +39,7 @@ Partial Public Module ObjCmdUtils
 						For Each oidObjVal In lstOidObj
 							enpEntTrg = tatTrnCur.GetObject(oidObjVal, OpenMode.ForWrite)
 							If enpEntTrg.ColorIndex = 0 OrElse enpEntTrg.ColorIndex = 256 Then Continue For
-							strLayNew = CStr(prsPmtRes.StringResult & enpEntTrg.ColorIndex.ToString("000"))
+							strLayNew = prsPmtRes.StringResult & enpEntTrg.ColorIndex.ToString("000")
 							If dclLyrCod.ContainsKey(strLayNew) = False Then dclLyrCod.Add(strLayNew, LayerAdd(ActDbs, strLayNew, enpEntTrg.ColorIndex))
 							enpEntTrg.LayerId = dclLyrCod(strLayNew)
 							enpEntTrg.ColorIndex = 256
