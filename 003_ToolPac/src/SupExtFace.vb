@@ -109,9 +109,7 @@ Public Module SupExtFace
         ' origin.
         Dim pntM As Point3d = SupExtFace.Centroid(FacObj)
         Dim pntM2 As Point3d = pntM.Add(SupExtFace.Normal(FacObj))
-        Dim Dir As Double = SupGenMath.Azimuth(pntM, pntM2)
-
-        Return Dir
+        Return SupGenMath.Azimuth(pntM, pntM2)
 
     End Function
 
