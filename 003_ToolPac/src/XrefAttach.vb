@@ -58,8 +58,7 @@ Public Class XrefAttach
                                     ' drawing, so one attach row may store a different path in
                                     ' each drawing.
                                     If Pth = "Relative" Then
-                                        Dim ad As String = SupGenSystem.GetRelativePath(Fil, Ful)
-                                        Ful = ad
+                                        Ful = SupGenSystem.GetRelativePath(Fil, Ful)
                                     End If
 
                                     ' An existing block of that name is reused as is. It is not
