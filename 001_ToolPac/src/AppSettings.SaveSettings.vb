@@ -23,9 +23,9 @@ Partial Public Class AppSettings
 
         ' Some flags are stored as Boolean objects and others as "1"/"0" strings, for example
         ' LodQks on the next line. A key must be read back with the same type it was written with.
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "DwgLsp", CType(DwgLsp.Checked, Object))
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "DwgLsp", DwgLsp.Checked)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LodQks", IIf(LodQks.Checked, "1", "0"))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "HtmBrd", CType(HtmBrd.Checked, Object))
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "HtmBrd", HtmBrd.Checked)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "HtmFnt", HtmFnt.Text)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "HtmPad", HtmPad.Text)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "HtmSiz", HtmSiz.Text)
@@ -38,9 +38,9 @@ Partial Public Class AppSettings
         If FltDro.Checked Then DatFlt = "2"
         If FltRec.Checked Then DatFlt = "3"
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "FltMth", DatFlt)
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LnkLok", CType(LnkLok.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LnkRel", CType(LnkRel.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LnkUpd", CType(LnkUpd.Checked, Object))
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LnkLok", LnkLok.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LnkRel", LnkRel.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LnkUpd", LnkUpd.Checked)
 
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "BlkPmt", IIf(BlockPrompt.Checked, "1", "0"))
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "BlkXsc", BlkHor.Text)
@@ -55,7 +55,7 @@ Partial Public Class AppSettings
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "LeaPry", LeaPry.Text)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "DisSuf", DisSuf.Text)
         SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "WipImg", WipImg.Text)
-        SupExtRegistry.RegPutValue("ToolPac", "Hover", "HovIni", CType(HovIni.Checked, Object)) ' re-initialization 
+        SupExtRegistry.RegPutValue("ToolPac", "Hover", "HovIni", HovIni.Checked) ' re-initialization 
         ' The hover strings are taken from the shared fields in AppSupport as they stand, not from
         ' this dialog's controls.
         SupExtRegistry.RegPutValue("ToolPac", "Hover", "ArcStr", AppSupport.HovArc)
@@ -74,9 +74,9 @@ Partial Public Class AppSettings
         SupExtRegistry.RegPutValue("ToolPac", "Hover", "TblStr", AppSupport.HovTbl)
         SupExtRegistry.RegPutValue("ToolPac", "Hover", "TxtStr", AppSupport.HovTxt)
         If HovNes.Checked = True Then
-            SupExtRegistry.RegPutValue("ToolPac", "Hover", "UseNes", CType(True, Object))
+            SupExtRegistry.RegPutValue("ToolPac", "Hover", "UseNes", True)
         Else
-            SupExtRegistry.RegPutValue("ToolPac", "Hover", "UseNes", CType(False, Object))
+            SupExtRegistry.RegPutValue("ToolPac", "Hover", "UseNes", False)
         End If
         If LayFrz.Checked Then
             ' 1 is stored when LayFrz is checked and 2 for any other choice.
@@ -104,20 +104,20 @@ Partial Public Class AppSettings
             End Using
         End If
 
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaAutSnk", CType(ReaAutSnk.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaAutSol", CType(ReaAutSol.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaAutImg", CType(ReaAutImg.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaAutHat", CType(ReaAutHat.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaBlkDuo", CType(ReaBlkDuo.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaBlkDus", CType(ReaBlkDus.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaLayOut", CType(ReaLayOut.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaLayBeg", CType(ReaLayBeg.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaLayEnd", CType(ReaLayEnd.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaLogMod", CType(ReaLogMod.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaUpdMtx", CType(ReaUpdMtx.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaSavPur", CType(ReaSavPur.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaZomExt", CType(ReaZomExt.Checked, Object))
-        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaSavDwg", CType(ReaSavDwg.Checked, Object))
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaAutSnk", ReaAutSnk.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaAutSol", ReaAutSol.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaAutImg", ReaAutImg.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaAutHat", ReaAutHat.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaBlkDuo", ReaBlkDuo.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaBlkDus", ReaBlkDus.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaLayOut", ReaLayOut.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaLayBeg", ReaLayBeg.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaLayEnd", ReaLayEnd.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaLogMod", ReaLogMod.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaUpdMtx", ReaUpdMtx.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaSavPur", ReaSavPur.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaZomExt", ReaZomExt.Checked)
+        SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "ReaSavDwg", ReaSavDwg.Checked)
         ' Only counts from 5 to 500, both included, are stored. Out-of-range input keeps the
         ' previous registry value, and the dialog still closes. Text that is not a number is
         ' treated the same way as an out-of-range count.
