@@ -79,7 +79,7 @@ Partial Public Module GenOther
                         ' dynamic definition it came from. The two can differ.
                         If MyBlkRef.IsDynamicBlock Then
                             Dim dbObjects = tr.GetObject(MyBlkRef.DynamicBlockTableRecord, OpenMode.ForRead, False)
-                            Dim MyObjDynBlockTblRec As BlockTableRecord = CType(CType(dbObjects, BlockTableRecord), BlockTableRecord)
+                            Dim MyObjDynBlockTblRec As BlockTableRecord = CType(dbObjects, BlockTableRecord)
                             MyDictData.Add("EffectiveName", MyObjDynBlockTblRec.Name)
                             MyDictData.Add("IsDynamic", "True")
                         Else
