@@ -35,7 +35,7 @@ Partial Public Class PdfManager
         TxtPar.Checked = RegGetValue("ToolPac", ObjKey, "TxtPar", False)
         UseWgt.Checked = RegGetValue("ToolPac", ObjKey, "UseWgt", False)
         ZomExt.Checked = RegGetValue("ToolPac", ObjKey, "ZomExt", True)
-        VueWin.ZoomMode = CType(3, PDFZoomMode)
+        VueWin.ZoomMode = PDFZoomMode.FitVisible
         KeyPreview = True
         TabCon.SelectedTab = TabCon.TabPages(FrmOpt)
         LstPag = TabCon.SelectedTab.Text
@@ -135,9 +135,9 @@ Partial Public Class PdfManager
                 Cursor = Cursors.WaitCursor
                 DoEvents()
                 VueWin.SuspendLayout()
-                VueWin.ZoomMode = CType(1, PDFZoomMode)
-                VueWin.ZoomMode = CType(2, PDFZoomMode)
-                VueWin.ZoomMode = CType(3, PDFZoomMode)
+                VueWin.ZoomMode = PDFZoomMode.FitWidth
+                VueWin.ZoomMode = PDFZoomMode.FitHeight
+                VueWin.ZoomMode = PDFZoomMode.FitVisible
                 VueWin.PageNumber = PagLst.SelectedIndex
                 VueWin.ResumeLayout()
                 Cursor = Cursors.Default
@@ -358,8 +358,8 @@ Partial Public Class PdfManager
                 LstFil = pdfFil
             End If
             VueWin.PageNumber = PdfTre.SelectedNode.Index
-            VueWin.ZoomMode = CType(2, PDFZoomMode)
-            VueWin.ZoomMode = CType(3, PDFZoomMode)
+            VueWin.ZoomMode = PDFZoomMode.FitHeight
+            VueWin.ZoomMode = PDFZoomMode.FitVisible
             If SupExtStrings.IsValid(SrcWrd) AndAlso PdfTre.SelectedNode.ImageKey = "PagFnd" Then
                 VueWin.SearchText(SrcWrd, CType(1, PDFHighlightSearchResultsMode))
             End If
