@@ -277,7 +277,7 @@ Partial Public Module GenOther
             Using NamObjDic As BrxDat.DBDictionary = ThisTrans.GetObject(ThisDrawing.NamedObjectsDictionaryId, OpenMode.ForRead)
                 If NamObjDic.Contains(DicNam) Then
                     Using ObjDic As DBDictionary = CType(ThisTrans.GetObject(NamObjDic.GetAt(DicNam), OpenMode.ForRead), BrxDat.DBDictionary)
-                        Dim DicEnu As DbDictionaryEnumerator = CType(ObjDic.GetEnumerator, BrxDat.DbDictionaryEnumerator)
+                        Dim DicEnu As DbDictionaryEnumerator = ObjDic.GetEnumerator
                         Try
                             While DicEnu.MoveNext
                                 Dim thisEntry As System.Collections.DictionaryEntry = DicEnu.Current
