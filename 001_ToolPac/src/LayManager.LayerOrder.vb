@@ -45,11 +45,11 @@ Partial Public Class LayManager
             Dim MspId As ObjectId
             MspId = BltTab.Item(BlockTableRecord.ModelSpace)
             Using BltRec As BlockTableRecord = MspId.GetObject(OpenMode.ForRead)
-                Dim Obmid As ObjectId
+                Dim EntId As ObjectId
                 ' A single pass over model space puts each entity into its layer's collection.
                 ' Paper-space objects and unselected layers are not written.
-                For Each Obmid In BltRec
-                    Using Objx As Entity = TrnAct.GetObject(Obmid, OpenMode.ForRead)
+                For Each EntId In BltRec
+                    Using Objx As Entity = TrnAct.GetObject(EntId, OpenMode.ForRead)
                         If DicLay.ContainsKey(Objx.LayerId) Then
                             DicLay(Objx.LayerId).Add(Objx.ObjectId)
                         End If
@@ -151,7 +151,7 @@ Partial Public Class LayManager
         ' makes the first visible row the top one. For rows A, B, C, the moves go C, then B, then
         ' A, leaving A above B above C.
         EdtLst.Reverse()
-        Dim Loppcn As Integer = 1
+        Dim LoopCnt As Integer = 1
         Dim RecRow As BlockTableRecord = TrnAct.GetObject(DatBas.CurrentSpaceId, OpenMode.ForWrite)
         Dim RecDrw As DrawOrderTable = TrnAct.GetObject(RecRow.DrawOrderTableId, OpenMode.ForWrite)
         Dim LayOut As Layout = TrnAct.GetObject(RecRow.LayoutId, OpenMode.ForRead)
@@ -171,7 +171,7 @@ Partial Public Class LayManager
                 RecDrw.MoveToTop(New ObjectIdCollection(PmpUsr.Value.GetObjectIds))
             End If
             ProgressBump(ActEdt)
-            Loppcn += 1
+            LoopCnt += 1
         Next
         ProgressStop(ActEdt)
     End Sub

@@ -23,7 +23,7 @@ Partial Public Class LayManager
         Dim LinTbl As LinetypeTable
         Dim PrcInd As Integer = -1
         Dim LayNam As String
-        Dim Ctrwe As String
+        Dim ColTxt As String
 
         LylTbl = CType(DatBas.LayerTableId.GetObject(OpenMode.ForWrite, False), LayerTable)
         LinTbl = CType(DatBas.LinetypeTableId.GetObject(OpenMode.ForRead), LinetypeTable)
@@ -67,18 +67,18 @@ Partial Public Class LayManager
 
             LylRec.IsLocked = CType(IteRow("LayLok"), Boolean)
 
-            Ctrwe = CType(IteRow("LayCol"), String)
+            ColTxt = CType(IteRow("LayCol"), String)
 
             ' Colour text without a comma is an index number, and "R,G,B" is a true colour, as
             ' written by TableRead.
-            If Ctrwe.Contains(",") = False Then
+            If ColTxt.Contains(",") = False Then
 
-                LylRec.Color = Color.FromColorIndex(ColorMethod.ByAci, CType(Ctrwe, Short))
+                LylRec.Color = Color.FromColorIndex(ColorMethod.ByAci, CType(ColTxt, Short))
 
             Else
 
                 Dim StrDat() As String
-                StrDat = Ctrwe.Split(",")
+                StrDat = ColTxt.Split(",")
                 LylRec.Color = Color.FromRgb(CInt(StrDat(0)), CInt(StrDat(1)), CInt(StrDat(2)))
 
             End If
