@@ -147,11 +147,11 @@ Partial Public Module ObjCmdUtils
                         Next 'record
                         For Each oid As ObjectId In objs
                             Dim enb As Entity = CType(tr.GetObject(oid, OpenMode.ForWrite), Entity)
-                            If enb.ColorIndex = 0 OrElse enb.ColorIndex = 256 Then Continue For
+                            If enb.ColorIndex = ColorByBlock OrElse enb.ColorIndex = ColorByLayer Then Continue For
                             Dim nam As String = pres.StringResult & enb.ColorIndex.ToString("000")
                             If Not rets.ContainsKey(nam) Then rets.Add(nam, LayerAdd(ActDbs, nam, enb.ColorIndex))
                             enb.LayerId = rets(nam)
-                            enb.ColorIndex = 256
+                            enb.ColorIndex = ColorByLayer
                         Next 'oid
                         tr.Commit()
                     End Using 'transaction
