@@ -231,7 +231,7 @@ Partial Public Class ObjManager
                                 Dim CurBrf As New BlockReference(New Point3d(TrgPos.X, TrgPos.Y, TrgPos.Z), CurXrf)
                                 CurBrf.SetDatabaseDefaults(DatBas)
                                 ' Colour index 256 is ByLayer.
-                                CurBrf.ColorIndex = 256
+                                CurBrf.ColorIndex = ColorByLayer
                                 ' The rotation value is entered in degrees and converted, since
                                 ' the Rotation property is in radians.
                                 CurBrf.Rotation = TrgSrc * Math.PI / 180 : CurBrf.ScaleFactors = New Scale3d(TrgSfx, TrgSfx, TrgSfx)
