@@ -106,79 +106,79 @@ Partial Public Module ObjCmdUtils
                             Case TypeOf dim1 Is AlignedDimension
                                 Dim [dim] As AlignedDimension = dim1
                                 [dim].DimLinePoint = New Point3d([dim].DimLinePoint.X, [dim].DimLinePoint.Y,
-                                                           CDbl(pdr.Value))
+                                                           pdr.Value)
                                 [dim].XLine1Point = New Point3d([dim].XLine1Point.X, [dim].XLine1Point.Y,
-                                                          CDbl(pdr.Value))
+                                                          pdr.Value)
                                 [dim].XLine2Point = New Point3d([dim].XLine2Point.X, [dim].XLine2Point.Y,
-                                                          CDbl(pdr.Value))
+                                                          pdr.Value)
                             Case TypeOf dim1 Is ArcDimension
                                 Dim [dim] As ArcDimension = dim1
-                                [dim].ArcPoint = New Point3d([dim].ArcPoint.X, [dim].ArcPoint.Y, CDbl(pdr.Value))
+                                [dim].ArcPoint = New Point3d([dim].ArcPoint.X, [dim].ArcPoint.Y, pdr.Value)
                                 [dim].CenterPoint = New Point3d([dim].CenterPoint.X, [dim].CenterPoint.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                                 [dim].Leader1Point = New Point3d([dim].Leader1Point.X, [dim].Leader1Point.Y,
-                                                               CDbl(pdr.Value))
+                                                               pdr.Value)
                                 [dim].Leader2Point = New Point3d([dim].Leader2Point.X, [dim].Leader2Point.Y,
-                                                               CDbl(pdr.Value))
+                                                               pdr.Value)
                                 [dim].XLine1Point = New Point3d([dim].XLine1Point.X, [dim].XLine1Point.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                                 [dim].XLine2Point = New Point3d([dim].XLine2Point.X, [dim].XLine2Point.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                             Case TypeOf dim1 Is DiametricDimension
                                 Dim [dim] As DiametricDimension = dim1
                                 [dim].ChordPoint = New Point3d([dim].ChordPoint.X, [dim].ChordPoint.Y,
-                                                             CDbl(pdr.Value))
+                                                             pdr.Value)
                                 [dim].FarChordPoint = New Point3d([dim].FarChordPoint.X,
-                                                                [dim].FarChordPoint.Y, CDbl(pdr.Value))
+                                                                [dim].FarChordPoint.Y, pdr.Value)
                             Case TypeOf dim1 Is LineAngularDimension2
                                 Dim [dim] As LineAngularDimension2 = dim1
-                                [dim].ArcPoint = New Point3d([dim].ArcPoint.X, [dim].ArcPoint.Y, CDbl(pdr.Value))
+                                [dim].ArcPoint = New Point3d([dim].ArcPoint.X, [dim].ArcPoint.Y, pdr.Value)
                                 [dim].XLine1Start = New Point3d([dim].XLine1Start.X, [dim].XLine1Start.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                                 [dim].XLine1End = New Point3d([dim].XLine1End.X, [dim].XLine1End.Y,
-                                                            CDbl(pdr.Value))
+                                                            pdr.Value)
                                 [dim].XLine2Start = New Point3d([dim].XLine2Start.X, [dim].XLine2Start.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                                 [dim].XLine2End = New Point3d([dim].XLine2End.X, [dim].XLine2End.Y,
-                                                            CDbl(pdr.Value))
+                                                            pdr.Value)
                             Case TypeOf dim1 Is OrdinateDimension
                                 Dim [dim] As OrdinateDimension = dim1
                                 [dim].DefiningPoint = New Point3d([dim].DefiningPoint.X, [dim].DefiningPoint.Y,
-                                                                CDbl(pdr.Value))
+                                                                pdr.Value)
                                 [dim].LeaderEndPoint = New Point3d([dim].LeaderEndPoint.X,
-                                                                 [dim].LeaderEndPoint.Y, CDbl(pdr.Value))
+                                                                 [dim].LeaderEndPoint.Y, pdr.Value)
                                 [dim].TextPosition = New Point3d([dim].TextPosition.X, [dim].TextPosition.Y,
-                                                               CDbl(pdr.Value))
+                                                               pdr.Value)
                             Case TypeOf dim1 Is Point3AngularDimension
                                 Dim [dim] As Point3AngularDimension = dim1
-                                [dim].ArcPoint = New Point3d([dim].ArcPoint.X, [dim].ArcPoint.Y, CDbl(pdr.Value))
+                                [dim].ArcPoint = New Point3d([dim].ArcPoint.X, [dim].ArcPoint.Y, pdr.Value)
                                 [dim].CenterPoint = New Point3d([dim].CenterPoint.X, [dim].CenterPoint.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                                 [dim].XLine1Point = New Point3d([dim].XLine1Point.X, [dim].XLine1Point.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                                 [dim].XLine2Point = New Point3d([dim].XLine2Point.X, [dim].XLine2Point.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                             Case TypeOf dim1 Is RadialDimension
                                 Dim [dim] As RadialDimension = dim1
-                                [dim].Center = New Point3d([dim].Center.X, [dim].Center.Y, CDbl(pdr.Value))
+                                [dim].Center = New Point3d([dim].Center.X, [dim].Center.Y, pdr.Value)
                                 [dim].ChordPoint = New Point3d([dim].ChordPoint.X, [dim].ChordPoint.Y,
-                                                             CDbl(pdr.Value))
+                                                             pdr.Value)
                             Case TypeOf dim1 Is RadialDimensionLarge
                                 Dim [dim] As RadialDimensionLarge = dim1
-                                [dim].Center = New Point3d([dim].Center.X, [dim].Center.Y, CDbl(pdr.Value))
+                                [dim].Center = New Point3d([dim].Center.X, [dim].Center.Y, pdr.Value)
                                 [dim].ChordPoint = New Point3d([dim].ChordPoint.X, [dim].ChordPoint.Y,
-                                                             CDbl(pdr.Value))
-                                [dim].JogPoint = New Point3d([dim].JogPoint.X, [dim].JogPoint.Y, CDbl(pdr.Value))
+                                                             pdr.Value)
+                                [dim].JogPoint = New Point3d([dim].JogPoint.X, [dim].JogPoint.Y, pdr.Value)
                             Case TypeOf dim1 Is RotatedDimension
                                 Dim [dim] As RotatedDimension = dim1
                                 [dim].DimLinePoint = New Point3d([dim].DimLinePoint.X, [dim].DimLinePoint.Y,
-                                                               CDbl(pdr.Value))
+                                                               pdr.Value)
                                 [dim].XLine1Point = New Point3d([dim].XLine1Point.X, [dim].XLine1Point.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                                 [dim].XLine2Point = New Point3d([dim].XLine2Point.X, [dim].XLine2Point.Y,
-                                                              CDbl(pdr.Value))
+                                                              pdr.Value)
                                 ' Elevation is set as well as the three defining points.
-                                [dim].Elevation = CDbl(pdr.Value)
+                                [dim].Elevation = pdr.Value
                         End Select
                     Case = "Ellipse"
                         Dim ell As Ellipse = ent
@@ -191,19 +191,19 @@ Partial Public Module ObjCmdUtils
                         ' corner, so all four are still set.
                         For i As Integer = 0 To 3
                             vtx = tvf.GetVertexAt(i)
-                            tvf.SetVertexAt(i, New Point3d(vtx.X, vtx.Y, CDbl(pdr.Value)))
+                            tvf.SetVertexAt(i, New Point3d(vtx.X, vtx.Y, pdr.Value))
                         Next
 
                     Case = "Hatch"
                         Dim hat As Hatch = ent
                         ' Only the hatch plane height changes. The boundary and pattern stay as
                         ' they are.
-                        hat.Elevation = CDbl(pdr.Value)
+                        hat.Elevation = pdr.Value
 
                     Case = "RasterImage"
                         Dim img As RasterImage = ent
                         Dim midImg As Point3d = SupExtExtents3d.Center(img.GeometricExtents)
-                        Dim toNew As New Point3d(midImg.X, midImg.Y, CDbl(pdr.Value))
+                        Dim toNew As New Point3d(midImg.X, midImg.Y, pdr.Value)
                         ' The whole object moves by the vector from its extents centre to the same
                         ' XY at the new height, so only Z changes. Its Z spread stays as it was.
                         ' For example, extents over Z 10..14 with elevation 0 give a centre at Z
@@ -213,45 +213,45 @@ Partial Public Module ObjCmdUtils
                     Case = "BlockReference"
                         Dim brf As BlockReference = ent
                         Dim midBlock As Point3d = SupExtExtents3d.Center(brf.GeometricExtents)
-                        Dim toNew As New Point3d(midBlock.X, midBlock.Y, CDbl(pdr.Value))
+                        Dim toNew As New Point3d(midBlock.X, midBlock.Y, pdr.Value)
                         brf.TransformBy(Matrix3d.Displacement(midBlock.GetVectorTo(toNew)))
 
                     Case = "Leader"
                         Dim ldr As Leader = ent
                         Dim leadMid As Point3d = SupExtExtents3d.Center(ldr.GeometricExtents)
-                        Dim toNew As New Point3d(leadMid.X, leadMid.Y, CDbl(pdr.Value))
+                        Dim toNew As New Point3d(leadMid.X, leadMid.Y, pdr.Value)
                         ldr.TransformBy(Matrix3d.Displacement(leadMid.GetVectorTo(toNew)))
 
                     Case = "Line"
                         Dim lne As Line = ent
-                        lne.StartPoint = New Point3d(lne.StartPoint.X, lne.StartPoint.Y, CDbl(pdr.Value))
-                        lne.EndPoint = New Point3d(lne.EndPoint.X, lne.EndPoint.Y, CDbl(pdr.Value))
+                        lne.StartPoint = New Point3d(lne.StartPoint.X, lne.StartPoint.Y, pdr.Value)
+                        lne.EndPoint = New Point3d(lne.EndPoint.X, lne.EndPoint.Y, pdr.Value)
 
                     Case = "MInsertBlock"
                         Dim min As MInsertBlock = ent
                         ' The insertion point is moved directly instead of using the extents
                         ' centre.
-                        min.Position = New Point3d(min.Position.X, min.Position.Y, CDbl(pdr.Value))
+                        min.Position = New Point3d(min.Position.X, min.Position.Y, pdr.Value)
 
                     Case = "MLeader"
                         Dim mlr As MLeader = ent
                         Dim mldrMid As Point3d = SupExtExtents3d.Center(mlr.GeometricExtents)
-                        Dim toNew As New Point3d(mldrMid.X, mldrMid.Y, CDbl(pdr.Value))
+                        Dim toNew As New Point3d(mldrMid.X, mldrMid.Y, pdr.Value)
                         mlr.TransformBy(Matrix3d.Displacement(mldrMid.GetVectorTo(toNew)))
 
                     Case = "Mline"
                         Dim mln As Mline = ent
                         Dim midMlne As Point3d = SupExtExtents3d.Center(mln.GeometricExtents)
-                        Dim toNew As New Point3d(midMlne.X, midMlne.Y, CDbl(pdr.Value))
+                        Dim toNew As New Point3d(midMlne.X, midMlne.Y, pdr.Value)
                         mln.TransformBy(Matrix3d.Displacement(midMlne.GetVectorTo(toNew)))
 
                     Case = "MText"
                         Dim mtx As MText = ent
-                        mtx.Location = New Point3d(mtx.Location.X, mtx.Location.Y, CDbl(pdr.Value))
+                        mtx.Location = New Point3d(mtx.Location.X, mtx.Location.Y, pdr.Value)
 
                     Case = "DBPoint"
                         Dim pnt As DBPoint = ent
-                        pnt.Position = New Point3d(pnt.Position.X, pnt.Position.Y, CDbl(pdr.Value))
+                        pnt.Position = New Point3d(pnt.Position.X, pnt.Position.Y, pdr.Value)
 
                     Case = "PolyFaceMesh"
                         Dim pfm As PolyFaceMesh = ent
@@ -261,7 +261,7 @@ Partial Public Module ObjCmdUtils
                             Dim pfmv As DBObject = acTrans.GetObject(mlnId, OpenMode.ForRead)
                             If TypeOf (pfmv) Is PolyFaceMeshVertex Then
                                 Dim pfmVx As PolyFaceMeshVertex = CType(acTrans.GetObject(mlnId, OpenMode.ForWrite, False, True), PolyFaceMeshVertex)
-                                pfmVx.Position = New Point3d(pfmVx.Position.X, pfmVx.Position.Y, CDbl(pdr.Value))
+                                pfmVx.Position = New Point3d(pfmVx.Position.X, pfmVx.Position.Y, pdr.Value)
                             End If
                         Next
 
@@ -269,12 +269,12 @@ Partial Public Module ObjCmdUtils
                         Dim plx As Polyline = ent
                         ' An LWPOLYLINE stores a single Elevation for all of its vertices, so one
                         ' assignment flattens it.
-                        plx.Elevation = CDbl(pdr.Value)
+                        plx.Elevation = pdr.Value
 
                     Case = "Polyline2d"
                         Dim plb As Polyline2d = ent
                         ' A 2D polyline also keeps one Elevation for the whole polyline.
-                        plb.Elevation = CDbl(pdr.Value)
+                        plb.Elevation = pdr.Value
 
                     Case = "Polyline3d"
                         Dim p3 As Polyline3d = ent
@@ -282,7 +282,7 @@ Partial Public Module ObjCmdUtils
                             ' A 3D polyline stores a separate Z for each vertex, so every vertex
                             ' is set one by one.
                             Dim plv As PolylineVertex3d = acTrans.GetObject(plnId, OpenMode.ForWrite, False, True)
-                            plv.Position = New Point3d(plv.Position.X, plv.Position.Y, CDbl(pdr.Value))
+                            plv.Position = New Point3d(plv.Position.X, plv.Position.Y, pdr.Value)
                         Next
 
                     Case = "PolygonMesh"
@@ -291,14 +291,14 @@ Partial Public Module ObjCmdUtils
                             Dim pmv As Entity = acTrans.GetObject(mshId, OpenMode.ForWrite, False, True)
                             If TypeOf (pmv) Is PolygonMeshVertex Then
                                 Dim pmVx As PolygonMeshVertex = CType(pmv, PolygonMeshVertex)
-                                pmVx.Position = New Point3d(pmVx.Position.X, pmVx.Position.Y, CDbl(pdr.Value))
+                                pmVx.Position = New Point3d(pmVx.Position.X, pmVx.Position.Y, pdr.Value)
                             End If
                         Next
 
                     Case = "Region"
                         Dim reg As Region = ent
                         Dim midReg As Point3d = SupExtExtents3d.Center(reg.GeometricExtents)
-                        Dim toNew As New Point3d(midReg.X, midReg.Y, CDbl(pdr.Value))
+                        Dim toNew As New Point3d(midReg.X, midReg.Y, pdr.Value)
                         reg.TransformBy(Matrix3d.Displacement(midReg.GetVectorTo(toNew)))
 
                     Case = "Solid"
@@ -306,7 +306,7 @@ Partial Public Module ObjCmdUtils
                         Dim vtx As Point3d
                         For i As Integer = 0 To 3
                             vtx = sld.GetPointAt(i)
-                            sld.SetPointAt(i, New Point3d(vtx.X, vtx.Y, CDbl(pdr.Value)))
+                            sld.SetPointAt(i, New Point3d(vtx.X, vtx.Y, pdr.Value))
                         Next
 
                     Case = "Spline"
@@ -316,40 +316,40 @@ Partial Public Module ObjCmdUtils
                         ' points skips this loop.
                         For i As Integer = 0 To spLn.NumFitPoints - 1
                             vtx = spLn.GetFitPointAt(i)
-                            spLn.SetFitPointAt(i, New Point3d(vtx.X, vtx.Y, CDbl(pdr.Value)))
+                            spLn.SetFitPointAt(i, New Point3d(vtx.X, vtx.Y, pdr.Value))
                         Next
                         For i As Integer = 0 To spLn.NumControlPoints - 1
                             vtx = spLn.GetControlPointAt(i)
-                            spLn.SetControlPointAt(i, New Point3d(vtx.X, vtx.Y, CDbl(pdr.Value)))
+                            spLn.SetControlPointAt(i, New Point3d(vtx.X, vtx.Y, pdr.Value))
                         Next
 
                     Case = "SubDMesh"
                         Dim sdm As SubDMesh = ent
                         ' Moving the mesh vertices is left to SupExtMesh.Flatten.
-                        SupExtMesh.Flatten(sdm, CDbl(pdr.Value))
+                        SupExtMesh.Flatten(sdm, pdr.Value)
 
                     Case = "Table"
                         Dim tbl As Table = ent
-                        tbl.Position = New Point3d(tbl.Position.X, tbl.Position.Y, CDbl(pdr.Value))
+                        tbl.Position = New Point3d(tbl.Position.X, tbl.Position.Y, pdr.Value)
 
                     Case = "FeatureControlFrame"
                         Dim ftr As FeatureControlFrame = ent
-                        ftr.Location = New Point3d(ftr.Location.X, ftr.Location.Y, CDbl(pdr.Value))
+                        ftr.Location = New Point3d(ftr.Location.X, ftr.Location.Y, pdr.Value)
 
                     Case = "Trace"
                         Dim trc As Trace = ent
                         Dim vtx As Point3d
                         For i As Integer = 0 To 3
                             vtx = trc.GetPointAt(i)
-                            trc.SetPointAt(i, New Point3d(vtx.X, vtx.Y, CDbl(pdr.Value)))
+                            trc.SetPointAt(i, New Point3d(vtx.X, vtx.Y, pdr.Value))
                         Next
 
                     Case = "DBText"
                         Dim txt As DBText = ent
-                        txt.Position = New Point3d(txt.Position.X, txt.Position.Y, CDbl(pdr.Value))
+                        txt.Position = New Point3d(txt.Position.X, txt.Position.Y, pdr.Value)
                         ' Justified text is placed by its alignment point, which is flattened too.
                         If txt.HorizontalMode <> TextHorizontalMode.TextLeft OrElse txt.VerticalMode <> TextVerticalMode.TextBase Then
-                            txt.AlignmentPoint = New Point3d(txt.AlignmentPoint.X, txt.AlignmentPoint.Y, CDbl(pdr.Value))
+                            txt.AlignmentPoint = New Point3d(txt.AlignmentPoint.X, txt.AlignmentPoint.Y, pdr.Value)
                         End If
 
                 End Select
