@@ -640,7 +640,7 @@ Public Module SupExtDataTable
                         If IsNumeric(CelStr) Then RowVal(ColCnt) = CDbl(CelStr)
 
                     ElseIf ReferenceEquals(TmpDat.Columns(ColCnt).DataType, GetType(String)) Then
-                        RowVal(ColCnt) = CStr(CelStr)
+                        RowVal(ColCnt) = CelStr
 
                     End If
 
