@@ -434,7 +434,7 @@ Partial Public Class AppSettings
       For Each Var In GetSysVarNames()
         ' Read-only variables are left out of the name column, and the column is filled before
         ' toolpac.vsf rows are added so the stored names can match its items.
-        If Not CType(Var.Value, DwgVariables.VariableProperties).RedOnl Then VarCol.Items.Add(Var.Key)
+        If Not Var.Value.RedOnl Then VarCol.Items.Add(Var.Key)
       Next
 
     End If
