@@ -651,7 +651,7 @@ Public Module PolyCmdUtils
 
                             'Get polyline offsets
                             Dim OfsPlnLst As List(Of Long) = GenOther.ObjOffsetX(AcPlnOfs.HandleX, OfsDirPnt, False)
-                            Dim OfsDir As Boolean = CBool(OfsDirPnt > 0.0)
+                            Dim OfsDir As Boolean = OfsDirPnt > 0.0
                             For Each OfsPln As Long In OfsPlnLst
 
                                 'Initialize execution object

@@ -177,25 +177,25 @@ Public Module SegmentList
                     If Not Used(Cnt2) Then
                         ' The first match wins, so at a point where three or more segments meet,
                         ' the chains depend on list order.
-                        If CType(NewVec(NewVec.Count - 1), Point3d).Equals(SegLst(Cnt2).BegPnt) Then
+                        If NewVec(NewVec.Count - 1).Equals(SegLst(Cnt2).BegPnt) Then
                             NewVec.Add(SegLst(Cnt2).EndPnt)
                             Used(Cnt2) = True
                             Cnt += 1
                             Base = True
                             Exit For
-                        ElseIf CType(NewVec(0), Point3d).Equals(SegLst(Cnt2).EndPnt) Then
+                        ElseIf NewVec(0).Equals(SegLst(Cnt2).EndPnt) Then
                             NewVec.Insert(0, SegLst(Cnt2).BegPnt)
                             Used(Cnt2) = True
                             Cnt += 1
                             Base = True
                             Exit For
-                        ElseIf CType(NewVec(NewVec.Count - 1), Point3d).Equals(SegLst(Cnt2).EndPnt) Then
+                        ElseIf NewVec(NewVec.Count - 1).Equals(SegLst(Cnt2).EndPnt) Then
                             NewVec.Add(SegLst(Cnt2).BegPnt)
                             Used(Cnt2) = True
                             Cnt += 1
                             Base = True
                             Exit For
-                        ElseIf CType(NewVec(0), Point3d).Equals(SegLst(Cnt2).BegPnt) Then
+                        ElseIf NewVec(0).Equals(SegLst(Cnt2).BegPnt) Then
                             NewVec.Insert(0, SegLst(Cnt2).EndPnt)
                             Used(Cnt2) = True
                             Cnt += 1

@@ -167,7 +167,7 @@ Public Module SupExtCircularArc
         ' The step count is truncated, so the steps come out slightly longer than planned. A
         ' 157.08 arc gives Fix(17.56) = 17 steps. When the arc is shorter than one step, Fix
         ' gives 0, the step becomes infinite and the list comes back empty.
-        Dim tmpParameter As Double = CirArc.EndAngle / CType(Fix(ArcLength3D(CirArc) / tmpChord), Double)
+        Dim tmpParameter As Double = CirArc.EndAngle / Fix(ArcLength3D(CirArc) / tmpChord)
         ' The loop starts one step in and stops just short of EndAngle, so the start and end
         ' points are never included. 17 steps yield 16 points.
         For indx As Double = tmpParameter To CirArc.EndAngle - 0.0000001 Step tmpParameter

@@ -1385,7 +1385,7 @@ Public Module SupExtEditor
         ' prefix.
         If TopStr = "" Then TopStr = Application.GetSystemVariable("CMDNAMES")      'Oither CMDNAMES or CMDNAME
         Dim CmdStr As String = "C:" & TopStr                                        'Commands proefix with C:
-        acedSetFunHelp(CmdStr, HelpFile(), TopStr, CInt(0))
+        acedSetFunHelp(CmdStr, HelpFile(), TopStr, 0)
     End Sub
     '-----------------------------------------------------------------------------------------------------
     <System.Runtime.CompilerServices.Extension> Public Sub ShowHelp(CurEdt As Editor, Topic As String)

@@ -1001,7 +1001,7 @@ Public Module SupExtEntity
                 ' XdataGet reads this array including its first element, the 1001 entry that holds
                 ' the application name, so every caller sees that name at index 0. GetExtended
                 ' skips it because it contains no "¦".
-                Dim ActTyp(CInt(XdaArr.Length - 1)) As Short, ActDat(CInt(XdaArr.Length - 1)) As Object
+                Dim ActTyp(XdaArr.Length - 1) As Short, ActDat(XdaArr.Length - 1) As Object
                 For Each ChkVal As TypedValue In XdaArr
                     ActTyp(Cnt) = ChkVal.TypeCode
                     ActDat(Cnt) = ChkVal.Value

@@ -150,7 +150,7 @@ Public Module SupExtLayer
         Dim TypLst As New List(Of TypedValue)
         ' DxfCode.LayerName values are matched as wildcard patterns, so characters such as '*' or
         ' '#' in the layer name are escaped to match only this layer.
-        TypLst.Add(New TypedValue(DxfCode.LayerName, EscWild(CType(LayObj, SymbolTableRecord).Name)))
+        TypLst.Add(New TypedValue(DxfCode.LayerName, EscWild(LayObj.Name)))
         SlcFlt = New SelectionFilter(TypLst.ToArray)
         ' SelectAll covers only entities the editor can select, not entities inside block
         ' definitions. Any status other than OK, including an empty result, leaves the list empty.

@@ -573,7 +573,7 @@ Partial Public Module SupExtPoint3d
                 ' Same signed sum as Area, so True here matches a positive Area. An extra
                 ' zero-length edge from an already closed list adds 0. Fewer than three points
                 ' give False.
-                ValVal += (CType((PntTwo.X - PntOne.X) * (PntTwo.Y + PntOne.Y), Double)) / 2
+                ValVal += ((PntTwo.X - PntOne.X) * (PntTwo.Y + PntOne.Y)) / 2
             Next
         End If
         Return ValVal > 0

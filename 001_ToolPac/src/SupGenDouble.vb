@@ -49,14 +49,14 @@ Public Module SupGenDouble
 #Region "Divide Routines........"
     <Runtime.CompilerServices.Extension()> _
     Public Function DivideBy(ByVal ChkVal As Double, ByVal DivFac As Double) As Double
-        Return CDbl(ChkVal / DivFac)
+        Return ChkVal / DivFac
     End Function
 #End Region
 
 #Region "Multiply Routines......"
     <Runtime.CompilerServices.Extension()> _
     Public Function MultiplyBy(ByVal ChkVal As Double, ByVal MulFac As Double) As Double
-        Return CDbl(ChkVal * MulFac)
+        Return ChkVal * MulFac
     End Function
 #End Region
 
@@ -146,7 +146,7 @@ Public Module SupGenDouble
     <Runtime.CompilerServices.Extension()> _
     Public Function RoundTo(ByVal RndVal As Double, ByVal DecPlc As Integer) As Double
         ' Math.Round rounds halves to even, so 0.125 to 2 places gives 0.12.
-        Return CDbl(Math.Round(RndVal, DecPlc))
+        Return Math.Round(RndVal, DecPlc)
     End Function
 #End Region
 
@@ -155,9 +155,9 @@ Public Module SupGenDouble
     Public Function Inverted(ByVal ChkVal As Double) As Double
         'intended for use with degrees
         If ChkVal < 0 Then
-            Return CDbl(Math.Abs(ChkVal))
+            Return Math.Abs(ChkVal)
         ElseIf ChkVal > 0 Then
-            Return CDbl(0 - ChkVal)
+            Return 0 - ChkVal
         Else
             ' Zero, including negative zero, is returned as is.
             Return ChkVal
@@ -166,7 +166,7 @@ Public Module SupGenDouble
     <Runtime.CompilerServices.Extension()> _
     Public Function Negative(ByVal ChkVal As Double) As Double
         ' Returns negative value
-        Return CDbl(0 - Math.Abs(ChkVal))
+        Return 0 - Math.Abs(ChkVal)
     End Function
     <Runtime.CompilerServices.Extension()> _
     Public Function Positive(ByVal ChkVal As Double) As Double
@@ -321,10 +321,10 @@ Public Module SupGenDouble
             ' (2 + 3) / 2 = 2.5. An empty list gives 0.
             ChkLst.Sort()
             If ChkLst.Count Mod 2 = 1 Then
-                Median = CDbl(ChkLst(CInt(Fix(ChkLst.Count * 0.5))))
+                Median = ChkLst(CInt(Fix(ChkLst.Count * 0.5)))
             Else
                 Dim HldDbl As Integer = CInt(Fix(ChkLst.Count * 0.5) - 1)
-                Dim HldVal As Double = ChkLst(HldDbl) + CDbl(ChkLst(HldDbl + 1))
+                Dim HldVal As Double = ChkLst(HldDbl) + ChkLst(HldDbl + 1)
 
                 Median = HldVal * 0.5
             End If

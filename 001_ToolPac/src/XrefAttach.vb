@@ -19,7 +19,7 @@ Public Class XrefAttach
             ProgressInit(ActEdt, "Processing: ", PrcGrd.RowCount)
             For AI = 0 To PrcGrd.RowCount - 1
                 ' The path is folder (column 1) plus file (column 0).
-                Dim SorDwg As String = PrcGrd.Item(CInt(1), AI).Value & "/" & PrcGrd.Item(CInt(0), AI).Value
+                Dim SorDwg As String = PrcGrd.Item(1, AI).Value & "/" & PrcGrd.Item(0, AI).Value
                 Try
                     ' The drawing is read without a document and without a default drawing. It
                     ' stays off-screen and is never opened in the editor.
