@@ -299,10 +299,8 @@ Partial Public Module PdfReader
     End Function
 
     Private Function Pdf2Pnt(PdfPnt As O2S.Components.PDF4NET.PDFPoint) As Point3d
-        Dim RetPnt As Point3d
         ' Mirrors the point across the X axis, so (10,20) becomes (10,-20). Z is always 0.
-        RetPnt = New Point3d(0 + PdfPnt.X, 0 - PdfPnt.Y, 0)
-        Return RetPnt
+        Return New Point3d(0 + PdfPnt.X, 0 - PdfPnt.Y, 0)
     End Function
 
     ''' <summary>

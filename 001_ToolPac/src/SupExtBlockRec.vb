@@ -1375,13 +1375,11 @@ Public Module SupExtBlockRec
     ''' <param name="EndPnt">End Point</param>
     ''' <returns>Angle in radians positive or negative</returns>
     Private Function AngleFromX(BegPnt As Point3d, EndPnt As Point3d) As Double
-        Dim UseAng As Double
         Dim AcVec As Vector3d
         Dim AcPln As New Plane(New Point3d(0, 0, 0), New Vector3d(0, 0, 1))
         AcVec = EndPnt - BegPnt
         ' The Z difference is ignored. The result lies from 0 to 2π measured from the X axis.
-        UseAng = AcVec.AngleOnPlane(AcPln)
-        Return UseAng
+        Return AcVec.AngleOnPlane(AcPln)
     End Function
 
     ''' <summary>
@@ -1394,12 +1392,10 @@ Public Module SupExtBlockRec
     Private Function PntPolarX(BasPnt As Point3d, UseAng As Double, HorDis As Double) As Point3d
         Dim XDis As Double
         Dim VerDis As Double
-        Dim EndPnt As Point3d
         XDis = HorDis * Math.Cos(UseAng)
         VerDis = HorDis * Math.Sin(UseAng)
         ' Z is kept from the base point. For example, angle π/2 and distance 2 add 2 to Y.
-        EndPnt = New Point3d(BasPnt.X + XDis, BasPnt.Y + VerDis, BasPnt.Z)
-        Return EndPnt
+        Return New Point3d(BasPnt.X + XDis, BasPnt.Y + VerDis, BasPnt.Z)
     End Function
 
 #End Region

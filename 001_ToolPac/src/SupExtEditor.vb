@@ -175,10 +175,8 @@ Public Module SupExtEditor
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function BlockSpace(CurEdt As Editor) As String
-        Dim RetVal As String = ""
         ' Non-empty only while a reference is being edited in place.
-        RetVal = Application.GetSystemVariable("REFEDITNAME")
-        Return RetVal
+        Return Application.GetSystemVariable("REFEDITNAME")
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function BackColor(CurEdt As Editor) As System.Drawing.Color
@@ -995,11 +993,9 @@ Public Module SupExtEditor
     End Sub
     '-----------------------------------------------------------------------------------------------------
     Public Function EnginePath(CurEdt As Editor) As String
-        Dim AppPth As String = ""
         ' Takes the first process named BRICSCAD, so one must be running or the index fails.
         Dim AppStr As String = System.Diagnostics.Process.GetProcessesByName("BRICSCAD")(0).MainModule.FileName
-        AppPth = System.IO.Path.GetDirectoryName(AppStr)
-        Return AppPth
+        Return System.IO.Path.GetDirectoryName(AppStr)
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function Extents(CurEdt As Editor, OidLst As List(Of ObjectId)) As Extents3d
@@ -1295,8 +1291,7 @@ Public Module SupExtEditor
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function GetSnapUnit(CurEdt As Editor) As Point3d
-        Dim RetVal As Point3d = Application.GetSystemVariable("SNAPUNIT")
-        Return RetVal
+        Return Application.GetSystemVariable("SNAPUNIT")
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Sub SetSnapUnit(CurEdt As Editor, UsePnt As Point3d)
@@ -1598,9 +1593,7 @@ Public Module SupExtEditor
     End Function
     '-----------------------------------------------------------------------------------------------------
     <System.Runtime.CompilerServices.Extension> Public Function Prefix(CurEdt As Editor) As String
-        Dim RetVal As String = ""
-        RetVal = Application.GetSystemVariable("DWGPREFIX")
-        Return RetVal
+        Return Application.GetSystemVariable("DWGPREFIX")
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function ProductKeyFull(CurEdt As Editor) As String
@@ -1620,8 +1613,7 @@ Public Module SupExtEditor
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function PickSize(CurEdt As Editor) As Double
-        Dim PntSiz As Double = SupExtEditor.PixelUnits(Application.GetSystemVariable("APERTURE"))
-        Return PntSiz
+        Return SupExtEditor.PixelUnits(Application.GetSystemVariable("APERTURE"))
     End Function
     '-----------------------------------------------------------------------------------------------------
     <System.Runtime.CompilerServices.Extension> Public Sub ProgressInit(CurEdt As Editor, Prompt As String, CtrQty As Long)
@@ -1664,11 +1656,9 @@ Public Module SupExtEditor
     End Sub
     '-----------------------------------------------------------------------------------------------------
     Public Function RunCommand(ResBuf As ResultBuffer) As Integer
-        Dim RetVal As Integer
         ' ResBuf must stay alive until the call returns, since only its unmanaged pointer is
         ' passed.
-        RetVal = acedCmd(ResBuf.UnmanagedObject)
-        Return RetVal
+        Return acedCmd(ResBuf.UnmanagedObject)
     End Function
     '==========================================================================================================
     Public Function Save(CurEdt As Editor, DwgNam As String) As Boolean
@@ -1709,9 +1699,7 @@ Public Module SupExtEditor
     ''' <param name="CurEdt">Editor object</param>
     ''' <returns>Returns the name of the file format</returns>
     Public Function SaveFormat(CurEdt As Editor) As String
-        Dim RetStr As String = ""
-        RetStr = "????"
-        Return RetStr
+        Return "????"
     End Function
     '-----------------------------------------------------------------------------------------------------
     Public Function SaveFormats(CurEdt As Editor) As List(Of String)

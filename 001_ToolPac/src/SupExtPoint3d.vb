@@ -75,9 +75,7 @@ Partial Public Module SupExtPoint3d
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function Flattened(ByVal OrgPnt As Point3d, Optional ByVal NewElv As Double = 0) As Point3d
-        Dim RptPnt As Point3d
-        RptPnt = New Point3d(OrgPnt.X, OrgPnt.Y, NewElv)
-        Return RptPnt
+        Return New Point3d(OrgPnt.X, OrgPnt.Y, NewElv)
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function FuzzEquals(ByVal PriPnt As Point3d, ByVal SecPnt As Point3d) As Boolean
@@ -155,8 +153,7 @@ Partial Public Module SupExtPoint3d
         ' 90 and distance 10 give (10,0). Z is carried over unchanged.
         Dim VX = BegPnt.X + UseDis * Math.Sin(((UseAzi * Math.PI) / 180.0))
         Dim VZ = BegPnt.Z
-        Dim WrkPnt = New Point3d(VX, VY, VZ)
-        Return WrkPnt
+        Return New Point3d(VX, VY, VZ)
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function Rounded(ByVal OrgPnt As Point3d, ByVal Optional NumDec As Integer = 2) As Point3d 'NOTE: Math.Round uses bankers rounding.
@@ -759,13 +756,11 @@ Partial Public Module SupExtPoint3d
     End Sub
     <System.Runtime.CompilerServices.Extension()>
     Public Function Flattened(ByVal PrcPts As List(Of Point3d), Optional ByVal NewElv As Double = 0) As List(Of Point3d)
-        Dim RptPts As List(Of Point3d)
         Dim NewLst As New List(Of Point3d)
         For Each CurPnt As Point3d In PrcPts
             NewLst.Add(New Point3d(CurPnt.X, CurPnt.Y, NewElv))
         Next
-        RptPts = NewLst
-        Return RptPts
+        Return NewLst
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function GradeAll(ByRef PrcLst As List(Of Point3d), ByVal Optional BegIdx As Integer = 0, ByVal Optional EndIdx As Integer = -1) As Boolean
@@ -1078,13 +1073,11 @@ Partial Public Module SupExtPoint3d
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function Moved(ByVal PrcPts As List(Of Point3d), ByVal OfsVec As Vector3d) As List(Of Point3d)
-        Dim RptPts As List(Of Point3d)
         Dim NewLst As New List(Of Point3d)
         For Each CurPnt As Point3d In PrcPts
             NewLst.Add(CurPnt.Add(OfsVec))
         Next
-        RptPts = NewLst
-        Return RptPts
+        Return NewLst
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function Opened(ByVal ChkLst As List(Of Point3d)) As List(Of Point3d)
@@ -1238,7 +1231,6 @@ Partial Public Module SupExtPoint3d
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function RemoveInside(ByVal PntLst As List(Of Point3d), ByVal UseExt As Extents3d) As List(Of Point3d)
-        Dim RptPts As List(Of Point3d)
         Dim NewLst As New List(Of Point3d)
         For Each CurPnt As Point3d In PntLst
             ' Points on the box edge count as outside and are kept.
@@ -1247,8 +1239,7 @@ Partial Public Module SupExtPoint3d
                 NewLst.Add(CurPnt)
             End If
         Next
-        RptPts = NewLst
-        Return RptPts
+        Return NewLst
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function RemoveInside(ByVal PntLst As List(Of Point3d), ByVal BndLst As List(Of Point3d)) As List(Of Point3d)
@@ -1269,34 +1260,28 @@ Partial Public Module SupExtPoint3d
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function Reversed(ByVal PrcPts As List(Of Point3d)) As List(Of Point3d)
-        Dim RptPts As List(Of Point3d)
         Dim NewLst As List(Of Point3d) = New List(Of Point3d)(PrcPts.ToArray)
         NewLst.Reverse()
-        RptPts = NewLst
-        Return RptPts
+        Return NewLst
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function Rotated(ByVal PrcPts As List(Of Point3d), ByVal BasPnt As Point3d, ByVal RotAng As Double) As List(Of Point3d)
-        Dim RptPts As List(Of Point3d)
         Dim NewLst As New List(Of Point3d)
         For Each CurPnt As Point3d In PrcPts
             Dim NewAng As Double = SupGenMath.Azimuth(BasPnt, CurPnt)
             Dim NewPnt As Point3d = SupGenMath.PntPolar(BasPnt, (NewAng + RotAng), BasPnt.DistanceTo(CurPnt, False), CurPnt.Z)
             NewLst.Add(NewPnt)
         Next
-        RptPts = NewLst
-        Return RptPts
+        Return NewLst
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Function Rounded(ByVal PrcPts As List(Of Point3d), ByVal Optional NumDec As Integer = 2) As List(Of Point3d)
-        Dim RptPts As List(Of Point3d)
         Dim NewPts As List(Of Point3d)
         NewPts = New List(Of Point3d)
         For Each CurPnt As Point3d In PrcPts
             NewPts.Add(New Point3d(Math.Round(CurPnt.X, NumDec), Math.Round(CurPnt.Y, NumDec), Math.Round(CurPnt.Z, NumDec)))
         Next
-        RptPts = NewPts
-        Return RptPts
+        Return NewPts
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Sub Save(ByRef PntLst As List(Of Point3d), ByVal FilNam As String)
@@ -1311,14 +1296,12 @@ Partial Public Module SupExtPoint3d
     End Sub
     <System.Runtime.CompilerServices.Extension()>
     Public Function Scaled(ByVal PrcPts As List(Of Point3d), ByVal SclFac As Double) As List(Of Point3d)
-        Dim RptPts As List(Of Point3d)
         Dim NewLst As New List(Of Point3d)
         Dim UsePnt As Point3d = New Point3d()
         For Each CurPnt As Point3d In PrcPts
             NewLst.Add(CurPnt.ScaleBy(SclFac, UsePnt))
         Next
-        RptPts = NewLst
-        Return RptPts
+        Return NewLst
     End Function
     <System.Runtime.CompilerServices.Extension()>
     Public Sub SetElevation(ByRef ChkPts As List(Of Point3d), ByVal SetVal As Double)

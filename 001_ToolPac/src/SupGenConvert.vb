@@ -79,13 +79,11 @@ Public Module SupGenConvert
     End Function
 
     Public Function CInt32(PrcVal As Object) As Integer
-        Dim PrcInt As Integer = CInt(PrcVal)
-        Return PrcInt
+        Return CInt(PrcVal)
     End Function
 
     Public Function CInt64(PrcVal As Object) As Long
-        Dim PrcInt As Long = CLng(PrcVal)
-        Return PrcInt
+        Return CLng(PrcVal)
     End Function
 
     Public Function Dec2Dms(DecVal As Double, Optional NumDec As Integer = 0) As String

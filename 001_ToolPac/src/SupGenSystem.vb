@@ -91,13 +91,11 @@ Public Module SupGenSystem
     ''' </summary>
     Public Function FileSize(ByVal FilNam As String) As Long
         Dim StrInf As New IO.FileInfo(FilNam)
-        Dim StrLen As Long = StrInf.Length
-        Return StrLen
+        Return StrInf.Length
     End Function
     Public Function FileTime(ByVal FilNam As String) As String
         ' The "u" pattern gives text that sorts in time order as a plain string.
-        Dim Rtn As String = File.GetLastWriteTime(FilNam).ToString("u")
-        Return Rtn
+        Return File.GetLastWriteTime(FilNam).ToString("u")
     End Function
     ''' <summary>
     ''' Returns a relative path of the secondary path relative to the primary path.
@@ -191,8 +189,7 @@ Public Module SupGenSystem
 #End Region
     Public Function SystemBits() As Integer
         ' Pointer size of the running process, 32 or 64, not of the operating system.
-        Dim Bts As Integer = Runtime.InteropServices.Marshal.SizeOf(GetType(IntPtr)) * 8
-        Return Bts
+        Return Runtime.InteropServices.Marshal.SizeOf(GetType(IntPtr)) * 8
     End Function
     Public Function ToSingle(ByVal SysVer As System.Version) As Single
         ' Major plus Minor / 10, for example 4.5 gives 4.5. A minor of 10 or more runs into the

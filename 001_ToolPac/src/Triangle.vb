@@ -137,8 +137,7 @@ Public Class Triangle
             Dim Nx As Double = Ay * Bz - BY * Az
             Dim Ny As Double = -1 * (Ax * Bz - Bx * Az)
             Dim Nz As Double = Ax * BY - Bx * Ay
-            Dim Rtn = 0.5 * Math.Sqrt(Nx * Nx + Ny * Ny + Nz * Nz)
-            Return Rtn
+            Return 0.5 * Math.Sqrt(Nx * Nx + Ny * Ny + Nz * Nz)
 
         End Get
     End Property
