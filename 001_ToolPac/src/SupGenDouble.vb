@@ -268,8 +268,8 @@ Public Module SupGenDouble
             'polar solution
 
             'get polar point
-            Dim OrgX As Double = 1.0 * Math.Cos(NeaVal * 0.017453292519943295)
-            Dim OrgY As Double = 1.0 * Math.Sin(NeaVal * 0.017453292519943295)
+            Dim OrgX As Double = 1.0 * Math.Cos(NeaVal * GenMath.EPi)
+            Dim OrgY As Double = 1.0 * Math.Sin(NeaVal * GenMath.EPi)
             Dim ChkX As Double
             Dim ChkY As Double
 
@@ -277,8 +277,8 @@ Public Module SupGenDouble
             For Each ChkVal As Double In ChkLst
 
                 'get polar point
-                ChkX = 1.0 * Math.Cos(ChkVal * 0.017453292519943295)
-                ChkY = 1.0 * Math.Sin(ChkVal * 0.017453292519943295)
+                ChkX = 1.0 * Math.Cos(ChkVal * GenMath.EPi)
+                ChkY = 1.0 * Math.Sin(ChkVal * GenMath.EPi)
                 HzlDif = OrgX - ChkX
                 VerDif = OrgY - ChkY
                 VerDif = Math.Sqrt(HzlDif * HzlDif + VerDif * VerDif)

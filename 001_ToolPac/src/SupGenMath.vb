@@ -162,7 +162,7 @@ Public Module SupGenMath
     ''' <returns>The azimuth between the two Points (Degrees)</returns>
     Public Function Azimuth(ByVal Point1 As Point3d, ByVal Point2 As Point3d) As Double
 
-        ' Degrees clockwise from north (+Y), 0 to under 360; 57.2957... is 180/π. Example: to
+        ' Degrees clockwise from north (+Y), 0 to under 360; GenMath.DPi is 180/π. Example: to
         ' (1,1) gives 45, and to (-1,1) gives 135 + 180 = 315. Coincident points give 0.
         Dim Azimth As Double = 0.0#
         Dim HorDis As Double
@@ -172,7 +172,7 @@ Public Module SupGenMath
         VerDis = Point2.Y - Point1.Y
 
         If VerDis <> 0.0# And HorDis <> 0.0# Then
-            Azimth = 90.0# - Math.Atan(VerDis / HorDis) * 57.29577951308232
+            Azimth = 90.0# - Math.Atan(VerDis / HorDis) * GenMath.DPi
             If HorDis < 0.0# Then
                 Azimth = Azimth + 180.0#
             End If
@@ -674,7 +674,7 @@ Public Module SupGenMath
                              ByVal UseDis As Double,
                              Optional ByVal SetElv As Double = Double.MinValue) As Point3d
 
-        ' Azimuth is clockwise from north, so Y takes the cosine and X the sine; 0.01745... is
+        ' Azimuth is clockwise from north, so Y takes the cosine and X the sine; GenMath.EPi is
         ' π/180. Example: azimuth 90, distance 10 from the origin gives (10, 0). Double.MinValue
         ' means keep BegPnt.Z.
         Dim PolY As Double
@@ -682,8 +682,8 @@ Public Module SupGenMath
         Dim PolZ As Double
 
         'Convert degrees to radians
-        PolY = BegPnt.Y + (UseDis * Math.Cos(UseAzi * 0.017453292519943295))
-        PolX = BegPnt.X + (UseDis * Math.Sin(UseAzi * 0.017453292519943295))
+        PolY = BegPnt.Y + (UseDis * Math.Cos(UseAzi * GenMath.EPi))
+        PolX = BegPnt.X + (UseDis * Math.Sin(UseAzi * GenMath.EPi))
         'This gives a choice of using the same elevation as BegPnt or a new elevation
         PolZ = IIf(SetElv > Double.MinValue, SetElv, BegPnt.Z)
 
