@@ -5,11 +5,9 @@ Imports Bricscad.Internal
 Imports Teigha.DatabaseServices
 Imports Teigha.Runtime
 
-Imports IoniCompress = Ionic.Zip
-
 Public Class ZipSprRead
     Private CurFil As String = ""
-    Private CurZip As IoniCompress.ZipFile = Nothing
+    Private CurZip As Ionic.Zip.ZipFile = Nothing
     Private XmlDoc As New Xml.XmlDocument
     Private XmlNsm As New Xml.XmlNamespaceManager(XmlDoc.NameTable)
     Private Structure OdsCellStyle
@@ -686,11 +684,11 @@ Public Class ZipSprRead
     End Function
     Public Sub New(ByVal FilNam As String)
         XmlDoc.XmlResolver = Nothing
-        CurFil = FilNam : CurZip = IoniCompress.ZipFile.Read(FilNam)
+        CurFil = FilNam : CurZip = Ionic.Zip.ZipFile.Read(FilNam)
     End Sub
     Private Sub LoadXmlFile(ByVal SubFil As String)
         Dim ChnStr As IO.Stream
-        Dim ZipFil As IoniCompress.ZipEntry = CurZip.Item(SubFil)
+        Dim ZipFil As Ionic.Zip.ZipEntry = CurZip.Item(SubFil)
         If ZipFil Is Nothing Then XmlDoc.LoadXml("<root/>") : Exit Sub
         ChnStr = New IO.MemoryStream : ZipFil.Extract(ChnStr) : ChnStr.Seek(0, IO.SeekOrigin.Begin) : XmlDoc.Load(ChnStr)
     End Sub
