@@ -3,7 +3,6 @@ Imports Bricscad.EditorInput
 Imports Bricscad.GraphicsInterface
 Imports Bricscad.Windows
 
-Imports COMPANY = Bricscad.ApplicationServices.Application
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 

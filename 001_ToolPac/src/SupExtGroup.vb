@@ -8,11 +8,6 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports Teigha.Runtime
 
-Imports BsuDevApp = Bricscad.ApplicationServices.Application
-Imports HvtEdt = Bricscad.EditorInput
-Imports TypHvtRes = Bricscad.EditorInput.PromptStatus
-Imports TypHvtRpl = Bricscad.EditorInput.PromptDoubleResult
-
 ''' <summary>
 ''' Group helpers. The GetObject calls need an open transaction, and changes to a group need it
 ''' opened for write.

@@ -8,11 +8,6 @@ Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports Teigha.Runtime
 
-Imports BsuDevApp = Bricscad.ApplicationServices.Application
-Imports HvtEdt = Bricscad.EditorInput
-Imports TypHvtRes = Bricscad.EditorInput.PromptStatus
-Imports TypHvtRpl = Bricscad.EditorInput.PromptDoubleResult
-
 ''' <summary>
 ''' Module-level helpers for dialog controls. CtrCol is shared by every SetDark call and is only
 ''' filled by GetControls.
