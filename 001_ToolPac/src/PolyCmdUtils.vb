@@ -540,7 +540,7 @@ Public Module PolyCmdUtils
                     GenPolyline.PolylineResizeX(PolNew, MidPntLst.Count, False)
                     PolNew.VtxPts = MidPntLst.ToArray
                     ' Colour 256 is ByLayer.
-                    PolNew.Color = 256
+                    PolNew.Color = ColorByLayer
                     GenOther.PolyAddX("Model", PolNew)
 
                 End If

@@ -305,7 +305,7 @@ Public Module SupExtBlockRec
         AcIns.SetDatabaseDefaults()
         AcIns.Rotation = RotAng
         ' Colour index 0 is ByBlock.
-        AcIns.ColorIndex = 0
+        AcIns.ColorIndex = ColorByBlock
         AcIns.ScaleFactors = New Scale3d(SclFac, SclFac, SclFac)
         AcIns.Normal = Vector3d.ZAxis
         SpcRec.AppendEntity(AcIns)

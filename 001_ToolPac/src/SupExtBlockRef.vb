@@ -300,7 +300,7 @@ Public Module SupExtBlockRef
                     PolObj.SetPropertiesFrom(EntLin)
                     ' Colour 256 is ByLayer. It is replaced by the layer's ACI colour so the
                     ' polyline keeps its look on any layer. Layers with true colour stay ByLayer.
-                    If PolObj.ColorIndex = 256 Then
+                    If PolObj.ColorIndex = ColorByLayer Then
                         Dim LayTblRec As LayerTableRecord = LayTab.Item(PolObj.Layer).GetObject(OpenMode.ForRead)
                         If LayTblRec.Color.ColorMethod = Teigha.Colors.ColorMethod.ByAci Then
                             PolObj.ColorIndex = LayTblRec.Color.ColorIndex

@@ -473,10 +473,10 @@ Public Module SupExtEntity
     End Function
 
     Public Function ColorShown(ChkEnt As Entity) As Integer
-        ColorShown = 256
+        ColorShown = ColorByLayer
         ' Colour index 256 is ByLayer. The layer colour is then resolved, and a layer true colour
         ' is mapped to the nearest ACI by LookUpAci.
-        If ChkEnt.Color.ColorIndex = 256 Then
+        If ChkEnt.Color.ColorIndex = ColorByLayer Then
             Dim LayTblRcd As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             If LayTblRcd.Color.ColorMethod = Teigha.Colors.ColorMethod.ByAci Then
                 ColorShown = LayTblRcd.Color.ColorIndex
@@ -490,7 +490,7 @@ Public Module SupExtEntity
 
     Public Function TrueColor(ChkEnt As Entity) As Color
         Dim NewCol As Color
-        If ChkEnt.ColorIndex = 256 Then
+        If ChkEnt.ColorIndex = ColorByLayer Then
             Dim LayTblRcd As LayerTableRecord = CType(ChkEnt.LayerId.GetObject(OpenMode.ForRead), LayerTableRecord)
             NewCol = LayTblRcd.Color.ColorValue
             ' The entity's own alpha is applied, or the layer's when the entity takes it by layer.

@@ -112,7 +112,7 @@ Public Class XrefAttach
                                             XrfRef.Position = New Point3d(CDbl(InsArr(0)), CDbl(InsArr(1)), CDbl(InsArr(2)))
                                             ' 256 is ByLayer, so the reference takes its color
                                             ' from the layer set below.
-                                            XrfRef.ColorIndex = 256
+                                            XrfRef.ColorIndex = ColorByLayer
                                             ' Rotation is read as radians, using the current
                                             ' culture's number format.
                                             XrfRef.Rotation = CDbl(XrfRot)
