@@ -102,7 +102,7 @@ Public Class XrefAttach
                                                 Next
                                         End Select
                                         If SupExtStrings.IsValid(LyoNam) Then
-                                            Dim InsPnt = New Point3d(CDbl(0), CDbl(0), CDbl(0))
+                                            Dim InsPnt = New Point3d(0, 0, 0)
                                             Dim XrfRef = New BlockReference(InsPnt, Xbd)
                                             ' SetDatabaseDefaults runs before the properties below
                                             ' because it resets layer and color to the drawing's
