@@ -19,7 +19,7 @@ Public Class XrefAttach
             ProgressInit(ActEdt, "Processing: ", PrcGrd.RowCount)
             For AI = 0 To PrcGrd.RowCount - 1
                 ' The path is folder (column 1) plus file (column 0).
-                Dim SorDwg As String = PrcGrd.Item(CInt(1), AI).Value & "/" & PrcGrd.Item(CInt(0), AI).Value
+                Dim SorDwg As String = PrcGrd.Item(1, AI).Value & "/" & PrcGrd.Item(0, AI).Value
                 Try
                     ' The drawing is read without a document and without a default drawing. It
                     ' stays off-screen and is never opened in the editor.
@@ -102,7 +102,7 @@ Public Class XrefAttach
                                                 Next
                                         End Select
                                         If SupExtStrings.IsValid(LyoNam) Then
-                                            Dim InsPnt = New Point3d(CDbl(0), CDbl(0), CDbl(0))
+                                            Dim InsPnt = New Point3d(0, 0, 0)
                                             Dim XrfRef = New BlockReference(InsPnt, Xbd)
                                             ' SetDatabaseDefaults runs before the properties below
                                             ' because it resets layer and color to the drawing's
@@ -112,7 +112,7 @@ Public Class XrefAttach
                                             XrfRef.Position = New Point3d(CDbl(InsArr(0)), CDbl(InsArr(1)), CDbl(InsArr(2)))
                                             ' 256 is ByLayer, so the reference takes its color
                                             ' from the layer set below.
-                                            XrfRef.ColorIndex = 256
+                                            XrfRef.ColorIndex = ColorByLayer
                                             ' Rotation is read as radians, using the current
                                             ' culture's number format.
                                             XrfRef.Rotation = CDbl(XrfRot)
