@@ -63,15 +63,15 @@ Public Class AnnBackMask
                                     ' the attribute text is regenerated after its MText was
                                     ' replaced.
                                     If AR.HasFields Then
-                                        Dim XDictV As DBDictionary = CType(Trans.GetObject(CType(AR, DBObject).ExtensionDictionary, OpenMode.ForRead), DBDictionary)
+                                        Dim XDictV As DBDictionary = CType(Trans.GetObject(AR.ExtensionDictionary, OpenMode.ForRead), DBDictionary)
                                         Dim FLstV As DBDictionary = CType(Trans.GetObject(XDictV.GetAt("ACAD_FIELD"), OpenMode.ForRead), DBDictionary)
                                         Dim FldV As Field = CType(Trans.GetObject(FLstV.GetAt("TEXT"), OpenMode.ForWrite), Field)
                                         Dim ActCode As String = FldV.GetFieldCode()
-                                        FldV.SetFieldCode("%<" & ActCode & ">%") : CType(AR, DBText).TextString = "%<" & ActCode & ">%" : FldV.Evaluate()
+                                        FldV.SetFieldCode("%<" & ActCode & ">%") : AR.TextString = "%<" & ActCode & ">%" : FldV.Evaluate()
                                     End If
                                     ' Handles are collected here and their fields are updated only
                                     ' after Commit, outside the transaction.
-                                    ExtLst.Add(CType(AR, DBObject).ObjectId.Handle.Value)
+                                    ExtLst.Add(AR.ObjectId.Handle.Value)
                                 End If
                             End If
                         Next

@@ -114,7 +114,7 @@ Public Class AnnFindReplace
                             For Each SngFim In MulFim
                                 SngTxt.TextString = Regex.Replace(SngTxt.TextString, SngFim.PatStr, SngFim.RepStr, RegStyle)
                             Next
-                            If SngTxt.TextString <> RefStr Then GemCol.Add(CType(SngTxt, Entity).GeometricExtents)
+                            If SngTxt.TextString <> RefStr Then GemCol.Add(SngTxt.GeometricExtents)
                         ElseIf TypeOf (TrsEnt) Is MLeader Then
                             Dim MulLdr As MLeader = CType(TrsEnt, MLeader)
                             Dim SngTxt As MText = MulLdr.MText

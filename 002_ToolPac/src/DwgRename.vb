@@ -159,7 +159,7 @@ Public Class DwgRename
                                                             ' loops, so the first match in any layout wins.
                                                             ' Block name and tag are compared in upper case, so
                                                             ' case does not matter.
-                                                            TxtVal = CType(AttRef, DBText).TextString
+                                                            TxtVal = AttRef.TextString
                                                             Exit For        'exits for loop
                                                         End If
 

@@ -30,10 +30,10 @@ Partial Public Class LayManager
                 RowPrc = PrcGrd.Rows.Add
                 ' Every grid row's Tag holds its layer ObjectId. All other handlers resolve layers
                 ' through this Tag.
-                PrcGrd.Rows.Item(RowPrc).Tag = CType(Lay0, DBObject).ObjectId
+                PrcGrd.Rows.Item(RowPrc).Tag = Lay0.ObjectId
             Else
                 Lay0 = CType(LayTbl(LayNam).GetObject(OpenMode.ForWrite, False), LayerTableRecord)
-                RowPrc = FindRecord(CType(Lay0, DBObject).ObjectId)
+                RowPrc = FindRecord(Lay0.ObjectId)
             End If
             Lay0.IsOff = MyRow("LayOff")
             ' The current layer is never frozen, so its frozen flag from the source row is
@@ -53,7 +53,7 @@ Partial Public Class LayManager
             ' linetype is still absent, the layer falls back to Continuous.
             If Not LinTbl.Has(LayLtp) Then
                 Try
-                    CType(LinTbl, DBObject).Database.LoadLineTypeFile(LayLtp, "ACAD.LIN")
+                    LinTbl.Database.LoadLineTypeFile(LayLtp, "ACAD.LIN")
                 Catch ex As System.Exception
                 End Try
             End If
@@ -281,7 +281,7 @@ Partial Public Class LayManager
             LayTbl.Add(Lay0)
             TrnAct.AddNewlyCreatedDBObject(Lay0, True)
             Dim RowNew As Integer = PrcGrd.Rows.Add
-            PrcGrd.Rows.Item(RowNew).Tag = CType(Lay0, DBObject).ObjectId
+            PrcGrd.Rows.Item(RowNew).Tag = Lay0.ObjectId
             RowUpdate(RowNew, Lay0, False)
             Lay0.Dispose()
             ' CurrentCell cannot be set on a hidden row, so the new row is made visible first.
