@@ -34,7 +34,7 @@ Public Class AnnIncrFill
             End If
             Dim nstPer As PromptNestedEntityOptions = New PromptNestedEntityOptions("" & vbCr & vbLf + "DS> Select annotation for (" + Text + "):")
             Dim tvl As List(Of Teigha.DatabaseServices.TypedValue) = New List(Of Teigha.DatabaseServices.TypedValue)
-            tvl.Add(New Teigha.DatabaseServices.TypedValue(CType(0, Integer), "ATTDEF,DIMENSION,INSERT,LEADER,MULTILEADER,MTEXT,TEXT,TOLERANCE"))
+            tvl.Add(New Teigha.DatabaseServices.TypedValue(0, "ATTDEF,DIMENSION,INSERT,LEADER,MULTILEADER,MTEXT,TEXT,TOLERANCE"))
             Dim per = ActEdt.GetNestedEntity(nstPer)
             If per.Status = PromptStatus.OK Then
                 ' Each pick commits in its own transaction, so labels already written stay if a

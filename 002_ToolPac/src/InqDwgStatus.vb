@@ -38,7 +38,7 @@ Partial Public Class InqDwgStatus
                             If Not RcdDic.ContainsKey(CrcNam) Then
                                 RcdDic.Add(CrcNam, 1)
                             Else
-                                RcdDic(CrcNam) += CLng(1)
+                                RcdDic(CrcNam) += 1
                             End If
                         Next
                         PrcGrd.SuspendLayout()
@@ -55,7 +55,7 @@ Partial Public Class InqDwgStatus
                                 ' Inserting at a rising index keeps the dictionary order at the
                                 ' top of the grid.
                                 PrcGrd.Rows.Insert(KvpIdx, SymKvp.Value, SymKvp.Key)
-                                For ColIdx As Integer = 0 To CInt(1) Step 1
+                                For ColIdx As Integer = 0 To 1 Step 1
                                     PrcGrd.Item(ColIdx, KvpIdx).Style.BackColor = Color.Gainsboro
                                 Next
                                 KvpIdx = KvpIdx + 1
@@ -80,7 +80,7 @@ Partial Public Class InqDwgStatus
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         ' The stored Panel1 width is the splitter distance; without one, the designer width stays.
         SplCon.SplitterDistance = CInt(SupExtRegistry.RegGetValue("ToolPac", ObjKey, "SplCon", SplCon.Panel1.Width))
-        IncSym.Checked = CBool(SupExtRegistry.RegGetValue("ToolPac", ObjKey, "IncSym", CBool(False)))
+        IncSym.Checked = CBool(SupExtRegistry.RegGetValue("ToolPac", ObjKey, "IncSym", False))
         Using Trans As Transaction = SupExtDatabase.ActDbs().TransactionManager.StartTransaction
             LyoLst.Items.AddRange(SupExtEditor.LayoutList(SupExtEditor.ActEdt).ToArray)
             Trans.Commit()
