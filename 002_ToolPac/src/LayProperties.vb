@@ -230,7 +230,7 @@ Public Class LayProperties
             Else
                 ColStr = CStr(ColSel.Color.Red) & "," & CStr(ColSel.Color.Green) & "," & CStr(ColSel.Color.Blue)
             End If
-            LayCol.Text = CStr(ColStr)
+            LayCol.Text = ColStr
             ColSwt.BackColor = ColSel.Color.ColorValue
         End If
 

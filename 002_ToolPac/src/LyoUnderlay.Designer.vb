@@ -118,7 +118,7 @@ Partial Class LyoUnderlay
         '
         Me.PrcSht.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.AllCells
         DataGridViewCellStyle2.Alignment = System.Windows.Forms.DataGridViewContentAlignment.TopCenter
-        DataGridViewCellStyle2.NullValue = CType(False, Object)
+        DataGridViewCellStyle2.NullValue = False
         Me.PrcSht.DefaultCellStyle = DataGridViewCellStyle2
         Me.PrcSht.HeaderText = "Process"
         Me.PrcSht.Name = "PrcSht"

@@ -105,7 +105,7 @@ Partial Public Module ObjCmdUtils
                     SupExtPoint3d.SetElevAbsolute(pBegPnt, pDblR2.Value)
                     Dim pEndPnt As Point3d = pArc.EndPoint
                     SupExtPoint3d.SetElevAbsolute(pEndPnt, pDblR3.Value)
-                    Dim pMidOrd As Point3d = SupExtArc.MidPoint(CType(pArc, Teigha.DatabaseServices.Arc))
+                    Dim pMidOrd As Point3d = SupExtArc.MidPoint(pArc)
                     ' The middle point gets the mean of both elevations, so the three-point arc
                     ' rises evenly. Example: begin 10 and end 20 give a middle Z of 15.
                     SupExtPoint3d.SetElevAbsolute(pMidOrd, SupGenDouble.MultiplyBy(SupGenDouble.Add(pBegPnt.Z, pEndPnt.Z), 0.5))

@@ -47,7 +47,7 @@ Partial Public Module ObjCmdUtils
                                 Using cur As Curve = TryCast(CurrentEntity, Curve)
                                     ' Only closed curves have an area to test. Open curves and
                                     ' non-curve objects are never selected.
-                                    If cur IsNot Nothing AndAlso TryCast(cur, Curve).Closed Then
+                                    If cur IsNot Nothing AndAlso cur.Closed Then
                                         Dim dblArea As Double = cur.Area
                                         ' Both limits are inclusive. For example, a closed
                                         ' polyline of area 25 is selected for the range 25 to 100.
@@ -137,7 +137,7 @@ Partial Public Module ObjCmdUtils
                 Dim ent As Entity = CType(id.GetObject(OpenMode.ForRead), Entity)
                 ' Reflection finds the Normal property on any entity type. Types without one are
                 ' never selected.
-                Dim props As PropertyInfo() = CType(ent, Object).GetType.GetProperties
+                Dim props As PropertyInfo() = ent.GetType.GetProperties
                 For Each prop As PropertyInfo In props
                     If prop.Name = "Normal" Then
                         Dim objectValue As Object = prop.GetValue(ent, Nothing)

@@ -184,7 +184,7 @@ Public Module SupExtDataGrid
                                         WrkGrd(Columns(ItemIdx), RowNum).Value = CDbl(SrcCelVal)
                                     End If
                                 Else
-                                    WrkGrd(Columns(ItemIdx), RowNum).Value = CStr(SrcCelVal)
+                                    WrkGrd(Columns(ItemIdx), RowNum).Value = SrcCelVal
                                 End If
                             End If
                         Next
