@@ -126,8 +126,7 @@ Public Class AppCommands
         ' Always T. There is no licence check and no use of arguments. A LISP routine gets T only
         ' while this assembly is loaded; otherwise the function is undefined and calling it raises
         ' an error.
-        Dim ResBuf As New ResultBuffer(New TypedValue(LispDataType.T_atom, True))
-        Return ResBuf
+        Return New ResultBuffer(New TypedValue(LispDataType.T_atom, True))
 
     End Function
 

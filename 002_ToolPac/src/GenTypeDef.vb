@@ -281,13 +281,11 @@ Public Module GenTypeDef
     ''' </summary>
     Public Function XYZ2P2D(ByVal CnvPnt As GenTypeDef.PointXYZ) As Teigha.Geometry.Point2d
         'Convert from General XYZ Point to Teigha.Point2d
-        Dim CnvP2D As New Teigha.Geometry.Point2d(CnvPnt.X, CnvPnt.Y)
-        Return CnvP2D
+        Return New Teigha.Geometry.Point2d(CnvPnt.X, CnvPnt.Y)
     End Function
     Public Function XYZ2P3D(ByVal OldPnt As GenTypeDef.PointXYZ) As Teigha.Geometry.Point3d
         'Converts from CAD Neutral Format to Teigha Point3d
-        Dim NewPnt As New Teigha.Geometry.Point3d(OldPnt.X, OldPnt.Y, OldPnt.Z)
-        Return NewPnt
+        Return New Teigha.Geometry.Point3d(OldPnt.X, OldPnt.Y, OldPnt.Z)
     End Function
     ''' <summary>
     ''' Output keeps input order and length.

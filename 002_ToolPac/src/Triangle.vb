@@ -369,8 +369,7 @@ Public Class Triangle
             ' The Vz1 inside the bracket and the trailing +1 cancel, since -Vz1/Vz1 + 1 = 0. The
             ' result is the plane height at the point's X and Y. ChkPnt.Z is ignored, and points
             ' outside the triangle are extrapolated.
-            Dim Zz As Double = -(VD1 + Vx1 * ChkPnt.X + Vy1 * ChkPnt.Y + Vz1) / Vz1 + 1
-            Return Zz
+            Return -(VD1 + Vx1 * ChkPnt.X + Vy1 * ChkPnt.Y + Vz1) / Vz1 + 1
         End Get
     End Property
     ''' <summary>
@@ -437,8 +436,7 @@ Public Class Triangle
             Dim Vz1 As Double = (_P2.X - _P1.X) * (_P3.Y - _P1.Y) - (_P3.X - _P1.X) * (_P2.Y - _P1.Y)
             ' Percent slope as the horizontal length of the normal over its vertical part. z =
             ' 0.1x gives normal (-0.1,0,1) and 10. The value is negative for clockwise corners.
-            Dim Slp As Double = 100 * (Math.Pow(Math.Pow(Vx1, 2) + Math.Pow(Vy1, 2), 0.5) / Vz1)
-            Return Slp
+            Return 100 * (Math.Pow(Math.Pow(Vx1, 2) + Math.Pow(Vy1, 2), 0.5) / Vz1)
         End Get
     End Property
 
