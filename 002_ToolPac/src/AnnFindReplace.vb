@@ -176,7 +176,7 @@ Public Class AnnFindReplace
                                 RctPolyline.Layer = LayStr
                                 ' Colour index 256 is ByLayer, so the outline takes the layer's
                                 ' colour.
-                                RctPolyline.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 256)
+                                RctPolyline.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByLayer)
                                 BlkEnt.AppendEntity(RctPolyline)
                                 EntTrs.AddNewlyCreatedDBObject(RctPolyline, True)
                             End Using

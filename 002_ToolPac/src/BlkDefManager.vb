@@ -222,9 +222,9 @@ Public Class BlkDefManager
                         Case "ColorByBlock"
                             ' Color index 0 means ByBlock and 256 means ByLayer. An "Ignore"
                             ' choice leaves the property unchanged.
-                            BlkEnt.Color = Color.FromColorIndex(ColorMethod.ByAci, 0)
+                            BlkEnt.Color = Color.FromColorIndex(ColorMethod.ByAci, SupExtColorAcd.ColorByBlock)
                         Case "ColorByLayer"
-                            BlkEnt.Color = Color.FromColorIndex(ColorMethod.ByAci, 256)
+                            BlkEnt.Color = Color.FromColorIndex(ColorMethod.ByAci, SupExtColorAcd.ColorByLayer)
                     End Select
                     Select Case ClnLtp.Text
                         Case "LinetypeByBlock"

@@ -405,11 +405,11 @@ Partial Public Module GenOther
         Value2Color = New Teigha.Colors.Color
 
         If ColNum = 0 Then
-            Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByBlock, 0)
+            Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByBlock, SupExtColorAcd.ColorByBlock)
         ElseIf ColNum = 0 Then
-            Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 0)
+            Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByBlock)
         ElseIf ColNum = 256 Then
-            Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 256)
+            Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByLayer)
         ElseIf ColNum > -256 AndAlso ColNum < 0 Then
             Value2Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, Math.Abs(ColNum))
         Else
@@ -439,9 +439,9 @@ Partial Public Module GenOther
         If ColNum = 0 Then
             Value2System = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 7).ColorValue
         ElseIf ColNum = 0 Then
-            Value2System = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 0).ColorValue
+            Value2System = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByBlock).ColorValue
         ElseIf ColNum = 256 Then
-            Value2System = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 256).ColorValue
+            Value2System = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByLayer).ColorValue
         ElseIf ColNum > -256 AndAlso ColNum < 0 Then
             Value2System = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, Math.Abs(ColNum)).ColorValue
         Else

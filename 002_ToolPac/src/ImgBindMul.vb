@@ -44,7 +44,7 @@ Public Class ImgBindMul
                         Dim ObjSol As New Solid(New Point3d(0, 0, 0), New Point3d(1, 0, 0), New Point3d(0, -1, 0), New Point3d(1, -1, 0))
                         ' Colour index 0 is ByBlock, so each insert shows the colour set on its
                         ' own reference.
-                        ObjSol.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 0)
+                        ObjSol.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByBlock)
                         NewBlk.AppendEntity(ObjSol) : ActTrx.AddNewlyCreatedDBObject(ObjSol, True)
                     End Using
                 End If

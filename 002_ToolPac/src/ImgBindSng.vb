@@ -63,7 +63,7 @@ Public Class ImgBindSng
                             Dim NulSol As New Solid(New Point3d(0, 0, 0), New Point3d(1, 0, 0), New Point3d(0, -1, 0), New Point3d(1, -1, 0))
                             ' Colour index 0 is ByBlock, so each reference's own RGB colour shows
                             ' through.
-                            NulSol.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 0)
+                            NulSol.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByBlock)
 
                             AnoRec.AppendEntity(NulSol)
                             mTrn.AddNewlyCreatedDBObject(NulSol, True)

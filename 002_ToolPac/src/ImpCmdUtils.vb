@@ -328,7 +328,7 @@ Module ImpCmdUtils
                                 Dim InsPnt As New Point3d(PntX, PntY, PntZ)
                                 Using DbPnt As New DBPoint(InsPnt)
                                     DbPnt.SetDatabaseDefaults()
-                                    DbPnt.ColorIndex = 256
+                                    DbPnt.ColorIndex = SupExtColorAcd.ColorByLayer
                                     DbPnt.LayerId = LayerAdd(ActDbs, LayNam, -1)
                                     BlkSpc.AppendEntity(DbPnt)
                                     acTrans.AddNewlyCreatedDBObject(DbPnt, True)
@@ -394,7 +394,7 @@ Module ImpCmdUtils
                                         ' Plinegen keeps the linetype pattern running across
                                         ' vertices.
                                         With AddLwPolyline(BlkSpc, VtxLst, Nothing)
-                                            .ColorIndex = 256
+                                            .ColorIndex = SupExtColorAcd.ColorByLayer
                                             .LayerId = LayerAdd(ActDbs, LayNam, -1)
                                             .Plinegen = True
                                         End With

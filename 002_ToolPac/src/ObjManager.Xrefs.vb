@@ -94,7 +94,7 @@ Partial Public Class ObjManager
                 Dim PlcIdx As New BlockReference(New Point3d(PrsTrg.X, PrsTrg.Y, PrsTrg.Z), XrfId)
                 PlcIdx.SetDatabaseDefaults(DatBas)
                 ' 256 is ByLayer.
-                PlcIdx.ColorIndex = 256
+                PlcIdx.ColorIndex = SupExtColorAcd.ColorByLayer
                 ' BlockReference.Rotation is in radians, and the prompted value is used without
                 ' conversion.
                 PlcIdx.Rotation = NewRot

@@ -559,9 +559,9 @@ Public Module SupExtEntity
     ''' <returns>Entity color integer [ByLayer = ChkEnt.LayerId.Color.ColorIndex = 195 default].</returns>
     Public Function ColorShown(ByVal ChkEnt As Entity) As Integer
 
-        ColorShown = 256        ' [256 = ByLayer].
+        ColorShown = SupExtColorAcd.ColorByLayer        ' [256 = ByLayer].
         ' Only ByLayer entities are resolved through their layer.
-        If ChkEnt.Color.ColorIndex = 256 Then
+        If ChkEnt.Color.ColorIndex = SupExtColorAcd.ColorByLayer Then
             Dim ActLay As LayerTableRecord = ChkEnt.LayerId.GetObject(OpenMode.ForRead)
             If ActLay.Color.ColorMethod = 195 Then      ' [195 = 0xc3 = ByAci].
                 ColorShown = ActLay.Color.ColorIndex
@@ -583,7 +583,7 @@ Public Module SupExtEntity
 
         ' A ByLayer entity takes the layer's colour. Alpha is replaced only when transparency is
         ' set by alpha; otherwise the colour keeps its own alpha.
-        If ChkEnt.ColorIndex = 256 Then
+        If ChkEnt.ColorIndex = SupExtColorAcd.ColorByLayer Then
             Dim ActLay As LayerTableRecord = ChkEnt.LayerId.GetObject(OpenMode.ForRead)
             TrueColor = ActLay.Color.ColorValue
             If ActLay.Transparency.IsByAlpha Then

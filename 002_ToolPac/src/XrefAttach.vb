@@ -104,7 +104,7 @@ Public Class XrefAttach
                                             ' Set origin position of overlay/attach block based on parameter...
                                             acBlkRef.Position = New Point3d(insL(0), insL(1), insL(2))
                                             ' Set the color to ByLayer
-                                            acBlkRef.ColorIndex = 256
+                                            acBlkRef.ColorIndex = SupExtColorAcd.ColorByLayer
                                             ' Rotation is taken in radians, so 90 degrees must be
                                             ' entered as 1.5708.
                                             acBlkRef.Rotation = CDbl(rotP)
