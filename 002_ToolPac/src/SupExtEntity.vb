@@ -563,7 +563,7 @@ Public Module SupExtEntity
         ' Only ByLayer entities are resolved through their layer.
         If ChkEnt.Color.ColorIndex = SupExtColorAcd.ColorByLayer Then
             Dim ActLay As LayerTableRecord = ChkEnt.LayerId.GetObject(OpenMode.ForRead)
-            If ActLay.Color.ColorMethod = 195 Then      ' [195 = 0xc3 = ByAci].
+            If ActLay.Color.ColorMethod = Teigha.Colors.ColorMethod.ByAci Then      ' [195 = 0xc3 = ByAci].
                 ColorShown = ActLay.Color.ColorIndex
             Else                                        ' ByNone / ByBlock
                 ' Every layer colour method other than 195, true RGB colours included, is reduced
