@@ -473,8 +473,8 @@ Partial Public Module GenOther
                         Else
                             Dim extDat As DBDictionary = TrnAct.GetObject(AttRef.ExtensionDictionary, OpenMode.ForRead)
                             Dim fld As DBDictionary = TrnAct.GetObject(extDat.GetAt("ACAD_FIELD"), OpenMode.ForRead)
-                            Dim fieeldx As Field = TrnAct.GetObject(fld.GetAt("TEXT"), OpenMode.ForWrite)
-                            fieeldx.Evaluate()
+                            Dim txtField As Field = TrnAct.GetObject(fld.GetAt("TEXT"), OpenMode.ForWrite)
+                            txtField.Evaluate()
                         End If
                     End If
                 Next

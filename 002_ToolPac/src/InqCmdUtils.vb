@@ -462,26 +462,26 @@ Public Module InqCmdUtils
             ' ==================================================================================================
             EchoString(ActEdt, "DS> Running Distance Value: " & Total.ToString(FmtS), True)
             ' ==================================================================================================
-            Dim KWypts As New PromptKeywordOptions(vbCrLf & "DS> (" & ActOper & "):")
+            Dim KeyOpt As New PromptKeywordOptions(vbCrLf & "DS> (" & ActOper & "):")
             ' Only the operation that is not current is offered as a keyword, so the prompt always
             ' shows the way to switch.
-            KWypts.Keywords.Add(IIf(ActOper = "Add", "Subtract", "Add"))
-            KWypts.Keywords.Add("Between")
-            KWypts.Keywords.Add("Fragment")
-            KWypts.Keywords.Add("Objects")
-            KWypts.Keywords.Add("Points")
-            KWypts.Keywords.Add("Radial")
-            KWypts.Keywords.Add("Value")
-            KWypts.Keywords.Add("eXit")
+            KeyOpt.Keywords.Add(IIf(ActOper = "Add", "Subtract", "Add"))
+            KeyOpt.Keywords.Add("Between")
+            KeyOpt.Keywords.Add("Fragment")
+            KeyOpt.Keywords.Add("Objects")
+            KeyOpt.Keywords.Add("Points")
+            KeyOpt.Keywords.Add("Radial")
+            KeyOpt.Keywords.Add("Value")
+            KeyOpt.Keywords.Add("eXit")
             ' Enter returns the default eXit with an OK status, which is handled in the Select
             ' below. Esc falls to the Else branch and also ends the loop.
-            KWypts.Keywords.Default = "eXit"
-            Dim KWype As PromptResult = ActEdt.GetKeywords(KWypts)
-            If KWype.Status = PromptStatus.OK Or KWype.Status = PromptStatus.Keyword Then
-                Select Case KWype.StringResult
+            KeyOpt.Keywords.Default = "eXit"
+            Dim KeyRes As PromptResult = ActEdt.GetKeywords(KeyOpt)
+            If KeyRes.Status = PromptStatus.OK Or KeyRes.Status = PromptStatus.Keyword Then
+                Select Case KeyRes.StringResult
                     ' =======================================================================================
                     Case "Add"
-                        ActOper = KWype.StringResult
+                        ActOper = KeyRes.StringResult
                         MultBy = 1
                         ' =======================================================================================
                     Case "Between"
@@ -692,7 +692,7 @@ Public Module InqCmdUtils
                         EndKey = True
                         ' =======================================================================================
                     Case "Subtract"
-                        ActOper = KWype.StringResult
+                        ActOper = KeyRes.StringResult
                         MultBy = -1
                         ' =======================================================================================
                 End Select

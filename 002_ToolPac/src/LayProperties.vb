@@ -107,9 +107,9 @@ Public Class LayProperties
                         End If
                     End If
                     If ShottheDog Then
-                        Dim zsU As String = LtpMod.Name.ToUpper
+                        Dim UprNam As String = LtpMod.Name.ToUpper
                         ' ByLayer and ByBlock are not offered as a layer's own linetype.
-                        If zsU = "BYLAYER" OrElse zsU = "BYBLOCK" Then Continue For
+                        If UprNam = "BYLAYER" OrElse UprNam = "BYBLOCK" Then Continue For
                         LayLtp.Items.Add(LtpMod.Name)
                         ' LayLtp is a DropDownList, so setting Text selects the matching item.
                         If LtpMod.ObjectId = zLay.LinetypeObjectId Then LayLtp.Text = LtpMod.Name

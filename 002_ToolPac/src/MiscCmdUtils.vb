@@ -51,17 +51,17 @@ Public Module MiscCmdUtils
                               "Alternate (" & SupGenUnits.UnitName(CType(ALT, SupGenUnits.UnitEnum)) & "), " & _
                               "Scale (" & AltScale.ToString & ")", True)
 
-            Dim rnuga As New PromptDoubleOptions(vbLf & "DS> Alternate Value:")
-            rnuga.Keywords.Add("Change")
+            Dim AltOpt As New PromptDoubleOptions(vbLf & "DS> Alternate Value:")
+            AltOpt.Keywords.Add("Change")
 
-            Dim rnugr As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(rnuga)
-            If (rnugr.Status = PromptStatus.OK) Then
+            Dim AltRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(AltOpt)
+            If (AltRes.Status = PromptStatus.OK) Then
                 ' The value is converted to the drawing unit and sent as keystrokes ending in a
                 ' carriage return, so it answers whatever prompt is active. For example, 2 at a
                 ' scale of 0.5 sends "1".
-                Dim remcad As String = SupGenDouble.MultiplyBy(rnugr.Value, AltScale) & vbCr
-                SupExtEditor.SendCommand(ActEdt, remcad, False, True, True)
-            ElseIf (rnugr.Status = PromptStatus.Keyword) Then 'CHANGE SELECTED
+                Dim AltStr As String = SupGenDouble.MultiplyBy(AltRes.Value, AltScale) & vbCr
+                SupExtEditor.SendCommand(ActEdt, AltStr, False, True, True)
+            ElseIf (AltRes.Status = PromptStatus.Keyword) Then 'CHANGE SELECTED
                 Dim Units_Kvl As New Dictionary(Of String, String)
                 For i As Integer = UnitMin() To UnitMax()
                     ' Unitless (0) and the current unit are left out. Each key starts with "N. "
@@ -308,16 +308,16 @@ Public Module MiscCmdUtils
                                     ' and LWPOLYLINE is Polyline. POLYLINE and MLINE have no case
                                     ' of their own and fall to Case Else.
                                     Select Case adsEnti.GetType.Name
-                                        Case "Arc" : Dim arcWae As Arc = CType(adsEnti, Arc)
+                                        Case "Arc" : Dim arcEnt As Arc = CType(adsEnti, Arc)
                                             Dim ExportStr As String = "<path d='"
-                                            ExportStr &= "M " & SupExtExtents3d.RelativeX(graficExt, arcWae.StartPoint, False).ToString("F3")
-                                            ExportStr &= " " & SupExtExtents3d.RelativeY(graficExt, arcWae.StartPoint, True).ToString("F3") & " "
+                                            ExportStr &= "M " & SupExtExtents3d.RelativeX(graficExt, arcEnt.StartPoint, False).ToString("F3")
+                                            ExportStr &= " " & SupExtExtents3d.RelativeY(graficExt, arcEnt.StartPoint, True).ToString("F3") & " "
                                             ExportStr &= "A "
-                                            ExportStr &= arcWae.Radius.ToString("F3") & " "
-                                            ExportStr &= arcWae.Radius.ToString("F3") & " "
-                                            ExportStr &= "0 " & CStr(IIf(arcWae.TotalAngle > Math.PI, "1 ", "0 ")) & "0 "
-                                            ExportStr &= SupExtExtents3d.RelativeX(graficExt, arcWae.EndPoint, False).ToString("F3") & " "
-                                            ExportStr &= SupExtExtents3d.RelativeY(graficExt, arcWae.EndPoint, True).ToString("F3")
+                                            ExportStr &= arcEnt.Radius.ToString("F3") & " "
+                                            ExportStr &= arcEnt.Radius.ToString("F3") & " "
+                                            ExportStr &= "0 " & CStr(IIf(arcEnt.TotalAngle > Math.PI, "1 ", "0 ")) & "0 "
+                                            ExportStr &= SupExtExtents3d.RelativeX(graficExt, arcEnt.EndPoint, False).ToString("F3") & " "
+                                            ExportStr &= SupExtExtents3d.RelativeY(graficExt, arcEnt.EndPoint, True).ToString("F3")
                                             ExportStr &= "' stroke='" & scolor & "' stroke-width='1' fill='none' />"
                                             ' Attributes are built with single quotes and each one
                                             ' is swapped for a double quote on output. The values
