@@ -91,7 +91,7 @@ Public Class LayProperties
 
                 For Each LtId As ObjectId In LayLtpTbl
                     Dim LtpMod As LinetypeTableRecord = CType(zTrans.GetObject(LtId, OpenMode.ForRead, False), LinetypeTableRecord)
-                    Dim ShottheDog As Boolean = True
+                    Dim ShowLtp As Boolean = True
                     If LtpMod.IsDependent Then
                         If zLay.IsDependent Then
                             ' Dependent layer names carry a prefix before "|". Only dependent
@@ -100,13 +100,13 @@ Public Class LayProperties
                             ' "Site|Walls" keeps "Site|DASHED".
                             Dim prefv As String = zLay.Name.Substring(0, zLay.Name.IndexOf("|"))
                             If Not LtpMod.Name.StartsWith(prefv & "|") Then
-                                ShottheDog = False
+                                ShowLtp = False
                             End If
                         Else
-                            ShottheDog = False
+                            ShowLtp = False
                         End If
                     End If
-                    If ShottheDog Then
+                    If ShowLtp Then
                         Dim UprNam As String = LtpMod.Name.ToUpper
                         ' ByLayer and ByBlock are not offered as a layer's own linetype.
                         If UprNam = "BYLAYER" OrElse UprNam = "BYBLOCK" Then Continue For
