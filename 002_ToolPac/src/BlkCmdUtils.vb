@@ -381,14 +381,14 @@ Public Module BlkCmdUtils
                                btrTemp.Add(obtrTemp)
                                tsxTemp.AddNewlyCreatedDBObject(obtrTemp, True)
 
-                               Using erscTemp As ObjectIdCollection = New ObjectIdCollection()
-                                   Using perkTemp As IdMapping = New IdMapping()
+                               Using oicTemp As ObjectIdCollection = New ObjectIdCollection()
+                                   Using idmTemp As IdMapping = New IdMapping()
                                        For Each obidTemp As ObjectId In obtrAnonymous
-                                           erscTemp.Add(obidTemp)
+                                           oicTemp.Add(obidTemp)
                                        Next
                                        ' DeepCloneObjects copies the entities, so the definition
                                        ' read before conversion keeps its contents.
-                                       dbsTemp.DeepCloneObjects(erscTemp, obtrTemp.ObjectId, perkTemp, False)
+                                       dbsTemp.DeepCloneObjects(oicTemp, obtrTemp.ObjectId, idmTemp, False)
                                    End Using
                                End Using
 

@@ -143,7 +143,7 @@ Public Module LayCmdUtils
         Dim Stop1 As Boolean = False
         Dim LayObjects As List(Of ObjectId) = New List(Of ObjectId)()
         ' When set, each newly flagged layer is also highlighted.
-        Dim Injoin As Boolean = AppDefault.LayLitObj
+        Dim ActLayLit As Boolean = AppDefault.LayLitObj
         Dim LayDic As Dictionary(Of String, List(Of ObjectId)) = New Dictionary(Of String, List(Of ObjectId))()
 
         Select Case UseOpt
@@ -176,7 +176,7 @@ Public Module LayCmdUtils
                             Case 3
                                 LayRec.IsOff = True
                         End Select
-                        If Injoin Then
+                        If ActLayLit Then
                             TpSuppLay.Highlight(LayRec)
                         End If
                         LayObjects.Add(LayId)

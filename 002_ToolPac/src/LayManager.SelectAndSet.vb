@@ -181,7 +181,7 @@ Partial Public Class LayManager
 	Private Sub SelVis_Event(ByVal Sender As Object, ByVal e As EventArgs) Handles SelVis.Click, SelInv.Click
 		For Each Rwx As DataGridViewRow In PrcGrd.Rows
 			If (Rwx.Visible) Then
-				Dim SzzFlg As Boolean = False : Dim DbjId As ObjectId : Dim LayTbl As LayerTableRecord
+				Dim SelFlg As Boolean = False : Dim DbjId As ObjectId : Dim LayTbl As LayerTableRecord
 				DbjId = PrcGrd.Rows(Rwx.Index).Tag : LayTbl = TrnAct.GetObject(DbjId, OpenMode.ForWrite)
 				' The action depends on the menu item's Name property, so renaming a menu item
 				' silently turns its click into a plain row refresh.
@@ -190,13 +190,13 @@ Partial Public Class LayManager
 						' The visible test is the exact complement of the invisible test below, so
 						' the two commands split the shown rows between them.
 						If Not LayTbl.IsFrozen AndAlso Not LayTbl.IsOff Then
-							SzzFlg = True
+							SelFlg = True
 						End If
 					Case "SelInv"
 						If LayTbl.IsFrozen OrElse LayTbl.IsOff Then
-							SzzFlg = True
+							SelFlg = True
 						End If
-				End Select : Rwx.Selected = SzzFlg : Call RowUpdate(Rwx.Index, LayTbl, False)
+				End Select : Rwx.Selected = SelFlg : Call RowUpdate(Rwx.Index, LayTbl, False)
 			End If
 		Next
 	End Sub
