@@ -63,7 +63,7 @@ Public Module DrawCmdUtils
 		SelFltrTyp.Add(New Teigha.DatabaseServices.TypedValue(CInt(Teigha.DatabaseServices.DxfCode.Start), "*"))
 		Dim PromptFltr As Intellicad.EditorInput.SelectionFilter = New Intellicad.EditorInput.SelectionFilter(SelFltrTyp.ToArray())
 		Dim PromptSset As Intellicad.EditorInput.PromptSelectionResult = SupExtEditor.ActEdt.GetSelection(PromptFltr)
-		If PromptSset.Status = 5100 Then
+		If PromptSset.Status = PromptStatus.OK Then
 			'// PROMPT FOR OPTIONS, DEFAULT FROM REGISTRY
 			Dim Pmtoptions As PromptKeywordOptions = New Intellicad.EditorInput.PromptKeywordOptions(vbCrLf & "DS> Bounding:")
 			Pmtoptions.Keywords.Add("Box")
@@ -72,7 +72,7 @@ Public Module DrawCmdUtils
 			' falling back to "Box".
 			Pmtoptions.Keywords.Default = SupExtRegistry.RegGetValue("ToolPac", CmdName, "PriOpt", "Box")
 			Dim PromptResult As PromptResult = SupExtEditor.ActEdt.GetKeywords(Pmtoptions)
-			If PromptResult.Status = 5100 Then
+			If PromptResult.Status = PromptStatus.OK Then
 				' Stored before any geometry is built, so the choice is remembered even if drawing
 				' later fails.
 				Call SupExtRegistry.RegPutValue("ToolPac", CmdName, "PriOpt", PromptResult.StringResult)
@@ -121,7 +121,7 @@ Public Module DrawCmdUtils
 		SelFltrTyp.Add(New Teigha.DatabaseServices.TypedValue(CInt(Teigha.DatabaseServices.DxfCode.Start), "*"))
 		Dim PromptFltr As Intellicad.EditorInput.SelectionFilter = New Intellicad.EditorInput.SelectionFilter(SelFltrTyp.ToArray())
 		Dim PromptSset As Intellicad.EditorInput.PromptSelectionResult = SupExtEditor.ActEdt.GetSelection(PromptFltr)
-		If PromptSset.Status = 5100 Then
+		If PromptSset.Status = PromptStatus.OK Then
 			Dim Selection As List(Of Teigha.DatabaseServices.ObjectId) = New List(Of Teigha.DatabaseServices.ObjectId)(PromptSset.Value.GetObjectIds())
 			Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 				For Each Selectid As Teigha.DatabaseServices.ObjectId In Selection
@@ -145,13 +145,13 @@ Public Module DrawCmdUtils
 		SelFltrTyp.Add(New Teigha.DatabaseServices.TypedValue(CInt(Teigha.DatabaseServices.DxfCode.Start), "*"))
 		Dim PromptFltr As Intellicad.EditorInput.SelectionFilter = New Intellicad.EditorInput.SelectionFilter(SelFltrTyp.ToArray())
 		Dim PromptSset As Intellicad.EditorInput.PromptSelectionResult = SupExtEditor.ActEdt.GetSelection(PromptFltr)
-		If PromptSset.Status = 5100 Then
+		If PromptSset.Status = PromptStatus.OK Then
 			'// GET OFFSET DISTANCE
 			Dim PromptPtsOff As Intellicad.EditorInput.PromptDistanceOptions = New Intellicad.EditorInput.PromptDistanceOptions(vbCrLf & "DS> Offset Distance:")
 			' The offered default offset is the current TEXTSIZE.
 			PromptPtsOff.DefaultValue = CDbl(Intellicad.ApplicationServices.Core.Application.GetSystemVariable("TEXTSIZE"))
 			Dim PromptOffRes As Intellicad.EditorInput.PromptDoubleResult = SupExtEditor.ActEdt.GetDistance(PromptPtsOff)
-			If PromptOffRes.Status = 5100 Then
+			If PromptOffRes.Status = PromptStatus.OK Then
 				Dim BuffObjs As List(Of Teigha.DatabaseServices.ObjectId) = New List(Of Teigha.DatabaseServices.ObjectId)()
 				Dim CurDoc As Teigha.DatabaseServices.Database = Intellicad.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
 				Using DocTrans As Teigha.DatabaseServices.Transaction = CurDoc.TransactionManager.StartTransaction()
@@ -250,7 +250,7 @@ Public Module DrawCmdUtils
 		Pmtoptions.SetRejectMessage(vbLf & "DS> Selection Error !")
 		Pmtoptions.AddAllowedClass(GetType(Teigha.DatabaseServices.Arc), True)
 		Dim PromptResult As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(Pmtoptions)
-		If PromptResult.Status = 5100 Then
+		If PromptResult.Status = PromptStatus.OK Then
 			Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 				Dim CurSpc As Teigha.DatabaseServices.BlockTableRecord = SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, Teigha.DatabaseServices.OpenMode.ForWrite)
 				Dim NewArc As Teigha.DatabaseServices.Arc = CType(CType(PromptResult.ObjectId.GetObject(Teigha.DatabaseServices.OpenMode.ForRead), Teigha.DatabaseServices.Arc).Clone(), Teigha.DatabaseServices.Arc)
@@ -269,19 +269,19 @@ Public Module DrawCmdUtils
 		'// CONCENTRIC DRAWING AT INTERVALS AROUND A POINT
 		Dim AcadPnt As PromptPointOptions = New PromptPointOptions(vbCrLf & "DS> Center Point:")
 		Dim Status1stPnt As PromptPointResult = SupExtEditor.ActEdt.GetPoint(AcadPnt)
-		If Status1stPnt.Status = 5100 Then
+		If Status1stPnt.Status = PromptStatus.OK Then
 			Dim PromptDis As PromptDistanceOptions = New PromptDistanceOptions(vbCrLf & "DS> Radius of First:")
 			' The center is used as the base point so the first radius can be picked on screen.
 			PromptDis.BasePoint = Status1stPnt.Value
 			PromptDis.UseBasePoint = True
 			Dim PromptRadRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDistance(PromptDis)
-			If PromptRadRes.Status = 5100 Then
+			If PromptRadRes.Status = PromptStatus.OK Then
 				Dim PmtOptInt As PromptIntegerOptions = New Intellicad.EditorInput.PromptIntegerOptions(vbCrLf & "DS> Number of Circles:")
 				Dim ResultInt As PromptIntegerResult = SupExtEditor.ActEdt.GetInteger(PmtOptInt)
-				If ResultInt.Status = 5100 Then
+				If ResultInt.Status = PromptStatus.OK Then
 					Dim PmtOptDist As PromptDistanceOptions = New PromptDistanceOptions(vbCrLf & "DS> Distance Between:")
 					Dim PromptDisRes As PromptDoubleResult = SupExtEditor.ActEdt.GetDistance(PmtOptDist)
-					If PromptDisRes.Status = 5100 Then
+					If PromptDisRes.Status = PromptStatus.OK Then
 						Dim CurRad As Double = PromptRadRes.Value
 						'// SUCCESS - DRAW THAT SHIT
 						Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
@@ -308,16 +308,16 @@ Public Module DrawCmdUtils
 		PmtOptKey.Keywords.Add("Elevation")
 		PmtOptKey.Keywords.Default = SupExtRegistry.RegGetValue("ToolPac", "DrwLabXyz", "PriOpt", "Elevation")
 		Dim PmtResult As PromptResult = SupExtEditor.ActEdt.GetKeywords(PmtOptKey)
-		If PmtResult.Status <> 5100 Then Exit Sub
+		If PmtResult.Status <> PromptStatus.OK Then Exit Sub
 		Call SupExtRegistry.RegPutValue("ToolPac", "DrwLabXyz", "PriOpt", PmtResult.StringResult)
 		Dim AcadPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Coordinate Point:")
 		Dim PointStat As PromptPointResult = SupExtEditor.ActEdt.GetPoint(AcadPnt)
-		If PointStat.Status <> 5100 Then Exit Sub
+		If PointStat.Status <> PromptStatus.OK Then Exit Sub
 		Dim PromptPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Label Point:")
 		PromptPnt.UseBasePoint = True
 		PromptPnt.BasePoint = PointStat.Value
 		Dim PntStatus As PromptPointResult = SupExtEditor.ActEdt.GetPoint(PromptPnt)
-		If PntStatus.Status <> 5100 Then Exit Sub
+		If PntStatus.Status <> PromptStatus.OK Then Exit Sub
 		Dim AcadStr As String = ""
 		' Uses fixed-point format at the drawing precision; with 3 decimals, 1234.5 prints as
 		' "1234.500".
@@ -344,18 +344,18 @@ Public Module DrawCmdUtils
 		'// FRACTIONALLY DIVIDE A LINE AT USER PROMPTED PERCENT
 		Dim AcadPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> First Point:")
 		Dim Pnt1Status As PromptPointResult = SupExtEditor.ActEdt.GetPoint(AcadPnt)
-		If Pnt1Status.Status = 5100 Then
+		If Pnt1Status.Status = PromptStatus.OK Then
 			Dim CorPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Second Point:")
 			CorPnt.BasePoint = Pnt1Status.Value
 			CorPnt.UseBasePoint = True
 			Dim Pnt2Result As PromptPointResult = SupExtEditor.ActEdt.GetPoint(CorPnt)
-			If Pnt2Result.Status = 5100 Then
+			If Pnt2Result.Status = PromptStatus.OK Then
 				Dim PromptInum As PromptIntegerOptions = New PromptIntegerOptions(vbNewLine & "DS> Integer Numerator:")
 				Dim PromptInRes As PromptIntegerResult = SupExtEditor.ActEdt.GetInteger(PromptInum)
-				If PromptInRes.Status = 5100 Then
+				If PromptInRes.Status = PromptStatus.OK Then
 					Dim PromptInden As PromptIntegerOptions = New PromptIntegerOptions(vbNewLine & "DS> Integer Denominator:")
 					Dim PromptIndRes As PromptIntegerResult = SupExtEditor.ActEdt.GetInteger(PromptInden)
-					If PromptIndRes.Status = 5100 Then
+					If PromptIndRes.Status = PromptStatus.OK Then
 						Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 							Dim FullDist As Double = SupGenMath.Distance(Pnt1Status.Value, Pnt2Result.Value, False)
 							Dim FracPerc As Double = SupGenDouble.DivideBy(SupExtInteger.ToDouble(PromptInRes.Value), SupExtInteger.ToDouble(PromptIndRes.Value))
@@ -376,12 +376,12 @@ Public Module DrawCmdUtils
 		'// LABEL X AND Y COORDINATES AS TEXT
 		Dim PmtPnt0 As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Coordinate Point:")
 		Dim StatPnt As PromptPointResult = SupExtEditor.ActEdt.GetPoint(PmtPnt0)
-		If StatPnt.Status = 5100 Then
+		If StatPnt.Status = PromptStatus.OK Then
 			Dim PromptPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Label Point:")
 			PromptPnt.UseBasePoint = True
 			PromptPnt.BasePoint = StatPnt.Value
 			Dim PromptResult As PromptPointResult = SupExtEditor.ActEdt.GetPoint(PromptPnt)
-			If PromptResult.Status <> 5100 Then
+			If PromptResult.Status <> PromptStatus.OK Then
 				Exit Sub
 			End If
 			Dim AcadStr As String = ""
@@ -411,7 +411,7 @@ Public Module DrawCmdUtils
 		Dim TxtShx As Double
 		Dim EntPoly As PromptEntityOptions = New PromptEntityOptions(vbNewLine & "DS> Select Segment to Label:")
 		Dim SelePoly As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(EntPoly)
-		If SelePoly.Status = 5100 Then
+		If SelePoly.Status = PromptStatus.OK Then
 			' Snaps nearest to the pick first, then uses that point for the midpoint and endpoint
 			' snaps so all three refer to the same segment.
 			EntPnts = SupExtEditor.GetOsnap(SupExtEditor.ActEdt, SelePoly.PickedPoint, "_nea", True)
@@ -449,13 +449,13 @@ Public Module DrawCmdUtils
 		'// LABEL DISTANCE TO OBJECT - PUT/GET POINT FROM, SELECT POLYLINE, NORMAL DISTANCE TO
 		Dim AcadPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Point to measure from:")
 		Dim StatusPnt As PromptPointResult = SupExtEditor.ActEdt.GetPoint(AcadPnt)
-		If StatusPnt.Status <> 5100 Then Exit Sub
+		If StatusPnt.Status <> PromptStatus.OK Then Exit Sub
 		Dim SelFltrTyp As List(Of Teigha.DatabaseServices.TypedValue) = New List(Of Teigha.DatabaseServices.TypedValue)
 		SelFltrTyp.Add(New Teigha.DatabaseServices.TypedValue(CInt(Teigha.DatabaseServices.DxfCode.Start), "*"))
 		Call SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Select Linear Objects ...", True)
 		Dim PromptFltr As Intellicad.EditorInput.SelectionFilter = New Intellicad.EditorInput.SelectionFilter(SelFltrTyp.ToArray())
 		Dim PromptSset As Intellicad.EditorInput.PromptSelectionResult = SupExtEditor.ActEdt.GetSelection(PromptFltr)
-		If PromptSset.Status = 5100 Then
+		If PromptSset.Status = PromptStatus.OK Then
 			Dim SseObjID As List(Of Teigha.DatabaseServices.ObjectId) = New List(Of Teigha.DatabaseServices.ObjectId)(PromptSset.Value.GetObjectIds())
 			Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 				For Each CurObjID As Teigha.DatabaseServices.ObjectId In SseObjID
@@ -490,12 +490,12 @@ Public Module DrawCmdUtils
 		' insert or point node to one chosen linear object.
 		Dim EntPoly As PromptEntityOptions = New PromptEntityOptions(vbNewLine & "DS> Select Linear Object:")
 		Dim SelePoly As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(EntPoly)
-		If SelePoly.Status <> 5100 Then Exit Sub
+		If SelePoly.Status <> PromptStatus.OK Then Exit Sub
 		Dim SelFilter As List(Of Teigha.DatabaseServices.TypedValue) = New List(Of Teigha.DatabaseServices.TypedValue)
 		SelFilter.Add(New Teigha.DatabaseServices.TypedValue(CInt(Teigha.DatabaseServices.DxfCode.Start), "INSERT,POINT"))
 		Call SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Select Nodal Objects ...", True)
 		Dim SelePnts As PromptSelectionResult = SupExtEditor.ActEdt.GetSelection(New Intellicad.EditorInput.SelectionFilter(SelFilter.ToArray))
-		If SelePnts.Status <> 5100 Then Exit Sub
+		If SelePnts.Status <> PromptStatus.OK Then Exit Sub
 		'// SUCCESS - DO YA THANG
 		Dim SseObjID As List(Of Teigha.DatabaseServices.ObjectId) = New List(Of Teigha.DatabaseServices.ObjectId)(SelePnts.Value.GetObjectIds())
 		Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
@@ -543,7 +543,7 @@ Public Module DrawCmdUtils
 		EntPoly.AddAllowedClass(GetType(Teigha.DatabaseServices.Polyline2d), True)
 		EntPoly.AddAllowedClass(GetType(Teigha.DatabaseServices.Polyline3d), True)
 		Dim SelePoly As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(EntPoly)
-		If SelePoly.Status = 5100 Then
+		If SelePoly.Status = PromptStatus.OK Then
 			Dim EntPnts As Teigha.Geometry.Point3d = SupExtEditor.ActEdt.Snap("_END", SelePoly.PickedPoint)
 			Dim BrnPnts As Teigha.Geometry.Point3d = SupExtEditor.ActEdt.Snap("_MID", SelePoly.PickedPoint)
 			' Doubles the vector from the snapped end to the midpoint to reach the far end. An end
@@ -572,13 +572,13 @@ Public Module DrawCmdUtils
 		Dim StrMsg As String = "DS> Leader Start Point:"
 		Dim PntAbs As PromptPointOptions = New PromptPointOptions(vbNewLine & StrMsg)
 		Dim StatPnt1 As PromptPointResult = SupExtEditor.ActEdt.GetPoint(PntAbs)
-		If StatPnt1.Status <> 5100 Then Exit Sub
+		If StatPnt1.Status <> PromptStatus.OK Then Exit Sub
 		StrMsg = "DS> Leader End Point:"
 		Dim CorPnt1 As Intellicad.EditorInput.PromptPointOptions = New Intellicad.EditorInput.PromptPointOptions(vbNewLine & StrMsg)
 		CorPnt1.UseBasePoint = True
 		CorPnt1.BasePoint = StatPnt1.Value
 		Dim StatPnt2 As PromptPointResult = SupExtEditor.ActEdt.GetPoint(CorPnt1)
-		If StatPnt2.Status <> 5100 Then Exit Sub
+		If StatPnt2.Status <> PromptStatus.OK Then Exit Sub
 		Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 			Call SupExtBlockRec.AddMleader(SupExtEditor.ActSpc, StatPnt1.Value, StatPnt2.Value, "")
 			Call Docutrans.Commit()
@@ -592,12 +592,12 @@ Public Module DrawCmdUtils
 		'// LEADER LABEL COORDINATES
 		Dim CurPnt0 As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Coordinate Point:")
 		Dim StatPnt As PromptPointResult = SupExtEditor.ActEdt.GetPoint(CurPnt0)
-		If StatPnt.Status = 5100 Then
+		If StatPnt.Status = PromptStatus.OK Then
 			Dim CurPnt1 As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Label Point:")
 			CurPnt1.UseBasePoint = True
 			CurPnt1.BasePoint = StatPnt.Value
 			Dim StatPnt1 As PromptPointResult = SupExtEditor.ActEdt.GetPoint(CurPnt1)
-			If StatPnt1.Status = 5100 Then
+			If StatPnt1.Status = PromptStatus.OK Then
 				'// CREATE AND FORMAT COORDINATE STRING
 				Dim AcadStr As String = ""
 				Dim PrxStr As String = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "LeaPrx", "E:")
@@ -629,7 +629,7 @@ Public Module DrawCmdUtils
 		SelFltrTyp.Add(New Teigha.DatabaseServices.TypedValue(CInt(Teigha.DatabaseServices.DxfCode.Start), "DIMENSION,LEADER,MULTILEADER"))
 		Dim CurSset As Intellicad.EditorInput.PromptSelectionResult = SupExtEditor.ActEdt.GetSelection(New Intellicad.EditorInput.SelectionFilter(SelFltrTyp.ToArray))
 		'// EVALUATE STATUS
-		If CurSset.Status = 5100 Then
+		If CurSset.Status = PromptStatus.OK Then
 			Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 				'// EVALUATE EACH OBJECT ID
 				Dim SseObjID As Teigha.DatabaseServices.ObjectId
@@ -676,12 +676,12 @@ Public Module DrawCmdUtils
 		'// LABEL SEGMENT DISTANCE - SELECT SEGMENT, PICK LABEL POINT, GET OFFSET VECTOR DISTANCE
 		Dim EntPoly As PromptEntityOptions = New PromptEntityOptions(vbNewLine & "DS> Select Segment to Label:")
 		Dim SelePoly As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(EntPoly)
-		If SelePoly.Status <> 5100 Then Exit Sub
+		If SelePoly.Status <> PromptStatus.OK Then Exit Sub
 		Dim CurPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Label Point:")
 		CurPnt.UseBasePoint = True
 		CurPnt.BasePoint = SelePoly.PickedPoint
 		Dim PntStat As PromptPointResult = SupExtEditor.ActEdt.GetPoint(CurPnt)
-		If PntStat.Status <> 5100 Then Exit Sub
+		If PntStat.Status <> PromptStatus.OK Then Exit Sub
 		Dim EntPnts As Teigha.Geometry.Point3d = SupExtEditor.GetOsnap(SupExtEditor.ActEdt, SelePoly.PickedPoint, "_nea", True)
 		Dim BrnPnts As Teigha.Geometry.Point3d = SupExtEditor.GetOsnap(SupExtEditor.ActEdt, EntPnts, "_mid", True)
 		Dim OfsPnt As Teigha.Geometry.Point3d = SupExtEditor.GetOsnap(SupExtEditor.ActEdt, EntPnts, "_end", True)
@@ -700,15 +700,15 @@ Public Module DrawCmdUtils
 		'// LEADER SPLINED WITH TEXT
 		Dim PmtBegPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Begin Point:")
 		Dim StrBegPnt As PromptPointResult = SupExtEditor.ActEdt.GetPoint(PmtBegPnt)
-		If StrBegPnt.Status <> 5100 Then Exit Sub
+		If StrBegPnt.Status <> PromptStatus.OK Then Exit Sub
 		Dim PmtEndPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> End Point:")
 		PmtEndPnt.UseBasePoint = True
 		PmtEndPnt.BasePoint = StrBegPnt.Value
 		Dim StrEndPnt As PromptPointResult = SupExtEditor.ActEdt.GetPoint(PmtEndPnt)
-		If StrEndPnt.Status <> 5100 Then Exit Sub
+		If StrEndPnt.Status <> PromptStatus.OK Then Exit Sub
 		Dim PmtStrLeader As PromptStringOptions = New PromptStringOptions(vbNewLine & "DS> Leader Text:")
 		Dim StrTxtStr As PromptResult = SupExtEditor.ActEdt.GetString(PmtStrLeader)
-		If StrTxtStr.Status = 5100 Then
+		If StrTxtStr.Status = PromptStatus.OK Then
 			Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 				Dim CurLead As Teigha.DatabaseServices.MLeader = SupExtBlockRec.AddMleader(SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, Teigha.DatabaseServices.OpenMode.ForWrite), StrBegPnt.Value, StrEndPnt.Value, StrTxtStr.StringResult)
 				CurLead.LeaderLineType = Teigha.DatabaseServices.LeaderType.SplineLeader
@@ -723,15 +723,15 @@ Public Module DrawCmdUtils
 		'// SETUP LEADER TEXT
 		Dim PmtBegPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Leader Start Point:")
 		Dim LeaBegPnt As PromptPointResult = SupExtEditor.ActEdt.GetPoint(PmtBegPnt)
-		If LeaBegPnt.Status <> 5100 Then Exit Sub
+		If LeaBegPnt.Status <> PromptStatus.OK Then Exit Sub
 		Dim PmtEndPnt As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Leader End Point:")
 		PmtEndPnt.UseBasePoint = True
 		PmtEndPnt.BasePoint = LeaBegPnt.Value
 		Dim LeaEndPnt As PromptPointResult = SupExtEditor.ActEdt.GetPoint(PmtEndPnt)
-		If LeaEndPnt.Status <> 5100 Then Exit Sub
+		If LeaEndPnt.Status <> PromptStatus.OK Then Exit Sub
 		Dim PmtStrLeader As PromptStringOptions = New PromptStringOptions(vbNewLine & "DS> Leader Text:")
 		Dim StrTxtStr As PromptResult = SupExtEditor.ActEdt.GetString(PmtStrLeader)
-		If StrTxtStr.Status = 5100 Then
+		If StrTxtStr.Status = PromptStatus.OK Then
 			Using Docutrans As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
 				Call SupExtBlockRec.AddMleader(SupExtDatabase.ModelSpace(SupExtDatabase.ActDbs, Teigha.DatabaseServices.OpenMode.ForWrite), LeaBegPnt.Value, LeaEndPnt.Value, StrTxtStr.StringResult)
 				Call Docutrans.Commit()
@@ -746,13 +746,13 @@ Public Module DrawCmdUtils
 		Call SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
 		Dim EntPoly As PromptEntityOptions = New PromptEntityOptions(vbNewLine & "DS> Select Linear Object:")
 		Dim SelePoly As PromptEntityResult = SupExtEditor.ActEdt.GetEntity(EntPoly)
-		If SelePoly.Status = 5100 Then
+		If SelePoly.Status = PromptStatus.OK Then
 			Dim DoneFlag As Boolean = False
 			While DoneFlag = False
 				Dim PrmPntPrc As PromptDoubleOptions = New PromptDoubleOptions(vbNewLine & "DS> Percent Distance (0.0 to 100.0):")
 				PrmPntPrc.AllowNone = True
 				Dim StaPntPrc As PromptDoubleResult = SupExtEditor.ActEdt.GetDouble(PrmPntPrc)
-				If StaPntPrc.Status = 5100 Then
+				If StaPntPrc.Status = PromptStatus.OK Then
 					' Each point is committed in its own transaction, so points already placed
 					' remain if a later prompt is cancelled. Non-linear objects add nothing and
 					' show no message.
@@ -837,7 +837,7 @@ Public Module DrawCmdUtils
 		Call SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
 		Dim PmtPnts As PromptPointOptions = New PromptPointOptions(vbNewLine & "DS> Starting Point:")
 		Dim PntOrig As PromptPointResult = SupExtEditor.ActEdt.GetPoint(PmtPnts)
-		If PntOrig.Status <> 5100 Then Exit Sub
+		If PntOrig.Status <> PromptStatus.OK Then Exit Sub
 		Dim TraDrg As Double = 0.0 ' initial heading
 		Dim TraDir As Integer = -1 ' default action
 		Dim DoneFlg As Boolean = False ' not done
@@ -860,13 +860,13 @@ Public Module DrawCmdUtils
 					For CutLin As Integer = 0 To TraCol.Count - 2 : Call SupExtEditor.DrawLine(SupExtEditor.ActEdt, TraCol(CutLin + 0), TraCol(CutLin + 1), 1) : Next
 				End If
 				' -5005 is the keyword result; StringResult holds the chosen keyword.
-				If TraRes.Status = -5005 Then ' TEST FOR KEYWORD
+				If TraRes.Status = PromptStatus.Keyword Then ' TEST FOR KEYWORD
 					Select Case TraRes.StringResult.ToUpper()
 						Case Is = "ANGLE" ' NEED ANGLE
 							Dim AziAng As PromptAngleOptions = New PromptAngleOptions(vbNewLine & "DS> Enter or Pick Two Points for New Angle Direction:")
 							AziAng.BasePoint = CurPnt : AziAng.UseBasePoint = True
 							Dim AziRes As PromptDoubleResult = SupExtEditor.ActEdt.GetAngle(AziAng)
-							If AziRes.Status = 5100 Then TraDrg = SupGenMath.Math2Azimuth(AziRes.Value) ' MATH TO AZIMUTH
+							If AziRes.Status = PromptStatus.OK Then TraDrg = SupGenMath.Math2Azimuth(AziRes.Value) ' MATH TO AZIMUTH
 						Case Is = "CLOSE"
 							DoneFlg = True : TraDir = 1 ' SET DEFAULTS
 						Case Is = "EAST"
@@ -896,11 +896,11 @@ Public Module DrawCmdUtils
 						' 270; Right from 350 gives 440, which becomes 80.
 						If TraDrg < 0.0 Then TraDrg = 360.0 - System.Math.Abs(TraDrg) Else If TraDrg > 360 Then TraDrg = TraDrg - 360
 					End If
-				ElseIf TraRes.Status = 5100 Then : Dim TraDst As Double = TraRes.Value ' GET DISTANCE AND NEW POINT
+				ElseIf TraRes.Status = PromptStatus.OK Then : Dim TraDst As Double = TraRes.Value ' GET DISTANCE AND NEW POINT
 					Dim NewPnt As Teigha.Geometry.Point3d = SupGenMath.PntPolar(CurPnt, TraDrg, TraDst, Double.MinValue) ' CALC NEW POINT
 					Call SupExtEditor.DrawLine(SupExtEditor.ActEdt, CurPnt, NewPnt, 1) ' UPDATE DISPLAY
 					Call TraCol.Add(NewPnt) : CurPnt = NewPnt
-				ElseIf TraRes.Status = -5002 Then : DoneFlg = True : TraDir = -1 ' SET DEFAULTS
+				ElseIf TraRes.Status = PromptStatus.Cancel Then : DoneFlg = True : TraDir = -1 ' SET DEFAULTS
 				Else : DoneFlg = True : TraDir = 0 ' SET DEFAULTS
 				End If
 				' The heading pointer is redrawn at the current point after every prompt.

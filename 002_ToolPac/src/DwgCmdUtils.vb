@@ -343,7 +343,7 @@ Public Module DwgCmdUtils
           Dim RcuKey As New PromptKeywordOptions(vbCrLf & "DS> Include Subfolders:")
           RcuKey.Keywords.Add("Yes") : RcuKey.Keywords.Add("No") : RcuKey.Keywords.Default = "No"
           Dim RcuVal As PromptResult = ActEdt.GetKeywords(RcuKey)
-          If RcuVal.Status = 5100 Then
+          If RcuVal.Status = PromptStatus.OK Then
             Dim RcuOpt As SearchOption = IIf(RcuVal.StringResult = "Yes", SearchOption.AllDirectories, SearchOption.TopDirectoryOnly)
             EchoString(ActEdt, "DS> Searching Designated Folders ... ", False) : DoEvents()
             ' In a .NET search pattern "?" matches zero or one character, so both .dwl and .dwl2

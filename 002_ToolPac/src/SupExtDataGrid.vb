@@ -723,7 +723,7 @@ Public Module SupExtDataGrid
         Dim OutRes As PromptResult = SupExtEditor.ActEdt().GetKeywords(OutOpt)
         ' Only these two status codes store the choice and send the grid. Any other result
         ' changes nothing.
-        If OutRes.Status = 5100 Or OutRes.Status = -5005 Then
+        If OutRes.Status = PromptStatus.OK Or OutRes.Status = PromptStatus.Keyword Then
             SupExtRegistry.RegPutValue("ToolPac", "AppGenSet", "TblOut", OutRes.StringResult)
             Select Case OutRes.StringResult.ToUpper
                 Case "BROWSER" : SendToBrowser(PrcGrd)
@@ -1177,7 +1177,7 @@ Public Module SupExtDataGrid
 
             Dim UprLft As New PromptPointOptions(vbCrLf & "DS> Upper Left Corner:")
             Dim UprPnt As PromptPointResult = SupExtEditor.ActEdt().GetPoint(UprLft)
-            If UprPnt.Status = 5100 Then
+            If UprPnt.Status = PromptStatus.OK Then
                 Dim Pt1 As Point3d = UprPnt.Value
                 Dim Dwg As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
                 Using Trn As Transaction = Dwg.TransactionManager.StartTransaction
@@ -1230,7 +1230,7 @@ Public Module SupExtDataGrid
 
             Dim UprLft As New PromptPointOptions(vbCrLf & "DS> Pick Upper Left Corner:")
             Dim UprPnt As PromptPointResult = SupExtEditor.ActEdt().GetPoint(UprLft)
-            If UprPnt.Status = 5100 Then
+            If UprPnt.Status = PromptStatus.OK Then
 
                 Dim Pt1 As Point3d = UprPnt.Value
                 Dim Dwg As Database = IntelliCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
