@@ -294,7 +294,7 @@ Public Class AnnFindReplace
         Try
             ' Pattern errors are shown in the result box instead of being thrown. This test always
             ' ignores case.
-            TesRes.Text = Regex.Replace(CStr(TesSrc.Text), CStr(SngPat.Text), CStr(SngRep.Text), RegexOptions.IgnoreCase)
+            TesRes.Text = Regex.Replace(TesSrc.Text, SngPat.Text, SngRep.Text, RegexOptions.IgnoreCase)
         Catch ex As Exception
             TesRes.Text = "*** Error Parsing Replace ***"
         End Try

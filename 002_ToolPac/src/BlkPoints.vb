@@ -45,6 +45,6 @@ Public Class BlkPoints
     Private Sub TilClk_Click(sender As Object, e As EventArgs) Handles PDM032.Click, PDM000.Click, PDM096.Click, PDM064.Click, PDM065.Click, PDM033.Click, PDM001.Click, PDM097.Click, PDM036.Click, PDM004.Click, PDM100.Click, PDM099.Click, PDM098.Click, PDM067.Click, PDM035.Click, PDM003.Click, PDM034.Click, PDM068.Click, PDM066.Click, PDM002.Click
         ' Tile "PDM066" selects "PDMODE066", which raises SelectedIndexChanged and highlights the
         ' tile.
-        PdmLst.Text = CStr("PDMODE" & sender.Name.SubString(3))
+        PdmLst.Text = "PDMODE" & sender.Name.SubString(3)
     End Sub
 End Class

@@ -33,18 +33,18 @@ Public Class DimOverride
                         '  Compose new dimension text
                         '
                         Dim DimTxt As String = ""
-                        If Not CType(TopTxt.Text, String).IsValid Then
+                        If Not TopTxt.Text.IsValid Then
                         Else
                             ' Each typed line break becomes the MText paragraph code \P, and a
                             ' trailing \P puts the main line below, e.g. "A" + newline + "B"
                             ' becomes "A\PB\P".
-                            DimTxt &= CType(TopTxt.Text, String).Replace(ControlChars.NewLine, "\P") & "\P"
+                            DimTxt &= TopTxt.Text.Replace(ControlChars.NewLine, "\P") & "\P"
                         End If
-                        DimTxt &= CType(LftTxt.Text, String) + CType(CenTxt.Text, String) + CType(RgtTxt.Text, String)
-                        If Not CType(BotTxt.Text, String).IsValid Then
+                        DimTxt &= LftTxt.Text + CenTxt.Text + RgtTxt.Text
+                        If Not BotTxt.Text.IsValid Then
                         Else
                             ' The bottom text starts a new paragraph below the main line.
-                            DimTxt &= "\P" & CType(BotTxt.Text, String).Replace(ControlChars.NewLine, "\P")
+                            DimTxt &= "\P" & BotTxt.Text.Replace(ControlChars.NewLine, "\P")
                         End If
                         '
                         '   Set Dimension Text

@@ -164,7 +164,7 @@ Public Class InqPstComp
                         ' The zero-padded index makes the text sort numerically, and the suffix
                         ' puts the primary row just above the secondary row of the same index,
                         ' e.g. "007-P" then "007-S".
-                        RecNam = CStr(Format(CtbCnt, "000") & "-" & IIf(FilCnt = 1, "P", "S"))
+                        RecNam = Format(CtbCnt, "000") & "-" & IIf(FilCnt = 1, "P", "S")
                         CtbDat.Rows.Add(New Object() {RecNam, StrDup(3, "█"c), TmpRec.ColNam, StrDup(3, "█"c), TmpRec.ColVal, TmpRec.DitVal, TmpRec.GryVal,
                                         TmpRec.PenAct, TmpRec.PenVir, TmpRec.ScnVal, TmpRec.LinTyp, TmpRec.AdaAdj, TmpRec.LinWgt, TmpRec.EndSty,
                                         TmpRec.JoiSty, TmpRec.FilSty, TmpRec.DesVal})

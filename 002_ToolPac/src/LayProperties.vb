@@ -240,9 +240,9 @@ Public Class LayProperties
 
         ' Only the swatch depends on this check. Invalid text is not rejected here: it leaves the
         ' swatch as it is, and OK then keeps the layer's colour.
-        If IsValid(CStr(LayCol.Text)) Then
+        If IsValid(LayCol.Text) Then
             Try
-                ColSwt.BackColor = String2System(CStr(LayCol.Text))
+                ColSwt.BackColor = String2System(LayCol.Text)
             Catch ex As System.Exception
             End Try
         End If
