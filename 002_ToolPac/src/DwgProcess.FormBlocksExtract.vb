@@ -500,7 +500,7 @@ Partial Public Class DwgProcess
         sfd.FilterIndex = 2
         sfd.Title = "Save Document"
         If sfd.ShowDialog() = DialogResult.OK Then
-            Dim fpn As String = CStr(sfd.FileName)
+            Dim fpn As String = sfd.FileName
             If fpn.IsValid Then
                 ' Names with any extension other than these three fall through the Select, and
                 ' nothing is written.
