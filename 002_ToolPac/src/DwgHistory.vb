@@ -218,7 +218,7 @@ Public Class DwgHistory
           ' The image is copied into a new bitmap so the source can be disposed while the picture
           ' box keeps its own copy.
           Dim DspBmp As New System.Drawing.Bitmap(NewBmp.Width, NewBmp.Height)
-          Dim Grx As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(CType(DspBmp, System.Drawing.Image))
+          Dim Grx As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(DspBmp)
           Grx.DrawImage(NewBmp, 0, 0)
           Grx.Dispose()
           NewBmp.Dispose()
