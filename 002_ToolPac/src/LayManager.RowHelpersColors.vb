@@ -22,7 +22,7 @@ Partial Public Class LayManager
         PrcGrd.Item("LaySta", RowInd).Tag = LayRec.IsUsed
         ' With StaOnl set, only the usage column is refreshed.
         If StaOnl Then Exit Sub
-        PrcGrd.Item("LayNam", RowInd).Value = DirectCast(LayRec, SymbolTableRecord).Name
+        PrcGrd.Item("LayNam", RowInd).Value = LayRec.Name
         PrcGrd.Item("LayOff", RowInd).Value = IIf(LayRec.IsOff, My.Resources.OffTru, My.Resources.OffFal)
         PrcGrd.Item("LayOff", RowInd).Tag = LayRec.IsOff
         PrcGrd.Item("LayFrz", RowInd).Value = IIf(LayRec.IsFrozen, My.Resources.FrzTru, My.Resources.FrzFal)
@@ -33,7 +33,7 @@ Partial Public Class LayManager
         PrcGrd.Item("LaySwt", RowInd).Style.ForeColor = LayRec.Color.ColorValue
         PrcGrd.Item("LayCol", RowInd).Value = LayRec.Color.ColorNameForDisplay
         Dim LtpRec As LinetypeTableRecord = DirectCast(TrnAct.GetObject(LayRec.LinetypeObjectId, OpenMode.ForRead), LinetypeTableRecord)
-        PrcGrd.Item("LayLtp", RowInd).Value = DirectCast(LtpRec, SymbolTableRecord).Name
+        PrcGrd.Item("LayLtp", RowInd).Value = LtpRec.Name
         PrcGrd.Item("LayLwt", RowInd).Value = WeightToString(LayRec.LineWeight, -1, True)
         Dim LayTrn As Short = 0
         ' Transparency is shown as a percentage, so alpha 255 shows 0 and alpha 0 shows 100. Alpha
@@ -112,7 +112,7 @@ Partial Public Class LayManager
         For Each PrcSel As DataGridViewRow In PrcGrd.SelectedRows
             Dim CondId As ObjectId = PrcGrd.Rows(PrcSel.Index).Tag
             Dim LayRec As LayerTableRecord = TrnAct.GetObject(CondId, OpenMode.ForRead)
-            If DirectCast(LayRec, SymbolTableRecord).IsDependent Then
+            If LayRec.IsDependent Then
                 PrcSel.Selected = False
                 Continue For
             End If
