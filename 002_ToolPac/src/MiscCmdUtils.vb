@@ -43,7 +43,7 @@ Public Module MiscCmdUtils
         If Not (cur = 0) Then
             ' A drawing whose INSUNITS is 2 defaults its alternate to meters. Any other unit
             ' defaults to feet. The registry value, when present, overrides this default.
-            Dim ReportUnits As Integer = CInt(IIf(cur = 2, UnitsValue.Meters, UnitsValue.Feet))
+            Dim ReportUnits As Integer = CInt(IIf(cur = UnitsValue.Feet, UnitsValue.Meters, UnitsValue.Feet))
             Dim ALT As Integer = CInt(SupExtRegistry.RegGetValue("ToolPac", "GenAltUni", "AltSys", ReportUnits))
             Dim AltScale As Double = SupGenUnits.UnitScale(ALT, cur)
 
