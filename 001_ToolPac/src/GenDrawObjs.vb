@@ -80,62 +80,62 @@ Public Module GenDrawObjs
                 LstIdx = -1 ''object id of entity added
                 If TypeOf DrwObj Is DsArcX Then
                     Dim DsArc As DsArcX
-                    DsArc = CType(DrwObj, Object)
+                    DsArc = DrwObj
                     LstIdx = ArcAddX(DatBas, TrnLoc, BlkRec, DsArc).Handle.Value
                 ElseIf TypeOf DrwObj Is DsCircleX Then
                     Dim DsCir As DsCircleX
-                    DsCir = CType(DrwObj, Object)
+                    DsCir = DrwObj
                     LstIdx = CircleAddX(DatBas, TrnLoc, BlkRec, DsCir).Handle.Value
                 ElseIf TypeOf DrwObj Is DsFaceX Then
                     Dim DsFac As DsFaceX
-                    DsFac = CType(DrwObj, Object)
+                    DsFac = DrwObj
                     LstIdx = FaceAddX(DatBas, TrnLoc, BlkRec, DsFac).Handle.Value
                 ElseIf TypeOf DrwObj Is DsHatchX Then
                     Dim DsHat As DsHatchX
-                    DsHat = CType(DrwObj, Object)
+                    DsHat = DrwObj
                     LstIdx = HatchAddX(DatBas, TrnLoc, BlkRec, DsHat).Handle.Value
                 ElseIf TypeOf DrwObj Is DsImageX Then
                     Dim DsImg As DsImageX
-                    DsImg = CType(DrwObj, Object)
+                    DsImg = DrwObj
                     LstIdx = ZalvaVio.GenOther.ImageAddX(DatBas, TrnLoc, BlkRec, DsImg).Handle.Value
                 ElseIf TypeOf DrwObj Is DsInsertX Then
                     Dim DsIns As DsInsertX
-                    DsIns = CType(DrwObj, Object)
+                    DsIns = DrwObj
                     LstIdx = ZalvaVio.GenOther.InsertAddX(DatBas, TrnLoc, BlkRec, DsIns, Nothing).Handle.Value
                 ElseIf TypeOf DrwObj Is DsLineX Then
                     Dim DsLin As DsLineX
-                    DsLin = CType(DrwObj, Object)
+                    DsLin = DrwObj
                     LstIdx = GenOther.LineAddX(DatBas, TrnLoc, BlkRec, DsLin).Handle.Value
                 ElseIf TypeOf DrwObj Is DsMtextX Then
                     Dim DsMtx As DsMtextX
-                    DsMtx = CType(DrwObj, Object)
+                    DsMtx = DrwObj
                     LstIdx = GenOther.MtextAddX(DatBas, TrnLoc, BlkRec, DsMtx).Handle.Value
                 ElseIf TypeOf DrwObj Is DsPointX Then
                     Dim DsPnt As DsPointX
-                    DsPnt = CType(DrwObj, Object)
+                    DsPnt = DrwObj
                     LstIdx = GenOther.PointAddX(DatBas, TrnLoc, BlkRec, DsPnt).Handle.Value
                 ElseIf TypeOf DrwObj Is DsPolylineX Then
                     Dim DsPly As DsPolylineX
-                    DsPly = CType(DrwObj, Object)
+                    DsPly = DrwObj
                     LstIdx = GenOther.PolyAddX(DatBas, TrnLoc, BlkRec, DsPly).Handle.Value
                 ElseIf TypeOf DrwObj Is DsSplineX Then
                     Dim DsPly As DsSplineX
-                    DsPly = CType(DrwObj, Object)
+                    DsPly = DrwObj
                     LstIdx = SplineAddX(DatBas, TrnLoc, BlkRec, DsPly).Handle.Value
                 End If
 
                 ''   check if any xdata found
-                If CType(DrwObj, Object).XdaLst IsNot Nothing Then
+                If DrwObj.XdaLst IsNot Nothing Then
                     ' XdaLst is reached by late binding (Option Strict Off). Every object in
                     ' ObjCol must expose it, or a MissingMemberException is raised at run time.
-                    If CType(DrwObj, Object).XdaLst.Count > 0 Then
+                    If DrwObj.XdaLst.Count > 0 Then
                         ''   find any hyperlink to the back
                         Dim NamLst As List(Of String)
                         Dim HypLst As List(Of String)
                         NamLst = New List(Of String)
                         ' Hyperlink entries are taken out of HypLst below, so only the remaining
                         ' strings end up as XData.
-                        HypLst = CType(DrwObj, Object).XdaLst
+                        HypLst = DrwObj.XdaLst
 
                         For Each StrHyp As String In HypLst
                             If StrHyp.StartsWith("<HYPERLINK>") = True Then
@@ -182,7 +182,7 @@ Public Module GenDrawObjs
                         ' hyperlink, the buffer holds only the application name.
                         Try
                         IdObjId = DatBas.GetObjectId(False, New Handle(LstIdx), 0)
-                        EntDwg = CType(TrnLoc.GetObject(IdObjId, OpenMode.ForWrite), DBObject)
+                        EntDwg = TrnLoc.GetObject(IdObjId, OpenMode.ForWrite)
                         ''   create registry for the application
                             ' The table is opened for read and upgraded only when the name must be
                             ' added. XData under an application name can be set only after that
@@ -295,47 +295,47 @@ Public Module GenDrawObjs
         For Each DrwObj As Object In ObjCol
             If TypeOf DrwObj Is DsArcX Then
                 Dim DsArc As DsArcX
-                DsArc = CType(DrwObj, Object)
+                DsArc = DrwObj
                 IdsDrw.Add(ArcAddX(DatBas, TrnAct, BlkRec, DsArc))
             ElseIf TypeOf DrwObj Is DsCircleX Then
                 Dim DsCir As DsCircleX
-                DsCir = CType(DrwObj, Object)
+                DsCir = DrwObj
                 IdsDrw.Add(CircleAddX(DatBas, TrnAct, BlkRec, DsCir))
             ElseIf TypeOf DrwObj Is DsFaceX Then
                 Dim DsFac As DsFaceX
-                DsFac = CType(DrwObj, Object)
+                DsFac = DrwObj
                 IdsDrw.Add(FaceAddX(DatBas, TrnAct, BlkRec, DsFac))
             ElseIf TypeOf DrwObj Is DsHatchX Then
                 Dim DsHat As DsHatchX
-                DsHat = CType(DrwObj, Object)
+                DsHat = DrwObj
                 IdsDrw.Add(HatchAddX(DatBas, TrnAct, BlkRec, DsHat))
             ElseIf TypeOf DrwObj Is DsImageX Then
                 Dim DsImg As DsImageX
-                DsImg = CType(DrwObj, Object)
+                DsImg = DrwObj
                 IdsDrw.Add(ZalvaVio.GenOther.ImageAddX(DatBas, TrnAct, BlkRec, DsImg))
             ElseIf TypeOf DrwObj Is DsInsertX Then
                 Dim DsIns As DsInsertX
-                DsIns = CType(DrwObj, Object)
+                DsIns = DrwObj
                 IdsDrw.Add(ZalvaVio.GenOther.InsertAddX(DatBas, TrnAct, BlkRec, DsIns, Nothing))
             ElseIf TypeOf DrwObj Is DsLineX Then
                 Dim DsLin As DsLineX
-                DsLin = CType(DrwObj, Object)
+                DsLin = DrwObj
                 IdsDrw.Add(GenOther.LineAddX(DatBas, TrnAct, BlkRec, DsLin))
             ElseIf TypeOf DrwObj Is DsMtextX Then
                 Dim DsMtx As DsMtextX
-                DsMtx = CType(DrwObj, Object)
+                DsMtx = DrwObj
                 IdsDrw.Add(GenOther.MtextAddX(DatBas, TrnAct, BlkRec, DsMtx))
             ElseIf TypeOf DrwObj Is DsPointX Then
                 Dim DsPnt As DsPointX
-                DsPnt = CType(DrwObj, Object)
+                DsPnt = DrwObj
                 IdsDrw.Add(GenOther.PointAddX(DatBas, TrnAct, BlkRec, DsPnt))
             ElseIf TypeOf DrwObj Is DsPolylineX Then
                 Dim DsPly As DsPolylineX
-                DsPly = CType(DrwObj, Object)
+                DsPly = DrwObj
                 IdsDrw.Add(GenOther.PolyAddX(DatBas, TrnAct, BlkRec, DsPly))
             ElseIf TypeOf DrwObj Is DsSplineX Then
                 Dim DsPly As DsSplineX
-                DsPly = CType(DrwObj, Object)
+                DsPly = DrwObj
                 IdsDrw.Add(SplineAddX(DatBas, TrnAct, BlkRec, DsPly))
             End If
         Next
@@ -760,12 +760,12 @@ Public Module GenDrawObjs
                         ' already computed from them.
                         For Each ObjId As ObjectId In IdsOut
                             Dim ObjDwg As DBObject
-                            ObjDwg = CType(TrnAct.GetObject(ObjId, OpenMode.ForWrite), DBObject)
+                            ObjDwg = TrnAct.GetObject(ObjId, OpenMode.ForWrite)
                             ObjDwg.Erase()
                         Next
                         For Each ObjId As ObjectId In IdsInn
                             Dim ObjDwg As DBObject
-                            ObjDwg = CType(TrnAct.GetObject(ObjId, OpenMode.ForWrite), DBObject)
+                            ObjDwg = TrnAct.GetObject(ObjId, OpenMode.ForWrite)
                             ObjDwg.Erase()
                         Next
                     End If
