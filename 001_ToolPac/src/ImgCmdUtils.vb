@@ -477,7 +477,7 @@ Public Module ImgCmdUtils
                         Dim DefLst As New List(Of String)(DefNam.Split("¦"c))
 
                         For Each DefKey As String In DefLst
-                            Dim RefId As ObjectId = CType(ImgDic(DefKey), ObjectId)
+                            Dim RefId As ObjectId = ImgDic(DefKey)
                             UrfIds.Add(RefId)
                         Next
                     End If
