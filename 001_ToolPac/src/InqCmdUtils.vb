@@ -1126,7 +1126,7 @@ Public Module InqCmdUtils
 
         ' Numbers start at the user's value and advance only on a successful pick, so dictionary
         ' keys never repeat.
-        m_Item = CType(m_Bres.Value, Integer)
+        m_Item = m_Bres.Value
 
         Do Until m_Done = True
 
