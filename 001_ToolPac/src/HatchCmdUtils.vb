@@ -35,7 +35,7 @@ Public Module HatchCmdUtils
 
         HpSname = Application.GetSystemVariable("HPNAME")
         HpOpts = New PromptStringOptions(vbCrLf & "DS> Hatch Pattern:") With {
-            .DefaultValue = IIf(SupExtStrings.IsValid(HpSname), CStr(HpSname), "ANSI31")
+            .DefaultValue = IIf(SupExtStrings.IsValid(HpSname), HpSname, "ANSI31")
         }
 
         HpResult = ActEdt.GetString(HpOpts)
