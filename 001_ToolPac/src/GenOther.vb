@@ -508,8 +508,8 @@ Partial Public Module GenOther
         '   Returns the integer value of the supplied color object
         '
         Select Case ColObj.ColorMethod
-            Case ColorMethod.ByLayer : Return 256
-            Case ColorMethod.ByBlock : Return 0
+            Case ColorMethod.ByLayer : Return ColorByLayer
+            Case ColorMethod.ByBlock : Return ColorByBlock
             ' The index is negated so ACI colours (-1 to -255) are kept apart from packed RGB
             ' values, which are 0 or more.
             Case ColorMethod.ByAci : Return -ColObj.ColorIndex
@@ -527,8 +527,8 @@ Partial Public Module GenOther
             Value2Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByBlock, 0)
         ElseIf ColNum = 0 Then
             Value2Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, 0)
-        ElseIf ColNum = 256 Then
-            Value2Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, 256)
+        ElseIf ColNum = ColorByLayer Then
+            Value2Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, ColorByLayer)
         ElseIf ColNum > -256 AndAlso ColNum < 0 Then
             Value2Color = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, CShort(Math.Abs(ColNum)))
         Else
@@ -560,8 +560,8 @@ Partial Public Module GenOther
             Value2System = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, 7).ColorValue
         ElseIf ColNum = 0 Then
             Value2System = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, 0).ColorValue
-        ElseIf ColNum = 256 Then
-            Value2System = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, 256).ColorValue
+        ElseIf ColNum = ColorByLayer Then
+            Value2System = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, ColorByLayer).ColorValue
         ElseIf ColNum > -256 AndAlso ColNum < 0 Then
             Value2System = Teigha.Colors.Color.FromColorIndex(ColorMethod.ByAci, CShort(Math.Abs(ColNum))).ColorValue
         Else
@@ -585,7 +585,7 @@ Partial Public Module GenOther
             Value2String = "7"
         ElseIf ColNum = 0 Then
             Value2String = "0"
-        ElseIf ColNum = 256 Then
+        ElseIf ColNum = ColorByLayer Then
             Value2String = "256"
         ElseIf ColNum > -256 AndAlso ColNum < 0 Then
             ' An ACI colour is shown as its bare index, so -5 gives "5".
