@@ -316,7 +316,7 @@ Public Module FacCmdUtils
                 ' The copy goes on the current layer with colour 256, which is ByLayer, rather
                 ' than keeping the source face's properties.
                 copy.LayerId = SupExtDatabase.ActDbs.Clayer
-                copy.ColorIndex = 256
+                copy.ColorIndex = ColorByLayer
                 Dim Nrml As Vector3d = SupExtFace.Normal(face)
                 Nrml = Nrml.MultiplyBy(PrDobR.Value)
                 ' The copy moves along the face normal, and a negative distance offsets it to the
