@@ -1560,11 +1560,11 @@ Module ImpCmdUtils
                                     ' "10-5" becomes "10 -5".
                                     For N As Byte = 0 To 9
 
-                                        Dim TmpOne1 As String = N.ToString & "-"
+                                        Dim OldStr As String = N.ToString & "-"
 
-                                        Dim TmpTo21 As String = N.ToString & " -"
+                                        Dim NewStr As String = N.ToString & " -"
 
-                                        ItxLst(1) = ItxLst(1).Replace(TmpOne1, TmpTo21)
+                                        ItxLst(1) = ItxLst(1).Replace(OldStr, NewStr)
 
                                     Next
 
@@ -2137,11 +2137,11 @@ Module ImpCmdUtils
                         ' text.
                         If FenNod.Contains(">") AndAlso FenNod.Contains("<") Then
 
-                            Dim SpJay As Object = FenNod.IndexOf(">")
+                            Dim BegPos As Object = FenNod.IndexOf(">")
 
-                            Dim Pojay As Object = FenNod.IndexOf("<")
+                            Dim EndPos As Object = FenNod.IndexOf("<")
 
-                            DsMtx.Text = FenNod.Substring(SpJay + 1, Pojay - SpJay - 1).Trim
+                            DsMtx.Text = FenNod.Substring(BegPos + 1, EndPos - BegPos - 1).Trim
 
                         End If
 
@@ -2572,7 +2572,7 @@ Module ImpCmdUtils
 
         ' There is room for 8 items at first, and a ninth quoted value grows it. With no quotes,
         ' Prst stays 0 and the ReDim at 2317 returns an empty array.
-        Dim LvrKit(7) As String
+        Dim ItmArr(7) As String
 
         For SvrPos As Integer = 1 To Len(inVal)
 
@@ -2592,9 +2592,9 @@ Module ImpCmdUtils
 
                         Prst += 1
 
-                        If Prst > LvrKit.Length Then ReDim Preserve LvrKit(LvrKit.Length * 2 - 1)
+                        If Prst > ItmArr.Length Then ReDim Preserve ItmArr(ItmArr.Length * 2 - 1)
 
-                        LvrKit(Prst - 1) = Trim(Mid(inVal, QnCnt, EndQut - QnCnt + 1))
+                        ItmArr(Prst - 1) = Trim(Mid(inVal, QnCnt, EndQut - QnCnt + 1))
 
                         SttQut = 0
 
@@ -2607,9 +2607,9 @@ Module ImpCmdUtils
             End Select
         Next
 
-        ReDim Preserve LvrKit(Prst - 1)
+        ReDim Preserve ItmArr(Prst - 1)
 
-        Return LvrKit
+        Return ItmArr
 
     End Function
 
