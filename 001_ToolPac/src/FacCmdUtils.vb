@@ -207,24 +207,24 @@ Public Module FacCmdUtils
           SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs, slist)
 
         Case "LOCATION"
-          Dim Pimgr As ai.PromptPointResult
+          Dim PntRes As ai.PromptPointResult
           Dim Quit As BBoolean = False
           ' Points are picked repeatedly until the user cancels or presses Enter.
           Do Until Quit
             Dim DNOPt As New ai.PromptPointOptions(ControlChars.Lf & "DS> Pick Point:")
-            Pimgr = SupExtEditor.ActEdt.GetPoint(DNOPt)
-            If Not Pimgr.Status = ai.PromptStatus.OK Then Quit = True : Exit Do
+            PntRes = SupExtEditor.ActEdt.GetPoint(DNOPt)
+            If Not PntRes.Status = ai.PromptStatus.OK Then Quit = True : Exit Do
             For Each cid As ObjectId In slist
               Dim Face As Face = cid.GetObject(OpenMode.ForWrite)
               Dim PtLst As List(Of Point3d) = SupExtFace.UniquePoints(Face)
               ' The first selected face enclosing the pick supplies the height, and later faces
               ' are not checked.
-              If SupExtPoint3d.Encloses(PtLst, Pimgr.Value) Then
+              If SupExtPoint3d.Encloses(PtLst, PntRes.Value) Then
                 Dim fac As New Triangle(PtLst)
-                Dim elvn As Double = fac.ElevationAt(Pimgr.Value)
+                Dim elvn As Double = fac.ElevationAt(PntRes.Value)
                 ' A result of Double.MinValue means no elevation could be computed, so no point is
                 ' added.
-                If elvn > Double.MinValue Then SupExtBlockRec.AddPoint(btr, New Point3d(Pimgr.Value.X, Pimgr.Value.Y, elvn))
+                If elvn > Double.MinValue Then SupExtBlockRec.AddPoint(btr, New Point3d(PntRes.Value.X, PntRes.Value.Y, elvn))
                 fac = Nothing
                 Exit For
               End If
