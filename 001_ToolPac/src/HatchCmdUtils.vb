@@ -265,18 +265,18 @@ Public Module HatchCmdUtils
     Public Sub SetCurrent()
         ActEdt.SetCommandHelp("")
 
-        Dim HatchPemp As PromptEntityResult
+        Dim HatchResult As PromptEntityResult
         Dim HatchOpts As New PromptEntityOptions(vbLf & "DS> Select Existing Hatch:")
         HatchOpts.SetRejectMessage(vbLf & "DS> Selection Error !")
         HatchOpts.AddAllowedClass(GetType(Hatch), True)
-        HatchPemp = ActEdt.GetEntity(HatchOpts)
-        If HatchPemp.Status <> PromptStatus.OK Then Return
+        HatchResult = ActEdt.GetEntity(HatchOpts)
+        If HatchResult.Status <> PromptStatus.OK Then Return
 
         Using StartTrans As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim HatchEnt As Hatch
             Dim OutputStr As String
 
-            HatchEnt = CType(HatchPemp.ObjectId.GetObject(OpenMode.ForRead), Hatch)
+            HatchEnt = CType(HatchResult.ObjectId.GetObject(OpenMode.ForRead), Hatch)
 
             OutputStr = "DS> Name: [" & HatchEnt.PatternName & "]"
 
