@@ -139,16 +139,16 @@ Public Class ImgBindSng
                                             If intY < ImgWrk.Height - 1 Then
 
                                                 For intZ As Integer = intY + 1 To ImgWrk.Height - 1
-                                                    Dim LanCyn_B As Integer = 0
+                                                    Dim RunLen As Integer = 0
                                                     For intM As Integer = intX To intX + RunX - 1
                                                         If ImgWrk.GetPixel(intM, intZ) = PixClr Then
-                                                            LanCyn_B += 1
+                                                            RunLen += 1
                                                         Else
                                                             Exit For
                                                         End If
                                                     Next
 
-                                                    If LanCyn_B = RunX Then
+                                                    If RunLen = RunX Then
                                                         For intM As Integer = intX To intX + RunX - 1
                                                             ImgWrk.SetPixel(intM, intZ, System.Drawing.Color.White)
                                                         Next
