@@ -303,7 +303,7 @@ Public Module LinkSupport
             Dim CadDwg As Database = Application.DocumentManager.MdiActiveDocument.Database
             Using CadTrn As Transaction = CadDwg.TransactionManager.StartTransaction
                 Dim CadEnt As Entity = CadTrn.GetObject(ResEnt.ObjectId, OpenMode.ForRead, False, True)
-                Dim DomXrt As Boolean = False
+                Dim RegFnd As Boolean = False
                 If CadEnt.XData IsNot Nothing Then
                     Dim DatBuf As ResultBufferEnumerator = CadEnt.XData.GetEnumerator
                     Dim TmpVal As TypedValue
@@ -313,13 +313,13 @@ Public Module LinkSupport
                         ' upper case, so the upper-cased value compares equal.
                         If TmpVal.TypeCode = 1001 Then
                             If TmpVal.Value.ToString.ToUpper = RegNam Then
-                                DomXrt = True
+                                RegFnd = True
                                 Exit Do
                             End If
                         End If
                     Loop
                 End If
-                If DomXrt Then
+                If RegFnd Then
                     Dim DatRec As XDataRecord = XDataFetch(CadEnt)
                     Dim FilNam As String = DatRec.FilNam
                     ' Relative names are resolved against ActEdt.FullName, the same base used when
