@@ -48,8 +48,8 @@ Module LyoCmdUtils
         Dim Selection As PromptSelectionResult
         Dim FilList As New List(Of TypedValue)
         FilList.Add(New TypedValue(0, "LWPOLYLINE"))
-        Dim Safility As New SelectionFilter(FilList.ToArray)
-        Selection = ActEdt.GetSelection(Safility)
+        Dim SelFlt As New SelectionFilter(FilList.ToArray)
+        Selection = ActEdt.GetSelection(SelFlt)
 
         If Selection.Status = PromptStatus.OK Then
             Dim TemplateName As String = ""
