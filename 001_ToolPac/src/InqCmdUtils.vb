@@ -559,8 +559,8 @@ Public Module InqCmdUtils
                 ' Only curves get a tooltip; other entities under the cursor are ignored.
                 If curve IsNot Nothing Then
 
-                    Dim point__1 As Point3d = e.Context.RawPoint
-                    Dim cpoint As Point3d = curve.GetClosestPointTo(point__1, False)
+                    Dim rawPoint As Point3d = e.Context.RawPoint
+                    Dim cpoint As Point3d = curve.GetClosestPointTo(rawPoint, False)
                     Dim param As Double = curve.GetParameterAtPoint(cpoint)
                     ' Distance is measured along the curve from its start to the point nearest the
                     ' cursor. Segment shows the raw parameter at that point.
