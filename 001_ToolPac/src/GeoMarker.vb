@@ -18,7 +18,7 @@ Public Module GeoMarker
 		Dim ModSpc As BlockTableRecord
 		Dim MrkRec As BlockTableRecord
 		Dim MrkRef As BlockReference
-		Dim BlkNam As ObjectId
+		Dim BlkOid As ObjectId
 		Dim BlkTxt As BlockTableRecord
 		Dim TxtCol As List(Of String)
 		Dim OidCol As List(Of ObjectId)
@@ -26,9 +26,9 @@ Public Module GeoMarker
 		CurTrn = ActDbs.TransactionManager.TopTransaction
 		ModSpc = ModelSpace(ActDbs, OpenMode.ForWrite)
 		If BlockList(ActDbs, False, False).Contains("POSITIONMARKER") = False Then
-			BlkNam = BlockAdd(ActDbs, "POSITIONMARKER")
-			If BlkNam.IsValid = True Then
-				BlkTxt = BlkNam.GetObject(OpenMode.ForWrite)
+			BlkOid = BlockAdd(ActDbs, "POSITIONMARKER")
+			If BlkOid.IsValid = True Then
+				BlkTxt = BlkOid.GetObject(OpenMode.ForWrite)
 				TxtCol = New List(Of String)
 				TxtCol.Add("LC,0,0.0,0.0,0.5")
 				TxtCol.Add("LL,0,0.0,-0.5,0.0,0.5")
