@@ -15,8 +15,8 @@ Public Module GenVectorize
         '   AecPlineType Files - .AEC (Original), .PLV (New),.VEC (New - Faster, easier reading)
         '###############################################################################################
         'Names references
-        Dim arcX1 As New DsArcX With {.Layer = "0", .Color = 256}
-        Dim crclX1 As New DsCircleX With {.Layer = "0", .Color = 256}
+        Dim arcX1 As New DsArcX With {.Layer = "0", .Color = ColorByLayer}
+        Dim crclX1 As New DsCircleX With {.Layer = "0", .Color = ColorByLayer}
         Dim pline As DsPolylineX
         '
         Dim DsCol As New Microsoft.VisualBasic.Collection
@@ -34,7 +34,7 @@ Public Module GenVectorize
                     'First, check to see if polyline has to be closed
                     'This protects the polylines from segments being inserted between same vertices
                     If DsCol.Count > 0 Then
-                        pline = New DsPolylineX With {.Layer = "0", .Color = 256, .Linetype = "Continuous"}
+                        pline = New DsPolylineX With {.Layer = "0", .Color = ColorByLayer, .Linetype = "Continuous"}
                         PolylineResizeX(pline, DsCol.Count, False)
                         For I1 As Integer = 0 To DsCol.Count - 1
                             values = DsCol.Item(I1 + 1).Split(",")
@@ -58,7 +58,7 @@ Public Module GenVectorize
                 ElseIf myString.ToUpper.StartsWith("C") Then
                     'First, check to see if polyline has to be closed
                     If DsCol.Count > 0 Then
-                        pline = New DsPolylineX With {.Layer = "0", .Color = 256, .Linetype = "Continuous"}
+                        pline = New DsPolylineX With {.Layer = "0", .Color = ColorByLayer, .Linetype = "Continuous"}
                         PolylineResizeX(pline, DsCol.Count, False)
                         For I1 As Integer = 0 To DsCol.Count - 1
                             values = DsCol.Item(I1 + 1).Split(",")
@@ -90,7 +90,7 @@ Public Module GenVectorize
                         If DsCol.Item(DsCol.Count) = values(0) & "," & values(1) Then
                             DsCol.Add(values(2) & "," & values(3))
                         Else 'There is a gap in the two lines.  So, store the existing and start new one.
-                            pline = New DsPolylineX With {.Layer = "0", .Color = 256, .Linetype = "Continuous"}
+                            pline = New DsPolylineX With {.Layer = "0", .Color = ColorByLayer, .Linetype = "Continuous"}
                             PolylineResizeX(pline, DsCol.Count, False)
                             For I1 As Integer = 0 To DsCol.Count - 1
                                 values2 = DsCol.Item(I1 + 1).Split(",")
@@ -109,7 +109,7 @@ Public Module GenVectorize
             End While
             'Store the lines still waiting at the end of the file
             If DsCol.Count > 0 Then
-                pline = New DsPolylineX With {.Layer = "0", .Color = 256, .Linetype = "Continuous"}
+                pline = New DsPolylineX With {.Layer = "0", .Color = ColorByLayer, .Linetype = "Continuous"}
                 PolylineResizeX(pline, DsCol.Count, False)
                 For I1 As Integer = 0 To DsCol.Count - 1
                     values = DsCol.Item(I1 + 1).Split(",")
