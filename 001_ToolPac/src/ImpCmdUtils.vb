@@ -643,7 +643,7 @@ Module ImpCmdUtils
 
                                 ' 256 is the ByLayer color index, so the point takes the color of
                                 ' the layer set next.
-                                PntIds.ColorIndex = 256
+                                PntIds.ColorIndex = ColorByLayer
 
                                 ' LayerAdd is called for every entity with the same name, and its
                                 ' result becomes the entity's layer.
@@ -788,7 +788,7 @@ Module ImpCmdUtils
 
                                     Dim Plineshape As Polyline = AddLwPolyline(BlkSpc, LinSeg, Nothing)
 
-                                    Plineshape.ColorIndex = 256
+                                    Plineshape.ColorIndex = ColorByLayer
 
                                     Plineshape.LayerId = LayerAdd(ActDbs, BlkNam, -1)
 
