@@ -23,7 +23,7 @@ Public Module GenInputMod
         GenInput.DesLbl.Text = PmtStr
         GenInput.TxtBox.Text = DefStr
 
-        BCAD.ShowModalDialog(CType(GenInput, Form))
+        BCAD.ShowModalDialog(GenInput)
 
         If GenInput.DialogResult = DialogResult.OK Then
             OutStr = GenInput.TxtBox.Text
