@@ -172,7 +172,7 @@ Partial Public Module GenOther
                     Using AttDef As AttributeDefinition = Obj
                         ' The tag is compared ignoring case. If several definitions share the tag,
                         ' the last one wins. If none matches, "" is returned.
-                        If AttDef.Tag.ToUpper = TagNam.ToUpper Then BlockAttrDefaultX = CType(AttDef, DBText).TextString
+                        If AttDef.Tag.ToUpper = TagNam.ToUpper Then BlockAttrDefaultX = AttDef.TextString
                     End Using
                 End If
             Next
