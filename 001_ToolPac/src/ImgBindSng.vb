@@ -380,7 +380,7 @@ Public Class ImgBindSng
         ' The block name defaults to the file name without its extension.
         BlkFld.Text = Path.GetFileNameWithoutExtension(FilNam)
 
-        PicBox.Image = CType(WrkBmp, System.Drawing.Image)
+        PicBox.Image = WrkBmp
         ViewPrep()
 
         Me.Cursor = Cursors.Default
@@ -404,7 +404,7 @@ Public Class ImgBindSng
             WrkBmp = CType(My.Computer.Clipboard.GetImage, System.Drawing.Bitmap)
             ' Clipboard images have no file name, so a CLIP name with a time key is used.
             BlkFld.Text = "CLIP" & SupExtDateTime.DateTimeKey(Nothing)
-            PicBox.Image = CType(WrkBmp, System.Drawing.Image)
+            PicBox.Image = WrkBmp
 
             Accept.Enabled = ViewPrep()
 
