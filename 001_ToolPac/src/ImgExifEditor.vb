@@ -399,7 +399,7 @@ Public Class ImgExifEditor
               Dim ShtVal As UShort
 
               ' Len counts bytes, so a Len of 4 gives two shorts, shown as "1,2".
-              For ShtSub As Integer = 0 To CInt(PrpItm.Len - 1) Step 2
+              For ShtSub As Integer = 0 To PrpItm.Len - 1 Step 2
 
                 ShtVal = BitConverter.ToUInt16(PrpItm.Value, ShtSub)
 
@@ -413,7 +413,7 @@ Public Class ImgExifEditor
               '** Type 4 - Integer (4 Bytes)
               Dim IntVal As Integer
 
-              For IntSub As Integer = 0 To CInt(PrpItm.Len - 1) Step 4
+              For IntSub As Integer = 0 To PrpItm.Len - 1 Step 4
 
                 IntVal = BitConverter.ToInt32(PrpItm.Value, IntSub)
 
