@@ -406,7 +406,7 @@ Public Module FacCmdUtils
             If acApp.GetSystemVariable("DELOBJ") = 1 Then SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs, slist)
             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Restored (" & fWireCount & ") 3dFace Objects", True)
           Catch ex As Exception
-            MsgBox("Error Building Region Collection", 48, "3dFace Reconstruct")
+            MsgBox("Error Building Region Collection", MsgBoxStyle.Exclamation, "3dFace Reconstruct")
           Finally
             ' The flattened temporary lines are disposed whether or not region building succeeded.
             For Each ln As Line In clns : ln.Dispose() : Next
