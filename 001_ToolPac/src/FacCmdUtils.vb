@@ -5,14 +5,6 @@ Imports acApp = Bricscad.ApplicationServices.Application
 Imports DB = Teigha.DatabaseServices
 Imports tv = Teigha.DatabaseServices.TypedValue
 
-Imports BReal = System.Double
-Imports BInt = System.Int32
-Imports BString = System.String
-Imports BList = System.Collections.ArrayList
-Imports BChar = System.Char
-Imports BBoolean = System.Boolean
-Imports BDate = System.DateTime
-
 Public Module FacCmdUtils
 
 
@@ -58,7 +50,7 @@ Public Module FacCmdUtils
             Dim Face = CType(cid.GetObject(OpenMode.ForRead), Face)
             Dim ptList As List(Of Point3d) = SupExtFace.UniquePoints(Face)
             Dim Pline As New Polyline(ptList.Count)
-            For i As BInt = 0 To ptList.Count - 1
+            For i As Integer = 0 To ptList.Count - 1
               ' Vertices are dropped to 2D, so the outline is the face's plan footprint and
               ' elevations are lost.
               Pline.AddVertexAt(i, SupExtPoint3d.To2D(ptList(i)), 0, 0, 0)
@@ -94,7 +86,7 @@ Public Module FacCmdUtils
           Pokwo.Keywords.Add("clockWise") : Pokwo.Keywords.Add("Counterclockwise") : Pokwo.Keywords.Default = "Counterclockwise"
           Dim Pokwr As ai.PromptResult = SupExtEditor.ActEdt.GetKeywords(Pokwo)
           If Pokwr.Status <> ai.PromptStatus.OK Then Exit Select
-          Dim cw As BBoolean = CBool(IIf(Pokwr.StringResult = "clockWise", True, False))
+          Dim cw As Boolean = CBool(IIf(Pokwr.StringResult = "clockWise", True, False))
           For Each cid As ObjectId In slist
             Dim face As Face = CType(cid.GetObject(OpenMode.ForRead), Face)
             ' Only faces whose winding differs from the request are upgraded for write and
@@ -157,7 +149,7 @@ Public Module FacCmdUtils
           Dim pkwr As ai.PromptResult = SupExtEditor.ActEdt.GetKeywords(pkWo)
           If pkwr.Status <> ai.PromptStatus.OK Then Exit Select
 
-          Dim PrMss As BString = ""
+          Dim PrMss As String = ""
           If pkwr.StringResult = "Flatten" Then
             PrMss = "DS> Flatten Elevation:"
           Else
@@ -187,7 +179,7 @@ Public Module FacCmdUtils
           Dim Segs As New List(Of Segment)
           For Each cid As ObjectId In slist
             Dim face As Face = cid.GetObject(OpenMode.ForWrite)
-            Dim ii As BInt
+            Dim ii As Integer
             For i = 0 To 3
               ' The index wraps 3 back to 0, giving edges 0-1, 1-2, 2-3 and 3-0.
               ii = CInt(IIf(i < 3, i + 1, 0))
@@ -208,7 +200,7 @@ Public Module FacCmdUtils
 
         Case "LOCATION"
           Dim PntRes As ai.PromptPointResult
-          Dim Quit As BBoolean = False
+          Dim Quit As Boolean = False
           ' Points are picked repeatedly until the user cancels or presses Enter.
           Do Until Quit
             Dim DNOPt As New ai.PromptPointOptions(ControlChars.Lf & "DS> Pick Point:")
@@ -253,7 +245,7 @@ Public Module FacCmdUtils
                           Dim ara1 As Double = System.Math.Abs(SupExtPoint3d.Area(ulst)) + System.Math.Abs(SupExtPoint3d.Area(nulst))
                           nulst.Remove(cmax(0)) : nulst.Remove(cmax(1))
                           Dim qlst As New List(Of Point3d)
-                          For i As BInt = 1 To 3
+                          For i As Integer = 1 To 3
                             ' The neighbour's free vertex is tried at positions 1 to 3. The right
                             ' order is the one where the quad area equals the sum of the two
                             ' triangle areas. For example, triangles of area 2 and 3 need a quad
@@ -335,19 +327,19 @@ Public Module FacCmdUtils
 
           ' Every vertex of every selected face within this radius snaps to the new point. A face
           ' with several vertices in range can collapse.
-          Dim aproxRad As BReal = SupExtEditor.GetRadius(SupExtEditor.ActEdt, PrPntr.Value)
+          Dim aproxRad As Double = SupExtEditor.GetRadius(SupExtEditor.ActEdt, PrPntr.Value)
           If aproxRad <= 0 Then Exit Select
 
           For Each ocd As ObjectId In slist
             Dim face As Face = CType(ocd.GetObject(OpenMode.ForWrite), Face)
-            For i As BInt = 0 To 3
+            For i As Integer = 0 To 3
               Dim ptof = face.GetVertexAt(i)
               If SupGenMath.Distance(ptof, PrPntr.Value, False) <= aproxRad Then face.SetVertexAt(i, PrPntr.Value)
             Next
           Next
 
         Case "RESTORE"
-          Dim fWireCount As BInt = 0, lineList As New List(Of Segment), ptList As New List(Of Point3d)
+          Dim fWireCount As Integer = 0, lineList As New List(Of Segment), ptList As New List(Of Point3d)
           For Each cid As ObjectId In slist
             Dim ln = CType(cid.GetObject(OpenMode.ForRead), Line)
 
@@ -378,9 +370,9 @@ Public Module FacCmdUtils
                     ' Anything else is ignored.
                     If SupExtInteger.Between(pl.NumberOfVertices, 3, 4) Then
                       Dim plpl As New List(Of Point3d)
-                      For i As BInt = 0 To pl.NumberOfVertices - 1
+                      For i As Integer = 0 To pl.NumberOfVertices - 1
                         Dim pt = pl.GetPoint2dAt(i)
-                        For j As BInt = 0 To ptList.Count - 1
+                        For j As Integer = 0 To ptList.Count - 1
                           ' Plan vertices are matched back to the original 3D endpoints by X and Y
                           ' rounded to 4 decimals, which recovers their Z values.
                           If SupGenDouble.RoundTo(ptList(j).X, 4) = SupGenDouble.RoundTo(pt.X, 4) AndAlso _
@@ -426,7 +418,7 @@ Public Module FacCmdUtils
               tlst.Add(New Triangle(vlst(0), vlst(2), vlst(3), 0))
             End If
           Next
-          Dim dict As Dictionary(Of BString, BString) = TriangleList.Statistics(tlst)
+          Dim dict As Dictionary(Of String, String) = TriangleList.Statistics(tlst)
           Using grd As New DataGridView
             SupExtDataGrid.FillFromDictionary(grd, dict) : SupExtDataGrid.PromptOutput(grd)
           End Using
