@@ -32,24 +32,24 @@ Public Class AnnEditMulti
                     ' The hidden column's Tag holds the handle value stored on load. It is how
                     ' each row finds its object again, since the row order alone does not identify
                     ' it.
-                    Dim Typ As Long = CLng(PrcGrd(0, Ind).Tag)
+                    Dim Hnd As Long = CLng(PrcGrd(0, Ind).Tag)
                     Dim Val As String = CStr(PrcGrd(1, Ind).Value)
 
                     ' Passing False means a missing handle is not created. The row is resolved
                     ' only against objects already in the drawing.
-                    Using acBlkTableRec As Entity = CType(acTrans.GetObject(acCurDb.GetObjectId(False, New Handle(Typ), 0), OpenMode.ForWrite, False), Entity)
+                    Using acEnt As Entity = CType(acTrans.GetObject(acCurDb.GetObjectId(False, New Handle(Hnd), 0), OpenMode.ForWrite, False), Entity)
 
-                        If TypeOf acBlkTableRec Is AttributeReference Then
+                        If TypeOf acEnt Is AttributeReference Then
 
-                            Using acData As AttributeReference = CType(acBlkTableRec, AttributeReference)
+                            Using acData As AttributeReference = CType(acEnt, AttributeReference)
 
                                 acData.TextString = Val
 
                             End Using
 
-                        ElseIf TypeOf acBlkTableRec Is Dimension Then
+                        ElseIf TypeOf acEnt Is Dimension Then
 
-                            Using acData As Dimension = CType(acBlkTableRec, Dimension)
+                            Using acData As Dimension = CType(acEnt, Dimension)
 
                                 ' A row read from the dimension block keeps that text in its Tag;
                                 ' left unchanged, the dimension keeps showing its measurement.
@@ -57,9 +57,9 @@ Public Class AnnEditMulti
 
                             End Using
 
-                        ElseIf TypeOf acBlkTableRec Is MText Then
+                        ElseIf TypeOf acEnt Is MText Then
 
-                            Using acData As MText = CType(acBlkTableRec, MText)
+                            Using acData As MText = CType(acEnt, MText)
 
                                 ' On load, paragraph breaks were turned into CrLf for the grid, so
                                 ' they are turned back into \P here. The other branches write the
@@ -68,9 +68,9 @@ Public Class AnnEditMulti
 
                             End Using
 
-                        ElseIf TypeOf acBlkTableRec Is DBText Then
+                        ElseIf TypeOf acEnt Is DBText Then
 
-                            Using acData As DBText = CType(acBlkTableRec, DBText)
+                            Using acData As DBText = CType(acEnt, DBText)
 
                                 acData.TextString = Val
 
@@ -78,11 +78,11 @@ Public Class AnnEditMulti
 
                         Else
 
-                            Using acData As MText = CallByName(acBlkTableRec, "MText", CallType.Get)
+                            Using acData As MText = CallByName(acEnt, "MText", CallType.Get)
 
                                 acData.Contents = Val
 
-                                CallByName(acBlkTableRec, "MText", CallType.Let, acData)
+                                CallByName(acEnt, "MText", CallType.Let, acData)
 
                             End Using
 
@@ -145,11 +145,11 @@ Public Class AnnEditMulti
 
                 For Each acId As ObjectId In Ids
 
-                    Using acBlkTableRec As Entity = CType(acTrans.GetObject(acId, OpenMode.ForRead, False), Entity)
+                    Using acEnt As Entity = CType(acTrans.GetObject(acId, OpenMode.ForRead, False), Entity)
 
-                        If TypeOf acBlkTableRec Is BlockReference Then
+                        If TypeOf acEnt Is BlockReference Then
 
-                            Dim Brf As BlockReference = CType(acBlkTableRec, BlockReference)
+                            Dim Brf As BlockReference = CType(acEnt, BlockReference)
                             Dim BC As AttributeCollection = Brf.AttributeCollection
 
                             For Each BCId As ObjectId In BC
@@ -166,9 +166,9 @@ Public Class AnnEditMulti
 
                             Next
 
-                        ElseIf TypeOf acBlkTableRec Is Dimension Then
+                        ElseIf TypeOf acEnt Is Dimension Then
 
-                            Using acData As Dimension = CType(acBlkTableRec, Dimension)
+                            Using acData As Dimension = CType(acEnt, Dimension)
 
                                 Dim DimTyp As String = acData.DimensionText
 
@@ -220,9 +220,9 @@ Public Class AnnEditMulti
                             End Using
 
 
-                        ElseIf TypeOf acBlkTableRec Is MText Then
+                        ElseIf TypeOf acEnt Is MText Then
 
-                            Using acData As MText = CType(acBlkTableRec, MText)
+                            Using acData As MText = CType(acEnt, MText)
 
                                 PrcGrd.Rows.Add("", acData.Contents.Replace("\P", ControlChars.CrLf))
 
@@ -230,9 +230,9 @@ Public Class AnnEditMulti
 
                             End Using
 
-                        ElseIf TypeOf acBlkTableRec Is DBText Then
+                        ElseIf TypeOf acEnt Is DBText Then
 
-                            Using acData As DBText = CType(acBlkTableRec, DBText)
+                            Using acData As DBText = CType(acEnt, DBText)
 
                                 PrcGrd.Rows.Add("", acData.TextString)
 
@@ -242,14 +242,14 @@ Public Class AnnEditMulti
 
                         Else
 
-                            Using acData As MText = CallByName(acBlkTableRec, "MText", CallType.Get)
+                            Using acData As MText = CallByName(acEnt, "MText", CallType.Get)
 
                                 ' A multileader with block content has no MText and gives no row.
                                 If acData IsNot Nothing Then
 
                                     PrcGrd.Rows.Add("", acData.Contents)
 
-                                    PrcGrd(0, PrcGrd.RowCount - 1).Tag = acBlkTableRec.ObjectId.Handle.Value
+                                    PrcGrd(0, PrcGrd.RowCount - 1).Tag = acEnt.ObjectId.Handle.Value
 
                                 End If
 
