@@ -23,8 +23,8 @@ Public Class DwgImpUCS
                 If UcsLst.GetSelected(i) Then
                     ' List entries are the names read from the source table, so they index that
                     ' table directly.
-                    Dim lyrname As String = UcsLst.Items(i)
-                    Dim uct As UcsTableRecord = trx.GetObject(UcsTable(lyrname), OpenMode.ForRead)
+                    Dim ucsname As String = UcsLst.Items(i)
+                    Dim uct As UcsTableRecord = trx.GetObject(UcsTable(ucsname), OpenMode.ForRead)
                     idsCopy.Add(uct.ObjectId)
                 End If
             Next
