@@ -86,8 +86,7 @@ Public Module AppSupport
 
 	Public Function O2N(OldPnt As GenTypeDef.PointXYZ) As Point3d
 
-		Dim NewPnt = New Point3d(OldPnt.X, OldPnt.Y, OldPnt.Z)
-		Return NewPnt
+		Return New Point3d(OldPnt.X, OldPnt.Y, OldPnt.Z)
 
 	End Function 'O2N
 
