@@ -161,7 +161,7 @@ Public Class AnnFindReplace
                                     .AddVertexAt(3, New TEG.Point2d(OutCurExt.MaxPoint.X, OutCurExt.MinPoint.Y), 0, 0, 0)
                                     ' Colour index 256 is ByLayer, so outlines take the layer's
                                     ' red.
-                                    .Closed = True : .Layer = LayCur : .Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 256)
+                                    .Closed = True : .Layer = LayCur : .Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, ColorByLayer)
                                 End With
                                 BlkDst.AppendEntity(OutCurPly) : DbTrn.AddNewlyCreatedDBObject(OutCurPly, True)
                             End Using

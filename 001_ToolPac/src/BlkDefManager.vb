@@ -251,9 +251,9 @@ Public Class BlkDefManager
                     ' means ByBlock and ACI 256 means ByLayer.
                     Select Case ClnCol.Text
                         Case "ColorByBlock"
-                            BlkEnt.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 0)
+                            BlkEnt.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, ColorByBlock)
                         Case "ColorByLayer"
-                            BlkEnt.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 256)
+                            BlkEnt.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, ColorByLayer)
                     End Select
                     Select Case ClnLtp.Text
                         Case "LinetypeByBlock"

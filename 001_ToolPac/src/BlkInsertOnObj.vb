@@ -48,14 +48,14 @@ Public Class BlkInsertOnObj
                                 PntRec.Layer = IIf(LayObj.Checked, ent.Layer, ActiveLayer)
                                 PntRec.NodPnt = P3D2XYZ(Pnt)
                                 ' 256 is the ByLayer colour index.
-                                PntRec.Color = 256
+                                PntRec.Color = ColorByLayer
                                 PointAddX(db, tr, btr, PntRec)
                             Else
                                 Dim BlckRec As New DsInsertX
                                 BlckRec.BlkNam = BlkLst.Text
                                 BlckRec.Layer = IIf(LayObj.Checked, ent.Layer, ActiveLayer)
                                 BlckRec.InsPnt = P3D2XYZ(Pnt)
-                                BlckRec.Color = 256
+                                BlckRec.Color = ColorByLayer
                                 BlckRec.Scale = XYZ2PNT(HorScl.Text, VerScl.Text, 1)
                                 BlckRec.Rotate = Deg2Rad(RotAng.Text)
                                 Dim Properties As New Dictionary(Of String, String)

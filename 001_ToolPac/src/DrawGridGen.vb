@@ -34,8 +34,8 @@ Public Class DrawGridGen
 
         ' Layer 0 and colour 0 (ByBlock) let the entities take their layer and colour from the
         ' insert.
-        Dim objLine As New DsLineX : With objLine : .Layer = "0" : .Color = 0 : End With
-        Dim objText As New DsMtextX : With objText : .Layer = "0" : .Color = 0 : .Height = TxtSiz.Text
+        Dim objLine As New DsLineX : With objLine : .Layer = "0" : .Color = ColorByBlock : End With
+        Dim objText As New DsMtextX : With objText : .Layer = "0" : .Color = ColorByBlock : .Height = TxtSiz.Text
             .Style = IIf(UseSty.SelectedIndex > -1, UseSty.Text, "") : End With
         ' The decimal count is cached as an integer for every label's format string.
         NumDec.Tag = CInt(NumDec.Text)
@@ -122,7 +122,7 @@ Public Class DrawGridGen
             ' is used.
             .Layer = IIf(UseLay.SelectedIndex > -1, UseLay.Text, ActiveLayer)
             ' 256 is ByLayer, so the whole grid follows the chosen layer's colour.
-            .Color = 256
+            .Color = ColorByLayer
         End With
 
         Dim oID As Long : oID = InsertAddX("Model", objInsert, Nothing)
