@@ -50,7 +50,7 @@ Public Class AnnIncrFill
                 New BdsDb.TypedValue(CInt(BdsDb.DxfCode.Start), "ATTDEF,DIMENSION,INSERT,LEADER,MULTILEADER,MTEXT,TEXT,TOLERANCE")}
             Res = ActEdt().GetNestedEntity(Ops)
             ' Any other status ends the loop and closes the dialog.
-            If Res.Status = 5100 Then
+            If Res.Status = Bricscad.EditorInput.PromptStatus.OK Then
                 ' Each pick commits its own transaction, so labels already written stay when the
                 ' loop ends.
                 Using Act = ActDbs().TransactionManager.StartTransaction()
