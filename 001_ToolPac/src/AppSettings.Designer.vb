@@ -107,7 +107,7 @@ Partial Class AppSettings
         components = New System.ComponentModel.Container()
         DwgLsp = Chk("Load ToolPac LISP in every drawing") : LodQks = Chk("Load QuickKeys at startup")
         HtmFnt = New ComboBox() : HtmPad = New ComboBox() : HtmSiz = New ComboBox() : HtmBrd = Chk("Table border")
-        HtmPad.Items.AddRange(Enumerable.Range(0, 21).Select(Function(i) CObj(i.ToString())).ToArray())
+        HtmPad.Items.AddRange(Enumerable.Range(0, 21).Select(Function(i) i.ToString()).ToArray())
         HtmSiz.Items.AddRange(New Object() {"1 (8 pt)", "2 (10 pt)", "3 (12 pt)", "4 (14 pt)", "5 (18 pt)", "6 (24 pt)", "7 (36 pt)"})
         IntDat = Chk("Validate CAD data integrity") : CsvChr = New TextBox() With {.Width = 40}
         FltCpy = Opt("Copy") : FltDro = Opt("Drop") : FltRec = Opt("Record")
