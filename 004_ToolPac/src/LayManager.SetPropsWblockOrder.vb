@@ -237,7 +237,7 @@ Partial Public Class LayManager
         ' makes the first visible row the top one. For rows A, B, C, the moves go C, then B, then
         ' A, leaving A above B above C.
         EdtLst.Reverse()
-        Dim Loppcn As Integer = 1
+        Dim LoopCnt As Integer = 1
         Dim RecRow As BlockTableRecord = TrnAct.GetObject(DatBas.CurrentSpaceId, Db.OpenMode.ForWrite)
         Dim RecDrw As DrawOrderTable = TrnAct.GetObject(RecRow.DrawOrderTableId, OpenMode.ForWrite)
         Dim LayOut As Layout = TrnAct.GetObject(RecRow.LayoutId, Db.OpenMode.ForRead)
@@ -257,7 +257,7 @@ Partial Public Class LayManager
                 RecDrw.MoveToTop(New ObjectIdCollection(PmpUsr.Value.GetObjectIds))
             End If
             ProgressBump(ActEdt)
-            Loppcn += 1
+            LoopCnt += 1
         Next
         ProgressStop(ActEdt)
     End Sub
