@@ -597,10 +597,10 @@ Public Class DwgCompDetail
                                             'Name of layout being processed
                                             Dim LayDfnNme As String = CType(OldTx.GetObject(OldBlkDef.LayoutId, OpenMode.ForRead), Layout).LayoutName
                                             'Process all entities in the layout block record
-                                            For Each OldOjb As ObjectId In OldBlkDef
-                                                Using OldEnt As Entity = OldTx.GetObject(OldOjb, OpenMode.ForRead, False)
+                                            For Each OldObj As ObjectId In OldBlkDef
+                                                Using OldEnt As Entity = OldTx.GetObject(OldObj, OpenMode.ForRead, False)
                                                     'Find corresponding object in the new file using handle
-                                                    Dim NewOjb As New ObjectId
+                                                    Dim NewObj As New ObjectId
                                                     ' Handles carry across saves of the same drawing.
                                                     ' The new file is therefore expected to derive from
                                                     ' the old one; two unrelated drawings would pair
@@ -611,14 +611,14 @@ Public Class DwgCompDetail
                                                         ' handle missing from the new file throws or gives
                                                         ' an id with another handle, and the check below
                                                         ' treats both as not found.
-                                                        NewOjb = NewDwg.GetObjectId(False, OldEnt.Handle, 0)
+                                                        NewObj = NewDwg.GetObjectId(False, OldEnt.Handle, 0)
                                                     Catch ex As Exception
                                                         'Error caused by no object match found - Leave NewObj empty for next check
                                                     End Try
                                                     'Verify object was located
-                                                    If NewOjb.Handle = OldOjb.Handle Then
+                                                    If NewObj.Handle = OldObj.Handle Then
                                                         'Open the matching object
-                                                        Using NewEnt As Object = NewTx.GetObject(NewOjb, OpenMode.ForRead, False)
+                                                        Using NewEnt As Object = NewTx.GetObject(NewObj, OpenMode.ForRead, False)
                                                             'Verify that the object types match
                                                             If NewEnt.GetType.Name = OldEnt.GetType.Name Then
                                                                 'Verify Object field property values
@@ -642,14 +642,14 @@ Public Class DwgCompDetail
                                                                                 ' One row is written for each differing property.
                                                                                 ' The entity goes into the colour list at most once,
                                                                                 ' tagged C.
-                                                                                ResGrd.Rows.Add("Objects", OldEnt.GetType.Name, "ObjectID:" & OldEnt.ObjectId.ToString, "ObjectID:" & NewOjb.ToString, PrpNme & " Property Varies")
+                                                                                ResGrd.Rows.Add("Objects", OldEnt.GetType.Name, "ObjectID:" & OldEnt.ObjectId.ToString, "ObjectID:" & NewObj.ToString, PrpNme & " Property Varies")
                                                                                 'Place the old object in the row color change reference list
-                                                                                If Not ObjLst.Contains(OldOjb) Then
+                                                                                If Not ObjLst.Contains(OldObj) Then
                                                                                     ' ObjHnd and ObjLst are filled in step. ObjLst keeps
                                                                                     ' the visiting order for colouring, and ObjHnd
                                                                                     ' supplies the status and layout for each id.
-                                                                                    ObjHnd.Add(OldOjb, "C¦" & LayDfnNme)
-                                                                                    ObjLst.Add(OldOjb)
+                                                                                    ObjHnd.Add(OldObj, "C¦" & LayDfnNme)
+                                                                                    ObjLst.Add(OldObj)
                                                                                 End If
                                                                             End If
                                                                         Catch ex As Exception
@@ -660,20 +660,20 @@ Public Class DwgCompDetail
                                                             Else
                                                                 ResGrd.Rows.Add("Objects", OldEnt.Handle.ToString, OldEnt.GetType.Name, NewEnt.GetType.Name, "Type Mismatch")
                                                                 'Place the old object in the row color change reference list
-                                                                If Not ObjHnd.ContainsKey(OldOjb) Then
-                                                                    ObjHnd.Add(OldOjb, "?¦" & LayDfnNme)
-                                                                    ObjLst.Add(OldOjb)
+                                                                If Not ObjHnd.ContainsKey(OldObj) Then
+                                                                    ObjHnd.Add(OldObj, "?¦" & LayDfnNme)
+                                                                    ObjLst.Add(OldObj)
                                                                 End If
                                                             End If
                                                         End Using
                                                     Else
                                                         ResGrd.Rows.Add("Objects", OldEnt.GetType.Name, "ObjectID:" & OldEnt.ObjectId.ToString, "", "Object Missing")
                                                         'Place object in row color change referance list for object not found (old id value (a 5 char hash for new object) as hash table key, old id value referance as collection item)
-                                                        ObjHnd.Add(OldOjb, "R¦" & LayDfnNme)
+                                                        ObjHnd.Add(OldObj, "R¦" & LayDfnNme)
                                                         ' Each entity belongs to one layout block and is
                                                         ' visited once per pass, so the unguarded Add does
                                                         ' not meet a duplicate key here.
-                                                        ObjLst.Add(OldOjb)
+                                                        ObjLst.Add(OldObj)
                                                     End If
                                                 End Using
                                             Next
@@ -693,19 +693,19 @@ Public Class DwgCompDetail
                                             'Name of layout being processed
                                             Dim LayDfnNme As String = CType(NewTx.GetObject(NewBlkDef.LayoutId, OpenMode.ForRead), Layout).LayoutName
                                             'Process all entities in the layout block record
-                                            For Each NewOjb As ObjectId In NewBlkDef
-                                                Using NewEnt As Entity = NewTx.GetObject(NewOjb, OpenMode.ForRead, False)
+                                            For Each NewObj As ObjectId In NewBlkDef
+                                                Using NewEnt As Entity = NewTx.GetObject(NewObj, OpenMode.ForRead, False)
                                                     'Find corresponding object in the old file using handle
-                                                    Dim OldOjb As New ObjectId
+                                                    Dim OldObj As New ObjectId
                                                     Try
-                                                        OldOjb = OldDwg.GetObjectId(False, NewEnt.Handle, 0)
+                                                        OldObj = OldDwg.GetObjectId(False, NewEnt.Handle, 0)
                                                     Catch ex As Exception
                                                         'Error caused by no object match found - Leave OldObj empty for next check
                                                     End Try
                                                     'Verify object was located
-                                                    If OldOjb.Handle = NewOjb.Handle Then
+                                                    If OldObj.Handle = NewObj.Handle Then
                                                         'Open the matching object
-                                                        Using OldEnt As Object = OldTx.GetObject(OldOjb, OpenMode.ForRead, False)
+                                                        Using OldEnt As Object = OldTx.GetObject(OldObj, OpenMode.ForRead, False)
                                                             'Verify that the object types match
                                                             If OldEnt.GetType.Name <> NewEnt.GetType.Name Then
                                                                 ' On a type mismatch both versions are queued: the
@@ -713,20 +713,20 @@ Public Class DwgCompDetail
                                                                 ' Each is coloured 9.
                                                                 ResGrd.Rows.Add("Objects", NewEnt.Handle.ToString, NewEnt.GetType.Name, OldEnt.GetType.Name, "Type Mismatch")
                                                                 'Place the new object in the row color change reference list
-                                                                If Not ObjHnd.ContainsKey(NewOjb) Then
-                                                                    ObjHnd.Add(NewOjb, "?¦" & LayDfnNme)
-                                                                    ObjLst.Add(NewOjb)
+                                                                If Not ObjHnd.ContainsKey(NewObj) Then
+                                                                    ObjHnd.Add(NewObj, "?¦" & LayDfnNme)
+                                                                    ObjLst.Add(NewObj)
                                                                 End If
                                                             End If
                                                         End Using
                                                     Else
                                                         ResGrd.Rows.Add("Objects", NewEnt.GetType.Name, "ObjectID:" & NewEnt.ObjectId.ToString, "", "Object Added")
                                                         'Place object in row color change referance list for object added (old id value (a 5 char hash for added object) as hash table key, new id value referance as collection item)
-                                                        ObjHnd.Add(NewOjb, "A¦" & LayDfnNme)
+                                                        ObjHnd.Add(NewObj, "A¦" & LayDfnNme)
                                                         ' Added entities are queued with the new drawing's
                                                         ' id and tag A, so the clone is taken from the new
                                                         ' file.
-                                                        ObjLst.Add(NewOjb)
+                                                        ObjLst.Add(NewObj)
                                                     End If
                                                 End Using
                                             Next
@@ -741,13 +741,13 @@ Public Class DwgCompDetail
                                 Dim ActDwg As Database = Core.Application.DocumentManager.MdiActiveDocument.Database
                                 Using ActTrn As Transaction = ActDwg.TransactionManager.StartTransaction
                                     Dim EdtObj As New ObjectIdCollection
-                                    For Each NewOjb As ObjectId In ObjLst
+                                    For Each NewObj As ObjectId In ObjLst
                                         ' The stored value splits on "¦" into the status letter
                                         ' (item 0) and the layout name (item 1). For example,
                                         ' "R¦Model" gives "R" and "Model". Every id in ObjLst must
                                         ' have a key in ObjHnd, or this lookup throws before any
                                         ' colouring is done.
-                                        Dim ObjIdx As List(Of String) = New List(Of String)(ObjHnd.Item(NewOjb).Split(CChar("¦")))
+                                        Dim ObjIdx As List(Of String) = New List(Of String)(ObjHnd.Item(NewObj).Split(CChar("¦")))
                                         ' The layout manager is looked up for each entity, so a
                                         ' layout created for an earlier entity is found by the
                                         ' later ones.
@@ -769,7 +769,7 @@ Public Class DwgCompDetail
                                             ' still coloured.
                                             Try
                                                 EdtObj.Clear()
-                                                EdtObj.Add(NewOjb)
+                                                EdtObj.Add(NewObj)
                                                 Using ObjMap As New Teigha.DatabaseServices.IdMapping
                                                     ' Each entity is cloned on its own, from whichever
                                                     ' side drawing it belongs to, into the active
@@ -781,7 +781,7 @@ Public Class DwgCompDetail
                                                     ' The mapping pairs the source id with the clone's
                                                     ' id. Only the clone is recoloured; the old and new
                                                     ' files are left as read.
-                                                    Dim ObjIdMap As IdPair = ObjMap(NewOjb)
+                                                    Dim ObjIdMap As IdPair = ObjMap(NewObj)
                                                     Dim NewObjId As ObjectId = ObjIdMap.Value
                                                     Dim NewEntObj As Entity = CType(ActTrn.GetObject(NewObjId, OpenMode.ForWrite), Entity)
                                                     ' The status codes map to fixed ACI indexes: A
@@ -802,7 +802,7 @@ Public Class DwgCompDetail
                                             Catch ex As Exception
                                                 ' The parentheses are stripped from the id text in
                                                 ' the echoed message.
-                                                EchoString(ActEdt, "DS> Error Generating ObjectID [" & NewOjb.ToString.Replace("(", "").Replace(")", "") & "]", True)
+                                                EchoString(ActEdt, "DS> Error Generating ObjectID [" & NewObj.ToString.Replace("(", "").Replace(")", "") & "]", True)
                                             End Try
                                         End Using
                                     Next

@@ -737,13 +737,13 @@ Module ImgCmdUtils
 
     Public Sub WorldMakeFile()
         If HasImages(ActEdt) Then
-            Dim AcDoc As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
-            Dim euGrrrrr As String = "DS> Important: World files automatically written to the image folder ..."
-            AcDoc.WriteMessage(vbCrLf & euGrrrrr & vbCr)
+            Dim AcEdt As Editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
+            Dim MsgStr As String = "DS> Important: World files automatically written to the image folder ..."
+            AcEdt.WriteMessage(vbCrLf & MsgStr & vbCr)
             Dim AcFil(0) As TypedValue
             AcFil(0) = New TypedValue(DxfCode.Start, "IMAGE")
             Dim AcFlt As SelectionFilter = New SelectionFilter(AcFil)
-            Dim AcPsr As PromptSelectionResult = AcDoc.GetSelection(AcFlt)
+            Dim AcPsr As PromptSelectionResult = AcEdt.GetSelection(AcFlt)
             If AcPsr.Status = PromptStatus.OK Then
                 Dim WOFICT As Integer = 0
                 ' The transaction only reads, so it is never committed.
