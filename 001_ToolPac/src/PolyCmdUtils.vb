@@ -540,7 +540,7 @@ Public Module PolyCmdUtils
                     GenPolyline.PolylineResizeX(PolNew, MidPntLst.Count, False)
                     PolNew.VtxPts = MidPntLst.ToArray
                     ' Colour 256 is ByLayer.
-                    PolNew.Color = 256
+                    PolNew.Color = ColorByLayer
                     GenOther.PolyAddX("Model", PolNew)
 
                 End If
@@ -651,7 +651,7 @@ Public Module PolyCmdUtils
 
                             'Get polyline offsets
                             Dim OfsPlnLst As List(Of Long) = GenOther.ObjOffsetX(AcPlnOfs.HandleX, OfsDirPnt, False)
-                            Dim OfsDir As Boolean = CBool(OfsDirPnt > 0.0)
+                            Dim OfsDir As Boolean = OfsDirPnt > 0.0
                             For Each OfsPln As Long In OfsPlnLst
 
                                 'Initialize execution object

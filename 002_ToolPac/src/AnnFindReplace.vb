@@ -114,7 +114,7 @@ Public Class AnnFindReplace
                             For Each SngFim In MulFim
                                 SngTxt.TextString = Regex.Replace(SngTxt.TextString, SngFim.PatStr, SngFim.RepStr, RegStyle)
                             Next
-                            If SngTxt.TextString <> RefStr Then GemCol.Add(CType(SngTxt, Entity).GeometricExtents)
+                            If SngTxt.TextString <> RefStr Then GemCol.Add(SngTxt.GeometricExtents)
                         ElseIf TypeOf (TrsEnt) Is MLeader Then
                             Dim MulLdr As MLeader = CType(TrsEnt, MLeader)
                             Dim SngTxt As MText = MulLdr.MText
@@ -176,7 +176,7 @@ Public Class AnnFindReplace
                                 RctPolyline.Layer = LayStr
                                 ' Colour index 256 is ByLayer, so the outline takes the layer's
                                 ' colour.
-                                RctPolyline.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 256)
+                                RctPolyline.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, SupExtColorAcd.ColorByLayer)
                                 BlkEnt.AppendEntity(RctPolyline)
                                 EntTrs.AddNewlyCreatedDBObject(RctPolyline, True)
                             End Using
@@ -294,7 +294,7 @@ Public Class AnnFindReplace
         Try
             ' Pattern errors are shown in the result box instead of being thrown. This test always
             ' ignores case.
-            TesRes.Text = Regex.Replace(CStr(TesSrc.Text), CStr(SngPat.Text), CStr(SngRep.Text), RegexOptions.IgnoreCase)
+            TesRes.Text = Regex.Replace(TesSrc.Text, SngPat.Text, SngRep.Text, RegexOptions.IgnoreCase)
         Catch ex As Exception
             TesRes.Text = "*** Error Parsing Replace ***"
         End Try

@@ -91,7 +91,7 @@ Public Class LayProperties
 
                 For Each LtId As ObjectId In LayLtpTbl
                     Dim LtpMod As LinetypeTableRecord = CType(zTrans.GetObject(LtId, OpenMode.ForRead, False), LinetypeTableRecord)
-                    Dim ShottheDog As Boolean = True
+                    Dim ShowLtp As Boolean = True
                     If LtpMod.IsDependent Then
                         If zLay.IsDependent Then
                             ' Dependent layer names carry a prefix before "|". Only dependent
@@ -100,16 +100,16 @@ Public Class LayProperties
                             ' "Site|Walls" keeps "Site|DASHED".
                             Dim prefv As String = zLay.Name.Substring(0, zLay.Name.IndexOf("|"))
                             If Not LtpMod.Name.StartsWith(prefv & "|") Then
-                                ShottheDog = False
+                                ShowLtp = False
                             End If
                         Else
-                            ShottheDog = False
+                            ShowLtp = False
                         End If
                     End If
-                    If ShottheDog Then
-                        Dim zsU As String = LtpMod.Name.ToUpper
+                    If ShowLtp Then
+                        Dim UprNam As String = LtpMod.Name.ToUpper
                         ' ByLayer and ByBlock are not offered as a layer's own linetype.
-                        If zsU = "BYLAYER" OrElse zsU = "BYBLOCK" Then Continue For
+                        If UprNam = "BYLAYER" OrElse UprNam = "BYBLOCK" Then Continue For
                         LayLtp.Items.Add(LtpMod.Name)
                         ' LayLtp is a DropDownList, so setting Text selects the matching item.
                         If LtpMod.ObjectId = zLay.LinetypeObjectId Then LayLtp.Text = LtpMod.Name
@@ -230,7 +230,7 @@ Public Class LayProperties
             Else
                 ColStr = CStr(ColSel.Color.Red) & "," & CStr(ColSel.Color.Green) & "," & CStr(ColSel.Color.Blue)
             End If
-            LayCol.Text = CStr(ColStr)
+            LayCol.Text = ColStr
             ColSwt.BackColor = ColSel.Color.ColorValue
         End If
 
@@ -240,9 +240,9 @@ Public Class LayProperties
 
         ' Only the swatch depends on this check. Invalid text is not rejected here: it leaves the
         ' swatch as it is, and OK then keeps the layer's colour.
-        If IsValid(CStr(LayCol.Text)) Then
+        If IsValid(LayCol.Text) Then
             Try
-                ColSwt.BackColor = String2System(CStr(LayCol.Text))
+                ColSwt.BackColor = String2System(LayCol.Text)
             Catch ex As System.Exception
             End Try
         End If

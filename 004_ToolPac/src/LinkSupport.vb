@@ -905,7 +905,7 @@ Public Module LinkSupport
         Dim FilLst(1) As TypedValue
         ' Matches entities of any type that carry extended data under RegNam.
         FilLst.SetValue(New TypedValue(DxfCode.Start, "*"), 0)
-        FilLst.SetValue(New TypedValue(1001, RegNam), 1)
+        FilLst.SetValue(New TypedValue(DxfCode.ExtendedDataRegAppName, RegNam), 1)
         Dim SelFlt = New SelectionFilter(FilLst)
         Dim ActEdt As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
         Dim PmtSel As PromptSelectionResult = Nothing
@@ -927,7 +927,7 @@ Public Module LinkSupport
         Dim RegDoc As RegAppTable = CType(TrnAct.GetObject(DatBas.RegAppTableId, OpenMode.ForWrite), RegAppTable)
         If Not RegDoc.Has(RegNam) Then
             Dim TmpReg As New RegAppTableRecord With {.Name = RegNam}
-            RegDoc.Add(CType(TmpReg, SymbolTableRecord))
+            RegDoc.Add(TmpReg)
             TrnAct.AddNewlyCreatedDBObject(TmpReg, True)
         End If
     End Sub

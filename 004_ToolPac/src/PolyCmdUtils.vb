@@ -127,7 +127,7 @@ Public Module PolyCmdUtils
             'Select and Save Point Entities ---------------------------------------------------------------------------------------------------------
             Using TmpTrn As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 Dim ActEdr As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-                Dim PntFlt() As TypedValue = {New TypedValue(0, "POINT")}
+                Dim PntFlt() As TypedValue = {New TypedValue(DxfCode.Start, "POINT")}
                 Dim FltSet As New SelectionFilter(PntFlt)
                 ' All POINT entities in the drawing are used, not just a user selection.
                 Dim SelRes As PromptSelectionResult = ActEdr.SelectAll(FltSet)
@@ -925,7 +925,7 @@ Public Module PolyCmdUtils
                     ' The last argument opens the entity even when it is on a locked layer,
                     ' matching the option set above.
                     Dim selEnt As Entity = actTrn.GetObject(polRes.ObjectId, OpenMode.ForWrite, True, True)
-                    Dim pljObj As Curve = actTrn.GetObject(polRes.ObjectId, 0)
+                    Dim pljObj As Curve = actTrn.GetObject(polRes.ObjectId, OpenMode.ForRead)
 
                     ' A 3D polyline is projected onto the XY plane so that the closest point and
                     ' its parameter follow the plan-view pick whatever the vertex elevations are.
