@@ -102,12 +102,12 @@ Public Class AnnBackMask
                                         ' A blank attribute is skipped only when the mask is being
                                         ' switched on and IgnBlk is checked. Switching the mask
                                         ' off still clears blank ones.
-                                        Dim Conse As Boolean = True
+                                        Dim UseMsk As Boolean = True
                                         If ActAtt.TextString.Length = 0 Then
-                                            If IgnBlk.Checked Then Conse = False
+                                            If IgnBlk.Checked Then UseMsk = False
                                         End If
 
-                                        If Conse Then
+                                        If UseMsk Then
 
                                             ' ActTxt is declared Object, so these member names are
                                             ' resolved only at run time.
