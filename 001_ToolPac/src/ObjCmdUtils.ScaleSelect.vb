@@ -189,15 +189,15 @@ Partial Public Module ObjCmdUtils
                                                 lineenty.StartPoint = SupExtPoint3d.ScaleBy(lineenty.StartPoint, basPnt, sc3)
                                                 lineenty.EndPoint = SupExtPoint3d.ScaleBy(lineenty.EndPoint, basPnt, sc3)
                                             Case "MInsertBlock"
-                                                Dim amiblock As MInsertBlock
-                                                amiblock = enty
-                                                amiblock.Position = SupExtPoint3d.ScaleBy(amiblock.Position, basPnt, sc3)
+                                                Dim minsrenty As MInsertBlock
+                                                minsrenty = enty
+                                                minsrenty.Position = SupExtPoint3d.ScaleBy(minsrenty.Position, basPnt, sc3)
                                                 ' Here the block's own per-axis scale factors take
                                                 ' the full non-uniform factors. Only the spacing
                                                 ' uses the single factor.
-                                                amiblock.ScaleFactors = amiblock.ScaleFactors * sc3
-                                                amiblock.ColumnSpacing = amiblock.ColumnSpacing * SupExtScale3d.Average2d(sc3)
-                                                amiblock.RowSpacing = amiblock.RowSpacing * SupExtScale3d.Average2d(sc3)
+                                                minsrenty.ScaleFactors = minsrenty.ScaleFactors * sc3
+                                                minsrenty.ColumnSpacing = minsrenty.ColumnSpacing * SupExtScale3d.Average2d(sc3)
+                                                minsrenty.RowSpacing = minsrenty.RowSpacing * SupExtScale3d.Average2d(sc3)
                                             Case "MLeader"
                                                 Dim mldrCnt As Point3d
                                                 Dim mldrPnt As Point3d
