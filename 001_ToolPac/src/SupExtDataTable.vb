@@ -101,7 +101,7 @@ Public Module SupExtDataTable
         Dim DblFlg As Boolean
         Dim ValFlg As Boolean      'Any valid entries captured
 
-        Dim Datfls As New List(Of DataField)
+        Dim DatFldLst As New List(Of DataField)
 
         For Each KvpStr As KeyValuePair(Of String, List(Of String)) In StrDic
             Digits = ""
@@ -145,11 +145,11 @@ Public Module SupExtDataTable
 
             End If
 
-            Datfls.Add(DatFld)
+            DatFldLst.Add(DatFld)
 
         Next
 
-        Return Datfls
+        Return DatFldLst
 
     End Function
     ''' <summary>
