@@ -75,12 +75,12 @@ Partial Public Class LayManager
                         DuplicateRecordCloning.Replace, False)
                     Call DbZoomExtents(Datx)
                     If File.Exists(Pthfn) Then
-                        Dim Dupfn As String = Path.ChangeExtension(Pthfn, "bak")
+                        Dim BakFil As String = Path.ChangeExtension(Pthfn, "bak")
                         ' File.Copy without overwrite fails if the target exists, so the old
                         ' backup is deleted first. Only one backup generation is kept, e.g.
                         ' Walls.dwg is copied to Walls.bak.
-                        File.Delete(Dupfn)
-                        File.Copy(Pthfn, Dupfn)
+                        File.Delete(BakFil)
+                        File.Copy(Pthfn, BakFil)
                     End If
                     .SaveAs(Pthfn, DwgVersion.Newest)
                 End With
@@ -189,8 +189,8 @@ Partial Public Class LayManager
                 If BltRec.ObjectId = MspId Then
                     Using LayTab As LayerTable = DatBas.LayerTableId.GetObject(OpenMode.ForRead, False)
                         Dim Lay1 As LayerTableRecord
-                        For Each Bltid As ObjectId In LayTab
-                            Lay1 = TrnAct.GetObject(Bltid, OpenMode.ForWrite)
+                        For Each LayId As ObjectId In LayTab
+                            Lay1 = TrnAct.GetObject(LayId, OpenMode.ForWrite)
                             ' Assigning xdata that holds only the application name removes this
                             ' application's xdata from the layer.
                             Lay1.XData = New ResultBuffer(New TypedValue(1001, AppNam))
