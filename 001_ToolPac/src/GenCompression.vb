@@ -12,18 +12,18 @@ Public Module GenCompression
     End Sub
 
     Public Sub CompressGzip(SrcFil As String, TarZip As String)
-        Dim ByftFil As Byte()
+        Dim BytFil As Byte()
         Using InFilStr As FileStream = File.OpenRead(SrcFil), OutFilStr As FileStream = File.Create(TarZip)
             ' The whole source file is read into one buffer, so its length must fit in an Integer for
             ' CInt.
-            ByftFil = New Byte(CInt(InFilStr.Length) - 1) {}
+            BytFil = New Byte(CInt(InFilStr.Length) - 1) {}
 
-            InFilStr.Read(ByftFil, 0, ByftFil.Length)
+            InFilStr.Read(BytFil, 0, BytFil.Length)
 
             ' Ending this Using block writes the gzip footer and also closes OutFilStr, because
             ' leaveOpen is not passed.
             Using GZpStr As New System.IO.Compression.GZipStream(OutFilStr, CompressionMode.Compress)
-                GZpStr.Write(ByftFil, 0, ByftFil.Length)
+                GZpStr.Write(BytFil, 0, BytFil.Length)
 
             End Using
 
