@@ -91,11 +91,11 @@ Public Class DisOrderByLayer
 
                 ElseIf dBDictionary.Contains(OldTwo) AndAlso Not CnvLeg.Contains(OldTwo) Then
 
-                    Dim Kees = XRecordKeys(ActDbs, OldTwo)
+                    Dim KeyLst = XRecordKeys(ActDbs, OldTwo)
 
-                    If Kees.Count > 0 Then
+                    If KeyLst.Count > 0 Then
 
-                        For Each NamStr In Kees
+                        For Each NamStr In KeyLst
 
                             OrdLst.Items.Add(NamStr)
 
