@@ -597,8 +597,8 @@ Public Module SupExtEditor
     Public Function DwgInformation(DwgFil As String) As String
         ' The file date is split on spaces, so only the first two parts (date and time) are shown.
         ' Any further part, such as an AM/PM marker, is dropped.
-        Dim dtround As String = FileDateTime(DwgFil).ToString
-        Dim dtparts As String() = dtround.Split(CType(" ", Char))
+        Dim dtstring As String = FileDateTime(DwgFil).ToString
+        Dim dtparts As String() = dtstring.Split(CType(" ", Char))
         Dim RetVal As String = "Drawing: " & vbTab & DwgFil & vbCrLf
         RetVal &= "Format: " & vbTab & DwgVersStr(DwgFil) & vbCrLf
         ' Size is shown in KB (bytes divided by 1024), rounded by the format.
@@ -912,7 +912,7 @@ Public Module SupExtEditor
                             If Not FitsStream(AcdStr, ImgPtr, ImgSiz) Then Continue For
                             ' Position just past this 9-byte entry. It is restored after the image
                             ' read so the next entry is parsed from the right place.
-                            Dim KeeLoc As UInt32 = CType(AcdReader.BaseStream.Position, UInt32)
+                            Dim KepLoc As UInt32 = CType(AcdReader.BaseStream.Position, UInt32)
                             AcdReader.BaseStream.Seek(ImgPtr, SeekOrigin.Begin)
                             ' RetBmp is overwritten by each decodable entry, so the last BMP or
                             ' PNG entry in the table wins.
@@ -951,7 +951,7 @@ Public Module SupExtEditor
                                     RetBmp = CType(Drawing.Image.FromStream(CurStr), Drawing.Bitmap)
                             End Select
                             'Seek back to next Image Code
-                            AcdReader.BaseStream.Seek(KeeLoc, SeekOrigin.Begin)
+                            AcdReader.BaseStream.Seek(KepLoc, SeekOrigin.Begin)
                         Next
                     End If
                 End If
