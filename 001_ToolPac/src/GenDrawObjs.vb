@@ -669,13 +669,13 @@ Public Module GenDrawObjs
         If WrkDat.HndOut IsNot Nothing Then
             ' These handles add existing entities as extra loops, alongside the polylines built
             ' above.
-            For Each Juk As Long In WrkDat.HndOut
-                IdsOut.Add(DatBas.GetObjectId(False, New Handle(Juk), 0))
+            For Each Hndl As Long In WrkDat.HndOut
+                IdsOut.Add(DatBas.GetObjectId(False, New Handle(Hndl), 0))
             Next
         End If
         If WrkDat.HndInn IsNot Nothing Then
-            For Each Juk As Long In WrkDat.HndInn
-                IdsInn.Add(DatBas.GetObjectId(False, New Handle(Juk), 0))
+            For Each Hndl As Long In WrkDat.HndInn
+                IdsInn.Add(DatBas.GetObjectId(False, New Handle(Hndl), 0))
             Next
         End If
 
