@@ -63,7 +63,7 @@ Public Class DwgPushObjs
 
                 If Status.Length = 0 Then
                     Dim DocClo As Boolean = False
-                    Dim Logg As String = Path.ChangeExtension(DwgPth, ".log")
+                    Dim LogPth As String = Path.ChangeExtension(DwgPth, ".log")
                     ' The date is read before anything writes to the file, so Preserve File Date
                     ' can restore it after the move.
                     Dim DwgDat As Date = Directory.GetLastWriteTime(DwgPth)
