@@ -105,9 +105,9 @@ Partial Public Class ObjManager
                     Dim Groups As BDB.DBDictionary = DirectCast(TrnAct.GetObject(DatBas.GroupDictionaryId, BDB.OpenMode.ForRead), BDB.DBDictionary)
                     For Each delObj As DictionaryEntry In Groups
 
-                        Dim Grupo As BDB.Group = DirectCast(TrnAct.GetObject(CType(delObj.Value, BDB.ObjectId), BDB.OpenMode.ForRead), BDB.Group)
+                        Dim GrpObj As BDB.Group = DirectCast(TrnAct.GetObject(CType(delObj.Value, BDB.ObjectId), BDB.OpenMode.ForRead), BDB.Group)
                         ' Groups are keyed by the group's own name rather than the dictionary key.
-                        ObjIDs.Add(Grupo.Name, Grupo.ObjectId)
+                        ObjIDs.Add(GrpObj.Name, GrpObj.ObjectId)
 
                     Next
 
