@@ -64,7 +64,7 @@ Module LyoCmdUtils
                 Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
                     For Each ObId As ObjectId In Selection.Value.GetObjectIds
                         Dim ForeGround As Polyline = ObId.GetObject(0)
-                        Dim Extity As Extents3d = ForeGround.GeometricExtents
+                        Dim BBox As Extents3d = ForeGround.GeometricExtents
                         ' Each layout is named from the polyline's id. A name already among the
                         ' existing layouts is skipped rather than copied again.
                         Dim LayoutName As String = AsString(ObId)
@@ -85,11 +85,11 @@ Module LyoCmdUtils
                                 ViewPort.Height = LayoutBackGround.Limits.MaxPoint.Y * 0.9
                                 PapSpc.AppendEntity(ViewPort)
                                 Trans.AddNewlyCreatedDBObject(ViewPort, True)
-                                ViewPort.ViewCenter = SupExtPoint3d.To2D(SupExtExtents3d.Center(Extity))
+                                ViewPort.ViewCenter = SupExtPoint3d.To2D(SupExtExtents3d.Center(BBox))
                                 ' Only the view height is taken from the rectangle; the view width
                                 ' follows the viewport's aspect ratio, so a rectangle wider than
                                 ' that ratio has its sides cut off.
-                                ViewPort.ViewHeight = SupExtExtents3d.Height(Extity)
+                                ViewPort.ViewHeight = SupExtExtents3d.Height(BBox)
                                 ViewPort.On = True
                             End Using
                         End If
