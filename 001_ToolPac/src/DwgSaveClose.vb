@@ -44,7 +44,7 @@ Public Class DwgSaveClose
         Dim sta As String
         Dim nom As String
         Dim pat As String
-        Dim Dum As Boolean = False
+        Dim modif As Boolean = False
 
         lst = Documents(ActEdt)
 
@@ -55,14 +55,14 @@ Public Class DwgSaveClose
                 ' starts ticked.
                 If AcdApp.GetVariableX(fname, "DBMOD") <> 0 Then
                     sta = "***"
-                    Dum = True
+                    modif = True
                 Else
                     sta = ""
-                    Dum = False
+                    modif = False
                 End If
                 nom = System.IO.Path.GetFileName(fname)
                 pat = System.IO.Path.GetDirectoryName(fname)
-                DwgGrd.Rows.Add(Dum, sta, nom, pat)
+                DwgGrd.Rows.Add(modif, sta, nom, pat)
             Next
         Else
             For Each nam In lst
@@ -71,14 +71,14 @@ Public Class DwgSaveClose
                 If Not nam.ToUpper = FullName(ActEdt).ToUpper Then
                     If AcdApp.GetVariableX(nam, "DBMOD") <> 0 Then
                         sta = "***"
-                        Dum = True
+                        modif = True
                     Else
                         sta = ""
-                        Dum = False
+                        modif = False
                     End If
                     nom = System.IO.Path.GetFileName(nam)
                     pat = System.IO.Path.GetDirectoryName(nam)
-                    DwgGrd.Rows.Add(Dum, sta, nom, pat)
+                    DwgGrd.Rows.Add(modif, sta, nom, pat)
                 End If
             Next
         End If
