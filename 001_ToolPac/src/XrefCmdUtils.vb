@@ -24,7 +24,7 @@ Public Module XrefCmdUtils
 
         Dim DialogOpenFile As New OpenFileDialog
         Dim Response As DialogResult
-        Dim DweName As String
+        Dim DwgFil As String
         Dim MyDbs As Database
         Dim MyTrx As Transaction
         Dim MyTbl As BlockTable
@@ -43,7 +43,7 @@ Public Module XrefCmdUtils
         If Not SupExtStrings.IsValid(pnt) Then Exit Sub
         Call ProgressInit(ActEdt, "Processing: ", DialogOpenFile.FileNames.Length)
 
-        For Each DweName In DialogOpenFile.FileNames
+        For Each DwgFil In DialogOpenFile.FileNames
             Try
                 ModFlg = False
                 ' The database is created empty and without a document, so it can be filled by
@@ -51,7 +51,7 @@ Public Module XrefCmdUtils
                 MyDbs = New Database(False, True)
                 ' FileShare.ReadWrite lets a drawing be read even while another process has it
                 ' open.
-                MyDbs.ReadDwgFile(DweName, FileShare.ReadWrite, False, Nothing)
+                MyDbs.ReadDwgFile(DwgFil, FileShare.ReadWrite, False, Nothing)
                 MyTrx = MyDbs.TransactionManager.StartTransaction
                 Using (MyTrx)
                     MyTbl = MyDbs.BlockTableId.GetObject(OpenMode.ForRead)
@@ -65,16 +65,16 @@ Public Module XrefCmdUtils
                             Select Case pnt
                                 Case "Absolute"
                                     ' Only paths that are currently relative are rewritten, each
-                                    ' resolved against the host drawing's own path DweName.
+                                    ' resolved against the host drawing's own path DwgFil.
                                     If (IsRelativeName(MyXrf.PathName)) Then
-                                        MyXrf.PathName = GetRelativeRev(DweName, MyXrf.PathName)
+                                        MyXrf.PathName = GetRelativeRev(DwgFil, MyXrf.PathName)
                                         ModFlg = True
                                     End If
                                 Case "Relative"
                                     ' Paths that are already relative are left alone, so running
                                     ' the command twice changes nothing the second time.
                                     If (Not IsRelativeName(MyXrf.PathName)) Then
-                                        MyXrf.PathName = GetRelativePath(DweName, MyXrf.PathName)
+                                        MyXrf.PathName = GetRelativePath(DwgFil, MyXrf.PathName)
                                         ModFlg = True
                                     End If
                             End Select
@@ -85,24 +85,24 @@ Public Module XrefCmdUtils
                     If ModFlg Then
                         MyTrx.Commit()
                         'CONSIDER BACKUP
-                        BakFil = Path.GetDirectoryName(DweName) & "/" & Path.GetFileNameWithoutExtension(DweName) & ".bak"
+                        BakFil = Path.GetDirectoryName(DwgFil) & "/" & Path.GetFileNameWithoutExtension(DwgFil) & ".bak"
                         ' File.Copy will not overwrite, so any earlier .bak is deleted first. The
                         ' copy is taken from the file on disk before the new save.
                         Call File.Delete(BakFil)
-                        Call File.Copy(DweName, BakFil)
+                        Call File.Copy(DwgFil, BakFil)
                         'SAVE AND REPLACE
                         MyDbs.RetainOriginalThumbnailBitmap = True
-                        TmpFil = Path.GetDirectoryName(DweName) & "/" & Path.GetFileNameWithoutExtension(DweName) & ".tmp"
+                        TmpFil = Path.GetDirectoryName(DwgFil) & "/" & Path.GetFileNameWithoutExtension(DwgFil) & ".tmp"
                         ' The drawing is saved to a .tmp file beside it. The original is deleted
                         ' only after SaveAs returns, so a failed save leaves the drawing in place.
                         MyDbs.CloseInput(True)
                         MyDbs.SaveAs(TmpFil, DwgVersion.Newest)
-                        Call File.Delete(DweName)
-                        Call File.Move(TmpFil, DweName)
+                        Call File.Delete(DwgFil)
+                        Call File.Move(TmpFil, DwgFil)
                     End If
                 End Using
             Catch exp As Exception
-                Call EchoString(ActEdt, "DS> Error Processing: [" & DweName & "]", True)
+                Call EchoString(ActEdt, "DS> Error Processing: [" & DwgFil & "]", True)
             Finally
                 If MyDbs IsNot Nothing Then MyDbs.Dispose()
                 MyDbs = Nothing
