@@ -351,15 +351,15 @@ Partial Public Class LayManager
                 LrfBol = False
                 Dim LrfNum As Integer = ObjIds.Count
 
-                Dim LrcPth As LayerTable
+                Dim LayTbl As LayerTable
 
                 ' Each pass retries only the layers still left. The loop ends when none remain or
                 ' a pass removes none, so the remaining count strictly falls and the loop always
                 ' stops.
                 Do
 
-                    LrcPth = CType(SupExtDatabase.ActDbs.LayerTableId.GetObject(OpenMode.ForWrite), LayerTable)
-                    Dim LrcRem As List(Of ObjectId) = SupExtLayer.Purge(LrcPth, SupExtDatabase.PurgeLevel.Aggressive, ObjIds)
+                    LayTbl = CType(SupExtDatabase.ActDbs.LayerTableId.GetObject(OpenMode.ForWrite), LayerTable)
+                    Dim LrcRem As List(Of ObjectId) = SupExtLayer.Purge(LayTbl, SupExtDatabase.PurgeLevel.Aggressive, ObjIds)
 
                     For Each GrdRow As DataGridViewRow In PrcGrd.SelectedRows
                         If LrcRem.Contains(PrcGrd.Rows(GrdRow.Index).Tag) = False Then
