@@ -112,9 +112,9 @@ Partial Public Class AnnKeyNotes
                                         ' This moves them to the leader's block position.
                                         Dim BlkMvx As Matrix3d = Matrix3d.Displacement(MlrCrt.BlockPosition.GetAsVector)
                                         For Each ObjPtr As ObjectId In MyBlkDef
-                                            Dim DbjAdn As Entity = MyTrn.GetObject(ObjPtr, OpenMode.ForWrite)
-                                            If TypeOf (DbjAdn) Is AttributeDefinition Then
-                                                Dim AttDfn As AttributeDefinition = CType(DbjAdn, AttributeDefinition)
+                                            Dim AcdObj As Entity = MyTrn.GetObject(ObjPtr, OpenMode.ForWrite)
+                                            If TypeOf (AcdObj) Is AttributeDefinition Then
+                                                Dim AttDfn As AttributeDefinition = CType(AcdObj, AttributeDefinition)
                                                 If Not AttDfn Is Nothing Then
                                                     ' Here the tag match ignores case.
                                                     If AttDfn.Tag.ToUpper = "KEYNOTE" Then
@@ -552,9 +552,9 @@ Partial Public Class AnnKeyNotes
                                         ' ProgressBump still runs for this object.
                                         If Not BlkDef.HasAttributeDefinitions Then Exit Select
                                         For Each AttObj As ObjectId In BlkDef
-                                            Dim DbjAdn As Entity = OrgTrn.GetObject(AttObj, OpenMode.ForRead)
-                                            If TypeOf (DbjAdn) Is AttributeDefinition Then
-                                                Dim AttDfn As AttributeDefinition = CType(DbjAdn, AttributeDefinition)
+                                            Dim AcdObj As Entity = OrgTrn.GetObject(AttObj, OpenMode.ForRead)
+                                            If TypeOf (AcdObj) Is AttributeDefinition Then
+                                                Dim AttDfn As AttributeDefinition = CType(AcdObj, AttributeDefinition)
                                                 ' Reads the per-leader attribute stored by
                                                 ' SetBlockAttribute in CmdPrc, keyed by the
                                                 ' definition's id.
