@@ -249,10 +249,10 @@ Public Module SupExtColorSys
     ''' <summary> Convert a STR value to an rgb value </summary>
     Public Function STR2RGB(ByVal RgbStr As String) As Int64
         STR2RGB = 0
-        Dim LurLst() As String = RgbStr.Split(",")
+        Dim StrPrt() As String = RgbStr.Split(",")
         ' Anything other than three parts returns 0. Non-numeric parts throw in CType.
-        If LurLst.Length = 3 Then
-            Return RGB(CType(LurLst(0), Integer), CType(LurLst(1), Integer), CType(LurLst(2), Integer))
+        If StrPrt.Length = 3 Then
+            Return RGB(CType(StrPrt(0), Integer), CType(StrPrt(1), Integer), CType(StrPrt(2), Integer))
         End If
     End Function
 
