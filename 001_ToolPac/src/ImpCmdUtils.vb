@@ -174,7 +174,7 @@ Module ImpCmdUtils
 
                 ' The element handlers below read the parameters from the position set at 151, so
                 ' the text read into Ctx must come first.
-                Dim Cma As MemoryStream = Cls.Parameters
+                Dim ParStm As MemoryStream = Cls.Parameters
 
                 Dim Cde As New StreamReader(Cls.Parameters)
 
@@ -182,7 +182,7 @@ Module ImpCmdUtils
 
                 ' Reading Ctx to the end moves the stream to its end. Resetting it to 0 lets the
                 ' binary reads start at the first parameter byte.
-                Cma.Position = 0
+                ParStm.Position = 0
 
                 ' Only classes 0, 1, 4 and 5 have handlers. Other elements are read and discarded.
                 Select Case Cls.ElementClass
@@ -220,7 +220,7 @@ Module ImpCmdUtils
 
                                 '    8 - N = number of bits for a point coordinate (byte X = integer)
 
-                                FmtFlg = BinaryUtil.ReadWord(Cma)
+                                FmtFlg = BinaryUtil.ReadWord(ParStm)
 
 #End Region
 
@@ -247,15 +247,15 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each polygon vertex pair (X, Y) occupies 4 bytes in the file.
 
-                                Dim Ppt As Integer = Cma.Length \ (FmtFlg \ 4)
+                                Dim Ppt As Integer = ParStm.Length \ (FmtFlg \ 4)
 
                                 Dim FltPts As New List(Of Point2d)
 
                                 For I As Integer = 1 To Ppt
 
-                                    Dim DblX As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    Dim DblX As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
-                                    Dim DblY As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    Dim DblY As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                     ' A point is dropped when either coordinate converts to
                                     ' &H7FFF. If every point is dropped, a polyline with no
@@ -288,41 +288,41 @@ Module ImpCmdUtils
 #Region "TEXT"
                             Case 4, 5
 
-                                Cma.Position = 0
+                                ParStm.Position = 0
                                 Dim DsTxt As String = ""
                                 Dim TxP As Double
                                 Dim TxQ As Double
                                 If Cls.ElementID = 4 Then ' Text
 
-                                    TxP = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    TxP = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
-                                    TxQ = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    TxQ = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                     ' Three bytes between the position and the string are skipped.
                                     ' The rest of the parameters becomes the text, decoded by
                                     ' StreamReader with its default UTF-8 encoding.
-                                    Cma.Position += 3
+                                    ParStm.Position += 3
 
                                     IntVal = 1
 
-                                    DsTxt = New StreamReader(Cma).ReadToEnd
+                                    DsTxt = New StreamReader(ParStm).ReadToEnd
 
                                 ElseIf Cls.ElementID = 5 Then ' Annotation text
 
                                     ' TxtWth is read only to step past it to the text position.
-                                    Dim TxtWth As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    Dim TxtWth As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                     ' The character size read here stays in ChrSiz, so later plain
                                     ' text elements use it as well.
-                                    ChrSiz = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    ChrSiz = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                     IntVal = 2
 
-                                    TxP = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                    TxQ = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    TxP = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                    TxQ = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
-                                    Cma.Position += 3
-                                    DsTxt = New StreamReader(Cma).ReadToEnd
+                                    ParStm.Position += 3
+                                    DsTxt = New StreamReader(ParStm).ReadToEnd
 
                                 End If
 
@@ -357,10 +357,10 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each rectangle pair (X1, Y1, X2, Y2) occupies 4 bytes in the file.
 
-                                Dim X1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim X2 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y2 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim X1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim X2 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y2 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                 Dim Plne As Polyline = New Polyline(4)
                                 Plne.SetDatabaseDefaults(ActDbs)
@@ -383,9 +383,9 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each circle triplet (X1, Y1, R) occupies 6 bytes in the file.
 
-                                Dim CtrX As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim CtrY As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Rds As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim CtrX As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim CtrY As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Rds As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                 Dim Cir As Circle = New Circle
 
@@ -407,12 +407,12 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each circular arc triplet (Xc, Yc, X1, Y1, X2, Y2) occupies 12 bytes in the file.
 
-                                Dim Pt1X As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt1Y As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt2X As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt2Y As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt3X As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt3Y As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim Pt1X As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt1Y As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt2X As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt2Y As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt3X As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt3Y As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                 ' The three points define the arc: its center, radius and end angles
                                 ' are copied to the Arc, which runs counterclockwise.
@@ -445,12 +445,12 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each rectangular extend element (X1, Y1, X2, Y2) occupies 4 bytes in the file.
 
-                                Dim X1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim X2 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y2 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim X3 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y3 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim X1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim X2 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y2 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim X3 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y3 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
 #End Region
 
@@ -477,7 +477,7 @@ Module ImpCmdUtils
 #Region "SCALING MODE"
                             Case 15
 
-                                Dim Sc1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim Sc1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                 ' Zero or negative values keep the previous character size.
                                 If Sc1 > 0 Then ChrSiz = Sc1
@@ -1275,13 +1275,13 @@ Module ImpCmdUtils
 
                             BlgLst.Add(1)
 
-                            Dim LwpFIl As Polyline = AddLwPolyline(BlkSpc, PntLst, BlgLst)
+                            Dim LwpFil As Polyline = AddLwPolyline(BlkSpc, PntLst, BlgLst)
 
-                            LwpFIl.Closed = True
+                            LwpFil.Closed = True
 
-                            LwpFIl.Color = Value2Color(DsClr)
+                            LwpFil.Color = Value2Color(DsClr)
 
-                            LwpFIl.ConstantWidth = RDus * 1.6
+                            LwpFil.ConstantWidth = RDus * 1.6
 
                         End If
 
