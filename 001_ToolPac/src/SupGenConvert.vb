@@ -5,15 +5,15 @@ Public Module SupGenConvert
     Public Function Brg2Az(BrgStr As String) As Double
         'Returns the azimuth of the given bearing, provided in the following format
         'N00d00'00.00"E
-        Dim BriDir As String
+        Dim QuaDir As String
         BrgStr = BrgStr.Trim.ToUpper
         ' The quadrant comes from the first and last characters after trimming, so inner spaces do
         ' not matter. Any pair other than NE, SE, SW or NW returns 0, the same as due north.
-        BriDir = BrgStr.Substring(0, 1) & BrgStr.Substring(BrgStr.Length - 1, 1)
+        QuaDir = BrgStr.Substring(0, 1) & BrgStr.Substring(BrgStr.Length - 1, 1)
         BrgStr = BrgStr.Replace(" ", "")
         BrgStr = BrgStr.Substring(1, BrgStr.Length - 2)
         Dim AngVal As Double = SupGenConvert.Dms2DD(BrgStr)
-        Select Case BriDir
+        Select Case QuaDir
             Case "NE"
                 ' Abs stops a sign in the angle text from moving the result out of its quadrant.
                 ' For example, S30°15'00"W gives 180 + 30.25 = 210.25.
@@ -33,14 +33,14 @@ Public Module SupGenConvert
     Public Function BrgQua2Az(BrgStr As String) As Double
         'Returns the azimuth of the given bearing, provided in the following format
         '100d00'00.00"
-        Dim BriDir As String
+        Dim QuaDir As String
         ' The first character must be the quadrant digit 1 to 4, and nothing trims it first. For
         ' example, "230°00'00"" gives 180 - 30 = 150.
-        BriDir = BrgStr.Substring(0, 1)
+        QuaDir = BrgStr.Substring(0, 1)
         BrgStr = BrgStr.Replace(" ", "")
         BrgStr = BrgStr.Substring(1, BrgStr.Length - 1)
         Dim AngVal As Double = SupGenConvert.Dms2DD(BrgStr)
-        Select Case BriDir
+        Select Case QuaDir
             Case "1"
                 Return Math.Abs(AngVal)
             Case "2"
