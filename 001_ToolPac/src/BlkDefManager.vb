@@ -169,7 +169,7 @@ Public Class BlkDefManager
 
         PrcGrd.SuspendLayout()
 
-        Dim Irk As Integer = 0
+        Dim RecCnt As Integer = 0
         Dim SymTab As Teigha.DatabaseServices.BlockTable = DatBas.BlockTableId.GetObject(Teigha.DatabaseServices.OpenMode.ForRead) 'next get the symbol table
         For Each ObjId As Teigha.DatabaseServices.ObjectId In SymTab
             Dim BlkRec As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(ObjId, Teigha.DatabaseServices.OpenMode.ForRead)
@@ -190,7 +190,7 @@ Public Class BlkDefManager
                     End If
                 End If
             End If
-            Irk += 1 'bump
+            RecCnt += 1 'bump
         Next
         ' Rows are sorted by name, so a row index says nothing about table order. Handlers always
         ' go through the Tag.
@@ -340,13 +340,13 @@ Public Class BlkDefManager
                         Dim CurNam As String = CurRow(0)
                         Dim CurDes As String = CurRow(1)
                         If PrcGrd.Rows.Count > 0 Then
-                            For Irk As Integer = 0 To PrcGrd.Rows.Count - 1
+                            For IndRow As Integer = 0 To PrcGrd.Rows.Count - 1
                                 ' Names are matched without regard to case, and only the first
                                 ' matching row is updated. Lines naming a block that is not in the
                                 ' grid are ignored.
-                                If CurNam.ToUpper = PrcGrd("BlkNam", Irk).Value.ToString.ToUpper Then
-                                    Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(Irk).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
-                                    PrcGrd("BlkDes", Irk).Value = CurDes 'set grid value
+                                If CurNam.ToUpper = PrcGrd("BlkNam", IndRow).Value.ToString.ToUpper Then
+                                    Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(IndRow).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
+                                    PrcGrd("BlkDes", IndRow).Value = CurDes 'set grid value
                                     BlkLay.Comments = CurDes 'set block value
                                     Exit For
                                 End If
@@ -371,9 +371,9 @@ Public Class BlkDefManager
             If RetVal = Windows.Forms.DialogResult.OK Then
                 Dim OutFil As String = svrSav.FileName
                 Using MyWriter As New System.IO.StreamWriter(OutFil, False, System.Text.Encoding.Default)
-                    For Irk As Integer = 0 To PrcGrd.Rows.Count - 1
-                        Dim BlkNam As String = PrcGrd("BlkNam", Irk).Value.ToString
-                        Dim BlkDes As String = PrcGrd("BlkDes", Irk).Value.ToString.Replace(",", "")
+                    For IndRow As Integer = 0 To PrcGrd.Rows.Count - 1
+                        Dim BlkNam As String = PrcGrd("BlkNam", IndRow).Value.ToString
+                        Dim BlkDes As String = PrcGrd("BlkDes", IndRow).Value.ToString.Replace(",", "")
                         MyWriter.WriteLine(BlkNam & "," & BlkDes)
                     Next
                     MyWriter.Close()
@@ -386,17 +386,17 @@ Public Class BlkDefManager
     ''' Applies to every row in the grid, not only the selected rows.
     ''' </summary>
     Private Sub TbrEx0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrEx0.Click
-        For Irk As Integer = 0 To PrcGrd.RowCount - 1
-            PrcGrd("BlkExp", Irk).Value = False
-            Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(Irk).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
+        For IndRow As Integer = 0 To PrcGrd.RowCount - 1
+            PrcGrd("BlkExp", IndRow).Value = False
+            Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(IndRow).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
             BlkLay.Explodable = False 'set value per block
         Next
     End Sub
 
     Private Sub TbrEx1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrEx1.Click
-        For Irk As Integer = 0 To PrcGrd.RowCount - 1
-            PrcGrd("BlkExp", Irk).Value = True
-            Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(Irk).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
+        For IndRow As Integer = 0 To PrcGrd.RowCount - 1
+            PrcGrd("BlkExp", IndRow).Value = True
+            Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(IndRow).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
             BlkLay.Explodable = True 'set value per block
         Next
     End Sub
@@ -463,9 +463,9 @@ Public Class BlkDefManager
     ''' Applies to every row in the grid, not only the selected rows.
     ''' </summary>
     Private Sub TbrSc0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrSc0.Click
-        For Irk As Integer = 0 To PrcGrd.RowCount - 1
-            PrcGrd("BlkScl", Irk).Value = False
-            Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(Irk).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
+        For IndRow As Integer = 0 To PrcGrd.RowCount - 1
+            PrcGrd("BlkScl", IndRow).Value = False
+            Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(IndRow).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
             BlkLay.BlockScaling = Teigha.DatabaseServices.BlockScaling.Any 'set value per block
         Next
     End Sub
@@ -474,9 +474,9 @@ Public Class BlkDefManager
     ''' Applies to every row in the grid, not only the selected rows.
     ''' </summary>
     Private Sub TbrSc1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TbrSc1.Click
-        For Irk As Integer = 0 To PrcGrd.RowCount - 1
-            PrcGrd("BlkScl", Irk).Value = True
-            Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(Irk).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
+        For IndRow As Integer = 0 To PrcGrd.RowCount - 1
+            PrcGrd("BlkScl", IndRow).Value = True
+            Dim BlkLay As Teigha.DatabaseServices.BlockTableRecord = TrnAct.GetObject(PrcGrd.Rows(IndRow).Tag, Teigha.DatabaseServices.OpenMode.ForWrite)
             BlkLay.BlockScaling = Teigha.DatabaseServices.BlockScaling.Uniform 'set value per block
         Next
     End Sub
