@@ -227,8 +227,8 @@ Partial Public Class LayManager
     Private Sub DeSelectZeroOrXref()
 
         For Each SelRow As DataGridViewRow In PrcGrd.SelectedRows
-            Dim LaoOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
-            Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LaoOid, OpenMode.ForRead), LayerTableRecord)
+            Dim LayOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
+            Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LayOid, OpenMode.ForRead), LayerTableRecord)
             If LayRec.IsDependent Then
                 SelRow.Selected = False
             Else
@@ -260,8 +260,8 @@ Partial Public Class LayManager
 
         If PrcGrd.SelectedRows.Count > 0 Then
             For Each SelRow As DataGridViewRow In PrcGrd.SelectedRows
-                Dim LaoOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
-                Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LaoOid, OpenMode.ForWrite), LayerTableRecord)
+                Dim LayOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
+                Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LayOid, OpenMode.ForWrite), LayerTableRecord)
                 ' Only true-colour layers are converted, each to the nearest ACI index. ACI layers
                 ' keep their colour, but every selected row is still refreshed.
                 If LayRec.Color.ColorMethod = ColorMethod.ByColor Then
@@ -279,8 +279,8 @@ Partial Public Class LayManager
 
         If PrcGrd.SelectedRows.Count > 0 Then
             For Each SelRow As DataGridViewRow In PrcGrd.SelectedRows
-                Dim LaoOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
-                Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LaoOid, OpenMode.ForWrite), LayerTableRecord)
+                Dim LayOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
+                Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LayOid, OpenMode.ForWrite), LayerTableRecord)
                 ' Only ACI layers are converted, so true colours and ByLayer or ByBlock settings
                 ' are left as they are.
                 If LayRec.Color.ColorMethod = ColorMethod.ByAci Then
@@ -303,8 +303,8 @@ Partial Public Class LayManager
 
         If PrcGrd.SelectedRows.Count > 0 Then
             For Each SelRow As DataGridViewRow In PrcGrd.SelectedRows
-                Dim LaoOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
-                Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LaoOid, OpenMode.ForWrite), LayerTableRecord)
+                Dim LayOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
+                Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LayOid, OpenMode.ForWrite), LayerTableRecord)
                 Select Case Sender.Name
                     Case NameOf(CasUpp)
                         LayRec.Name = ToCase(LayRec.Name, CaseMethod.Upper)
@@ -387,8 +387,8 @@ Partial Public Class LayManager
 
         If PrcGrd.SelectedRows.Count > 0 Then
             For Each SelRow As DataGridViewRow In PrcGrd.SelectedRows
-                Dim LaoOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
-                Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LaoOid, OpenMode.ForWrite), LayerTableRecord)
+                Dim LayOid As ObjectId = CType(PrcGrd.Rows(SelRow.Index).Tag, ObjectId)
+                Dim LayRec As LayerTableRecord = CType(TrnAct.GetObject(LayOid, OpenMode.ForWrite), LayerTableRecord)
                 ' Only layers that are off get frozen. Layers that are on, and the current layer,
                 ' which cannot be frozen, are left unchanged.
                 If LayRec.IsOff AndAlso LayRec.ObjectId <> DatBas.Clayer Then LayRec.IsFrozen = True
