@@ -135,7 +135,7 @@ Partial Public Module PdfReader
     ''' Returns a VB RGB value. A missing colour returns 0, which is black.
     ''' </summary>
     Private Function ColorNumber(PdfCol As PDFColor) As Long
-        Dim DarVal As Integer
+        Dim BluVal As Integer
         Dim GrnVal As Integer
         Dim RedVal As Integer
         Dim RetVal As Long = 0
@@ -156,8 +156,8 @@ Partial Public Module PdfReader
             If TmpBlk <> 255 Then
                 RedVal = ((255 - TmpCyn) * (255 - TmpBlk)) \ 255
                 GrnVal = ((255 - TmpMag) * (255 - TmpBlk)) \ 255
-                DarVal = ((255 - TmpYel) * (255 - TmpBlk)) \ 255
-                RetVal = RGB(RedVal, GrnVal, DarVal)
+                BluVal = ((255 - TmpYel) * (255 - TmpBlk)) \ 255
+                RetVal = RGB(RedVal, GrnVal, BluVal)
             Else
                 RetVal = RGB(0, 0, 0)
             End If
