@@ -1365,14 +1365,14 @@ Public Module SupExtDataGrid
 	<Extension()> _
 	Public Sub SendToMtext(WrkGrd As DataGridView)
 		If WrkGrd.ActualRows > 0 Then
-			Dim DlgFom As Form = Nothing
+			Dim DlgFrm As Form = Nothing
 			Dim CelVal As String
 			'
 			If WrkGrd.Parent IsNot Nothing Then
 				' The form is hidden and disabled during the point pick and restored afterwards.
-				DlgFom = WrkGrd.FindForm
-				DlgFom.Hide()
-				DlgFom.Enabled = False
+				DlgFrm = WrkGrd.FindForm
+				DlgFrm.Hide()
+				DlgFrm.Enabled = False
 			End If
 			'
 			CelVal = ""
@@ -1428,8 +1428,8 @@ Public Module SupExtDataGrid
 			'
 			If WrkGrd.Parent IsNot Nothing Then
 				'
-				DlgFom.Enabled = True
-				DlgFom.Show()
+				DlgFrm.Enabled = True
+				DlgFrm.Show()
 			End If
 		End If
 		Return
