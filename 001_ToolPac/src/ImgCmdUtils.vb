@@ -863,13 +863,13 @@ Public Module ImgCmdUtils
                                     ' pixel size of 0.5 gives a shift of 0.25.
                                     Dim dis As Double = New Vector2d(PixelsizeX, b).Length * 0.5
                                     org2 = PolarPoint(lData(1), dxMid, dis)
-                                    Dim LineSourse As LineSegment3d = New LineSegment3d(lData(1), lData(0))
+                                    Dim LineSource As LineSegment3d = New LineSegment3d(lData(1), lData(0))
                                     Dim dxCalc As Double = AngleFromX(lData(1), lData(0))
                                     Dim disY As Double = New Vector2d(d, c).Length * 0.5
                                     ' Moves the provisional origin along the edge from corner
                                     ' 1 to corner 0 so the stored origin ends at the
                                     ' bottom-left, less half a pixel in Y.
-                                    org2 = PolarPoint(org2, dxCalc, LineSourse.Length * 2 - disY)
+                                    org2 = PolarPoint(org2, dxCalc, LineSource.Length * 2 - disY)
                                     RasRef.Orientation = New CoordinateSystem3d(org2, ux, uy)
 
                                     Dim BtrTab As BlockTable = AdsDbs.BlockTableId.GetObject(OpenMode.ForWrite)
@@ -1025,12 +1025,12 @@ Public Module ImgCmdUtils
                         Dim dxMid As Double = AngleFromX(lData(2), lData(1))
                         Org2 = PolarPoint(lData(1), dxMid, ubit)
 
-                        Dim LineSourse As New LineSegment3d(lData(1), lData(0))
+                        Dim LineSource As New LineSegment3d(lData(1), lData(0))
                         Dim dxCalc As Double = AngleFromX(lData(1), lData(0))
                         ' Second shift: along the edge from corner 1 toward corner 0, less
                         ' half a pixel. The origin then sits at the bottom-left that
                         ' RasterImage expects.
-                        Org2 = PolarPoint(Org2, dxCalc, LineSourse.Length * 2 - bSizeY)
+                        Org2 = PolarPoint(Org2, dxCalc, LineSource.Length * 2 - bSizeY)
                         RasRef.Orientation = New CoordinateSystem3d(Org2, ux, uy)
 
                         '---------------------------------------------------------------------------
