@@ -45,9 +45,9 @@ Public Module Conversions
         Dim lstFLTvlus(0) As TypedValue
         lstFLTvlus(0) = New TypedValue(DxfCode.Start, "MTEXT")
 
-        Dim fiterOption As New SelectionFilter(lstFLTvlus)
+        Dim filterOption As New SelectionFilter(lstFLTvlus)
         ' Every MTEXT in the drawing is a candidate for leaders that have no attached annotation.
-        selResultLEN = SupExtEditor.ActEdt.SelectAll(fiterOption)
+        selResultLEN = SupExtEditor.ActEdt.SelectAll(filterOption)
 
         Dim ta As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
         Using ta
