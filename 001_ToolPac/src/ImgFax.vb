@@ -9,13 +9,13 @@ Public Class ImgFax
     '
     Private Sub FilLod_Click(sender As Object, e As EventArgs) Handles FilLod.Click
         '
-        Dim FilDzn As OpenFileDialog = New OpenFileDialog
+        Dim FilDlg As OpenFileDialog = New OpenFileDialog
         '
-        FilDzn.Filter = "Tagged Image File (*.tif)|*.tif"
-        FilDzn.Title = "Select Image File"
-        If FilDzn.ShowDialog = DialogResult.OK Then
+        FilDlg.Filter = "Tagged Image File (*.tif)|*.tif"
+        FilDlg.Title = "Select Image File"
+        If FilDlg.ShowDialog = DialogResult.OK Then
             PagLst.Items.Clear()
-            FaxFil = FilDzn.FileName
+            FaxFil = FilDlg.FileName
             If ImgCap Is Nothing Then ImgCap = ImgFrm.Text
             ImgFrm.Text = ImgCap & " [" & FaxFil & "]"
             Using Src As New Bitmap(FaxFil)
