@@ -1331,31 +1331,31 @@ Public Module PolyCmdUtils
                         If InsInd > -1 Then
 
                             SupExtEditor.GrMarker(AppSupport.O2N(PolDat.VtxPts(InsInd)), -1)
-                            Dim DruItm As New PolyVtxEditDia
-                            DruItm.VtxNor.Text = Format(PolDat.VtxPts(InsInd).Y, CStr(SupGenFormat.FormatStr(8, False)))
-                            DruItm.VtxEas.Text = Format(PolDat.VtxPts(InsInd).X, CStr(SupGenFormat.FormatStr(8, False)))
-                            DruItm.VtxElv.Text = Format(PolDat.VtxPts(InsInd).Z, CStr(SupGenFormat.FormatStr(8, False)))
+                            Dim EditDia As New PolyVtxEditDia
+                            EditDia.VtxNor.Text = Format(PolDat.VtxPts(InsInd).Y, CStr(SupGenFormat.FormatStr(8, False)))
+                            EditDia.VtxEas.Text = Format(PolDat.VtxPts(InsInd).X, CStr(SupGenFormat.FormatStr(8, False)))
+                            EditDia.VtxElv.Text = Format(PolDat.VtxPts(InsInd).Z, CStr(SupGenFormat.FormatStr(8, False)))
                             ' Elevation can only be edited for 3D polylines. The field is disabled
                             ' but keeps the normal window colour so it stays readable.
                             If Not (GenOther.ObjTypeX(Plnvtx) = "Polyline3d") Then
-                                DruItm.VtxElv.Enabled = False
-                                DruItm.VtxElv.BackColor = System.Drawing.SystemColors.Window
+                                EditDia.VtxElv.Enabled = False
+                                EditDia.VtxElv.BackColor = System.Drawing.SystemColors.Window
                             End If
-                            DruItm.ShowDialog()
+                            EditDia.ShowDialog()
                             SupExtEditor.GrMarker(AppSupport.O2N(PolDat.VtxPts(InsInd)), -1)
-                            If DruItm.DialogResult = Windows.Forms.DialogResult.OK Then
+                            If EditDia.DialogResult = Windows.Forms.DialogResult.OK Then
                                 ' The North field maps to Y and the East field maps to X.
-                                PolDat.VtxPts(InsInd).Y = CDbl(DruItm.VtxNor.Text)
-                                PolDat.VtxPts(InsInd).X = CDbl(DruItm.VtxEas.Text)
+                                PolDat.VtxPts(InsInd).Y = CDbl(EditDia.VtxNor.Text)
+                                PolDat.VtxPts(InsInd).X = CDbl(EditDia.VtxEas.Text)
                                 If GenOther.ObjTypeX(Plnvtx) = "Polyline3d" Then
-                                    PolDat.VtxPts(InsInd).Z = CDbl(DruItm.VtxElv.Text)
+                                    PolDat.VtxPts(InsInd).Z = CDbl(EditDia.VtxElv.Text)
                                 End If
                                 If Not GenOther.PolyUpdateX(Plnvtx, PolDat) Then
                                     SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Error Modifying Polyline!", True)
                                 End If
                             End If
-                            DruItm.Dispose()
-                            DruItm = Nothing
+                            EditDia.Dispose()
+                            EditDia = Nothing
 
                         End If
 
