@@ -407,9 +407,9 @@ Public Class ImgBindMul
                         Dim ImgDef As RasterImageDef = Trans.GetObject(Enr.Value, OpenMode.ForRead)
                         ' The comparison is case-sensitive, so ImageExtensions entries must be
                         ' upper case without the dot. For example, "scan.png" gives "PNG".
-                        Dim ImgTYpe As String = System.IO.Path.GetExtension(ImgDef.SourceFileName).Replace(".", "").ToUpper
+                        Dim ImgType As String = System.IO.Path.GetExtension(ImgDef.SourceFileName).Replace(".", "").ToUpper
 
-                        If ImgFmt.Contains(ImgTYpe) Then
+                        If ImgFmt.Contains(ImgType) Then
                             DefLst.Items.Add(Enr.Key.ToString)
                         End If
 
