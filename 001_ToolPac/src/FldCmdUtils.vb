@@ -51,8 +51,8 @@ Module FldCmdUtils
                     extsList.Add(eExtFld)
                     Dim dictbase As DBDictionary = tr.GetObject(ent.ExtensionDictionary, OpenMode.ForRead)
                     Dim dict As DBDictionary = tr.GetObject(dictbase.GetAt("ACAD_FIELD"), OpenMode.ForRead)
-                    Dim piped As Field = tr.GetObject(dict.GetAt("TEXT"), OpenMode.ForWrite)
-                    Dim sCode As String = piped.GetFieldCode()
+                    Dim fld As Field = tr.GetObject(dict.GetAt("TEXT"), OpenMode.ForWrite)
+                    Dim sCode As String = fld.GetFieldCode()
 
                     If sCode.Contains(bStart) Then
                         i = 0
