@@ -79,7 +79,7 @@ Public Class PlotFileMgr
 
         Dim dlg As New OpenFileDialog
         Dim inpfnm As String
-        Dim rader As String
+        Dim inplin As String
         Dim jmax As Short
         Dim j As Short
         Dim itms() As String
@@ -91,17 +91,17 @@ Public Class PlotFileMgr
             inpfnm = dlg.FileName
             FileOpen(1, inpfnm, OpenMode.Input)
             Try
-                rader = LineInput(1)
+                inplin = LineInput(1)
                 ' Only the 1.0 header is read; any other header loads no rows.
-                Select Case rader
+                Select Case inplin
                     Case "ToolPac Plot File Data 1.0"
                         ' The count line says how many row lines follow; each must have four '|'
                         ' fields.
                         Input(1, jmax)
 
                         For j = 1 To jmax
-                            rader = LineInput(1)
-                            itms = rader.Split(CChar("|"))
+                            inplin = LineInput(1)
+                            itms = inplin.Split(CChar("|"))
                             PrcGrd.Rows.Add(itms(0), itms(1), itms(2), itms(3))
                         Next j
 
@@ -187,7 +187,7 @@ Public Class PlotFileMgr
     Private Sub SavLst_Click(sender As Object, e As EventArgs) Handles SavLst.Click
 
         Dim dlg As New SaveFileDialog
-        Dim utfnm As String
+        Dim outfnm As String
         Dim i As Short
         Dim d0 As String
         Dim d1 As String
@@ -197,8 +197,8 @@ Public Class PlotFileMgr
         dlg.Filter = "ToolPac Plot File Data (*.pfd)|*.pfd"
         dlg.Title = "Designate Output File"
         If dlg.ShowDialog = DialogResult.OK Then
-            utfnm = dlg.FileName
-            FileOpen(1, utfnm, OpenMode.Output)
+            outfnm = dlg.FileName
+            FileOpen(1, outfnm, OpenMode.Output)
 
             PrintLine(1, "ToolPac Plot File Data 1.0")
             ' The row count is written first so OpnLst knows how many lines to read.
