@@ -941,7 +941,7 @@ Public Module SupExtEditor
                                     Dim CurStr As New MemoryStream(ByteHdr)
                                     Try
                                         RetBmp = CType(Drawing.Image.FromStream(CurStr), Drawing.Bitmap)
-                                    Catch vbfup As ArgumentException
+                                    Catch ex As ArgumentException
                                         'Unreadable thumbnail
                                     End Try
                                 Case 6 '-------------------------------------- PNG image
@@ -1670,9 +1670,9 @@ Public Module SupExtEditor
             AcaApp.Documents(Path.GetFileName(DwgNam)).Save
             Succes = True
             AcaApp = Nothing
-        Catch vbfup As Teigha.Runtime.Exception
+        Catch ex As Teigha.Runtime.Exception
             Succes = False
-        Catch vbfup As COMException
+        Catch ex As COMException
             Succes = False
         End Try
         Return Succes
