@@ -673,10 +673,10 @@ InsXYZ.Z.ToString(MyFmt))
         SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
         Dim AcPmtEntOptions As PromptEntityOptions
         Dim AcPmtEntRes As PromptEntityResult
-        Dim Roword As Int32
+        Dim DimTad As Int32
 
-        Roword = CInt(Bricscad.ApplicationServices.Application.GetSystemVariable("DIMTAD"))
-        SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> DIMTAD 1=Above, 4=Below, Current=" & Roword, True)
+        DimTad = CInt(Bricscad.ApplicationServices.Application.GetSystemVariable("DIMTAD"))
+        SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> DIMTAD 1=Above, 4=Below, Current=" & DimTad, True)
 
         AcPmtEntOptions = New PromptEntityOptions(vbLf & "DS> Select Segment to Label:")
         AcPmtEntOptions.SetRejectMessage(vbLf & "DS> Selection Error !")
