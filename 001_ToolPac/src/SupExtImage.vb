@@ -237,9 +237,9 @@ Public Module SupExtImage
         RationalDoubles = New List(Of Double)
         ' Each value takes 8 bytes: a 4-byte numerator followed by a 4-byte denominator. Trailing
         ' bytes that do not fill a whole pair are ignored. For example, 20 bytes give 2 values.
-        Dim Valuct As Integer = SrcDat.Length \ 8
+        Dim ValCnt As Integer = SrcDat.Length \ 8
         Dim BytPtr As Integer = 0
-        For Valpt As Integer = 0 To Valuct - 1
+        For ValIdx As Integer = 0 To ValCnt - 1
             Dim Nmr As Integer = BitConverter.ToInt32(SrcDat, BytPtr + 0)
             Dim Dem As Integer = BitConverter.ToInt32(SrcDat, BytPtr + 4)
             ' VB's '/' on two Integers yields a Double. A zero denominator therefore produces
