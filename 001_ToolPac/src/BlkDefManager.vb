@@ -87,10 +87,10 @@ Public Class BlkDefManager
                     PrcGrd(e.ColumnIndex, e.RowIndex).Value = BlkRec.Name
                 End If
             Case "BlkOrg" 'set block origin
-                Dim Tmpby As String = PrcGrd(e.ColumnIndex, e.RowIndex).Value
+                Dim OrgStr As String = PrcGrd(e.ColumnIndex, e.RowIndex).Value
                 ' Expects the x,y,z text that ShowList writes, with the parentheses already
                 ' stripped.
-                BlkRec.Origin = XYZ2P3D(STR2PNT(Tmpby))
+                BlkRec.Origin = XYZ2P3D(STR2PNT(OrgStr))
             Case "BlkUni"
                 ' The position of the chosen text in BlkUni.Items is stored as the units value.
                 ' For example, "Meters" at index 6 stores 6. The item order must match the units
