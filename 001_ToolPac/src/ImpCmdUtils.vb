@@ -531,11 +531,11 @@ Module ImpCmdUtils
             '       92          double         Little   Mmax: maximum value of M in the shapefile   
 
             ' Record ID Should be: 9994
-            Dim Rcd9994 As Integer = EndianInteger(BnrFil.ReadInt32)
+            Dim FilCod As Integer = EndianInteger(BnrFil.ReadInt32)
 
             ' When the file code is not 9994, no record is read and the function still returns
             ' True with nothing drawn.
-            If Rcd9994 = 9994 Then
+            If FilCod = 9994 Then
 
                 '       Position 4-20     Unused
                 Dim JnkInt As Integer = BnrFil.ReadInt32
@@ -545,10 +545,10 @@ Module ImpCmdUtils
                 JnkInt = BnrFil.ReadInt32
 
                 '       Position 24      File Length in 16-bit words
-                Dim Rcdtal As Integer = EndianInteger(BnrFil.ReadInt32)
+                Dim FilLen As Integer = EndianInteger(BnrFil.ReadInt32)
 
                 ' Version Id Should be: 1000
-                Dim Verid1 As Integer = BnrFil.ReadInt32
+                Dim VerId As Integer = BnrFil.ReadInt32
 
                 ' Shape Type
                 Dim FtrTyp As Integer = BnrFil.ReadInt32
@@ -876,12 +876,12 @@ Module ImpCmdUtils
 
                             Dim Slidxm As Int16 = Brd.ReadInt16
 
-                            Dim Slidym As Int16 = Brd.ReadInt16
+                            Dim SldChk As Int16 = Brd.ReadInt16
 
                             ' Hex returns the digits as a string, and the comparison reads that
                             ' string as the number 1234. The check therefore passes only when
-                            ' Slidym is &H1234.
-                            If Hex(Slidym) = 1234 Then
+                            ' SldChk is &H1234.
+                            If Hex(SldChk) = 1234 Then
 
                                 ' Lines are drawn in color 7 until an FF command sets another
                                 ' color.
@@ -1206,12 +1206,12 @@ Module ImpCmdUtils
                         ' is skipped.
                         Dim CspLst() As String = FenNod.Split(" ")
 
-                        ' XPos, YPos and RDus have no initializer. VB keeps such locals across
+                        ' XPos, YPos and RadVal have no initializer. VB keeps such locals across
                         ' passes of the enclosing For Each, so a circle that omits cx, cy or r
                         ' reuses the value from the previous circle tag.
                         Dim XPos As Double
                         Dim YPos As Double
-                        Dim RDus As Double
+                        Dim RadVal As Double
 
                         For Each SpcVal In CspLst
 
@@ -1245,7 +1245,7 @@ Module ImpCmdUtils
 
                                 Case "R"
 
-                                    RDus = SupExtStrings.ToDouble(SalLst(1))
+                                    RadVal = SupExtStrings.ToDouble(SalLst(1))
 
                             End Select
 
@@ -1253,7 +1253,7 @@ Module ImpCmdUtils
 
                         Dim CirPnt As New Point3d(XPos, YPos, 0)
 
-                        Dim DsCrl As Circle = AddCircle(BlkSpc, CirPnt, RDus)
+                        Dim DsCrl As Circle = AddCircle(BlkSpc, CirPnt, RadVal)
 
                         DsCrl.Color = Value2Color(DsClr)
 
@@ -1267,11 +1267,11 @@ Module ImpCmdUtils
 
                             Dim BlgLst As New List(Of Double)(2)
 
-                            PntLst.Add(New Point3d(XPos - RDus, YPos, 0))
+                            PntLst.Add(New Point3d(XPos - RadVal, YPos, 0))
 
                             BlgLst.Add(1)
 
-                            PntLst.Add(New Point3d(XPos + RDus, YPos, 0))
+                            PntLst.Add(New Point3d(XPos + RadVal, YPos, 0))
 
                             BlgLst.Add(1)
 
@@ -1281,7 +1281,7 @@ Module ImpCmdUtils
 
                             LwpFIl.Color = Value2Color(DsClr)
 
-                            LwpFIl.ConstantWidth = RDus * 1.6
+                            LwpFIl.ConstantWidth = RadVal * 1.6
 
                         End If
 
@@ -2563,15 +2563,15 @@ Module ImpCmdUtils
     ''' </summary>
     Private Function SvgParse(ByVal inVal As String) As String()
 
-        Dim Prst As Short = 0
+        Dim ItmCnt As Short = 0
 
-        Dim QnCnt As Integer = 1
+        Dim ItmBeg As Integer = 1
 
         Dim SttQut As Integer
         Dim EndQut As Integer
 
         ' There is room for 8 items at first, and a ninth quoted value grows it. With no quotes,
-        ' Prst stays 0 and the ReDim at 2317 returns an empty array.
+        ' ItmCnt stays 0 and the ReDim at 2317 returns an empty array.
         Dim ItmArr(7) As String
 
         For SvrPos As Integer = 1 To Len(inVal)
@@ -2590,24 +2590,24 @@ Module ImpCmdUtils
 
                         EndQut = SvrPos
 
-                        Prst += 1
+                        ItmCnt += 1
 
-                        If Prst > ItmArr.Length Then ReDim Preserve ItmArr(ItmArr.Length * 2 - 1)
+                        If ItmCnt > ItmArr.Length Then ReDim Preserve ItmArr(ItmArr.Length * 2 - 1)
 
-                        ItmArr(Prst - 1) = Trim(Mid(inVal, QnCnt, EndQut - QnCnt + 1))
+                        ItmArr(ItmCnt - 1) = Trim(Mid(inVal, ItmBeg, EndQut - ItmBeg + 1))
 
                         SttQut = 0
 
                         EndQut = 0
 
-                        QnCnt = SvrPos + 1
+                        ItmBeg = SvrPos + 1
 
                     End If
 
             End Select
         Next
 
-        ReDim Preserve ItmArr(Prst - 1)
+        ReDim Preserve ItmArr(ItmCnt - 1)
 
         Return ItmArr
 
