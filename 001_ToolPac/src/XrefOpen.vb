@@ -23,13 +23,13 @@ Public Class XrefOpen
                             Dim FldVals() As String = {"INSERT", btr.Name}
                             ' Group code 0 filters on entity type and code 2 on block name, so
                             ' only inserts of this xref are counted.
-                            Dim Scanssts As List(Of Long) = AcdApp.GetSelectSetX(FldSsts, FldVals, "", Nothing)
+                            Dim InsHnds As List(Of Long) = AcdApp.GetSelectSetX(FldSsts, FldVals, "", Nothing)
                             ' An xref defined in the block table but never inserted is left out of
                             ' the grid.
-                            If Scanssts.Count > 0 Then
-                                Dim idTmp As ObjectId = Actdb.GetObjectId(False, New Handle(Scanssts.Item(0)), 0)
-                                Dim Tstidref As BlockReference = Acttrans.GetObject(idTmp, OpenMode.ForRead)
-                                PrcGrd.Rows.Add(False, btr.Name, Scanssts.Count.ToString, btr.PathName)
+                            If InsHnds.Count > 0 Then
+                                Dim idTmp As ObjectId = Actdb.GetObjectId(False, New Handle(InsHnds.Item(0)), 0)
+                                Dim InsRef As BlockReference = Acttrans.GetObject(idTmp, OpenMode.ForRead)
+                                PrcGrd.Rows.Add(False, btr.Name, InsHnds.Count.ToString, btr.PathName)
                                 ' BlkStr becomes a comma-separated list of the listed xref names,
                                 ' which DwgSel_Click uses as a block-name filter matching any of
                                 ' them.
@@ -70,14 +70,14 @@ Public Class XrefOpen
         If BlkStr.IsValid Then
             Dim FldSsts() As Short = {0, 2}
             Dim FldVals() As String = {"INSERT", BlkStr}
-            Dim Scanssts As List(Of Long) = AcdApp.PmtGetSelection("DS> Select Xrefs ...", FldSsts, FldVals)
-            If Scanssts.Count > 0 Then
+            Dim InsHnds As List(Of Long) = AcdApp.PmtGetSelection("DS> Select Xrefs ...", FldSsts, FldVals)
+            If InsHnds.Count > 0 Then
                 Dim Actdb = Application.DocumentManager.MdiActiveDocument.Database
                 Using Acttrans As Transaction = Actdb.TransactionManager.StartTransaction
-                    For Each Scantmpl As Long In Scanssts
-                        Dim idTmp As ObjectId = Actdb.GetObjectId(False, New Handle(Scantmpl), 0)
-                        Dim Tstidref As BlockReference = Acttrans.GetObject(idTmp, OpenMode.ForRead)
-                        Dim TstBtr As BlockTableRecord = Acttrans.GetObject(Tstidref.BlockTableRecord, OpenMode.ForRead)
+                    For Each InsHnd As Long In InsHnds
+                        Dim idTmp As ObjectId = Actdb.GetObjectId(False, New Handle(InsHnd), 0)
+                        Dim InsRef As BlockReference = Acttrans.GetObject(idTmp, OpenMode.ForRead)
+                        Dim TstBtr As BlockTableRecord = Acttrans.GetObject(InsRef.BlockTableRecord, OpenMode.ForRead)
                         For RowInd As Int16 = 0 To PrcGrd.RowCount - 1
                             ' Names are compared without regard to case, and picking only ticks
                             ' rows; it never clears one.
