@@ -37,12 +37,12 @@ Public Module BlkCmdUtils
                 ' Each insert gets its own transaction, so each break is committed on its own
                 ' before the next insert is handled.
                 Using oTrx As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
-                    Dim sblck As BlockReference = CType(scObjId.GetObject(OpenMode.ForWrite), BlockReference)
+                    Dim scBref As BlockReference = CType(scObjId.GetObject(OpenMode.ForWrite), BlockReference)
                     ' The crossing window is a 0.2 by 0.2 square centred on the insert position at
                     ' Z 0. For example, position (10,5) gives corners (9.9,4.9) and (10.1,5.1), so
                     ' an object must pass within 0.1 of the insert point.
-                    Dim selPt1 As Point3d = New Point3d(sblck.Position.X - 0.1, sblck.Position.Y - 0.1, 0)
-                    Dim selPt2 As Point3d = New Point3d(sblck.Position.X + 0.1, sblck.Position.Y + 0.1, 0)
+                    Dim selPt1 As Point3d = New Point3d(scBref.Position.X - 0.1, scBref.Position.Y - 0.1, 0)
+                    Dim selPt2 As Point3d = New Point3d(scBref.Position.X + 0.1, scBref.Position.Y + 0.1, 0)
                     ' Setup crossing selordset 
                     Dim selFilter As SelectionFilter
                     Dim slFilter As List(Of TypedValue) = New List(Of TypedValue)
@@ -53,7 +53,7 @@ Public Module BlkCmdUtils
                     Dim selRES As PromptSelectionResult = SupExtEditor.ActEdt.SelectCrossingWindow(selPt1, selPt2, selFilter)
                     If selRES.Status = PromptStatus.OK Then
                         ' The single break point is the insert position itself.
-                        Dim slPnts As New List(Of Point3d)(New Point3d() {sblck.Position})
+                        Dim slPnts As New List(Of Point3d)(New Point3d() {scBref.Position})
                         ' Only the first object returned is broken, even when several cross the
                         ' window.
                         Dim oId As ObjectId = selRES.Value.GetObjectIds()(0)
@@ -664,19 +664,19 @@ Public Module BlkCmdUtils
                         Dim btBlck As BlockTableRecord = SupExtDatabase.BlockRecByName(SupExtDatabase.ActDbs, bName, OpenMode.ForWrite)
                         ' Retrieve asoc blk attributes
                         For Each scObjId As ObjectId In oIDs
-                            Dim scNinst As BlockReference = CType(scObjId.GetObject(OpenMode.ForWrite), BlockReference)
+                            Dim oldInst As BlockReference = CType(scObjId.GetObject(OpenMode.ForWrite), BlockReference)
                             ' Attribute values are read by tag from the old insert and passed to
                             ' the new one.
-                            Dim attRefs As Dictionary(Of String, String) = SupExtBlockRef.GetAttributes(scNinst)
+                            Dim attRefs As Dictionary(Of String, String) = SupExtBlockRef.GetAttributes(oldInst)
                             ' A single averaged scale replaces the old insert's scale factors.
-                            Dim brkInst As BlockReference = SupExtBlockRec.AddInsert(SupExtEditor.ActSpc, btBlck, scNinst.Position, SupExtScale3d.Average2d(scNinst.ScaleFactors), scNinst.Rotation, attRefs)
-                            brkInst.SetPropertiesFrom(scNinst)
+                            Dim brkInst As BlockReference = SupExtBlockRec.AddInsert(SupExtEditor.ActSpc, btBlck, oldInst.Position, SupExtScale3d.Average2d(oldInst.ScaleFactors), oldInst.Rotation, attRefs)
+                            brkInst.SetPropertiesFrom(oldInst)
                             ' SwapIdWith exchanges ids and handles, carrying xdata and the
                             ' extension dictionary along, so anything that referred to the old
                             ' insert now finds the new one; the old geometry is then erased under
                             ' the id the new insert had.
-                            scNinst.SwapIdWith(brkInst.ObjectId, True, True)
-                            scNinst.Erase()
+                            oldInst.SwapIdWith(brkInst.ObjectId, True, True)
+                            oldInst.Erase()
                         Next
                         oTrx.Commit()
                     End Using
