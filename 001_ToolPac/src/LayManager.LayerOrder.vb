@@ -58,12 +58,12 @@ Partial Public Class LayManager
             End Using
         End Using
         Dim Laytb As LayerTableRecord
-        Dim Pthfn As String
+        Dim OutFil As String
         For Each KvpLay As KeyValuePair(Of ObjectId, ObjectIdCollection) In DicLay
             Laytb = TrnAct.GetObject(KvpLay.Key, OpenMode.ForRead)
             ' The file name is the layer name, e.g. layer Walls becomes Walls.dwg in the chosen
             ' folder.
-            Pthfn = PthInf.SelectedPath & "/" & Laytb.Name & ".dwg"
+            OutFil = PthInf.SelectedPath & "/" & Laytb.Name & ".dwg"
             ' This builds a new default drawing that is not attached to any document.
             Using Datx As New Database(True, False)
                 With Datx
@@ -74,15 +74,15 @@ Partial Public Class LayManager
                     DatBas.WblockCloneObjects(KvpLay.Value, SymbolUtilityServices.GetBlockModelSpaceId(Datx), New IdMapping,
                         DuplicateRecordCloning.Replace, False)
                     Call DbZoomExtents(Datx)
-                    If File.Exists(Pthfn) Then
-                        Dim Dupfn As String = Path.ChangeExtension(Pthfn, "bak")
+                    If File.Exists(OutFil) Then
+                        Dim Dupfn As String = Path.ChangeExtension(OutFil, "bak")
                         ' File.Copy without overwrite fails if the target exists, so the old
                         ' backup is deleted first. Only one backup generation is kept, e.g.
                         ' Walls.dwg is copied to Walls.bak.
                         File.Delete(Dupfn)
-                        File.Copy(Pthfn, Dupfn)
+                        File.Copy(OutFil, Dupfn)
                     End If
-                    .SaveAs(Pthfn, DwgVersion.Newest)
+                    .SaveAs(OutFil, DwgVersion.Newest)
                 End With
             End Using
             ' Counts one file for each layer entry, including layers with no objects.
