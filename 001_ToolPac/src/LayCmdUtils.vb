@@ -31,8 +31,8 @@ Public Module LayCmdUtils
                 Dim CurEnt As Entity = Res.ObjectId.GetObject(OpenMode.ForRead)
                 Lay = CurEnt.LayerId.GetObject(OpenMode.ForWrite)
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, vbLf & "DS> Removing all objects on layer [" & Lay.Name & "]", True)
-                Dim OjbLst As List(Of ObjectId) = SupExtLayer.GetObjects(Lay)
-                SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs, OjbLst)
+                Dim ObjLst As List(Of ObjectId) = SupExtLayer.GetObjects(Lay)
+                SupExtDatabase.ObjectErase(SupExtDatabase.ActDbs, ObjLst)
                 Xtn.Commit()
             End Using
         End If
@@ -66,8 +66,8 @@ Public Module LayCmdUtils
                         Dim DesEnt As Entity = Res.ObjectId.GetObject(OpenMode.ForRead)
                         SupExtEditor.EchoString(SupExtEditor.ActEdt, vbLf & "DS> Moving layer [" + OriEnt.Layer + "] to [" + DesEnt.Layer + "]", True)
                         Dim OriLay As LayerTableRecord = OriEnt.LayerId.GetObject(OpenMode.ForRead)
-                        Dim OjbLst As List(Of ObjectId) = SupExtLayer.GetObjects(OriLay)
-                        For Each ObjId As ObjectId In OjbLst
+                        Dim ObjLst As List(Of ObjectId) = SupExtLayer.GetObjects(OriLay)
+                        For Each ObjId As ObjectId In ObjLst
                             Dim CurEnt As Entity = ObjId.GetObject(OpenMode.ForWrite, False, True)
                             CurEnt.LayerId = DesEnt.LayerId
                         Next
@@ -111,11 +111,11 @@ Public Module LayCmdUtils
             Using Xtn As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
                 CurEnt = Res.ObjectId.GetObject(OpenMode.ForRead)
                 Dim Lay As LayerTableRecord = CurEnt.LayerId.GetObject(OpenMode.ForWrite)
-                Dim OjbLst As List(Of ObjectId) = SupExtLayer.GetObjects(Lay)
-                SupExtEditor.EchoString(SupExtEditor.ActEdt, vbLf & "DS> Total of (" & OjbLst.Count & ") objects on layer [" & Lay.Name & "]", True)
+                Dim ObjLst As List(Of ObjectId) = SupExtLayer.GetObjects(Lay)
+                SupExtEditor.EchoString(SupExtEditor.ActEdt, vbLf & "DS> Total of (" & ObjLst.Count & ") objects on layer [" & Lay.Name & "]", True)
                 SupExtEditor.EchoString(SupExtEditor.ActEdt, vbLf & "DS> Regard objects as Previous Selection Set !!!", True)
                 ' The ids become the implied selection for the next command.
-                SupExtEditor.ActEdt.SetImpliedSelection(OjbLst.ToArray)
+                SupExtEditor.ActEdt.SetImpliedSelection(ObjLst.ToArray)
                 Xtn.Commit()
             End Using
         End If
