@@ -606,10 +606,10 @@ Public Module LinkSupport
 
         ' Solids are appended first, then borders, then text, so fills are created before the
         ' lines and text that sit on them.
-        For Each NldObJ As Solid In SldLst
-            BlkRec.AppendEntity(NldObJ)
-            TrnAct.AddNewlyCreatedDBObject(NldObJ, True)
-            NldObJ.Dispose()
+        For Each SldObj As Solid In SldLst
+            BlkRec.AppendEntity(SldObj)
+            TrnAct.AddNewlyCreatedDBObject(SldObj, True)
+            SldObj.Dispose()
         Next
 
         For Each BrdObj As Polyline In BrdLst
