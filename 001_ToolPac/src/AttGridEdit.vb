@@ -211,12 +211,12 @@ Public Class AttGridEdit
             '--- Build DropDown List
             Using ATrx As Transaction = ActDbs.TransactionManager.StartTransaction
                 OidCol.Clear()
-                For Each ToyId As ObjectId In EdtRes.Value.GetObjectIds
-                    Dim TgtBrf As BlockReference = ToyId.GetObject(OpenMode.ForRead)
+                For Each TgtId As ObjectId In EdtRes.Value.GetObjectIds
+                    Dim TgtBrf As BlockReference = TgtId.GetObject(OpenMode.ForRead)
                     ' Inserts without attributes are left out of both the block list and OidCol.
                     If TgtBrf.AttributeCollection.Count <= 0 Then Continue For
                     SupExtStrings.CheckAdd(BlkLst, TgtBrf.Name)
-                    OidCol.Add(ToyId)
+                    OidCol.Add(TgtId)
                 Next
                 ATrx.Commit()
             End Using
