@@ -167,7 +167,7 @@ Public Module GenCurves
       Dim KeyOne As String
       Dim KeyTwo As String
       Dim ValOne As Double
-      Dim VaLtwo As Double
+      Dim ValTwo As Double
       ' The -1 values mark "unknown". The fill-in block after the Select only computes values
       ' still below zero, so anything entered directly is kept.
       CurveSetup(CurveSolve)
@@ -179,10 +179,10 @@ Public Module GenCurves
       KeyOne = Mid(KnoOne, 1, 2)
       ValOne = CDbl(Mid(KnoOne, 3, 100))
       KeyTwo = Mid(KnoTwo, 1, 2)
-      VaLtwo = CDbl(Mid(KnoTwo, 3, 100))
+      ValTwo = CDbl(Mid(KnoTwo, 3, 100))
       ' Sorting the two keys alphabetically means each pair needs only one Case, in letter order.
       If KeyOne > KeyTwo Then
-         Dmp = ValOne : ValOne = VaLtwo : VaLtwo = Dmp
+         Dmp = ValOne : ValOne = ValTwo : ValTwo = Dmp
          KeyDmp = KeyOne : KeyOne = KeyTwo : KeyTwo = KeyDmp
       End If
       With CurveSolve
@@ -193,7 +193,7 @@ Public Module GenCurves
          Select Case KeyDmp
             Case "BC"
                .Bulge = ValOne
-               .ChdDis = VaLtwo
+               .ChdDis = ValTwo
                ' A zero bulge gives no radius, so the curve is left unsolved.
                If .Bulge <> 0 Then
                   .IntAng = ATan(Abs(.Bulge)) * 4.0
@@ -203,37 +203,37 @@ Public Module GenCurves
                End If
             Case "CD"
                .ChdDis = ValOne
-               .IntAng = Deg2Rad(VaLtwo)
+               .IntAng = Deg2Rad(ValTwo)
                .Radius = (.ChdDis / (2.0 * Sin(.IntAng / 2.0)))
                Pass = True
             Case "CR"
                .ChdDis = ValOne
-               .Radius = VaLtwo
+               .Radius = ValTwo
                .ArcLen = 2.0 * .Radius * ArcSin(.ChdDis / (2.0 * .Radius))
                .IntAng = .ArcLen / .Radius
                Pass = True
             Case "DR"
                .IntAng = Deg2Rad(ValOne)
-               .Radius = VaLtwo
+               .Radius = ValTwo
                Pass = True
             Case "DL"
                .IntAng = Deg2Rad(ValOne)
-               .ArcLen = VaLtwo
+               .ArcLen = ValTwo
                .Radius = .ArcLen / .IntAng
                Pass = True
             Case "DT"
                .IntAng = Deg2Rad(ValOne)
-               .TanLen = VaLtwo
+               .TanLen = ValTwo
                .Radius = .TanLen / (Sin(.IntAng / 2.0) / Cos(.IntAng / 2.0))
                Pass = True
             Case "LR"
                .ArcLen = ValOne
-               .Radius = VaLtwo
+               .Radius = ValTwo
                .IntAng = .ArcLen / .Radius
                Pass = True
             Case "RT"
                .Radius = ValOne
-               .TanLen = VaLtwo
+               .TanLen = ValTwo
                .IntAng = 2.0 * ATan(.TanLen / .Radius)
                Pass = True
          End Select    'Type of Data
