@@ -20,9 +20,9 @@ Public Class LyoBatchProc
 
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' The layout names are read inside a transaction that is committed at once.
-        Using ThisTranslat As Transaction = ActDbs.TransactionManager.StartTransaction
+        Using ThisTrans As Transaction = ActDbs.TransactionManager.StartTransaction
             LyoLst.Items.AddRange(SupExtEditor.LayoutList(ActEdt).ToArray)
-            ThisTranslat.Commit()
+            ThisTrans.Commit()
         End Using
 
         ' Model is never checked by default; only paper layouts are preselected.
@@ -94,22 +94,22 @@ Public Class LyoBatchProc
                 For I As Integer = 0 To LyoLst.Items.Count - 1
                     If LyoLst.GetItemChecked(I) Then
                         Dim ThisDb As Database = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
-                        Using ThisTranslat As Transaction = ThisDb.TransactionManager.StartTransaction
+                        Using ThisTrans As Transaction = ThisDb.TransactionManager.StartTransaction
                             Dim bt As BlockTable = ThisDb.BlockTableId.GetObject(OpenMode.ForRead)
                             For Each btrId As ObjectId In bt
-                                Dim btr As BlockTableRecord = ThisTranslat.GetObject(btrId, OpenMode.ForRead)
+                                Dim btr As BlockTableRecord = ThisTrans.GetObject(btrId, OpenMode.ForRead)
                                 If btr.IsLayout Then
                                     Dim lay As Layout =
-                                        ThisTranslat.GetObject(btr.LayoutId, OpenMode.ForRead)
+                                        ThisTrans.GetObject(btr.LayoutId, OpenMode.ForRead)
                                     ' Layout names must match the checked list items exactly.
                                     If LyoLst.CheckedItems.Contains(lay.LayoutName) Then
                                         For Each objId As ObjectId In btr
                                             Using ent As Entity =
-                                                ThisTranslat.GetObject(objId, OpenMode.ForRead, False, True)
+                                                ThisTrans.GetObject(objId, OpenMode.ForRead, False, True)
                                                 If TypeOf (ent) Is BlockReference Then
                                                     Dim br As BlockReference = CType(ent, BlockReference)
                                                     Dim BlkRecLkp As BlockTableRecord =
-                                                        ThisTranslat.GetObject(br.BlockTableRecord, OpenMode.ForRead, False, True)
+                                                        ThisTrans.GetObject(br.BlockTableRecord, OpenMode.ForRead, False, True)
                                                     ' Block names come from the highlighted items of
                                                     ' BlkLst, not from checks. The match is exact and
                                                     ' case-sensitive.
@@ -120,7 +120,7 @@ Public Class LyoBatchProc
                                                             ' erased.
                                                             For Each arId As ObjectId In br.AttributeCollection
                                                                 Dim AttLyo As AttributeReference =
-                                                                    ThisTranslat.GetObject(
+                                                                    ThisTrans.GetObject(
                                                                         arId, OpenMode.ForWrite, False, True)
                                                                 AttLyo.Erase()
                                                             Next
@@ -136,7 +136,7 @@ Public Class LyoBatchProc
                                     End If
                                 End If
                             Next
-                            ThisTranslat.Commit()
+                            ThisTrans.Commit()
                         End Using
                     End If
                     ' Progress counts every list item, checked or not. For example, item 3 of 8
