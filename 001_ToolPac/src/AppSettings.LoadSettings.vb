@@ -332,9 +332,9 @@ Partial Public Class AppSettings
       HovTxt = CStr(RegGetValue("ToolPac", "Hover", "TxtStr", HovTxt))
 
       'SET HOVER STACKING METHOD
-      Dim UsgNes As Boolean = CBool(RegGetValue("ToolPac", "Hover", "UseNes", True))
+      Dim UseNes As Boolean = CBool(RegGetValue("ToolPac", "Hover", "UseNes", True))
       ' Only one of the two stacking radio buttons is set; the default True picks HovNes.
-      If UsgNes Then
+      If UseNes Then
         HovNes.Checked = True
       Else
         HovPri.Checked = True
