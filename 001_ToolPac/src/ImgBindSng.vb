@@ -324,7 +324,7 @@ Public Class ImgBindSng
 
             Dim PixCnt As UInteger = 0
 
-            Dim PixFiz As Single
+            Dim PixPct As Single
             Dim ImgSiz As UInteger
             Dim ColFzz As Byte
 
@@ -347,9 +347,9 @@ Public Class ImgBindSng
             SupExtEditor.ProgressStop(SupExtEditor.ActEdt)
 
             ImgSiz = CType((WrkBmp.Width * WrkBmp.Height), UInteger)
-            PixFiz = CType((PixCnt / ImgSiz) * 100, Single)
+            PixPct = CType((PixCnt / ImgSiz) * 100, Single)
 
-            MsgBox(PixCnt.ToString & " of " & ImgSiz.ToString & " pixels would be created, or " & PixFiz.ToString("0.0") & "%", MsgBoxStyle.Information, "Optimization")
+            MsgBox(PixCnt.ToString & " of " & ImgSiz.ToString & " pixels would be created, or " & PixPct.ToString("0.0") & "%", MsgBoxStyle.Information, "Optimization")
 
         End If
 
