@@ -105,15 +105,15 @@ Public Class GenCurve
         ' The center is where the perpendicular bisectors of the two sub-chords meet. The 5-unit
         ' offsets only give each bisector a second point.
         Dim BegMid As Point3d = SupGenMath.PntPolar(BegPnt, SupGenMath.Azimuth(BegPnt, CrvPnt), SupGenMath.Distance(BegPnt, CrvPnt, False) / 2, Double.MinValue)                    'using midpoints
-        Dim OndMid As Point3d = SupGenMath.PntPolar(CrvPnt, SupGenMath.Azimuth(CrvPnt, EndPnt), SupGenMath.Distance(CrvPnt, EndPnt, False) / 2, Double.MinValue)                    'and relations to off-set tangent
+        Dim EndMid As Point3d = SupGenMath.PntPolar(CrvPnt, SupGenMath.Azimuth(CrvPnt, EndPnt), SupGenMath.Distance(CrvPnt, EndPnt, False) / 2, Double.MinValue)                    'and relations to off-set tangent
         Dim BegAft As Point3d = PntPolar(BegMid, SupGenMath.Azimuth(BegPnt, CrvPnt) + 90, 5, Double.MinValue)
         Dim BegFor As Point3d = PntPolar(BegMid, SupGenMath.Azimuth(BegPnt, CrvPnt) + 270, 5, Double.MinValue)   'get a point in front and behind the perpendicular
-        Dim OndAft As Point3d = PntPolar(OndMid, SupGenMath.Azimuth(CrvPnt, EndPnt) + 90, 5, Double.MinValue)
-        Dim OndFor As Point3d = PntPolar(OndMid, SupGenMath.Azimuth(CrvPnt, EndPnt) + 270, 5, Double.MinValue)
-        MidVal = SupGenMath.PntIntDirDir(BegMid, BegFor, OndMid, OndFor, CenPnt)
+        Dim EndAft As Point3d = PntPolar(EndMid, SupGenMath.Azimuth(CrvPnt, EndPnt) + 90, 5, Double.MinValue)
+        Dim EndFor As Point3d = PntPolar(EndMid, SupGenMath.Azimuth(CrvPnt, EndPnt) + 270, 5, Double.MinValue)
+        MidVal = SupGenMath.PntIntDirDir(BegMid, BegFor, EndMid, EndFor, CenPnt)
         ' If the first pair of offset points returns 0, the points on the other side are tried.
         If MidVal = 0 Then
-            MidVal = SupGenMath.PntIntDirDir(BegMid, BegAft, OndMid, OndAft, CenPnt)
+            MidVal = SupGenMath.PntIntDirDir(BegMid, BegAft, EndMid, EndAft, CenPnt)
         End If
 
         If MidVal > 0 Then         'if an Intersection was found then
