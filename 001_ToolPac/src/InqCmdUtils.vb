@@ -748,18 +748,18 @@ Public Module InqCmdUtils
                                 ' the first edge and Height the second.
                                 Dim m_Theta As String = SupGenDouble.ToDegrees(m_Vex1.Angle).ToString("0.0000")
                                 Dim m_Width As String = m_Vex1.Length.ToString("0.00")
-                                Dim m_Heght As String = m_Vex2.Length.ToString("0.00")
+                                Dim m_Height As String = m_Vex2.Length.ToString("0.00")
                                 Dim m_Closd As String = CStr(IIf(m_Poly.Closed, "Y", "N"))
 
                                 ' Row values must match the columns added above, which include ID
                                 ' only when labelling was chosen.
                                 If m_Ores.StringResult = "Yes" Then
-                                    myGrid.Rows.Add(m_Item1, m_Cntr1, m_Area1, m_Length, m_Theta, m_Width, m_Heght, m_Closd)
+                                    myGrid.Rows.Add(m_Item1, m_Cntr1, m_Area1, m_Length, m_Theta, m_Width, m_Height, m_Closd)
                                     ' The label is centred on the centroid and rotated to the
                                     ' first edge.
                                     SupExtBlockRec.AddMtext(SupExtEditor.ActSpc, m_Cntr, m_Vex1.Angle, AttachmentPoint.MiddleCenter, m_Item.ToString)
                                 Else
-                                    myGrid.Rows.Add(m_Cntr1, m_Area1, m_Length, m_Theta, m_Width, m_Heght, m_Closd)
+                                    myGrid.Rows.Add(m_Cntr1, m_Area1, m_Length, m_Theta, m_Width, m_Height, m_Closd)
                                 End If
                                 ' The counter advances only for accepted rectangles, so IDs stay
                                 ' consecutive.
