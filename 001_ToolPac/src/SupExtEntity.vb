@@ -562,8 +562,8 @@ Public Module SupExtEntity
                     nd = PlyTmp.NumberOfVertices - 1
                     md = 0
                 End If
-                Dim Scg As New Segment With {.BegPnt = PlyTmp.GetPoint3dAt(nd), .EndPnt = PlyTmp.GetPoint3dAt(md), .BulFac = PlyTmp.GetBulgeAt(nd)}
-                Segments.Add(Scg)
+                Dim NewSgm As New Segment With {.BegPnt = PlyTmp.GetPoint3dAt(nd), .EndPnt = PlyTmp.GetPoint3dAt(md), .BulFac = PlyTmp.GetBulgeAt(nd)}
+                Segments.Add(NewSgm)
             Next
         End If
     End Function
@@ -1058,12 +1058,12 @@ Public Module SupExtEntity
             For i As Integer = LBound(ExtDat) To UBound(ExtDat)
                 Dim NewStr As String = CStr(ExtDat(i))
                 ' The key is the text before the first "¦" and the value is everything after it,
-                ' so values may contain "¦" but keys cannot. NimInt > 0 also drops entries with an
+                ' so values may contain "¦" but keys cannot. SepPos > 0 also drops entries with an
                 ' empty key. With duplicate keys, ignoring case, the first one wins.
-                Dim NimInt As Integer = NewStr.IndexOf("¦")
-                If NimInt > 0 Then
-                    Dim IdcStr As String = NewStr.Substring(0, NimInt)
-                    Dim DatStr As String = NewStr.Substring(NimInt + 1)
+                Dim SepPos As Integer = NewStr.IndexOf("¦")
+                If SepPos > 0 Then
+                    Dim IdcStr As String = NewStr.Substring(0, SepPos)
+                    Dim DatStr As String = NewStr.Substring(SepPos + 1)
                     ' The returned dictionary compares keys ignoring case.
                     If Not GetExtended.ContainsKey(IdcStr) Then
                         GetExtended.Add(IdcStr, DatStr)
