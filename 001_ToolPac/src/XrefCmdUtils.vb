@@ -265,8 +265,8 @@ Public Module XrefCmdUtils
             ' If there are no inserts, the list stays empty and every xref definition without an
             ' insert nested in another block is detached.
             If (nSet.Count > 0) Then
-                For Each MyAri As Long In nSet
-                    Dim MyBid As ObjectId = MyDbs.GetObjectId(False, New Handle(MyAri), 0)
+                For Each MyHnd As Long In nSet
+                    Dim MyBid As ObjectId = MyDbs.GetObjectId(False, New Handle(MyHnd), 0)
                     Dim MyBrf As BlockReference = MyBid.GetObject(OpenMode.ForRead)
                     Dim MyBtr As BlockTableRecord = MyBrf.BlockTableRecord.GetObject(OpenMode.ForRead)
                     If MyBtr.IsFromExternalReference Then
