@@ -50,7 +50,7 @@ Public Class QuickKeys
         Dim [Alias] As String
         Dim cmdStr As String
         Dim Dsc As String
-        Dim Mld As String
+        Dim cmdNam As String
         Dim cnt As Integer
         Dim DefFil As String = My.Application.Info.DirectoryPath & "/quikrun.lsp"
 
@@ -68,12 +68,12 @@ Public Class QuickKeys
             [Alias] = PrcGrd.Item(0, idx).Value
             cmdStr = PrcGrd.Item(1, idx).Value
             Dsc = PrcGrd.Item(2, idx).Value
-            Mld = SplitFirst(cmdStr, " ")
+            cmdNam = SplitFirst(cmdStr, " ")
 
-            ' If Mld is not a command of this assembly and the entry is not already a LISP
+            ' If cmdNam is not a command of this assembly and the entry is not already a LISP
             ' expression, it is wrapped as a call to the LISP function c:<command>. The text then
             ' starts with "(" and takes the defun branch below.
-            If SupExtStrings.Contains(comList, Mld, True) Then
+            If SupExtStrings.Contains(comList, cmdNam, True) Then
                 'Nothing
             ElseIf Mid(cmdStr, 1, 1) <> "(" Then
                 cmdStr = "(c:" & cmdStr & ")"
@@ -257,7 +257,7 @@ Public Class QuickKeys
         Dim impFil As String
         Dim [Alias] As String
         Dim Dsc As String
-        Dim Mld As String
+        Dim cmdNam As String
         Dim kFil As Integer
         Dim xFil As String
         Dim idx As Integer
@@ -282,9 +282,9 @@ Public Class QuickKeys
                 [Alias] = LineInput(1)
                 Dsc = LineInput(1)
                 If OptStr = "QK2" Then
-                    Mld = LineInput(1)
+                    cmdNam = LineInput(1)
                 Else
-                    Mld = ""
+                    cmdNam = ""
                 End If
                 rfound = False
                 For ridx = 0 To PrcGrd.RowCount - 1
@@ -296,7 +296,7 @@ Public Class QuickKeys
                         If Ans = MsgBoxResult.Yes Then
                             PrcGrd.Item(0, ridx).Value = [Alias]
                             PrcGrd.Item(1, ridx).Value = Dsc
-                            PrcGrd.Item(2, ridx).Value = Mld
+                            PrcGrd.Item(2, ridx).Value = cmdNam
                         End If
                         rfound = True
                         Exit For
@@ -304,7 +304,7 @@ Public Class QuickKeys
                 Next
 
                 If Not rfound Then
-                    PrcGrd.Rows.Add(New Object() {[Alias], Dsc, Mld})
+                    PrcGrd.Rows.Add(New Object() {[Alias], Dsc, cmdNam})
                 End If
             Next
             Finally
