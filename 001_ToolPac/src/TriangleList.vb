@@ -9,7 +9,7 @@ Public Module TriangleList
     ''' triangle encloses gets -32767. Without UseInd, such a point keeps its elevation.
     ''' </summary>
     Public Sub ElevatePoints(TriLst As List(Of Triangle), ByRef PntLst As List(Of Point3d), Optional UseInd As Boolean = True)
-        Dim Qck As Int32
+        Dim Cols As Int32
         Dim TriInd As List(Of TriIndex)
         Dim EncEle As Double
         Dim Rows As Int32
@@ -64,12 +64,12 @@ Public Module TriangleList
                 ' Assigning a Double to Int32 rounds to nearest, so X 11 with ColInc 2 gives cell
                 ' 6 (5.5 rounds to even).
                 Rows = (PntLst(Pnts).Y - Tris.MinPoint.Y) / RowInc
-                Qck = (PntLst(Pnts).X - Tris.MinPoint.X) / ColInc
+                Cols = (PntLst(Pnts).X - Tris.MinPoint.X) / ColInc
                 For Tris3 = 0 To TriInd.Count - 1
                     ' Strict comparisons against the padded bounds accept cells from the floored
                     ' minimum through the ceiling maximum.
                     If Rows > TriInd(Tris3).BotRow AndAlso Rows < TriInd(Tris3).TopRow Then
-                        If Qck > TriInd(Tris3).LftCol AndAlso Qck < TriInd(Tris3).RgtCol Then
+                        If Cols > TriInd(Tris3).LftCol AndAlso Cols < TriInd(Tris3).RgtCol Then
                             ' Grid overlap only shortlists triangles. The exact Encloses test
                             ' decides, and the first enclosing triangle wins.
                             If TriLst(Tris3).Encloses(PntLst(Pnts)) Then
@@ -218,17 +218,17 @@ Public Module TriangleList
         For Each NewTri In TriLst
             Sgms = NewTri.Segments
 
-            For Each NewNew In Sgms
+            For Each NewSgm In Sgms
                 ' The key is built from the begin and end points in order, so each copy must be
                 ' normalized before keying for both triangles' copies to match.
-                NewNew.Normalize()
+                NewSgm.Normalize()
                 ' Only X and Y, rounded to two decimals, form the key, and Z is ignored. Endpoints
                 ' within about 0.005 of each other are treated as one, so 10.004 and 9.996 both
                 ' give "10.00".
-                VerSgmSig = NewNew.BegPnt.X.ToString("0.00") & "|" & NewNew.BegPnt.Y.ToString("0.00") & "|" & NewNew.EndPnt.X.ToString("0.00") & "|" & NewNew.EndPnt.Y.ToString("0.00")
+                VerSgmSig = NewSgm.BegPnt.X.ToString("0.00") & "|" & NewSgm.BegPnt.Y.ToString("0.00") & "|" & NewSgm.EndPnt.X.ToString("0.00") & "|" & NewSgm.EndPnt.Y.ToString("0.00")
                 If Not VerSgm.ContainsKey(VerSgmSig) Then
                     VerSgm.Add(VerSgmSig, 1)
-                    SingVerSgm.Add(VerSgmSig, NewNew)
+                    SingVerSgm.Add(VerSgmSig, NewSgm)
                 Else
                     Sig31 = VerSgm(VerSgmSig)
                     VerSgm(VerSgmSig) = Sig31 + 1
