@@ -34,7 +34,7 @@ Public Module Triangulation
         Dim NewCenter As Point3d
         Dim NewPnt As Point3d
         Dim HoldExt As Extents3d
-        Dim Vrb3 As Boolean
+        Dim KepTri As Boolean
 
         NuPnts.AddRange(PntLst.ToArray)
         NuPnts.PurgeDups(False)
@@ -162,7 +162,7 @@ Public Module Triangulation
 
         If Nr > 0 Then
             For Gim1 = 0 To Nr - 1
-                Vrb3 = True
+                KepTri = True
                 Dim Pntr10 As Point3d = NuPnts(NV1(Gim1))
                 Dim Pntr11 As Point3d = NuPnts(nv2(Gim1))
                 Dim Pntr12 As Point3d = NuPnts(nv4(Gim1))
@@ -170,8 +170,8 @@ Public Module Triangulation
                 NewTri = New Triangle(Pntr10, Pntr11, Pntr12, 0)
                 ' With IsPoly, a triangle is kept only when SupExtPoint3d.Encloses accepts its
                 ' centre against the input points in their given order.
-                If IsPoly Then Vrb3 = SupExtPoint3d.Encloses(PntLst, NewTri.Centroid)
-                If Vrb3 Then Triangulate.Add(NewTri)
+                If IsPoly Then KepTri = SupExtPoint3d.Encloses(PntLst, NewTri.Centroid)
+                If KepTri Then Triangulate.Add(NewTri)
             Next
         End If
 
