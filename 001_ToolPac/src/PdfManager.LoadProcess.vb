@@ -165,12 +165,12 @@ Partial Public Class PdfManager
             insPnt.X = InsHor.Text
             insPnt.Y = InsVer.Text
             Dim Offset As Double = 0
-            Dim ptMni As New PointXYZ
-            Dim ptMxi As New PointXYZ
-            ptMni.X = Double.MaxValue
-            ptMni.Y = Double.MaxValue
-            ptMxi.X = Double.MinValue
-            ptMxi.Y = Double.MinValue
+            Dim ptMin As New PointXYZ
+            Dim ptMax As New PointXYZ
+            ptMin.X = Double.MaxValue
+            ptMin.Y = Double.MaxValue
+            ptMax.X = Double.MinValue
+            ptMax.Y = Double.MinValue
             Cursor = Cursors.WaitCursor
             DoEvents()
             For Each pPag As Integer In PagLst.SelectedIndices
@@ -188,10 +188,10 @@ Partial Public Class PdfManager
                     Dim minPt As PointXYZ
                     Dim maxPt As PointXYZ
                     ObjBoundingBoxX(insID, minPt, maxPt)
-                    ptMni.X = Math.Min(ptMni.X, minPt.X)
-                    ptMni.Y = Math.Min(ptMni.Y, minPt.Y)
-                    ptMxi.X = Math.Max(ptMxi.X, maxPt.X)
-                    ptMxi.Y = Math.Max(ptMxi.Y, maxPt.Y)
+                    ptMin.X = Math.Min(ptMin.X, minPt.X)
+                    ptMin.Y = Math.Min(ptMin.Y, minPt.Y)
+                    ptMax.X = Math.Max(ptMax.X, maxPt.X)
+                    ptMax.Y = Math.Max(ptMax.Y, maxPt.Y)
                     Offset = maxPt.X - minPt.X
                     If InsExp.Checked Then
                         If Not InsertExplodeX(insID) Then
@@ -209,7 +209,7 @@ Partial Public Class PdfManager
             Next
             Cursor = Cursors.Default
             DoEvents()
-            If ZomExt.Checked AndAlso ptMni.X <= ptMxi.X AndAlso ptMni.Y <= ptMxi.Y Then ZoomWindow(ActEdt, XYZ2P3D(ptMni), XYZ2P3D(ptMxi), 0.05F)
+            If ZomExt.Checked AndAlso ptMin.X <= ptMax.X AndAlso ptMin.Y <= ptMax.Y Then ZoomWindow(ActEdt, XYZ2P3D(ptMin), XYZ2P3D(ptMax), 0.05F)
             If ClsCom.Checked Then Close()
         Else
             MsgBox("No File Loaded", MsgBoxStyle.Exclamation, Me.Text)
