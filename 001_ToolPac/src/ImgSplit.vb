@@ -195,12 +195,12 @@ Public Class ImgSplit
     Private Sub ValChange(ChgAmt As Short)
         If SplLst.SelectedIndex > -1 Then
             Dim BrkPt As Integer
-            Dim Ou1() As String
+            Dim SplPrt() As String
             Dim S As String = SplLst.Text
-            Ou1 = S.Split(CChar(":"))
-            Dim LocVal As Integer = CInt(CSng(Ou1(1)))
+            SplPrt = S.Split(CChar(":"))
+            Dim LocVal As Integer = CInt(CSng(SplPrt(1)))
             BrkPt = LocVal + ChgAmt
-            If Ou1(0) = "H" Then
+            If SplPrt(0) = "H" Then
                 'Horiz element
                 If BrkPt > 10 And BrkPt < WrkBmp.Height - 10 Then SplLst.Items(SplLst.SelectedIndex) = "H:" + Format(BrkPt, "00000")
             Else
