@@ -131,14 +131,14 @@ Public Class ImgCaptureIns
                 ' 300.
                 ResRow.Text = Fix(DwgHgt / CDbl(VueHgt.Text)) + 1
                 ResCol.Text = Fix(DwgWid / CDbl(VueWid.Text)) + 1
-                Dim TcnHgt As Double = CInt(ResRow.Text) * CDbl(VueHgt.Text)
-                Dim TcnWid As Double = CInt(ResCol.Text) * CDbl(VueWid.Text)
+                Dim CovHgt As Double = CInt(ResRow.Text) * CDbl(VueHgt.Text)
+                Dim CovWid As Double = CInt(ResCol.Text) * CDbl(VueWid.Text)
                 ' The extra coverage is split evenly on both sides, so the result window is
                 ' centred on the target. In the example, 25 is added below and 25 above.
-                ResLLX.Text = CDbl(TarLLX.Text) - (TcnWid - DwgWid) * 0.5
-                ResLLY.Text = CDbl(TarLLY.Text) - (TcnHgt - DwgHgt) * 0.5
-                ResURX.Text = CDbl(TarURX.Text) + (TcnWid - DwgWid) * 0.5
-                ResURY.Text = CDbl(TarURY.Text) + (TcnHgt - DwgHgt) * 0.5
+                ResLLX.Text = CDbl(TarLLX.Text) - (CovWid - DwgWid) * 0.5
+                ResLLY.Text = CDbl(TarLLY.Text) - (CovHgt - DwgHgt) * 0.5
+                ResURX.Text = CDbl(TarURX.Text) + (CovWid - DwgWid) * 0.5
+                ResURY.Text = CDbl(TarURY.Text) + (CovHgt - DwgHgt) * 0.5
                 Accept.Enabled = True
             Else
                 Accept.Enabled = False
