@@ -580,14 +580,14 @@ WdgOut:
             AggDta.ColumnHeadersVisible = False
             Dim RowNrw As Integer = -1
             Dim ColNrw As Integer = -1
-            Dim VryLvl As String = ""
+            Dim PrvLvl As String = ""
             For Each ObjLoc As KeyValuePair(Of String, String) In LocFrl
                 Dim ValFrl As List(Of String)
                 ValFrl = New List(Of String)(ObjLoc.Key.Split("-"c))
                 ' A new row starts whenever the Y part differs from the previous key, so texts
                 ' share a row only if their bottoms match to 0.1. Cells fill left to right in X
                 ' order and are not aligned to columns across rows.
-                If ValFrl(0) = VryLvl Then
+                If ValFrl(0) = PrvLvl Then
                     ColNrw = ColNrw + 1
                     If ColNrw > AggDta.Columns.Count - 1 Then
                         AggDta.Columns.Add("_" + ColNrw.ToString, "")
@@ -599,7 +599,7 @@ WdgOut:
                     AggDta.Rows.Add(1)
                 End If
                 AggDta.Item(ColNrw, RowNrw).Value = ObjLoc.Value
-                VryLvl = ValFrl(0)
+                PrvLvl = ValFrl(0)
             Next
         End If
 
