@@ -19,8 +19,8 @@ Module LyoCmdUtils
             Dim Layouts As New List(Of String)
             Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim LayoutDict As DBDictionary = ActDbs.LayoutDictionaryId.GetObject(0)
-                For Each Zed As DictionaryEntry In LayoutDict
-                    Dim Layout As Layout = Trans.GetObject(Zed.Value, 0)
+                For Each LayoutEntry As DictionaryEntry In LayoutDict
+                    Dim Layout As Layout = Trans.GetObject(LayoutEntry.Value, 0)
                     If Layout.LayoutName.ToUpper <> "MODEL" Then
                         Layouts.Add(Layout.LayoutName)
                     End If
@@ -108,8 +108,8 @@ Module LyoCmdUtils
         Dim L2Views As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
-            For Each Zed As ObjectId In ViwTbl
-                Dim Vu As ViewTableRecord = Zed.GetObject(0)
+            For Each ViewId As ObjectId In ViwTbl
+                Dim Vu As ViewTableRecord = ViewId.GetObject(0)
                 Views.Add(Vu.Name, Vu.CategoryName)
             Next
             Dim BlkTbl As BlockTable = ActDbs.BlockTableId.GetObject(OpenMode.ForRead)
@@ -143,8 +143,8 @@ Module LyoCmdUtils
                                 Application.SetSystemVariable("CTAB", ItmName)
 
                                 Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
-                                For Each Zed As ObjectId In ViwTbl
-                                    Using Vu As ViewTableRecord = Zed.GetObject(0)
+                                For Each ViewId As ObjectId In ViwTbl
+                                    Using Vu As ViewTableRecord = ViewId.GetObject(0)
                                         If Vu.Name.ToUpper = ItmName.ToUpper Then
                                             Using ViewPort As New Viewport
                                                 ViewPort.SetDatabaseDefaults()
@@ -181,8 +181,8 @@ Module LyoCmdUtils
         Dim Views As New Dictionary(Of String, String)
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
-            For Each Zed As ObjectId In ViwTbl
-                Dim Vu As ViewTableRecord = Zed.GetObject(0)
+            For Each ViewId As ObjectId In ViwTbl
+                Dim Vu As ViewTableRecord = ViewId.GetObject(0)
                 Views.Add(Vu.Name, Vu.CategoryName)
             Next
             Trans.Commit()
