@@ -140,7 +140,7 @@ Partial Public Class DwgProcess
                 Dim LstDel As Boolean
 
                 Dim PrgIdx As Integer
-                Dim PrgOif As String
+                Dim PrgNam As String
                 Dim PrgChg As String
                 Dim PrgCon As String
                 Dim PrgFzn As String
@@ -687,7 +687,7 @@ Partial Public Class DwgProcess
                                         ' 6 linetype, 7 lineweight, 8 plot style name, 9 plot ("Y"
                                         ' or "N"), 10 description. An empty cell leaves that
                                         ' property as it is.
-                                        PrgOif = LayerPrcGrd.Item(0, PrgIdx).Value
+                                        PrgNam = LayerPrcGrd.Item(0, PrgIdx).Value
                                         PrgChg = LayerPrcGrd.Item(1, PrgIdx).Value
                                         PrgCon = LayerPrcGrd.Item(2, PrgIdx).Value
                                         PrgFzn = LayerPrcGrd.Item(3, PrgIdx).Value
@@ -702,8 +702,8 @@ Partial Public Class DwgProcess
                                         ' A row naming a layer the drawing lacks is skipped. The
                                         ' lookup uses the layer's current name, so a row that
                                         ' follows a rename must use the new name.
-                                        If DwgLyt.Has(PrgOif) Then
-                                            LstLys = tr.GetObject(DwgLyt(PrgOif), OpenMode.ForWrite)
+                                        If DwgLyt.Has(PrgNam) Then
+                                            LstLys = tr.GetObject(DwgLyt(PrgNam), OpenMode.ForWrite)
                                             If String.IsNullOrEmpty(PrgChg) = False Then
                                                 ' The rename is refused and reported when the new
                                                 ' name already exists. The other columns of the row
@@ -711,7 +711,7 @@ Partial Public Class DwgProcess
                                                 If DwgLyt.Has(PrgChg) = False Then
                                                     LstLys.Name = PrgChg
                                                 Else
-                                                    SupExtEditor.EchoString(SupExtEditor.ActEdt, "Layer Rename [" & PrgOif & "] to [" & PrgChg & "] Failed", True)
+                                                    SupExtEditor.EchoString(SupExtEditor.ActEdt, "Layer Rename [" & PrgNam & "] to [" & PrgChg & "] Failed", True)
                                                 End If
                                             End If
                                             ' "N" turns the layer off and any other non-empty text
