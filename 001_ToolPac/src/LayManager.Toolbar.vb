@@ -609,7 +609,7 @@ Partial Public Class LayManager
         Next
 
         Using FutGrd As New DataGridView
-            Dim TitDel As String
+            Dim TitSav As String
 
             With FutGrd
 
@@ -666,10 +666,10 @@ Partial Public Class LayManager
 
                 ' The form title is swapped only for the duration of SendToTable and is restored
                 ' afterwards.
-                TitDel = Text
+                TitSav = Text
                 Text = "Layer Report"
                 SupExtDataGrid.SendToTable(FutGrd)
-                Text = TitDel
+                Text = TitSav
 
             End With
         End Using
