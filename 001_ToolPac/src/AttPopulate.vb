@@ -42,12 +42,12 @@ Public Class AttPopulate
                         Dim Attrs As New Dictionary(Of String, String)              'get attributes 
                         If InsertGetX(objhnd, Insert, Attrs) AndAlso _
                            Insert.HasAtt AndAlso Attrs.ContainsKey(AttLst.Text) Then    'if att exists
-                            Dim Pfxi As String = Attrs(AttLst.Text).ToUpper     'set prospective value
+                            Dim AttVal As String = Attrs(AttLst.Text).ToUpper     'set prospective value
 
                             ' Data starts at row 1 after the header. Only the first matching row
                             ' is applied, because of the Exit For below.
                             For RowIdx = 1 To RowMax                            'for each data row
-                                If String.Equals(XlAry(RowIdx, ColPtr), Pfxi, StringComparison.OrdinalIgnoreCase) Then    'if key is equal
+                                If String.Equals(XlAry(RowIdx, ColPtr), AttVal, StringComparison.OrdinalIgnoreCase) Then    'if key is equal
                                     For ColIdx As Short = CShort(0) To CShort(ColMax)   'add table data to att set
                                         ' Only columns whose header names an attribute already on
                                         ' the insert are written; other columns are ignored.
