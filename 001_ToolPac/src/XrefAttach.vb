@@ -27,7 +27,7 @@ Public Class XrefAttach
                         SorDtb.ReadDwgFile(SorDwg, FileShare.ReadWrite, False, Nothing)
                         Using Trans = SorDtb.TransactionManager.StartTransaction
                             Using SorAbt = CType(Trans.GetObject(SorDtb.BlockTableId, OpenMode.ForRead), BlockTable)
-                                Dim Xbd = ObjectId.Null
+                                Dim BlkId = ObjectId.Null
                                 For AttIdx = 0 To AttGrd.RowCount - 1
                                     Dim XrfNam As String = AttGrd.Item(0, AttIdx).Value
                                     Dim XrfTyp As String = AttGrd.Item(1, AttIdx).Value
@@ -47,20 +47,20 @@ Public Class XrefAttach
                                     If Not SorAbt.Has(XrfNam) Then
                                         Select Case XrfTyp.ToUpper()
                                             Case "ATTACH"
-                                                Xbd = SorDtb.AttachXref(XrfFul, XrfNam)
+                                                BlkId = SorDtb.AttachXref(XrfFul, XrfNam)
                                             Case "OVERLAY"
-                                                Xbd = SorDtb.OverlayXref(XrfFul, XrfNam)
+                                                BlkId = SorDtb.OverlayXref(XrfFul, XrfNam)
                                             Case "INSERT"
                                                 ' Insert names the block after the file, not after
                                                 ' the Name column.
                                                 Dim BlkNam As String = System.IO.Path.GetFileNameWithoutExtension(XrfFul)
                                                 Using BlkDtb As New Database(False, False)
                                                     BlkDtb.ReadDwgFile(CStr(AttGrd.Item(8, AttIdx).Value), System.IO.FileShare.Read, True, "")
-                                                    Xbd = SorDtb.Insert(BlkNam, BlkDtb, False)
+                                                    BlkId = SorDtb.Insert(BlkNam, BlkDtb, False)
                                                 End Using
                                         End Select
                                     Else
-                                        Xbd = SorAbt.Item(XrfNam)
+                                        BlkId = SorAbt.Item(XrfNam)
                                     End If
                                     ' Xrefs are resolved after every attach or overlay so the new
                                     ' definition is loaded before references are placed.
@@ -103,7 +103,7 @@ Public Class XrefAttach
                                         End Select
                                         If SupExtStrings.IsValid(LyoNam) Then
                                             Dim InsPnt = New Point3d(0, 0, 0)
-                                            Dim XrfRef = New BlockReference(InsPnt, Xbd)
+                                            Dim XrfRef = New BlockReference(InsPnt, BlkId)
                                             ' SetDatabaseDefaults runs before the properties below
                                             ' because it resets layer and color to the drawing's
                                             ' defaults. Run later, it would undo the layer and
