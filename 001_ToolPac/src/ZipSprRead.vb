@@ -270,7 +270,7 @@ Public Class ZipSprRead
         Dim MrgStr As String
         Dim SplSel As List(Of String)
         Dim RowHgt As Double
-        Dim SstPed As Boolean
+        Dim HidFlg As Boolean
         Dim RowHid As Xml.XmlAttribute
         Dim StyATT As Xml.XmlAttribute
         Dim ColSpn As Integer
@@ -570,12 +570,12 @@ Public Class ZipSprRead
             RowHgt = 1
             SelLst = XmlDoc.DocumentElement.GetElementsByTagName("row")
             For Each RowNod In SelLst
-                SstPed = False
+                HidFlg = False
                 RowHid = RowNod.Attributes("hidden")
                 If RowHid IsNot Nothing Then
-                    If RowHid.InnerText = "1" Then SstPed = True
+                    If RowHid.InnerText = "1" Then HidFlg = True
                 End If
-                If Not SstPed Then
+                If Not HidFlg Then
                     NodAtt = RowNod.Attributes("ht")
                     If NodAtt IsNot Nothing Then RowHgt = CDbl(NodAtt.InnerText) Else RowHgt = 1
                     RngDat.RowHgt.Add(RowHgt / 72)
