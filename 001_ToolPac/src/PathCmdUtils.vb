@@ -586,7 +586,7 @@ Public Module PathCmdUtils
                     dgdTbl.Columns.Add("COL007", "V-Dist")
                     dgdTbl.Columns.Add("COL008", "S-Dist")
                     Dim jndInt As Integer = 0 'index
-                    Dim ngdDbl As Double
+                    Dim slpPct As Double
                     Dim curEle As Double
                     Dim curDis As Double
                     Dim lstDis As Double
@@ -603,10 +603,10 @@ Public Module PathCmdUtils
                             ' IIf evaluates both arguments even when disDif is 0. Double division
                             ' then yields infinity or NaN and does not throw. Example: a run of 50
                             ' and a rise of 1 give a 2.0% grade, 1.15° and a ratio of 50:1.
-                            ngdDbl = IIf(disDif > 0, eleDif / disDif * 100, 0)
+                            slpPct = IIf(disDif > 0, eleDif / disDif * 100, 0)
                             Dim slpDeg As Double = IIf(disDif > 0, SupGenConvert.Rad2Deg(Math.Atan(eleDif / disDif)), 0) 'Degrees
                             Dim rtoInt As Double = IIf(eleDif <> 0, Math.Abs(disDif) / Math.Abs(eleDif), 0)
-                            Dim slpStr As String = Format(ngdDbl, "0.0") & "%"
+                            Dim slpStr As String = Format(slpPct, "0.0") & "%"
                             Dim angStr As String = Format(slpDeg, "0.00") & "°"
                             ' Ratios of 9999 or more print as INF:1.
                             Dim ratStr As String = IIf(rtoInt < 9999, Format(rtoInt, "0") & ":1", "INF:1")
@@ -1780,19 +1780,19 @@ Public Module PathCmdUtils
                                         Dim edbEnt As Ent = thsOid.GetObject(OpenMode.ForRead)
                                         Dim vec3Lst As List(Of Vertex3d) = SupExtFigures.GetData(edbEnt)
                                         Dim elvLowLst As List(Of Double) = Vertex3dList.Elevations(vec3Lst)
-                                        Dim mngDblLow As Double = SupGenDouble.Minimum(elvLowLst)
-                                        Dim mxaDblLow As Double = SupGenDouble.Maximum(elvLowLst)
+                                        Dim minDblLow As Double = SupGenDouble.Minimum(elvLowLst)
+                                        Dim maxDblLow As Double = SupGenDouble.Maximum(elvLowLst)
                                         If optKeyRes.StringResult.ToUpper = "FLAT" Then
                                             ' Flat means the lowest and highest vertex elevations
                                             ' are exactly equal.
-                                            If mngDblLow.Equals(mxaDblLow) Then
+                                            If minDblLow.Equals(maxDblLow) Then
                                                 elvLst.Add(thsOid)
                                             End If
                                         ElseIf optKeyRes.StringResult.ToUpper = "RANGE" Then
                                             ' Range requires every vertex to lie within the
                                             ' bounds, not just one.
-                                            If mngDblLow >= minSet Then
-                                                If mxaDblLow <= maxSet Then
+                                            If minDblLow >= minSet Then
+                                                If maxDblLow <= maxSet Then
                                                     elvLst.Add(thsOid)
                                                 End If
                                             End If
@@ -2309,23 +2309,23 @@ Public Module PathCmdUtils
     Private Sub FigReverse(ByVal FigOid As ObjectId)
 
         Dim thsEnt As Ent = FigOid.GetObject(OpenMode.ForWrite)
-        Dim olsVtx3lst As List(Of Vertex3d) = SupExtFigures.GetData(thsEnt)
+        Dim oldVtx3lst As List(Of Vertex3d) = SupExtFigures.GetData(thsEnt)
         Dim newVtx3lst As List(Of Vertex3d) = SupExtFigures.GetData(thsEnt)
         'Figure is reversed by copying the original data by reverse index position.
-        For varInt As Integer = 0 To olsVtx3lst.Count - 1
-            newVtx3lst(varInt).Point = olsVtx3lst(olsVtx3lst.Count - varInt - 1).Point
+        For varInt As Integer = 0 To oldVtx3lst.Count - 1
+            newVtx3lst(varInt).Point = oldVtx3lst(oldVtx3lst.Count - varInt - 1).Point
             'Copy Arc Direction from next vertex (e.g. Bulge Negative = Right Bending Arc)
-            If varInt < olsVtx3lst.Count - 1 Then
+            If varInt < oldVtx3lst.Count - 1 Then
                 ' A bulge belongs to the vertex that starts its segment. New segment i runs from
                 ' old vertex n-1-i to old vertex n-2-i, which is old segment n-2-i travelled
                 ' backwards. It takes that bulge inverted, so the arc stays on the same side of
                 ' the line. Example with 4 vertices: new vertex 0 is old vertex 3 and carries old
                 ' bulge 2 inverted.
-                newVtx3lst(varInt).Bulge = SupGenDouble.Inverted(olsVtx3lst(olsVtx3lst.Count - varInt - 2).Bulge)
+                newVtx3lst(varInt).Bulge = SupGenDouble.Inverted(oldVtx3lst(oldVtx3lst.Count - varInt - 2).Bulge)
             Else
                 ' The last vertex carries the closing segment. Reversed, that is the old closing
                 ' segment run backwards, so it takes the old last bulge inverted.
-                newVtx3lst(varInt).Bulge = SupGenDouble.Inverted(olsVtx3lst(olsVtx3lst.Count - 1).Bulge)
+                newVtx3lst(varInt).Bulge = SupGenDouble.Inverted(oldVtx3lst(oldVtx3lst.Count - 1).Bulge)
             End If
         Next
         ' FigOrigin below reads the figure again, so the reversed data is written first. A closed
@@ -2333,7 +2333,7 @@ Public Module PathCmdUtils
         ' its reversed order (rotating it would join its old ends).
         SupExtFigures.SetData(thsEnt, newVtx3lst) 'Assign New Vertex Object to Figure
         'Set Old Origin
-        If SupExtEntity.IsClosed(thsEnt) Then FigOrigin(FigOid, olsVtx3lst(0).Point)
+        If SupExtEntity.IsClosed(thsEnt) Then FigOrigin(FigOid, oldVtx3lst(0).Point)
 
     End Sub
 
