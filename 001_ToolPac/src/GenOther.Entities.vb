@@ -32,13 +32,13 @@ Partial Public Module GenOther
 
     If Not AttOnl Then
 
-      Dim valDasX = P3D2XYZ(Insert.Position)
+      Dim InsPos = P3D2XYZ(Insert.Position)
 
       'alterar posição
-      If Not PntEqualX(valDasX, WrkDat.InsPnt, True, 0.00000001) Then
+      If Not PntEqualX(InsPos, WrkDat.InsPnt, True, 0.00000001) Then
         ' Moving by displacement rather than setting Position carries the attributes along. The
         ' move comes first so later scaling and rotation use the new position as their base point.
-        Dim resVecX = Matrix3d.Displacement(XYZ2P3D(valDasX).GetVectorTo(XYZ2P3D(WrkDat.InsPnt)))
+        Dim resVecX = Matrix3d.Displacement(XYZ2P3D(InsPos).GetVectorTo(XYZ2P3D(WrkDat.InsPnt)))
         Insert.TransformBy(resVecX)
       End If
 
