@@ -314,8 +314,8 @@ Public Class MeshFile
                                     Dim IdSrc As String = xSou.Attributes.GetNamedItem("id").Value
                                     If xSou.LastChild.Name = "technique_common" Then
                                         If xSou.LastChild.FirstChild.Name = "accessor" Then
-                                            Dim xAcess As XmlNode = xSou.LastChild.FirstChild
-                                            For Each xNod As XmlNode In xAcess
+                                            Dim xAccessor As XmlNode = xSou.LastChild.FirstChild
+                                            For Each xNod As XmlNode In xAccessor
                                                 SouStr &= xNod.Attributes("name").Value
                                             Next
                                         End If
