@@ -174,7 +174,7 @@ Module ImpCmdUtils
 
                 ' The element handlers below read the parameters from the position set at 151, so
                 ' the text read into Ctx must come first.
-                Dim Cma As MemoryStream = Cls.Parameters
+                Dim ParStm As MemoryStream = Cls.Parameters
 
                 Dim Cde As New StreamReader(Cls.Parameters)
 
@@ -182,7 +182,7 @@ Module ImpCmdUtils
 
                 ' Reading Ctx to the end moves the stream to its end. Resetting it to 0 lets the
                 ' binary reads start at the first parameter byte.
-                Cma.Position = 0
+                ParStm.Position = 0
 
                 ' Only classes 0, 1, 4 and 5 have handlers. Other elements are read and discarded.
                 Select Case Cls.ElementClass
@@ -220,7 +220,7 @@ Module ImpCmdUtils
 
                                 '    8 - N = number of bits for a point coordinate (byte X = integer)
 
-                                FmtFlg = BinaryUtil.ReadWord(Cma)
+                                FmtFlg = BinaryUtil.ReadWord(ParStm)
 
 #End Region
 
@@ -247,15 +247,15 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each polygon vertex pair (X, Y) occupies 4 bytes in the file.
 
-                                Dim Ppt As Integer = Cma.Length \ (FmtFlg \ 4)
+                                Dim Ppt As Integer = ParStm.Length \ (FmtFlg \ 4)
 
                                 Dim FltPts As New List(Of Point2d)
 
                                 For I As Integer = 1 To Ppt
 
-                                    Dim DblX As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    Dim DblX As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
-                                    Dim DblY As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    Dim DblY As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                     ' A point is dropped when either coordinate converts to
                                     ' &H7FFF. If every point is dropped, a polyline with no
@@ -288,41 +288,41 @@ Module ImpCmdUtils
 #Region "TEXT"
                             Case 4, 5
 
-                                Cma.Position = 0
+                                ParStm.Position = 0
                                 Dim DsTxt As String = ""
                                 Dim TxP As Double
                                 Dim TxQ As Double
                                 If Cls.ElementID = 4 Then ' Text
 
-                                    TxP = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    TxP = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
-                                    TxQ = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    TxQ = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                     ' Three bytes between the position and the string are skipped.
                                     ' The rest of the parameters becomes the text, decoded by
                                     ' StreamReader with its default UTF-8 encoding.
-                                    Cma.Position += 3
+                                    ParStm.Position += 3
 
                                     IntVal = 1
 
-                                    DsTxt = New StreamReader(Cma).ReadToEnd
+                                    DsTxt = New StreamReader(ParStm).ReadToEnd
 
                                 ElseIf Cls.ElementID = 5 Then ' Annotation text
 
                                     ' TxtWth is read only to step past it to the text position.
-                                    Dim TxtWth As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    Dim TxtWth As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                     ' The character size read here stays in ChrSiz, so later plain
                                     ' text elements use it as well.
-                                    ChrSiz = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    ChrSiz = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                     IntVal = 2
 
-                                    TxP = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                    TxQ = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                    TxP = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                    TxQ = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
-                                    Cma.Position += 3
-                                    DsTxt = New StreamReader(Cma).ReadToEnd
+                                    ParStm.Position += 3
+                                    DsTxt = New StreamReader(ParStm).ReadToEnd
 
                                 End If
 
@@ -357,10 +357,10 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each rectangle pair (X1, Y1, X2, Y2) occupies 4 bytes in the file.
 
-                                Dim X1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim X2 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y2 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim X1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim X2 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y2 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                 Dim Plne As Polyline = New Polyline(4)
                                 Plne.SetDatabaseDefaults(ActDbs)
@@ -383,9 +383,9 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each circle triplet (X1, Y1, R) occupies 6 bytes in the file.
 
-                                Dim CtrX As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim CtrY As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Rds As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim CtrX As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim CtrY As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Rds As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                 Dim Cir As Circle = New Circle
 
@@ -407,12 +407,12 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each circular arc triplet (Xc, Yc, X1, Y1, X2, Y2) occupies 12 bytes in the file.
 
-                                Dim Pt1X As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt1Y As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt2X As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt2Y As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt3X As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Pt3Y As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim Pt1X As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt1Y As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt2X As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt2Y As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt3X As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Pt3Y As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                 ' The three points define the arc: its center, radius and end angles
                                 ' are copied to the Arc, which runs counterclockwise.
@@ -445,12 +445,12 @@ Module ImpCmdUtils
                                 ' (16) = values are READ as 16 bit integers (2 bytes)
                                 ' Thus, each rectangular extend element (X1, Y1, X2, Y2) occupies 4 bytes in the file.
 
-                                Dim X1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim X2 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y2 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim X3 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
-                                Dim Y3 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim X1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim X2 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y2 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim X3 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
+                                Dim Y3 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
 #End Region
 
@@ -477,7 +477,7 @@ Module ImpCmdUtils
 #Region "SCALING MODE"
                             Case 15
 
-                                Dim Sc1 As Double = BinaryUtil.ReadFX(Cma, FmtFlg)
+                                Dim Sc1 As Double = BinaryUtil.ReadFX(ParStm, FmtFlg)
 
                                 ' Zero or negative values keep the previous character size.
                                 If Sc1 > 0 Then ChrSiz = Sc1
@@ -531,11 +531,11 @@ Module ImpCmdUtils
             '       92          double         Little   Mmax: maximum value of M in the shapefile   
 
             ' Record ID Should be: 9994
-            Dim Rcd9994 As Integer = EndianInteger(BnrFil.ReadInt32)
+            Dim FilCod As Integer = EndianInteger(BnrFil.ReadInt32)
 
             ' When the file code is not 9994, no record is read and the function still returns
             ' True with nothing drawn.
-            If Rcd9994 = 9994 Then
+            If FilCod = 9994 Then
 
                 '       Position 4-20     Unused
                 Dim JnkInt As Integer = BnrFil.ReadInt32
@@ -545,10 +545,10 @@ Module ImpCmdUtils
                 JnkInt = BnrFil.ReadInt32
 
                 '       Position 24      File Length in 16-bit words
-                Dim Rcdtal As Integer = EndianInteger(BnrFil.ReadInt32)
+                Dim FilLen As Integer = EndianInteger(BnrFil.ReadInt32)
 
                 ' Version Id Should be: 1000
-                Dim Verid1 As Integer = BnrFil.ReadInt32
+                Dim VerId As Integer = BnrFil.ReadInt32
 
                 ' Shape Type
                 Dim FtrTyp As Integer = BnrFil.ReadInt32
@@ -876,12 +876,12 @@ Module ImpCmdUtils
 
                             Dim Slidxm As Int16 = Brd.ReadInt16
 
-                            Dim Slidym As Int16 = Brd.ReadInt16
+                            Dim SldChk As Int16 = Brd.ReadInt16
 
                             ' Hex returns the digits as a string, and the comparison reads that
                             ' string as the number 1234. The check therefore passes only when
-                            ' Slidym is &H1234.
-                            If Hex(Slidym) = 1234 Then
+                            ' SldChk is &H1234.
+                            If Hex(SldChk) = 1234 Then
 
                                 ' Lines are drawn in color 7 until an FF command sets another
                                 ' color.
@@ -1206,12 +1206,12 @@ Module ImpCmdUtils
                         ' is skipped.
                         Dim CspLst() As String = FenNod.Split(" ")
 
-                        ' XPos, YPos and RDus have no initializer. VB keeps such locals across
+                        ' XPos, YPos and RadVal have no initializer. VB keeps such locals across
                         ' passes of the enclosing For Each, so a circle that omits cx, cy or r
                         ' reuses the value from the previous circle tag.
                         Dim XPos As Double
                         Dim YPos As Double
-                        Dim RDus As Double
+                        Dim RadVal As Double
 
                         For Each SpcVal In CspLst
 
@@ -1245,7 +1245,7 @@ Module ImpCmdUtils
 
                                 Case "R"
 
-                                    RDus = SupExtStrings.ToDouble(SalLst(1))
+                                    RadVal = SupExtStrings.ToDouble(SalLst(1))
 
                             End Select
 
@@ -1253,7 +1253,7 @@ Module ImpCmdUtils
 
                         Dim CirPnt As New Point3d(XPos, YPos, 0)
 
-                        Dim DsCrl As Circle = AddCircle(BlkSpc, CirPnt, RDus)
+                        Dim DsCrl As Circle = AddCircle(BlkSpc, CirPnt, RadVal)
 
                         DsCrl.Color = Value2Color(DsClr)
 
@@ -1267,21 +1267,21 @@ Module ImpCmdUtils
 
                             Dim BlgLst As New List(Of Double)(2)
 
-                            PntLst.Add(New Point3d(XPos - RDus, YPos, 0))
+                            PntLst.Add(New Point3d(XPos - RadVal, YPos, 0))
 
                             BlgLst.Add(1)
 
-                            PntLst.Add(New Point3d(XPos + RDus, YPos, 0))
+                            PntLst.Add(New Point3d(XPos + RadVal, YPos, 0))
 
                             BlgLst.Add(1)
 
-                            Dim LwpFIl As Polyline = AddLwPolyline(BlkSpc, PntLst, BlgLst)
+                            Dim LwpFil As Polyline = AddLwPolyline(BlkSpc, PntLst, BlgLst)
 
-                            LwpFIl.Closed = True
+                            LwpFil.Closed = True
 
-                            LwpFIl.Color = Value2Color(DsClr)
+                            LwpFil.Color = Value2Color(DsClr)
 
-                            LwpFIl.ConstantWidth = RDus * 1.6
+                            LwpFil.ConstantWidth = RadVal * 1.6
 
                         End If
 
@@ -2563,15 +2563,15 @@ Module ImpCmdUtils
     ''' </summary>
     Private Function SvgParse(ByVal inVal As String) As String()
 
-        Dim Prst As Short = 0
+        Dim ItmCnt As Short = 0
 
-        Dim QnCnt As Integer = 1
+        Dim ItmBeg As Integer = 1
 
         Dim SttQut As Integer
         Dim EndQut As Integer
 
         ' There is room for 8 items at first, and a ninth quoted value grows it. With no quotes,
-        ' Prst stays 0 and the ReDim at 2317 returns an empty array.
+        ' ItmCnt stays 0 and the ReDim at 2317 returns an empty array.
         Dim ItmArr(7) As String
 
         For SvrPos As Integer = 1 To Len(inVal)
@@ -2590,24 +2590,24 @@ Module ImpCmdUtils
 
                         EndQut = SvrPos
 
-                        Prst += 1
+                        ItmCnt += 1
 
-                        If Prst > ItmArr.Length Then ReDim Preserve ItmArr(ItmArr.Length * 2 - 1)
+                        If ItmCnt > ItmArr.Length Then ReDim Preserve ItmArr(ItmArr.Length * 2 - 1)
 
-                        ItmArr(Prst - 1) = Trim(Mid(inVal, QnCnt, EndQut - QnCnt + 1))
+                        ItmArr(ItmCnt - 1) = Trim(Mid(inVal, ItmBeg, EndQut - ItmBeg + 1))
 
                         SttQut = 0
 
                         EndQut = 0
 
-                        QnCnt = SvrPos + 1
+                        ItmBeg = SvrPos + 1
 
                     End If
 
             End Select
         Next
 
-        ReDim Preserve ItmArr(Prst - 1)
+        ReDim Preserve ItmArr(ItmCnt - 1)
 
         Return ItmArr
 

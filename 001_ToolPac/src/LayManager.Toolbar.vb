@@ -351,15 +351,15 @@ Partial Public Class LayManager
                 LrfBol = False
                 Dim LrfNum As Integer = ObjIds.Count
 
-                Dim LrcPth As LayerTable
+                Dim LayTbl As LayerTable
 
                 ' Each pass retries only the layers still left. The loop ends when none remain or
                 ' a pass removes none, so the remaining count strictly falls and the loop always
                 ' stops.
                 Do
 
-                    LrcPth = CType(SupExtDatabase.ActDbs.LayerTableId.GetObject(OpenMode.ForWrite), LayerTable)
-                    Dim LrcRem As List(Of ObjectId) = SupExtLayer.Purge(LrcPth, SupExtDatabase.PurgeLevel.Aggressive, ObjIds)
+                    LayTbl = CType(SupExtDatabase.ActDbs.LayerTableId.GetObject(OpenMode.ForWrite), LayerTable)
+                    Dim LrcRem As List(Of ObjectId) = SupExtLayer.Purge(LayTbl, SupExtDatabase.PurgeLevel.Aggressive, ObjIds)
 
                     For Each GrdRow As DataGridViewRow In PrcGrd.SelectedRows
                         If LrcRem.Contains(PrcGrd.Rows(GrdRow.Index).Tag) = False Then
@@ -609,7 +609,7 @@ Partial Public Class LayManager
         Next
 
         Using FutGrd As New DataGridView
-            Dim TitDel As String
+            Dim TitSav As String
 
             With FutGrd
 
@@ -666,10 +666,10 @@ Partial Public Class LayManager
 
                 ' The form title is swapped only for the duration of SendToTable and is restored
                 ' afterwards.
-                TitDel = Text
+                TitSav = Text
                 Text = "Layer Report"
                 SupExtDataGrid.SendToTable(FutGrd)
-                Text = TitDel
+                Text = TitSav
 
             End With
         End Using

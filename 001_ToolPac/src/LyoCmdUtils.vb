@@ -19,8 +19,8 @@ Module LyoCmdUtils
             Dim Layouts As New List(Of String)
             Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim LayoutDict As DBDictionary = ActDbs.LayoutDictionaryId.GetObject(0)
-                For Each Zed As DictionaryEntry In LayoutDict
-                    Dim Layout As Layout = Trans.GetObject(Zed.Value, 0)
+                For Each LayoutEntry As DictionaryEntry In LayoutDict
+                    Dim Layout As Layout = Trans.GetObject(LayoutEntry.Value, 0)
                     If Layout.LayoutName.ToUpper <> "MODEL" Then
                         Layouts.Add(Layout.LayoutName)
                     End If
@@ -64,7 +64,7 @@ Module LyoCmdUtils
                 Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
                     For Each ObId As ObjectId In Selection.Value.GetObjectIds
                         Dim ForeGround As Polyline = ObId.GetObject(0)
-                        Dim Extity As Extents3d = ForeGround.GeometricExtents
+                        Dim BBox As Extents3d = ForeGround.GeometricExtents
                         ' Each layout is named from the polyline's id. A name already among the
                         ' existing layouts is skipped rather than copied again.
                         Dim LayoutName As String = AsString(ObId)
@@ -85,11 +85,11 @@ Module LyoCmdUtils
                                 ViewPort.Height = LayoutBackGround.Limits.MaxPoint.Y * 0.9
                                 PapSpc.AppendEntity(ViewPort)
                                 Trans.AddNewlyCreatedDBObject(ViewPort, True)
-                                ViewPort.ViewCenter = SupExtPoint3d.To2D(SupExtExtents3d.Center(Extity))
+                                ViewPort.ViewCenter = SupExtPoint3d.To2D(SupExtExtents3d.Center(BBox))
                                 ' Only the view height is taken from the rectangle; the view width
                                 ' follows the viewport's aspect ratio, so a rectangle wider than
                                 ' that ratio has its sides cut off.
-                                ViewPort.ViewHeight = SupExtExtents3d.Height(Extity)
+                                ViewPort.ViewHeight = SupExtExtents3d.Height(BBox)
                                 ViewPort.On = True
                             End Using
                         End If
@@ -108,8 +108,8 @@ Module LyoCmdUtils
         Dim L2Views As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
-            For Each Zed As ObjectId In ViwTbl
-                Dim Vu As ViewTableRecord = Zed.GetObject(0)
+            For Each ViewId As ObjectId In ViwTbl
+                Dim Vu As ViewTableRecord = ViewId.GetObject(0)
                 Views.Add(Vu.Name, Vu.CategoryName)
             Next
             Dim BlkTbl As BlockTable = ActDbs.BlockTableId.GetObject(OpenMode.ForRead)
@@ -143,8 +143,8 @@ Module LyoCmdUtils
                                 Application.SetSystemVariable("CTAB", ItmName)
 
                                 Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
-                                For Each Zed As ObjectId In ViwTbl
-                                    Using Vu As ViewTableRecord = Zed.GetObject(0)
+                                For Each ViewId As ObjectId In ViwTbl
+                                    Using Vu As ViewTableRecord = ViewId.GetObject(0)
                                         If Vu.Name.ToUpper = ItmName.ToUpper Then
                                             Using ViewPort As New Viewport
                                                 ViewPort.SetDatabaseDefaults()
@@ -181,8 +181,8 @@ Module LyoCmdUtils
         Dim Views As New Dictionary(Of String, String)
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
             Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
-            For Each Zed As ObjectId In ViwTbl
-                Dim Vu As ViewTableRecord = Zed.GetObject(0)
+            For Each ViewId As ObjectId In ViwTbl
+                Dim Vu As ViewTableRecord = ViewId.GetObject(0)
                 Views.Add(Vu.Name, Vu.CategoryName)
             Next
             Trans.Commit()
