@@ -224,17 +224,17 @@ Public Module FacCmdUtils
           Loop
 
         Case "MERGE"
-          ' Each face takes part in at most one merge. The kept face goes in KleepList and the
+          ' Each face takes part in at most one merge. The kept face goes in KeepList and the
           ' absorbed neighbour goes in DespList, and both lists are skipped on later passes.
           If slist.Count > 1 Then
-            Dim DespList As New List(Of ObjectId), KleepList As New List(Of ObjectId)
+            Dim DespList As New List(Of ObjectId), KeepList As New List(Of ObjectId)
             For Each cid As ObjectId In slist
-              If Not DespList.Contains(cid) AndAlso Not KleepList.Contains(cid) Then
+              If Not DespList.Contains(cid) AndAlso Not KeepList.Contains(cid) Then
                 Dim face As Face = cid.GetObject(OpenMode.ForWrite)
                 Dim ulst As List(Of Point3d) = SupExtFace.UniquePoints(face)
                 If ulst.Count = 3 Then
                   For Each ncid As ObjectId In slist
-                    If Not ncid.Equals(cid) AndAlso Not KleepList.Contains(cid) AndAlso Not DespList.Contains(ncid) AndAlso Not KleepList.Contains(ncid) Then
+                    If Not ncid.Equals(cid) AndAlso Not KeepList.Contains(cid) AndAlso Not DespList.Contains(ncid) AndAlso Not KeepList.Contains(ncid) Then
                       Dim nfce As Face = ncid.GetObject(OpenMode.ForWrite)
                       Dim nulst As List(Of Point3d) = SupExtFace.UniquePoints(nfce)
                       If nulst.Count = 3 Then
@@ -254,7 +254,7 @@ Public Module FacCmdUtils
                             If SupGenDouble.FuzzEqual(ara2, ara1, 0.0001) Then
                               ' The merged face is coloured red (index 1) so it can be picked out.
                               SupExtEntity.SetPoints(face, qlst, 1) : face.ColorIndex = 1
-                              KleepList.Add(cid) : DespList.Add(ncid)
+                              KeepList.Add(cid) : DespList.Add(ncid)
                               Exit For
                             End If
                           Next
