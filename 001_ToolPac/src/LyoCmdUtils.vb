@@ -20,7 +20,7 @@ Module LyoCmdUtils
             Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
                 Dim LayoutDict As DBDictionary = ActDbs.LayoutDictionaryId.GetObject(0)
                 For Each LayoutEntry As DictionaryEntry In LayoutDict
-                    Dim Layout As Layout = Trans.GetObject(LayoutEntry.Value, 0)
+                    Dim Layout As Layout = Trans.GetObject(LayoutEntry.Value, OpenMode.ForRead)
                     If Layout.LayoutName.ToUpper <> "MODEL" Then
                         Layouts.Add(Layout.LayoutName)
                     End If
