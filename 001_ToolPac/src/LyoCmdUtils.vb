@@ -18,7 +18,7 @@ Module LyoCmdUtils
             ' not changed while it is being enumerated.
             Dim Layouts As New List(Of String)
             Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
-                Dim LayoutDict As DBDictionary = ActDbs.LayoutDictionaryId.GetObject(0)
+                Dim LayoutDict As DBDictionary = ActDbs.LayoutDictionaryId.GetObject(OpenMode.ForRead)
                 For Each LayoutEntry As DictionaryEntry In LayoutDict
                     Dim Layout As Layout = Trans.GetObject(LayoutEntry.Value, OpenMode.ForRead)
                     If Layout.LayoutName.ToUpper <> "MODEL" Then
@@ -63,7 +63,7 @@ Module LyoCmdUtils
             If SupExtStrings.IsValid(TemplateName) Then
                 Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
                     For Each ObId As ObjectId In Selection.Value.GetObjectIds
-                        Dim ForeGround As Polyline = ObId.GetObject(0)
+                        Dim ForeGround As Polyline = ObId.GetObject(OpenMode.ForRead)
                         Dim BBox As Extents3d = ForeGround.GeometricExtents
                         ' Each layout is named from the polyline's id. A name already among the
                         ' existing layouts is skipped rather than copied again.
@@ -107,9 +107,9 @@ Module LyoCmdUtils
         Dim Views As New Dictionary(Of String, String)
         Dim L2Views As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
-            Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
+            Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(OpenMode.ForRead)
             For Each ViewId As ObjectId In ViwTbl
-                Dim Vu As ViewTableRecord = ViewId.GetObject(0)
+                Dim Vu As ViewTableRecord = ViewId.GetObject(OpenMode.ForRead)
                 Views.Add(Vu.Name, Vu.CategoryName)
             Next
             Dim BlkTbl As BlockTable = ActDbs.BlockTableId.GetObject(OpenMode.ForRead)
@@ -142,9 +142,9 @@ Module LyoCmdUtils
                                 Dim LyOut As Layout = ObjId.GetObject(OpenMode.ForWrite)
                                 Application.SetSystemVariable("CTAB", ItmName)
 
-                                Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
+                                Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(OpenMode.ForRead)
                                 For Each ViewId As ObjectId In ViwTbl
-                                    Using Vu As ViewTableRecord = ViewId.GetObject(0)
+                                    Using Vu As ViewTableRecord = ViewId.GetObject(OpenMode.ForRead)
                                         If Vu.Name.ToUpper = ItmName.ToUpper Then
                                             Using ViewPort As New Viewport
                                                 ViewPort.SetDatabaseDefaults()
@@ -180,9 +180,9 @@ Module LyoCmdUtils
         SetCommandHelp(ActEdt, "")
         Dim Views As New Dictionary(Of String, String)
         Using Trans As Transaction = ActDbs.TransactionManager.StartTransaction
-            Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(0)
+            Dim ViwTbl As ViewTable = ActDbs.ViewTableId.GetObject(OpenMode.ForRead)
             For Each ViewId As ObjectId In ViwTbl
-                Dim Vu As ViewTableRecord = ViewId.GetObject(0)
+                Dim Vu As ViewTableRecord = ViewId.GetObject(OpenMode.ForRead)
                 Views.Add(Vu.Name, Vu.CategoryName)
             Next
             Trans.Commit()
