@@ -69,7 +69,7 @@ Partial Public Class PdfManager
         Dim msgReturn As MsgBoxResult = MsgBox("This will download additional files to your ToolPac program folder necessary for optical character recognition.   These files are 17.5mb zipped and require a (non firewalled) internet connection to download." & vbCrLf & vbCrLf & "Do you want to continue?", MsgBoxStyle.OkCancel, "Download OCR Support")
         If msgReturn = MsgBoxResult.Ok Then
             Dim tesPth As String = Path.GetTempPath
-            Dim ocrPth As String = "http://downloads.example/patches/toolpac/tesseract.zip"
+            Dim ocrPth As String = "https://downloads.example/patches/toolpac/tesseract.zip"
             Dim zipFil As String = tesPth & "tesseract.zip"
             File.Delete(zipFil)
             Dim msgStp As DateTime = Now

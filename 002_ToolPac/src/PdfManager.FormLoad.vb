@@ -122,7 +122,7 @@ AllDon:
         Dim StrBeg As DateTime
         If MsgBox("This will download additional files to your ToolPac program folder necessary for optical character recognition.   These files are 17.5mb zipped and require a (non firewalled) internet connection to download." & vbCrLf & vbCrLf & _
                    "Do you want to continue?", MsgBoxStyle.OkCancel, "Download OCR Support") = MsgBoxResult.Ok Then
-            UrlAdd = "http://downloads.example/patches/toolpac/tesseract.zip"
+            UrlAdd = "https://downloads.example/patches/toolpac/tesseract.zip"
             FilDat = Path.GetTempPath & "tesseract.zip"
             File.Delete(FilDat)
             StrBeg = Now()
