@@ -222,7 +222,7 @@ Public Class AppStartup
         End If
 
         'INITIALIZE SETTING VARIABLES
-        DwgLsp = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "DwgLsp", True)        'LOAD LISP SUPPORT DRAWING DWG FILE
+        DwgLsp = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "DwgLsp", False)       'LOAD LISP SUPPORT DRAWING DWG FILE
         LodVar = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "LodVar", False)       'LOAD ALREMEX SYSTEM VARIABLES
 
         If TotRea > 0 Or DwgLsp Or LodVar Then
