@@ -151,7 +151,10 @@ Public Class AppStartup
             LogAct += 1
         End If
 
-        If LogAct > 0 Then
+        DwgLsp = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "DwgLsp", False) 'use registry entry for auto load lisp
+        LodVar = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "LodVar", False) 'use registry entry for drawing sys vars
+
+        If LogAct > 0 Or DwgLsp Or LodVar Then
             DocCol = ApplicationServices.Core.Application.DocumentManager 'working document collection
             AddHandler DocCol.DocumentToBeDestroyed, AddressOf DocDestroyed 'watch for document destroyed
             AddHandler DocCol.DocumentActivated, AddressOf DocActivated 'watch for document activated
@@ -161,9 +164,6 @@ Public Class AppStartup
             Next
             DocActivated(Nothing, Nothing) 'assign layout events to active layout if any
         End If
-
-        DwgLsp = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "DwgLsp", True) 'use registry entry for auto load lisp
-        LodVar = SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "LodVar", False) 'use registry entry for drawing sys vars
 
         EchoString(ActEdt, "DS> AlreMex ToolPac " & My.Application.Info.Version.Major.ToString & "." & _
                    My.Application.Info.Version.Minor.ToString & " (" & BitDepth(ActEdt).ToString & "bit) for " & ProductName(ActEdt) & " Loaded.", True)

@@ -204,7 +204,11 @@ Public Class AppStartup
             RegCnt += 1
         End If
 
-        If RegCnt > 0 Then
+        DwgLsp = RegGetValue("ToolPac", "AppGenSet", "DwgLsp", False)
+
+        LodVar = RegGetValue("ToolPac", "AppGenSet", "LodVar", False)
+
+        If RegCnt > 0 Or DwgLsp Or LodVar Then
             DocCol = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
 
             AddHandler DocCol.DocumentToBeDestroyed, AddressOf DocDestroyed
@@ -216,10 +220,6 @@ Public Class AppStartup
 
             DocActivated(Nothing, Nothing)
         End If
-
-        DwgLsp = RegGetValue("ToolPac", "AppGenSet", "DwgLsp", True)
-
-        LodVar = RegGetValue("ToolPac", "AppGenSet", "LodVar", False)
 
 
         EchoString(ActEdt(), "DS> AlreMex ToolPac " + My.Application.Info.Version.Major.ToString + "." + My.Application.Info.Version.Minor.ToString + " (" + SupExtEditor.BitDepth(ActEdt()).ToString + "bit) for " + SupExtEditor.ProductName(ActEdt()) + " Loaded.", True)

@@ -183,8 +183,12 @@ Public Class AppStartup
             ReaCnt += 1
         End If
 
+        'Loading lisp with file name and variable system
+        DwgLsp = CBool(SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "DwgLsp", False))
+        LodVar = CBool(SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "LodVar", False))
+
         'Instantiate Global Reactors for all documents
-        If ReaCnt > 0 Then
+        If ReaCnt > 0 Or DwgLsp Or LodVar Then
             DocCol = Application.DocumentManager
             AddHandler DocCol.DocumentToBeDestroyed, AddressOf DocDestroyed
             AddHandler DocCol.DocumentActivated, AddressOf DocActivated
@@ -194,10 +198,6 @@ Public Class AppStartup
             Next
             DocActivated(Nothing, Nothing) 'Load for Initial Document
         End If
-
-        'Loading lisp with file name and variable system
-        DwgLsp = CBool(SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "DwgLsp", True))
-        LodVar = CBool(SupExtRegistry.RegGetValue("ToolPac", "AppGenSet", "LodVar", False))
 
         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> AlreMex ToolPac " + My.Application.Info.Version.Major.ToString + "." + My.Application.Info.Version.Minor.ToString + " (" + SupExtEditor.BitDepth(SupExtEditor.ActEdt).ToString + "bit) for " + SupExtEditor.ProductName(SupExtEditor.ActEdt) + " Loaded.", True)
 
