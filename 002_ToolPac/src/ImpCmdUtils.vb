@@ -635,7 +635,7 @@ Module ImpCmdUtils
                                     Case "FILL"
                                         FilClr = Svg2Col(AttArr(1))
                                     Case "STROKE"
-                                        ClrIdx = Svg2Col(AttArr(1))
+                                        ClrIdx = Math.Max(Svg2Col(AttArr(1)), 0)
                                     Case "CX"
                                         CirX = CDbl(AttArr(1).Replace("cm", ""))
                                     Case "CY"
@@ -678,7 +678,7 @@ Module ImpCmdUtils
                                     Case "FILL"
                                         FilClr = Svg2Col(AttArr(1))
                                     Case "STROKE"
-                                        ClrIdx = Svg2Col(AttArr(1))
+                                        ClrIdx = Math.Max(Svg2Col(AttArr(1)), 0)
                                     Case "CX"
                                         EllX = CDbl(AttArr(1))
                                     Case "CY"
@@ -718,7 +718,7 @@ Module ImpCmdUtils
                                         Case "FILL"
                                             FilClr = Svg2Col(AttArr(1))
                                         Case "STROKE"
-                                            ClrIdx = Svg2Col(AttArr(1))
+                                            ClrIdx = Math.Max(Svg2Col(AttArr(1)), 0)
                                         Case "STROKE-WIDTH"
                                             LinWid = SupExtStrings.ToDouble(AttArr(1))
                                         Case "X1"
@@ -1021,7 +1021,7 @@ Module ImpCmdUtils
                                     Case "FILL"
                                         FilClr = Svg2Col(AttArr(1))
                                     Case "STROKE"
-                                        PolDat.Color = Svg2Col(AttArr(1))
+                                        PolDat.Color = Math.Max(Svg2Col(AttArr(1)), 0)
                                     Case "STROKE-WIDTH"
                                         PolDat.Width = CDbl(AttArr(1))
                                     Case "POINTS"
@@ -1053,7 +1053,7 @@ Module ImpCmdUtils
                                         Case "FILL"
                                             FilClr = Svg2Col(AttArr(1))
                                         Case "STROKE"
-                                            PolDat.Color = Svg2Col(AttArr(1))
+                                            PolDat.Color = Math.Max(Svg2Col(AttArr(1)), 0)
                                         Case "X"
                                             RecPnt.X = CDbl(AttArr(1))
                                         Case "Y"
@@ -1158,14 +1158,14 @@ Module ImpCmdUtils
 
     ''' <summary>
     ''' Converts an SVG colour string to an RGB value. Names are matched case-insensitively through
-    ''' ToUpper, and "none" gives black.
+    ''' ToUpper, and "none" gives Long.MinValue (no colour; a stroke takes it as 0).
     ''' </summary>
     Private Function Svg2Col(ByVal StrVal As String) As Long
         '
         Dim RetVal As Long
         '
         Select Case StrVal.ToUpper
-            Case Is = "NONE" : RetVal = RGB(0, 0, 0)
+            Case Is = "NONE" : RetVal = Long.MinValue
             Case Is = "ALICEBLUE" : RetVal = RGB(240, 248, 255)
             Case Is = "ANTIQUEWHITE" : RetVal = RGB(250, 235, 215)
             Case Is = "AQUA" : RetVal = RGB(0, 255, 255)
