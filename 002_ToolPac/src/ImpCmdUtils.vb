@@ -648,7 +648,7 @@ Module ImpCmdUtils
                                 End Select
                             Next
                             CenPnt = New Point3d(CirX, CirY, 0)
-                            AddCircle(BlkSpc, CenPnt, CirRad).ColorIndex = ClrIdx
+                            AddCircle(BlkSpc, CenPnt, CirRad).Color = Value2Color(ClrIdx)
                             ' A fill is drawn as a closed two-vertex polyline with bulge 1 and
                             ' width 1.6 times the radius. With r = 10 the band is 16 wide and
                             ' covers radii 2 to 18 around the centre.
@@ -661,7 +661,7 @@ Module ImpCmdUtils
                                 BlgLst.Add(1)
                                 With AddLwPolyline(BlkSpc, VtxLst, BlgLst)
                                     .Closed = True
-                                    .ColorIndex = ClrIdx
+                                    .Color = Value2Color(ClrIdx)
                                     .ConstantWidth = CirRad * 1.6
                                 End With
                             End If
@@ -707,7 +707,7 @@ Module ImpCmdUtils
                             End If
                             CenPnt = New Point3d(EllX, EllY, 0)
                             MajAxs = New Vector3d(MajX, MajY, 0)
-                            AddEllipse(BlkSpc, CenPnt, MajAxs, RadRat).ColorIndex = ClrIdx
+                            AddEllipse(BlkSpc, CenPnt, MajAxs, RadRat).Color = Value2Color(ClrIdx)
                         ElseIf TagStr.ToUpper.StartsWith("LINE") Then
                             TagStr = TagStr.Substring(5)
                             For Each AttStr As String In TagStr.Split(" "c)
@@ -740,7 +740,7 @@ Module ImpCmdUtils
                             ' previous line tag.
                             With AddLwPolyline(BlkSpc, VtxLst, Nothing)
                                 .Closed = True
-                                .ColorIndex = ClrIdx
+                                .Color = Value2Color(ClrIdx)
                                 .ConstantWidth = LinWid
                             End With
                         ElseIf TagStr.ToUpper.StartsWith("PATH") Then
