@@ -790,7 +790,7 @@ Public Class DsPolylineClass
             .Type = _Type
             .Width = _Width
         End With
-        PolyUpdateX(_Handle, NewPoly)
+        Return PolyUpdateX(_Handle, NewPoly)
     End Function
 
     Public Property WidBegX(VtxInd As Integer) As Double

@@ -847,7 +847,7 @@ Public Class DsPolylineClass
         NwObj.Thickness = _Thickness
         NwObj.Type = _Type
         NwObj.Width = _Width
-        PolyUpdateX(_Handle, NwObj)
+        Return PolyUpdateX(_Handle, NwObj)
 
     End Function
     Property WidBegX(VtxInd As Integer) As Double
