@@ -119,9 +119,9 @@ Public Class PolyEditor
                 Next
                 For Row As Integer = 0 To PlnObj.VtxPts.Length - 1
                     ' Set after the add loop because each Rows.Add fires RowsAdded, which would
-                    ' zero these cells. The width columns map crossed, matching the save.
-                    PrcGrd("BegWid", Row).Value = PlnObj.WidEnd(Row)
-                    PrcGrd("EndWid", Row).Value = PlnObj.WidBeg(Row)
+                    ' zero these cells. Each width column holds its own end, as in the save.
+                    PrcGrd("BegWid", Row).Value = PlnObj.WidBeg(Row)
+                    PrcGrd("EndWid", Row).Value = PlnObj.WidEnd(Row)
                     PrcGrd("BulFac", Row).Value = PlnObj.HorBul(Row)
                 Next
                 PrcGrd.ResumeLayout()                       'Resume Drawing
@@ -166,10 +166,9 @@ Public Class PolyEditor
                 Else
                     PlnObj.VtxPts(Row).Z = PrcGrd("VtxElv", Row).Value
                 End If
-                ' Columns map crossed to the fields, the same way as in the load. A load-then-save
-                ' round trip therefore keeps each width in its own field.
-                PlnObj.WidEnd(Row) = PrcGrd("BegWid", Row).Value
-                PlnObj.WidBeg(Row) = PrcGrd("EndWid", Row).Value
+                ' Each width column maps to its own field, the same way as in the load.
+                PlnObj.WidEnd(Row) = PrcGrd("EndWid", Row).Value
+                PlnObj.WidBeg(Row) = PrcGrd("BegWid", Row).Value
                 PlnObj.HorBul(Row) = PrcGrd("BulFac", Row).Value
             Next
             ' A handle of -1 means nothing is bound to the grid, so a new entity is created on the
