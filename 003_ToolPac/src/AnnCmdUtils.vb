@@ -369,7 +369,7 @@ Public Module AnnCmdUtils
         SetCommandHelp(ActEdt, "")
 
         Dim oLngLst As List(Of Long) = AcdApp.PmtGetSelection("DS> Select Annotation Objects ...",
-            {DxfCode.Start}, {"DIMENSION,INSERT,MLEADER,MTEXT,TEXT"})
+            {DxfCode.Start}, {"DIMENSION,INSERT,MULTILEADER,MTEXT,TEXT"})
 
         If oLngLst.Count <= 0 Then Return
 

@@ -456,7 +456,7 @@ Public Module AnnCmdUtils
         ' The selection comes back as handle values, which are turned back into object ids inside
         ' the loop.
         Dim objIds As List(Of Int64) = AcdApp.PmtGetSelection("DS> Select Annotation Objects ...",
-                                                              {CShort(DxfCode.Start)}, {"DIMENSION,INSERT,MLEADER,MTEXT,TEXT"})
+                                                              {CShort(DxfCode.Start)}, {"DIMENSION,INSERT,MULTILEADER,MTEXT,TEXT"})
         '   Loop dimensions
         If objIds.Count > 0 Then
 
