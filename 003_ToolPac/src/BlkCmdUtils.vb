@@ -540,6 +540,7 @@ Public Module BlkCmdUtils
 
                         ' Commit before the regen and ATTSYNC so both work on the changed
                         ' definition.
+                        Dim sBlockName As String = hBlockDef.Name
                         tr.Commit()
                         SupExtEditor.ActEdt.Regen()
 
@@ -555,7 +556,7 @@ Public Module BlkCmdUtils
                             ' that follows is taken as the name to sync.
                             oCmd.Add(New TypedValue(LispDataType.Text, "_ATTSYNC"))
                             oCmd.Add(New TypedValue(LispDataType.Text, "_N"))
-                            oCmd.Add(New TypedValue(LispDataType.Text, hBlockDef.Name))
+                            oCmd.Add(New TypedValue(LispDataType.Text, sBlockName))
 
                             SupExtEditor.RunCommand(oCmd)
 

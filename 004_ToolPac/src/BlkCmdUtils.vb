@@ -119,6 +119,7 @@ Public Module BlkCmdUtils
                         End If
                         ' Commit comes before Regen and ATTSYNC, because the command runs outside
                         ' this transaction and sees only committed definition changes.
+                        Dim _BlkNam As String = _BlkTblRec.Name
                         _Transaction.Commit()
                         ActEdt.Regen()
                         ' CMDECHO is cleared to keep the ATTSYNC prompts off the command line. It
@@ -130,7 +131,7 @@ Public Module BlkCmdUtils
                             ' option, and the block name answers the name prompt.
                             _ResBuff.Add(New TypedValue(5005, "_ATTSYNC"))
                             _ResBuff.Add(New TypedValue(5005, "_N"))
-                            _ResBuff.Add(New TypedValue(5005, _BlkTblRec.Name))
+                            _ResBuff.Add(New TypedValue(5005, _BlkNam))
                             RunCommand(_ResBuff)
                         End Using
                         Application.SetSystemVariable("CMDECHO", 1)
