@@ -635,7 +635,7 @@ Module ImpCmdUtils
                                     Case "FILL"
                                         FilClr = Svg2Col(AttArr(1))
                                     Case "STROKE"
-                                        ClrIdx = Svg2Col(AttArr(1))
+                                        ClrIdx = Math.Max(Svg2Col(AttArr(1)), 0)
                                     Case "CX"
                                         CirX = CDbl(AttArr(1).Replace("cm", ""))
                                     Case "CY"
@@ -648,7 +648,7 @@ Module ImpCmdUtils
                                 End Select
                             Next
                             CenPnt = New Point3d(CirX, CirY, 0)
-                            AddCircle(BlkSpc, CenPnt, CirRad).ColorIndex = ClrIdx
+                            AddCircle(BlkSpc, CenPnt, CirRad).Color = Value2Color(ClrIdx)
                             ' A fill is drawn as a closed two-vertex polyline with bulge 1 and
                             ' width 1.6 times the radius. With r = 10 the band is 16 wide and
                             ' covers radii 2 to 18 around the centre.
@@ -661,7 +661,7 @@ Module ImpCmdUtils
                                 BlgLst.Add(1)
                                 With AddLwPolyline(BlkSpc, VtxLst, BlgLst)
                                     .Closed = True
-                                    .ColorIndex = ClrIdx
+                                    .Color = Value2Color(ClrIdx)
                                     .ConstantWidth = CirRad * 1.6
                                 End With
                             End If
@@ -678,7 +678,7 @@ Module ImpCmdUtils
                                     Case "FILL"
                                         FilClr = Svg2Col(AttArr(1))
                                     Case "STROKE"
-                                        ClrIdx = Svg2Col(AttArr(1))
+                                        ClrIdx = Math.Max(Svg2Col(AttArr(1)), 0)
                                     Case "CX"
                                         EllX = CDbl(AttArr(1))
                                     Case "CY"
@@ -707,7 +707,7 @@ Module ImpCmdUtils
                             End If
                             CenPnt = New Point3d(EllX, EllY, 0)
                             MajAxs = New Vector3d(MajX, MajY, 0)
-                            AddEllipse(BlkSpc, CenPnt, MajAxs, RadRat).ColorIndex = ClrIdx
+                            AddEllipse(BlkSpc, CenPnt, MajAxs, RadRat).Color = Value2Color(ClrIdx)
                         ElseIf TagStr.ToUpper.StartsWith("LINE") Then
                             TagStr = TagStr.Substring(5)
                             For Each AttStr As String In TagStr.Split(" "c)
@@ -718,7 +718,7 @@ Module ImpCmdUtils
                                         Case "FILL"
                                             FilClr = Svg2Col(AttArr(1))
                                         Case "STROKE"
-                                            ClrIdx = Svg2Col(AttArr(1))
+                                            ClrIdx = Math.Max(Svg2Col(AttArr(1)), 0)
                                         Case "STROKE-WIDTH"
                                             LinWid = SupExtStrings.ToDouble(AttArr(1))
                                         Case "X1"
@@ -740,7 +740,7 @@ Module ImpCmdUtils
                             ' previous line tag.
                             With AddLwPolyline(BlkSpc, VtxLst, Nothing)
                                 .Closed = True
-                                .ColorIndex = ClrIdx
+                                .Color = Value2Color(ClrIdx)
                                 .ConstantWidth = LinWid
                             End With
                         ElseIf TagStr.ToUpper.StartsWith("PATH") Then
@@ -1021,7 +1021,7 @@ Module ImpCmdUtils
                                     Case "FILL"
                                         FilClr = Svg2Col(AttArr(1))
                                     Case "STROKE"
-                                        PolDat.Color = Svg2Col(AttArr(1))
+                                        PolDat.Color = Math.Max(Svg2Col(AttArr(1)), 0)
                                     Case "STROKE-WIDTH"
                                         PolDat.Width = CDbl(AttArr(1))
                                     Case "POINTS"
@@ -1053,7 +1053,7 @@ Module ImpCmdUtils
                                         Case "FILL"
                                             FilClr = Svg2Col(AttArr(1))
                                         Case "STROKE"
-                                            PolDat.Color = Svg2Col(AttArr(1))
+                                            PolDat.Color = Math.Max(Svg2Col(AttArr(1)), 0)
                                         Case "X"
                                             RecPnt.X = CDbl(AttArr(1))
                                         Case "Y"
@@ -1158,14 +1158,14 @@ Module ImpCmdUtils
 
     ''' <summary>
     ''' Converts an SVG colour string to an RGB value. Names are matched case-insensitively through
-    ''' ToUpper, and "none" gives black.
+    ''' ToUpper, and "none" gives Long.MinValue (no colour; a stroke takes it as 0).
     ''' </summary>
     Private Function Svg2Col(ByVal StrVal As String) As Long
         '
         Dim RetVal As Long
         '
         Select Case StrVal.ToUpper
-            Case Is = "NONE" : RetVal = RGB(0, 0, 0)
+            Case Is = "NONE" : RetVal = Long.MinValue
             Case Is = "ALICEBLUE" : RetVal = RGB(240, 248, 255)
             Case Is = "ANTIQUEWHITE" : RetVal = RGB(250, 235, 215)
             Case Is = "AQUA" : RetVal = RGB(0, 255, 255)
