@@ -29,7 +29,7 @@ Public Class BlkInsertIncr
         'assign block as name of selection in list
         myBlock.Scale = GenTypeDef.XYZ2PNT(CDbl(SclHor.Text), CDbl(SclVer.Text), CDbl(SclElv.Text))
         'assign scaling as entered in dialog
-        myBlock.Rotate = SupGenConvert.Rad2Deg(CDbl(InsRot.Text))
+        myBlock.Rotate = SupGenMath.Deg2Rad(CDbl(InsRot.Text))
         'assign rotation as entered in dialog
         intAttV = CInt(BegVal.Text) 'get start value of attributes
         Do Until bolDone

@@ -128,7 +128,7 @@ Public Class BlkInsertOnObj
                             ' non-numeric input. The exception leaves the Using block without
                             ' Commit, so nothing from this run is written.
                             CulBlk.Scale = XYZ2PNT(CDbl(HorScl.Text), CDbl(VerScl.Text), 1.0)
-                            CulBlk.Rotate = CDbl(RotAng.Text)
+                            CulBlk.Rotate = Deg2Rad(CDbl(RotAng.Text))
 
                             ' Variabili esterne
                             '-------------------------------------------------------------------------------------
