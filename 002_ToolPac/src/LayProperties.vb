@@ -168,10 +168,10 @@ Public Class LayProperties
 
                 Lay.Name = LayNam.Text
                 ' Text without a comma is an ACI index. "r,g,b" is a true color. Any other number
-                ' of commas leaves the color unchanged.
+                ' of commas, or an index outside 0 to 256, leaves the color unchanged.
                 If Not LayCol.Text.Contains(",") Then
                     Dim AciVal As Short
-                    If Short.TryParse(LayCol.Text, AciVal) Then
+                    If Short.TryParse(LayCol.Text, AciVal) AndAlso AciVal >= 0 AndAlso AciVal <= 256 Then
                         Lay.Color = Color.FromColorIndex(ColorMethod.ByAci, AciVal)
                     End If
                 Else

@@ -54,12 +54,14 @@ Public Class LayProperties
             ltr.LineWeight = SupGenWeights.WeightIndex(LayLwt.Text)
 
             'Transparency
-            Dim LayTrnVal As Integer = CInt(LayTrn.Text)
+            Dim LayTrnVal As Integer
             ' Converts the percentage to an alpha byte, where 0 % is opaque (255). For example, 30
-            ' gives 255 * 70 / 100 = 178.5, truncated to 178. The text must be an integer from 0
-            ' to 100 or the conversion to Byte fails.
-            Dim Trans As Byte = Math.Truncate(255 * (100 - LayTrnVal) / 100)
-            ltr.Transparency = New Transparency(Trans)
+            ' gives 255 * 70 / 100 = 178.5, truncated to 178. Text that is not an integer from 0
+            ' to 100 leaves the transparency unchanged.
+            If Integer.TryParse(LayTrn.Text, LayTrnVal) AndAlso LayTrnVal >= 0 AndAlso LayTrnVal <= 100 Then
+                Dim Trans As Byte = Math.Truncate(255 * (100 - LayTrnVal) / 100)
+                ltr.Transparency = New Transparency(Trans)
+            End If
 
             'Off
             ltr.IsOff = LayOff.Checked
@@ -117,8 +119,11 @@ Public Class LayProperties
 
         If SupExtStrings.IsValid(LayCol.Text) Then
             ' The swatch is only refreshed for valid text. Invalid text does not cancel
-            ' validation.
-            ColSwt.BackColor = SupExtColorAcd.String2System(LayCol.Text)
+            ' validation: text that is no colour leaves the swatch as it is.
+            Try
+                ColSwt.BackColor = SupExtColorAcd.String2System(LayCol.Text)
+            Catch ex As System.Exception
+            End Try
         End If
 
     End Sub
