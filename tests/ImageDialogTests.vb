@@ -91,6 +91,15 @@ Public Class ImageDialogTests
         End Using
     End Sub
 
+    ' ImgBndMul: the Tolerance list offers the tolerances 0 to 128 and nothing else
+    <Fact>
+    Public Sub ImgBndMulOffersOnlyTolerancesInTheToleranceList()
+        Using s As New HostSession({}), f As New ImgBindMul()
+            f.Show()
+            Assert.Equal(Enumerable.Range(0, 129).Select(Function(i) CStr(i)), Ctl(Of ComboBox)(f, "ColTol").Items.Cast(Of Object)().Select(Function(o) CStr(o)))
+        End Using
+    End Sub
+
     ' ImgBndMul: an image turned clockwise gives an insert turned the same way
     <Fact>
     Public Sub ImgBndMulTurnsTheInsertAsTheImageIsTurned()

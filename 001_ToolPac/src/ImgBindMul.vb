@@ -421,6 +421,7 @@ Public Class ImgBindMul
 
         End Using
 
+        ColTol.Items.Clear()
         ' The tolerance choices stay within 0 to 128, so the text converts to the Byte Tol in
         ' Accept_Click.
         For Tol = 0 To 128

@@ -310,6 +310,7 @@ Public Class ImgBindMul
                 End If
             End If
         End Using
+        ColTol.Items.Clear()
         '
         ' Loading Color Tolerance trought the density
         '

@@ -359,6 +359,7 @@ Public Partial Class ImgBindMul
 				End If
 			End If
 		End Using
+		Me.ColTol.Items.Clear()
 		'
 		'	Load Tolerance Values
 		'
