@@ -193,6 +193,15 @@ Public Class HostRuntimeTests
         End Using
     End Sub
 
+    ' GenVarEdt: the last variable of the list is listed too
+    <Fact>
+    Public Sub GenVarEdtListsTheLastVariable()
+        Using s As New HostSession({}), f As New VariableEdit()
+            f.Show()
+            Assert.Equal("ZOOMWHEEL", Ctl(Of System.Windows.Forms.ListBox)(f, "VarLst").Items.Cast(Of String)().Last())
+        End Using
+    End Sub
+
     ' DisZomCmd
     <Fact>
     Public Sub ZoomLimitsShowsTheDrawingLimits()

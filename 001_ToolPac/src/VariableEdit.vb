@@ -42,7 +42,7 @@ Public Class VariableEdit
         End If
         VarSysFill()
         ActVer = VersionNum(ActEdt())
-        For Indx = 0 To VarArr.GetUpperBound(0) - 1
+        For Indx = 0 To VarArr.GetUpperBound(0)
             ' Both version bounds are inclusive.
             If ActVer >= CSng(VarArr(Indx, 0)) AndAlso ActVer <= CSng(VarArr(Indx, 1)) Then
                 VarLst.Items.Add(VarArr(Indx, 3))
@@ -155,7 +155,7 @@ Public Class VariableEdit
     Private Sub VarLst_SelectedIndexChanged(sender As Object, e As EventArgs) Handles VarLst.SelectedIndexChanged
         VarNam = VarLst.Text
         AcdHlp.DocumentText = "Bricscad currently does not contain detailed help on system variables."
-        For Indx As Integer = 0 To UBound(VarArr) - 1
+        For Indx As Integer = 0 To UBound(VarArr)
             If VarArr(Indx, 3) = VarNam Then
                 ' Only "Y" and "N" change the editing state. Any other flag leaves the previous
                 ' state in place.
