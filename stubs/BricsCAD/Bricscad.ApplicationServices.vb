@@ -97,6 +97,7 @@ Namespace Bricscad.ApplicationServices
                 Case "CLAYER" : Return RecordName(db, db.Clayer)
                 Case "TEXTSTYLE" : Return RecordName(db, db.Textstyle)
                 Case "CELTYPE" : Return RecordName(db, db.Celtype)
+                Case "CTABLESTYLE" : If db IsNot Nothing AndAlso db.Vars.ContainsKey(name) Then Return DirectCast(db.Objects(db.Tablestyle.Handle.Value), TableStyle).Name
                 Case "CTAB"
                     Return DirectCast(db.Objects(DirectCast(db.Objects(db.CurrentSpaceId.Handle.Value), BlockTableRecord).LayoutId.Handle.Value), Layout).LayoutName
                 Case "EXTMIN", "EXTMAX", "VSMIN", "VSMAX"
@@ -114,6 +115,7 @@ Namespace Bricscad.ApplicationServices
                 Case "CLAYER" : db.Clayer = DirectCast(db.Objects(db.LayerTableId.Handle.Value), LayerTable)(CStr(value))
                 Case "TEXTSTYLE" : db.Textstyle = DirectCast(db.Objects(db.TextStyleTableId.Handle.Value), TextStyleTable)(CStr(value))
                 Case "CELTYPE" : db.Celtype = DirectCast(db.Objects(db.LinetypeTableId.Handle.Value), LinetypeTable)(CStr(value))
+                Case "CTABLESTYLE" : db.Tablestyle = DirectCast(db.Objects(db.TableStyleDictionaryId.Handle.Value), DBDictionary).GetAt(CStr(value))
                 Case "CTAB" : LayoutManager.Current.CurrentLayout = CStr(value)
                 Case Else
                     If db IsNot Nothing AndAlso db.Vars.ContainsKey(name) Then
