@@ -706,6 +706,24 @@ Public Class AnnotationTests
         End Using
     End Sub
 
+    ' Two table styles; Boxed has no title row
+    Private Shared ReadOnly TwoTableStyles As String() = {"DBDictionary|A|0|Keys=ACAD_GROUP;ACAD_LAYOUT;ACAD_TABLESTYLE|Values=14;15;61",
+        "DBDictionary|61|A|Keys=Standard;Boxed|Values=62;60", "TableStyle|62|61|Name=Standard", "TableStyle|60|61|Name=Boxed|IsTitleSuppressed=True"}
+
+    ' TblMakNew: the table takes the style chosen in the dialog
+    <Fact>
+    Public Sub TblMakNewDrawsTheTableInTheChosenStyle()
+        Using s As New HostSession(TwoTableStyles, "20,20"), f As New TblCreateNew()
+            f.Show()
+            Ctl(Of DataGridView)(f, "PrcGrd")(0, 0).Value = "bolt"
+            Ctl(Of ToolStripComboBox)(f, "TblSty").SelectedItem = "Boxed"
+            ClickItem(f, "TblMak")
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Assert.Equal("bolt", Assert.Single(Entities(Of Table)(s.Database, tr)).TextString(0, 0))
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AnnFldDelSaysTheEngineLacksIt()
         Using s As New HostSession(Numbers)
@@ -804,6 +822,25 @@ Public Class AnnotationTests
                 Dim cells = Enumerable.Range(0, t.Rows.Count).Select(Function(r) t.TextString(r, 0)).ToList()
                 Assert.Contains("DOOR Table", cells)
                 Assert.True(cells.IndexOf("B") >= 0 AndAlso cells.IndexOf("B") < cells.IndexOf("A"), String.Join(",", cells))
+            End Using
+        End Using
+    End Sub
+
+    ' TblCnvAtt: the table takes the style chosen in the dialog
+    <Fact>
+    Public Sub TblCnvAttBuildsTheTableInTheChosenStyle()
+        Using s As New HostSession(TwoTableStyles.Concat({"BlockTableRecord|40|1|Name=DOOR",
+                                    "AttributeDefinition|44|40|Layer=0|Tag=NUM|Prompt=Number|TextString=|Position=0,1,0|Height=1",
+                                    "BlockReference|50||Layer=0|BlockTableRecord=40|Position=5,5,0|ScaleX=1|ScaleY=1|ScaleZ=1",
+                                    "AttributeReference|51|50|Layer=0|Tag=NUM|TextString=A|Position=5,6,0|Height=1"}).ToArray(), "50", "30,30"),
+              f As New TblConvBlock()
+            f.Show()
+            Ctl(Of ComboBox)(f, "BlkFlt").SelectedItem = "DOOR"
+            Click(f, "BlkSel")
+            Ctl(Of ComboBox)(f, "TblSty").SelectedItem = "Boxed"
+            Click(f, "Accept")
+            Using tr = s.Database.TransactionManager.StartTransaction()
+                Assert.Equal("NUM", Assert.Single(Entities(Of Table)(s.Database, tr)).TextString(0, 0))
             End Using
         End Using
     End Sub

@@ -49,6 +49,8 @@ Public Class TblConvBlock
 
         ' The title travels to the table through the grid's Tag.
         DG.Tag = TblTit.Text
+        ' The table takes the current table style, so the chosen style is made current first.
+        Bricscad.ApplicationServices.Application.SetSystemVariable("CTABLESTYLE", TblSty.Text)
         SupExtDataGrid.SendToTable(DG)             ' Send grid to table      
         Me.Close()                               ' Close form     
     End Sub

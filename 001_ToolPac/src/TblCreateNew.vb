@@ -73,6 +73,8 @@ Public Class TblCreateNew
     Private Sub TblMak_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TblMak.Click
         ' The title reaches SendToTable through the grid's Tag, so it must be set before the call.
         PrcGrd.Tag = TblTit.Text
+        ' The table takes the current table style, so the chosen style is made current first.
+        Bricscad.ApplicationServices.Application.SetSystemVariable("CTABLESTYLE", TblSty.Text)
         SupExtDataGrid.SendToTable(PrcGrd)
     End Sub
     Private Sub TblNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TblNew.Click

@@ -35,6 +35,8 @@ Public Class TblConvBlock
         NewTbl("_" & KvpAtr.Key.ToUpper, NewTbl.RowCount - 1).Value = KvpAtr.Value
       Next
     Next
+    ' The table takes the current table style, so the chosen style is made current first.
+    IntelliCAD.ApplicationServices.Core.Application.SetSystemVariable("CTABLESTYLE", TblSty.Text)
     NewTbl.Tag = TblTit.Text : SupExtDataGrid.SendToTable(NewTbl) : Me.Close()
   End Sub
   Private Sub BlkFlt_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BlkFlt.SelectedIndexChanged

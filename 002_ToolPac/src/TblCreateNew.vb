@@ -106,6 +106,8 @@ Public Class TblCreateNew
         ' SendToTable is given only the grid, so the title is put in the grid's Tag right before
         ' the call.
         PrcGrd.Tag = TblTit.Text
+        ' The table takes the current table style, so the chosen style is made current first.
+        SetSystemVariable("CTABLESTYLE", TblSty.Text)
         Call SupExtDataGrid.SendToTable(PrcGrd)
     End Sub
     Private Sub TblNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TblNew.Click
