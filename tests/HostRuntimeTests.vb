@@ -202,6 +202,18 @@ Public Class HostRuntimeTests
         End Using
     End Sub
 
+    ' GenVarEdt: a text variable takes the text typed
+    <Fact>
+    Public Sub GenVarEdtChangesATextVariable()
+        Using s As New HostSession({"LayerTableRecord|30|2|Name=Walls"}), f As New VariableEdit()
+            f.Show()
+            Ctl(Of System.Windows.Forms.ListBox)(f, "VarLst").SelectedItem = "CLAYER"
+            Ctl(Of System.Windows.Forms.TextBox)(f, "VarVal").Text = "Walls"
+            DialogAnswers.RunAnswering(Sub() Ctl(Of System.Windows.Forms.Button)(f, "VarChg").PerformClick())
+            Assert.Equal(&H30L, s.Database.Clayer.Handle.Value)
+        End Using
+    End Sub
+
     ' DisZomCmd
     <Fact>
     Public Sub ZoomLimitsShowsTheDrawingLimits()

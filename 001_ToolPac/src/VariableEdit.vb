@@ -78,7 +78,7 @@ Public Class VariableEdit
                     Bricscad.ApplicationServices.Application.SetSystemVariable(VarNam, CLng(VarSet))
                 Case VariantType.Short
                     Bricscad.ApplicationServices.Application.SetSystemVariable(VarNam, CShort(VarSet))
-                Case VariantType.Single
+                Case VariantType.Single, VariantType.String
                     Bricscad.ApplicationServices.Application.SetSystemVariable(VarNam, VarSet)
                 Case VariantType.Double
                     Bricscad.ApplicationServices.Application.SetSystemVariable(VarNam, CDbl(VarSet))
