@@ -193,6 +193,27 @@ Public Class HostRuntimeTests
         End Using
     End Sub
 
+    ' GenVarEdt: the last variable of the list is listed too
+    <Fact>
+    Public Sub GenVarEdtListsTheLastVariable()
+        Using s As New HostSession({}), f As New VariableEdit()
+            f.Show()
+            Assert.Equal("ZOOMWHEEL", Ctl(Of System.Windows.Forms.ListBox)(f, "VarLst").Items.Cast(Of String)().Last())
+        End Using
+    End Sub
+
+    ' GenVarEdt: a text variable takes the text typed
+    <Fact>
+    Public Sub GenVarEdtChangesATextVariable()
+        Using s As New HostSession({"LayerTableRecord|30|2|Name=Walls"}), f As New VariableEdit()
+            f.Show()
+            Ctl(Of System.Windows.Forms.ListBox)(f, "VarLst").SelectedItem = "CLAYER"
+            Ctl(Of System.Windows.Forms.TextBox)(f, "VarVal").Text = "Walls"
+            DialogAnswers.RunAnswering(Sub() Ctl(Of System.Windows.Forms.Button)(f, "VarChg").PerformClick())
+            Assert.Equal(&H30L, s.Database.Clayer.Handle.Value)
+        End Using
+    End Sub
+
     ' DisZomCmd
     <Fact>
     Public Sub ZoomLimitsShowsTheDrawingLimits()
