@@ -896,12 +896,13 @@ Module ImpCmdUtils
                                                         PolDat.Color = IIf(StkClr = Long.MinValue, 0, StkClr)
                                                         PolDat.Linetype = "Continuous"
                                                         PolDat.Width = StkWid
+                                                        GenOther.PolyAddX(ActDbs, acTrans, BlkSpc, PolDat)
                                                         PthPts.Clear()
                                                         PthCls = False
                                                     End If
                                                     ' M moves the current point and records it as the
                                                     ' first vertex of the new subpath. Points gathered
-                                                    ' before it are cleared first.
+                                                    ' before it are first drawn as their own polyline.
                                                     If TokStr = "M" Then
                                                         CurPnt.X = CDbl(TokLst(TokIdx + 1))
                                                         CurPnt.Y = 0 - CDbl(TokLst(TokIdx + 2))

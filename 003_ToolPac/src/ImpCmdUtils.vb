@@ -1196,6 +1196,7 @@ EndGrfFil:
                                                         TrgPly.Color = If(fillcol = Long.MinValue, 0, fillcol)
                                                         TrgPly.Linetype = "Continuous"
                                                         TrgPly.Width = StkWdt
+                                                        PolyAddX(ActDbs, Trn, BlkSpc, TrgPly)
                                                         BezPnts.Clear()
                                                     End If
                                                     If pathCmd = "M" Then
