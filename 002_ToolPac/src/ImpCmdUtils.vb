@@ -1004,6 +1004,7 @@ Module ImpCmdUtils
                                     PolDat.Color = IIf(StkClr = Long.MinValue, 0, StkClr)
                                     PolDat.Linetype = "Continuous"
                                     PolDat.Width = StkWid
+                                    GenOther.PolyAddX(ActDbs, acTrans, BlkSpc, PolDat)
                                 End If
                             End If
                             ' Stroke is reset after each path, so a later path without its own

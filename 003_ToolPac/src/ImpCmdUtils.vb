@@ -1324,6 +1324,7 @@ EndGrfFil:
                                     CrvPly.Color = If(fillcol = Long.MinValue, 0, fillcol)
                                     CrvPly.Linetype = "Continuous"
                                     CrvPly.Width = StkWdt
+                                    PolyAddX(ActDbs, Trn, BlkSpc, CrvPly)
 
                                 End If
                             End If
