@@ -1042,6 +1042,7 @@ Module ImpCmdUtils
                             If PolCls Then
                                 PolDat.Closed = True
                             End If
+                            GenOther.PolyAddX(ActDbs, acTrans, BlkSpc, PolDat)
                         ElseIf TagStr.ToUpper.StartsWith("RECT") Then
                             TagStr = TagStr.Substring(5)
                             Dim RecPnt As New GenTypeDef.PointXYZ

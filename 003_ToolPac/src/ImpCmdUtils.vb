@@ -1364,6 +1364,7 @@ EndGrfFil:
                             Next
 
                             If IsPlg Then PlyTrc.Closed = True
+                            PolyAddX(ActDbs, Trn, BlkSpc, PlyTrc)
 
                         ElseIf line.ToUpper.StartsWith("RECT") Then
                             line = line.Substring(5)
