@@ -1080,6 +1080,7 @@ Module ImpCmdUtils
                             PolDat.VtxPts(3).X = RecPnt.X
                             PolDat.VtxPts(3).Y = 0 - RecPnt.Y - RecHgt
                             PolDat.Closed = True
+                            GenOther.PolyAddX(ActDbs, acTrans, BlkSpc, PolDat)
                         ElseIf TagStr.ToUpper.StartsWith("TEXT") Then
                             TagStr = TagStr.Substring(5)
                             For Each AttStr As String In SvgParse(TagStr)

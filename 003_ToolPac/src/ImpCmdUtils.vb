@@ -1418,6 +1418,7 @@ EndGrfFil:
                             ReTtne.VtxPts(3).Y = -RctPnt.Y - RctLen
 
                             ReTtne.Closed = True
+                            PolyAddX(ActDbs, Trn, BlkSpc, ReTtne)
 
                         ElseIf line.ToUpper.StartsWith("TEXT") Then
 
