@@ -1129,6 +1129,7 @@ Module ImpCmdUtils
                             TxtDat.Attach = 7
                             TxtDat.Prefix = "\f" & FntNam & ";"
                             TxtDat.Height = FntSiz * 0.69
+                            GenOther.MtextAddX(ActDbs, acTrans, BlkSpc, TxtDat)
                         ElseIf TagStr.ToUpper.StartsWith("G") Then
                             For Each AttStr As String In TagStr.Split(" "c)
                                 If AttStr.Contains("=") Then

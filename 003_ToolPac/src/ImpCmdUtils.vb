@@ -1480,6 +1480,7 @@ EndGrfFil:
                             TxtInf.Prefix = "\f" & fntabr & ";"
                             ' Text height is 0.69 times the font size, e.g. 16px gives 11.04.
                             TxtInf.Height = FntSiz * 0.69
+                            MtextAddX(ActDbs, Trn, BlkSpc, TxtInf)
 
                         ElseIf line.ToUpper.StartsWith("G") Then
                             Dim Nvs As String
