@@ -1154,6 +1154,7 @@ Module ImpCmdUtils
                         End If
                     End If
                 Next
+                BolVal = True
                 '
         End Select
         '

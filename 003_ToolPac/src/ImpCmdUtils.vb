@@ -1512,6 +1512,7 @@ EndGrfFil:
 
                     End If
                 Next
+                ReDat = True
         End Select
 
         Return ReDat
