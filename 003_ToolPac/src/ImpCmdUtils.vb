@@ -1198,6 +1198,7 @@ EndGrfFil:
                                                         TrgPly.Width = StkWdt
                                                         PolyAddX(ActDbs, Trn, BlkSpc, TrgPly)
                                                         BezPnts.Clear()
+                                                        Closed = False
                                                     End If
                                                     If pathCmd = "M" Then
                                                         Pntlst.X = pathCmds(i + 1)
@@ -1275,11 +1276,12 @@ EndGrfFil:
                                                     BezPnts.Add(Pntlst)
                                                     i += 2
 
-                                                ' Z closes the path and ends parsing, so anything
-                                                ' after it in the same d attribute is ignored.
+                                                ' Z closes the subpath and goes back to its first
+                                                ' point; the commands after it are read on.
                                                 Case "Z", "z"
                                                     Closed = True
-                                                    Exit Do
+                                                    If BezPnts.Count > 0 Then Pntlst = BezPnts(0)
+                                                    i += 1
                                                 ' A token that is not a handled letter ends parsing
                                                 ' of this path. This includes arc commands and bare
                                                 ' numbers after commands other than L.
