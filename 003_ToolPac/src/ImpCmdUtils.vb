@@ -858,8 +858,9 @@ EndGrfFil:
                             Dim pntgrp() As String
                             Dim CirCX, CirCY, CirRad As Double
                             ' Attributes here are split on spaces, then on '=', with quotes
-                            ' removed from the value.
+                            ' removed from the value. A piece without '=' is skipped.
                             For Each seg In line.Split(" ")
+                                If Not seg.Contains("=") Then Continue For
                                 pntgrp = seg.Split("=")
                                 pntgrp(1) = pntgrp(1).Replace("""", "").Trim
                                 Select Case pntgrp(0).ToUpper
@@ -916,6 +917,7 @@ EndGrfFil:
                             Dim EldWdt, EldLen As Double
 
                             For Each seg In line.Split(" ")
+                                If Not seg.Contains("=") Then Continue For
                                 pntgrp = seg.Split("=")
                                 pntgrp(1) = pntgrp(1).Replace("""", "").Trim
                                 Select Case UCase(pntgrp(0))
