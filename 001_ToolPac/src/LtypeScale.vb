@@ -5,11 +5,13 @@ Partial Public Class LtypeScale
     Dim ObjKey As String = "GenLtpScl"
 
     Private Sub DoProcess(ByVal Direction As Short)
+        ' Increment text that is not a number steps by nothing.
+        Dim IncVal As Double
+        Double.TryParse(TxtInc.Text, IncVal)
         If Direction = 1 Then
-            ' Non-numeric increment text makes CDbl throw.
-            UseScl = UseScl + CDbl(TxtInc.Text)
+            UseScl = UseScl + IncVal
         ElseIf Direction = -1 Then
-            UseScl = UseScl - CDbl(TxtInc.Text)
+            UseScl = UseScl - IncVal
         End If
 
         ' A zero or negative result is not sent to LTSCALE, yet it stays in UseScl and is still

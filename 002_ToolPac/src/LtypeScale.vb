@@ -4,11 +4,14 @@ Public Class LtypeScale
     Private UseScl As Single
     Private ObjKey As String = "GenLtpScl"
     Private Sub DoProcess(ByVal Direction As Short)
+        ' Increment text that is not a number steps by nothing.
+        Dim IncVal As Double
+        Double.TryParse(TxtInc.Text, IncVal)
         Select Case Direction
             Case 1
-                UseScl = UseScl + TxtInc.Text
+                UseScl = UseScl + IncVal
             Case -1
-                UseScl = UseScl - TxtInc.Text
+                UseScl = UseScl - IncVal
         End Select
         ' Zero or negative scales are not applied, yet UseScl keeps them and they are shown, so
         ' later steps start from there.
