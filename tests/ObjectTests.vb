@@ -330,6 +330,19 @@ Public Class ObjectTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GenLtpSclKeepsTheScaleWhenTheScaleTextIsNoNumber()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0"})
+            Using f As New LtypeScale()
+                f.Show()
+                Ctl(Of System.Windows.Forms.TextBox)(f, "TxtScl").Text = "abc"
+                Ctl(Of System.Windows.Forms.Button)(f, "Process").PerformClick()
+                Assert.Equal("1.00", Ctl(Of System.Windows.Forms.TextBox)(f, "TxtScl").Text)
+            End Using
+            Assert.Equal(1.0, CDbl(Bricscad.ApplicationServices.Application.GetSystemVariable("LTSCALE")), 9)
+        End Using
+    End Sub
+
     Private Shared ReadOnly Mixed As String() = {
         "Line|63||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0|XData=1001:s:ACAD;1000:s:hello",
         "Arc|62||Layer=0|Center=50,0,0|Radius=5|StartAngle=0|EndAngle=1.5707963267948966",

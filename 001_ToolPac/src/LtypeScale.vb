@@ -35,7 +35,9 @@ Partial Public Class LtypeScale
         TxtScl.Text = Format(UseScl, "0.00")
     End Sub
     Private Sub Process_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Process.Click
-        UseScl = CDbl(TxtScl.Text)
+        ' Scale text that is not a number leaves the scale as it was.
+        Dim SclVal As Double
+        If Double.TryParse(TxtScl.Text, SclVal) Then UseScl = SclVal
         ' Zero applies the typed scale without stepping.
         Call DoProcess(0)
     End Sub

@@ -37,8 +37,10 @@ Public Class LtypeScale
     End Sub
 
     Private Sub Process_Click(sender As System.Object, e As System.EventArgs) Handles Process.Click
-        ' Direction 0 applies the typed value without stepping.
-        UseScl = CDbl(TxtScl.Text)
+        ' Direction 0 applies the typed value without stepping. Text that is not a number leaves
+        ' the scale as it was.
+        Dim SclVal As Double
+        If Double.TryParse(TxtScl.Text, SclVal) Then UseScl = SclVal
         DoProcess(0)
     End Sub
 
