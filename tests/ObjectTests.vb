@@ -435,6 +435,26 @@ Public Class ObjectTests
             Assert.False(Obj(s, &H60).IsErased)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ObjCnvTypTurnsAOneSegmentArcPolylineIntoThatArc()
+        Using s As New HostSession({"Polyline|60||Points=0,0;2,0|Bulges=0.2;0"}, "Polyline", "Arc", "60")
+            ObjCmdUtils.Convert()
+            Dim arc = DirectCast(Obj(s, &H60), Arc)
+            Assert.Equal(2.6, arc.Radius, 9)
+            Assert.True(arc.Center.IsEqualTo(New Point3d(1, 2.4, 0)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObjCnvTypTurnsAOneSegmentArcPolylineIntoItsCircle()
+        Using s As New HostSession({"Polyline|60||Points=0,0;2,0|Bulges=0.2;0"}, "Polyline", "Circle", "60")
+            ObjCmdUtils.Convert()
+            Dim circle = DirectCast(Obj(s, &H60), Circle)
+            Assert.Equal(2.6, circle.Radius, 9)
+            Assert.True(circle.Center.IsEqualTo(New Point3d(1, 2.4, 0)))
+        End Using
+    End Sub
     <Fact>
     Public Sub DrwPlnTrvDrawsThePolylineOfTheTraverse()
         Using s As New HostSession(Mixed, "0,0", "North", "10", "East", "5", "")

@@ -881,8 +881,11 @@ Partial Public Module ObjCmdUtils
                                                         Dim startpt As Point3d = pts.Item(0)
                                                         ' Integer division picks the middle index. For
                                                         ' example, 5 points give index 2, and 4 points also
-                                                        ' give index 2.
-                                                        Dim midpt As Point3d = pts.Item(pts.Count \ 2)
+                                                        ' give index 2. Two points have no middle one, so the
+                                                        ' point halfway along the polyline is taken instead.
+                                                        Dim midpt As Point3d = If(pts.Count = 2,
+                                                            SupExtPoint3d.Flattened(lwpolypath.GetPointAtDist(lwpolypath.Length / 2), 0.0),
+                                                            pts.Item(pts.Count \ 2))
                                                         Dim endpt As Point3d = pts.Item(pts.Count - 1)
                                                         ' CircularArc3d through three points needs them to
                                                         ' be distinct and not collinear. No arc passes
@@ -902,11 +905,12 @@ Partial Public Module ObjCmdUtils
                                                     Case "Circle"
                                                         ' Only the center and radius of the fitted arc are
                                                         ' kept. The circle therefore passes through the
-                                                        ' first, middle and last flattened points.
+                                                        ' first, middle and last flattened points, or for two
+                                                        ' points through the point halfway along the polyline.
                                                         pts = SupExtPoint3d.Flattened(pts, 0.0)
                                                         Dim newA As CircularArc3d =
                                                             New CircularArc3d(pts.Item(0),
-                                                            pts.Item(pts.Count \ 2),
+                                                            If(pts.Count = 2, SupExtPoint3d.Flattened(lwpolypath.GetPointAtDist(lwpolypath.Length / 2), 0.0), pts.Item(pts.Count \ 2)),
                                                             pts.Item(pts.Count - 1))
                                                         Dim circle As Teigha.DatabaseServices.Circle =
                                                             SupExtBlockRec.AddCircle(btr, newA.Center, newA.Radius)

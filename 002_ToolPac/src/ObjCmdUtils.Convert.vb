@@ -506,11 +506,12 @@ Partial Public Module ObjCmdUtils
               Case "Arc"
 
                 ' The arc runs through the first, middle and last points, all set to Z 0. Integer
-                ' division picks the middle index. Example: 5 points give indices 0, 2 and 4. The
+                ' division picks the middle index. Example: 5 points give indices 0, 2 and 4. Two
+                ' points have no middle one, so the point halfway along the polyline is taken. The
                 ' three points must be distinct and not collinear for a circular arc to exist.
                 pPntLst = SupExtPoint3d.Flattened(pPntLst, 0.0)
                 Dim pSt As Point3d = pPntLst.Item(0)
-                Dim pMid As Point3d = pPntLst.Item((pPntLst.Count \ 2))
+                Dim pMid As Point3d = If(pPntLst.Count = 2, SupExtPoint3d.Flattened(pPoly.GetPointAtDist(pPoly.Length / 2), 0.0), pPntLst.Item((pPntLst.Count \ 2)))
                 Dim pEn As Point3d = pPntLst.Item(pPntLst.Count - 1)
                 Dim pCirArc As Teigha.Geometry.CircularArc3d = New Teigha.Geometry.CircularArc3d(pSt, pMid, pEn)
                 Dim pArc As Teigha.DatabaseServices.Arc = SupExtCircularArc.ToArc(pCirArc)
@@ -523,7 +524,7 @@ Partial Public Module ObjCmdUtils
 
                 pPntLst = SupExtPoint3d.Flattened(pPntLst, 0.0)
                 Dim pSt As Point3d = pPntLst.Item(0)
-                Dim pMid As Point3d = pPntLst.Item((pPntLst.Count \ 2))
+                Dim pMid As Point3d = If(pPntLst.Count = 2, SupExtPoint3d.Flattened(pPoly.GetPointAtDist(pPoly.Length / 2), 0.0), pPntLst.Item((pPntLst.Count \ 2)))
                 Dim pEn As Point3d = pPntLst.Item(pPntLst.Count - 1)
                 Dim pCirArc As Teigha.Geometry.CircularArc3d = New Teigha.Geometry.CircularArc3d(pSt, pMid, pEn)
                 Dim pCircle As Teigha.DatabaseServices.Circle = SupExtBlockRec.AddCircle(pBlkRecp, pCirArc.Center, pCirArc.Radius)

@@ -617,8 +617,9 @@ Partial Public Module ObjCmdUtils
                                 Dim Pn1 As Point3d = Pth3.Item(0)
                                 ' The arc runs through the first, middle and last vertex, with
                                 ' integer division picking the middle. Seven vertices give indices
-                                ' 0, 3 and 6; four vertices give 0, 2 and 3.
-                                Dim Pn2 As Point3d = Pth3.Item(Pth3.Count \ 2)
+                                ' 0, 3 and 6; four vertices give 0, 2 and 3. Two vertices have no
+                                ' middle one, so the point halfway along the polyline is taken.
+                                Dim Pn2 As Point3d = If(Pth3.Count = 2, SupExtPoint3d.Flattened(Ply3.GetPointAtDist(Ply3.Length / 2), 0), Pth3.Item(Pth3.Count \ 2))
                                 Dim Pn3 As Point3d = Pth3.Item(Pth3.Count - 1)
                                 Dim Arc7 As New CircularArc3d(Pn1, Pn2, Pn3)
                                 Dim Acr3 As Arc = SupExtCircularArc.ToArc(Arc7)
@@ -638,7 +639,7 @@ Partial Public Module ObjCmdUtils
                                 ' This is the same three-point pick as the Arc case. Only the
                                 ' center and radius of that arc are kept, so the vertices in
                                 ' between do not shape the circle.
-                                Dim Pn2 As Point3d = Pth3.Item(Pth3.Count \ 2)
+                                Dim Pn2 As Point3d = If(Pth3.Count = 2, SupExtPoint3d.Flattened(Ply3.GetPointAtDist(Ply3.Length / 2), 0), Pth3.Item(Pth3.Count \ 2))
                                 Dim Pn3 As Point3d = Pth3.Item(Pth3.Count - 1)
                                 Dim Arc7 As New CircularArc3d(Pn1, Pn2, Pn3)
                                 Dim Crc3 As Circle = SupExtBlockRec.AddCircle(Ms3, Arc7.Center, Arc7.Radius)

@@ -366,17 +366,19 @@ Partial Public Module ObjCmdUtils
                                 p3lPoints = p3lPoints.Flattened(0.0)
                                 Dim p3dStart As Point3d = p3lPoints.Item(0)
                                 ' Integer division picks the middle vertex. With 5 vertices it
-                                ' takes index 2, and with 4 vertices it takes index 2.
-                                Dim p3dMiddle As Point3d = p3lPoints.Item(p3lPoints.Count \ 2)
+                                ' takes index 2, and with 4 vertices it takes index 2. Two vertices
+                                ' have no middle one, so the point halfway along the polyline is taken.
+                                Dim p3dMiddle As Point3d = If(p3lPoints.Count = 2, SupExtPoint3d.Flattened(plnObjAc.GetPointAtDist(plnObjAc.Length / 2), 0.0), p3lPoints.Item(p3lPoints.Count \ 2))
                                 Dim p3dAEnd As Point3d = p3lPoints.Item(p3lPoints.Count - 1)
                                 Dim arcObjAc As Arc = SupExtCircularArc.ToArc(New CircularArc3d(p3dStart, p3dMiddle, p3dAEnd))
                                 arcObjAc.SetPropertiesFrom(plnObjAc) : acOwnBlkRec.AppendEntity(arcObjAc) : acTrans.AddNewlyCreatedDBObject(arcObjAc, True) : plnObjAc.SwapIdWith(arcObjAc.ObjectId, True, True)
                             Case "Circle"
                                 ' As for Arc, the circle passes through the first, middle and last
-                                ' vertices after they are flattened to Z = 0.
+                                ' vertices after they are flattened to Z = 0, or for two vertices
+                                ' through the point halfway along the polyline.
                                 p3lPoints = p3lPoints.Flattened(0.0)
                                 Dim p3dStart As Point3d = p3lPoints.Item(0)
-                                Dim p3dMiddle As Point3d = p3lPoints.Item(p3lPoints.Count \ 2)
+                                Dim p3dMiddle As Point3d = If(p3lPoints.Count = 2, SupExtPoint3d.Flattened(plnObjAc.GetPointAtDist(plnObjAc.Length / 2), 0.0), p3lPoints.Item(p3lPoints.Count \ 2))
                                 Dim p3dAEnd As Point3d = p3lPoints.Item(p3lPoints.Count - 1)
                                 Dim cirObjAr As New CircularArc3d(p3dStart, p3dMiddle, p3dAEnd)
                                 Dim cirObjAc As Circle = acOwnBlkRec.AddCircle(cirObjAr.Center, cirObjAr.Radius) : cirObjAc.SetPropertiesFrom(plnObjAc)
