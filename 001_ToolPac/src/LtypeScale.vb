@@ -5,11 +5,13 @@ Partial Public Class LtypeScale
     Dim ObjKey As String = "GenLtpScl"
 
     Private Sub DoProcess(ByVal Direction As Short)
+        ' Increment text that is not a number steps by nothing.
+        Dim IncVal As Double
+        Double.TryParse(TxtInc.Text, IncVal)
         If Direction = 1 Then
-            ' Non-numeric increment text makes CDbl throw.
-            UseScl = UseScl + CDbl(TxtInc.Text)
+            UseScl = UseScl + IncVal
         ElseIf Direction = -1 Then
-            UseScl = UseScl - CDbl(TxtInc.Text)
+            UseScl = UseScl - IncVal
         End If
 
         ' A zero or negative result is not sent to LTSCALE, yet it stays in UseScl and is still
@@ -33,7 +35,9 @@ Partial Public Class LtypeScale
         TxtScl.Text = Format(UseScl, "0.00")
     End Sub
     Private Sub Process_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Process.Click
-        UseScl = CDbl(TxtScl.Text)
+        ' Scale text that is not a number leaves the scale as it was.
+        Dim SclVal As Double
+        If Double.TryParse(TxtScl.Text, SclVal) Then UseScl = SclVal
         ' Zero applies the typed scale without stepping.
         Call DoProcess(0)
     End Sub
