@@ -403,6 +403,16 @@ Public Class ObjectTests
     End Sub
 
     <Fact>
+    Public Sub ObjCnvTypTurnsAClosedPolylineIntoAClosedSpline()
+        Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10;0,10|Bulges=0;0;0;0|Closed=True"}, "Polyline", "Spline", "60")
+            ObjCmdUtils.Convert()
+            Dim sp = DirectCast(Obj(s, &H60), Spline)
+            Assert.True(sp.Closed)
+            Assert.Equal(40.0, sp.GetDistanceAtParameter(sp.EndParam), 6)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ObjCnvTypKeepsAPolylineTooShortForASolid()
         Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10|Bulges=0;0;0"}, "Polyline", "sOlid", "60")
             ObjCmdUtils.Convert()

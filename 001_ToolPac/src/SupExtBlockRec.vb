@@ -707,7 +707,7 @@ Public Module SupExtBlockRec
             PntLst.RemoveAt(PntLst.Count - 1)
             IsClosed = True
         End If
-        Dim SplEnt As New Spline(SupExtPntCollection.ToCollection(PntLst), 4, 0.0)
+        Dim SplEnt As New Spline(SupExtPntCollection.ToCollection(PntLst), IsClosed, KnotParameterizationEnum.Chord, 3, 0.0)
         SplEnt.SetDatabaseDefaults()
         If IsClosed = True Then Dim NurDat As NurbsData = SplEnt.NurbsData
         SpcRec.AppendEntity(SplEnt)

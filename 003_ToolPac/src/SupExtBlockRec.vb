@@ -855,7 +855,7 @@ Public Module SupExtBlockRec
         End If
 
         '_______________________________________________________________________________________________Add spline
-        Dim SplObj As New Spline(SupExtPntCollection.ToCollection(PntLst), 4, 0)
+        Dim SplObj As New Spline(SupExtPntCollection.ToCollection(PntLst), ClsPln, KnotParameterizationEnum.Chord, 3, 0)
         SplObj.SetDatabaseDefaults()
         If ClsPln Then
             Dim NurSpl As NurbsData = SplObj.NurbsData

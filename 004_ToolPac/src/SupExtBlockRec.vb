@@ -646,8 +646,8 @@ Public Module SupExtBlockRec
             PntLst.RemoveAt(PntLst.Count - 1)
             ClsBol = True
         End If
-        ' Order 4 with a fit tolerance of 0 gives a cubic spline that passes through each point.
-        Dim SplObj As New Spline(SupExtPntCollection.ToCollection(PntLst), 4, 0)                            '2013
+        ' Degree 3 with a fit tolerance of 0 gives a cubic spline that passes through each point.
+        Dim SplObj As New Spline(SupExtPntCollection.ToCollection(PntLst), ClsBol, KnotParameterizationEnum.Chord, 3, 0)                            '2013
         SplObj.SetDatabaseDefaults()
         If ClsBol Then
             Dim NrbData As NurbsData = SplObj.NurbsData     '20130329

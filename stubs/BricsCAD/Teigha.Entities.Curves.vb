@@ -1038,6 +1038,11 @@ Namespace Teigha.DatabaseServices
             m_FitPoints.AddRange(points)
             m_Degree = Math.Max(1, order - 1)
         End Sub
+        ' A periodic spline through the fit points is closed: it runs on from the last point back to the first.
+        Public Sub New(fitPoints As Point3dCollection, periodic As Boolean, knotParam As KnotParameterizationEnum, degree As Integer, fitTolerance As Double)
+            m_FitPoints.AddRange(fitPoints)
+            m_Degree = degree : m_Closed = periodic : m_Periodic = periodic
+        End Sub
         Public Sub New(degree As Integer, rational As Boolean, closed As Boolean, periodic As Boolean, controlPoints As Point3dCollection,
                        knots As DoubleCollection, weights As DoubleCollection, controlPointTolerance As Double, knotTolerance As Double)
             m_Degree = degree : m_Rational = rational : m_Closed = closed : m_Periodic = periodic

@@ -224,4 +224,12 @@ Namespace Teigha.Geometry
         End Property
     End Class
 
+    Public Enum KnotParameterizationEnum
+        Chord = 0
+        SqrtChord = 1
+        Uniform = 2
+        CustomParameterization = 15
+        NotDefinedParameterization = 16
+    End Enum
+
 End Namespace
