@@ -648,7 +648,7 @@ Public Module SupExtBlockRec
             Dim PlnObj As New Polyline(PntLst.Count)
             PlnObj.SetDatabaseDefaults()
             For PtrVal = 0 To PntLst.Count - 1
-                PlnObj.AddVertexAt(PtrVal, SupExtPoint3d.To2D(PntLst(PtrVal)), 0.0F, 0.0F, 0.0F)
+                PlnObj.AddVertexAt(PtrVal, SupExtPoint3d.To2D(PntLst(PtrVal)), BulLst(PtrVal), 0.0F, 0.0F)
             Next
             PlnObj.Closed = ClsPln
             PlnObj.Elevation = PntLst(0).Z
@@ -723,7 +723,7 @@ Public Module SupExtBlockRec
         Dim PlnObj As New Polyline(PntLst.Count)
         PlnObj.SetDatabaseDefaults()
         For PtrVal = 0 To PntLst.Count - 1
-            PlnObj.AddVertexAt(PtrVal, SupExtPoint3d.To2D(PntLst(PtrVal)), 0.0F, 0.0F, 0.0F)
+            PlnObj.AddVertexAt(PtrVal, SupExtPoint3d.To2D(PntLst(PtrVal)), BulLst(PtrVal), 0.0F, 0.0F)
         Next
         PlnObj.Closed = ClsPln
         PlnObj.Elevation = PntLst(0).Z
