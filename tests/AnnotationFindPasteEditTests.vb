@@ -29,6 +29,18 @@ Public Class AnnotationFindPasteEditTests
     End Sub
 
     <Fact>
+    Public Sub AnnHndCpyCarriesAMultileaderTextBackByTheMultileadersHandle()
+        Using s As New HostSession({"MLeader|30||Layer=0|LineLeader=0|LineCounts=2|LineVertices=7,2,0;10,10,0|LeaderDoglegs=1,0,0|TextContents=old|TextLocation=20,10,0",
+                                    "DBText|31||Layer=0|TextString=keep|Position=0,10,0|Height=2.5"}, "Normal", "30 31")
+            AnnCmdUtils.HandleCopy()
+            Clipboard.SetText(Clipboard.GetText().Replace("old", "new"))
+            AnnCmdUtils.HandlePaste()
+            Assert.Equal("new", DrawingObjects.Obj(Of MLeader)(s.Database, &H30).MText.Contents)
+            Assert.Equal("keep", DrawingObjects.Obj(Of DBText)(s.Database, &H31).TextString)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnnEdtMulKeepsTheMeasurementOfADimensionRowLeftAsItWas()
         Using s As New HostSession({"RotatedDimension|40||Layer=0|XLine1Point=0,0,0|XLine2Point=10,0,0|DimLinePoint=0,5,0"}, "40")
             Dim done = False

@@ -737,7 +737,7 @@ Public Module AnnCmdUtils
             lstClpStr.Add(acDbt.TextString)
           Else
             Dim acMtxEnt As MText = CallByName(acEnt, "MText", CallType.Get, Nothing)
-            lstClpStr.Add("*" & acMtxEnt.Handle.Value & "*")
+            lstClpStr.Add("*" & acEnt.Handle.Value & "*")
             lstClpStr.Add(acMtxEnt.Text)
           End If
         Next

@@ -574,7 +574,7 @@ Public Module AnnCmdUtils
                 Else
                     '   fall back to late binding for mleader object
                     Dim txtEnt As MText = CallByName(ent, "MText", CallType.Get)
-                    lText.Add("*" + CStr(txtEnt.Handle.Value) + "*")
+                    lText.Add("*" + CStr(ent.Handle.Value) + "*")
                     lText.Add(txtEnt.Text)
 
                 End If

@@ -567,9 +567,10 @@ Public Module AnnCmdUtils
                     oHanLst.Add(oDbt.TextString)
                 Else
                     ' Whatever remains, which here is a multileader, is read through its MText
-                    ' property. The handle written is that of the returned MText.
+                    ' property. The handle written is the multileader's own, as that MText is a copy
+                    ' outside the database.
                     Dim oMld As MText = CallByName(oObjx, "MText", CallType.Get)
-                    oHanLst.Add("*" & oMld.Handle.Value & "*")
+                    oHanLst.Add("*" & oObjx.Handle.Value & "*")
                     oHanLst.Add(oMld.Text)
                 End If
             Next

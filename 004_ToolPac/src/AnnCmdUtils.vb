@@ -731,7 +731,7 @@ Public Module AnnCmdUtils
 
                     Else
                         Dim mText As MText = CType(CallByName(ent, "MText", CallType.Get), MText)
-                        newStr.Add("*" & mText.Handle.Value & "*")
+                        newStr.Add("*" & ent.Handle.Value & "*")
                         newStr.Add(mText.Text)
                     End If
 
