@@ -700,14 +700,14 @@ Public Module BlkCmdUtils
                     Dim bName As String = InputWindow("Enter the new unique block name to use.", "Block Name", pAttName)
                     If (SupExtStrings.IsValid(bName)) Then
 
-                        ' The conversion happens before the name check, so the insert stays
-                        ' static even when the name is already taken and only the message is
+                        ' The conversion happens only after the name check. If the name is
+                        ' already taken, the insert is left as it was and only the message is
                         ' shown.
-                        hInsert.ConvertToStaticBlock()
 
                         Dim bTable As BlockTable = hDbs.BlockTableId.GetObject(OpenMode.ForWrite)
 
                         If Not (bTable.Has(bName)) Then
+                            hInsert.ConvertToStaticBlock()
 
                             Using addBlk As New BlockTableRecord
 

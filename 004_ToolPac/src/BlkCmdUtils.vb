@@ -212,12 +212,11 @@ Public Module BlkCmdUtils
                     Next
                     Dim _Response As String = InputWindow("Enter the new unique block name to use.", "Block Name", _BlocNam)
                     If IsValid(_Response) Then
-                        ' Conversion runs before the name check, and the transaction commits on
-                        ' both branches. An existing name therefore still leaves the insert
-                        ' converted, with no new block created.
-                        _InsertOld.ConvertToStaticBlock()
+                        ' Conversion runs only after the name check. An existing name leaves the
+                        ' insert as it was, with no new block created.
                         Dim _BlockTable As BlockTable = _Database.BlockTableId.GetObject(OpenMode.ForWrite)
                         If Not _BlockTable.Has(_Response) Then
+                            _InsertOld.ConvertToStaticBlock()
                             ' Create a Block Table Record object.
                             Using _BlockTableRecord As New BlockTableRecord
                                 _BlockTableRecord.Name = _Response
