@@ -95,9 +95,9 @@ Partial Public Class ObjManager
                 PlcIdx.SetDatabaseDefaults(DatBas)
                 ' 256 is ByLayer.
                 PlcIdx.ColorIndex = SupExtColorAcd.ColorByLayer
-                ' BlockReference.Rotation is in radians, and the prompted value is used without
-                ' conversion.
-                PlcIdx.Rotation = NewRot
+                ' The rotation value is entered in degrees and converted, since
+                ' BlockReference.Rotation is in radians.
+                PlcIdx.Rotation = NewRot * Math.PI / 180
                 PlcIdx.ScaleFactors = New Scale3d(NewScl, NewScl, NewScl)
                 MspBtr.AppendEntity(PlcIdx)
                 TrnAct.AddNewlyCreatedDBObject(PlcIdx, True)

@@ -99,7 +99,7 @@ Partial Public Class ObjManager
                             ' color, rotation and scale set below.
                             XrfRef.SetDatabaseDefaults(DatBas)
                             XrfRef.ColorIndex = ColorByLayer
-                            XrfRef.Rotation = InsRot
+                            XrfRef.Rotation = InsRot * Math.PI / 180
                             XrfRef.ScaleFactors = New Scale3d(InsScl, InsScl, InsScl)
 
                             NewSpc.AppendEntity(XrfRef)
