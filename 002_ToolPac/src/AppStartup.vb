@@ -161,6 +161,7 @@ Public Class AppStartup
             AddHandler DocCol.DocumentCreated, AddressOf DocCreated 'watch for document created
             For Each PrcDoc As ApplicationServices.Document In DocCol
                 DocAddEvents(PrcDoc) 'assign document based events to all open documents
+                If SavDwg = True Then SavCol(PrcDoc.Database.FingerprintGuid) = 0 '... count commands in drawings already open
             Next
             DocActivated(Nothing, Nothing) 'assign layout events to active layout if any
         End If

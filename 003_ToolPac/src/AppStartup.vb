@@ -216,6 +216,7 @@ Public Class AppStartup
             AddHandler DocCol.DocumentCreated, AddressOf DocCreated
             For Each PrcDoc As Autodesk.AutoCAD.ApplicationServices.Document In DocCol
                 DocAddEvents(PrcDoc)
+                If SavDwg = True Then SavCol(PrcDoc.Database.FingerprintGuid) = 0
             Next
 
             DocActivated(Nothing, Nothing)

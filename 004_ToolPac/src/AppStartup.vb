@@ -195,6 +195,7 @@ Public Class AppStartup
             AddHandler DocCol.DocumentCreated, AddressOf DocCreated
             For Each Doc As Autodesk.AutoCAD.ApplicationServices.Document In DocCol
                 DocAddEvents(Doc)
+                If SavDwg Then SavCol.Item(Doc.Database.FingerprintGuid) = 0
             Next
             DocActivated(Nothing, Nothing) 'Load for Initial Document
         End If
