@@ -55,6 +55,26 @@ Public Class LayerPathTests
         End Using
     End Sub
 
+    ''' LayTblUnl after the drawing was saved, closed and opened again in the same session.
+    <Fact>
+    Public Sub LayTblUnlUnlocksTheLayerOfTheDrawingOpenedAgain()
+        Using s As New HostSession(TwoLayers, "51", "")
+            LayCmdUtils.TableProcess(1)
+            Dim dwg = Path.Combine(s.Folder, "test.dwg")
+            s.Document.CloseAndSave(dwg)
+            Dim again = HostProgram.OpenDrawing(dwg)
+            Try
+                LayCmdUtils.TableRestore(1)
+                Using tr = again.Database.TransactionManager.StartTransaction()
+                    Dim lt As LayerTable = tr.GetObject(again.Database.LayerTableId, OpenMode.ForRead)
+                    Assert.False(DirectCast(tr.GetObject(lt("Walls"), OpenMode.ForRead), LayerTableRecord).IsLocked)
+                End Using
+            Finally
+                again.CloseAndDiscard()
+            End Try
+        End Using
+    End Sub
+
     <Fact>
     Public Sub LayTblOffAndLayTblOnnTurnOffThenOn()
         Using s As New HostSession(TwoLayers, "52", "")

@@ -10,11 +10,11 @@ Public Module LayCmdUtils
     ''' Keys are the drawing's FingerprintGuid, so each open drawing keeps its own list. The lists
     ''' live only as long as the module, not in the drawing file.
     ''' </summary>
-    Private LayLokDic As New Dictionary(Of String, List(Of ObjectId))
+    Private LayLokDic As New Dictionary(Of String, List(Of Handle))
     ' Lock Layer Dictionary -> Associate fingerprint with layer list
-    Private LayFrzDic As New Dictionary(Of String, List(Of ObjectId))
+    Private LayFrzDic As New Dictionary(Of String, List(Of Handle))
     ' Freeze Layer Dictionary -> Associate fingerprint with layer list
-    Private LayOffDic As New Dictionary(Of String, List(Of ObjectId))
+    Private LayOffDic As New Dictionary(Of String, List(Of Handle))
     ' Off Layer Dictionary -> Associate fingerprint with layer list
 
     ' erase all objects on selected layer
@@ -133,11 +133,11 @@ Public Module LayCmdUtils
     Public Sub TableProcess(UseOpt As Integer)
         SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
         Dim QuitLoop As Boolean = False
-        Dim LayIdLst As New List(Of ObjectId)
+        Dim LayIdLst As New List(Of Handle)
         ' Read once, so changing the highlight setting during the loop has no effect until the
         ' next run.
         Dim CurLaySta As Boolean = AppDefault.LayLitObj
-        Dim CurDic As New Dictionary(Of String, List(Of ObjectId))
+        Dim CurDic As New Dictionary(Of String, List(Of Handle))
 
         ' Any UseOpt other than 1 to 3 keeps the new empty dictionary. No layer state changes, and
         ' the collected list is lost when the sub ends.
@@ -157,7 +157,7 @@ Public Module LayCmdUtils
                     Dim CurEnt As Entity = Res.ObjectId.GetObject(OpenMode.ForRead)
                     Dim CurID As ObjectId = CurEnt.LayerId
                     ' Picking a second object on an already listed layer is ignored.
-                    If Not LayIdLst.Contains(CurID) Then
+                    If Not LayIdLst.Contains(CurID.Handle) Then
                         Dim CurLay As LayerTableRecord = CurEnt.LayerId.GetObject(OpenMode.ForWrite)
                         SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Adding Layer [" + CurLay.Name + "] to List", True)
                         Select Case UseOpt
@@ -167,7 +167,7 @@ Public Module LayCmdUtils
                         End Select
                         ' Highlight selected layer for confirmation
                         If CurLaySta Then SupExtLayer.Highlight(CurLay)
-                        LayIdLst.Add(CurID)
+                        LayIdLst.Add(CurID.Handle)
                     End If
                     ' Committed per pick so the layer change shows before the next prompt. It is
                     ' kept even if a later pick fails.
@@ -201,7 +201,7 @@ Public Module LayCmdUtils
     ''' </param>
     Public Sub TableRestore(UseOpt As Integer)
         SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt, "")
-        Dim CurDic As New Dictionary(Of String, List(Of ObjectId))
+        Dim CurDic As New Dictionary(Of String, List(Of Handle))
 
         Select Case UseOpt
             Case 1 : CurDic = LayLokDic
@@ -212,10 +212,10 @@ Public Module LayCmdUtils
         ' Does nothing if this drawing has no stored list for this option.
         If CurDic.ContainsKey(SupExtDatabase.ActDbs.FingerprintGuid) Then
             SupExtEditor.EchoString(SupExtEditor.ActEdt, "DS> Processing Previous Layers ...", True)
-            Dim IdLay As List(Of ObjectId) = CurDic(SupExtDatabase.ActDbs.FingerprintGuid)
+            Dim IdLay As List(Of Handle) = CurDic(SupExtDatabase.ActDbs.FingerprintGuid)
             Using Xtn As Teigha.DatabaseServices.Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction
-                For Each IdObj As ObjectId In IdLay
-                    Dim CurObj As LayerTableRecord = IdObj.GetObject(OpenMode.ForWrite)
+                For Each IdObj As Handle In IdLay
+                    Dim CurObj As LayerTableRecord = SupExtDatabase.ActDbs.GetObjectId(False, IdObj, 0).GetObject(OpenMode.ForWrite)
                     Select Case UseOpt
                         ' The flag is cleared whatever the layer's state was before it was added.
                         ' A layer that was already locked, frozen or off is cleared too.

@@ -13,13 +13,13 @@ Imports TpSuppFont = ToolPac.SupExtFont
 
 Public Module LayCmdUtils
     ''' <summary>
-    ''' Each dictionary is keyed by the drawing's FingerprintGuid and holds the layer ids
+    ''' Each dictionary is keyed by the drawing's FingerprintGuid and holds the layer handles
     ''' changed by TableProcess, so TableRestore can undo them per drawing. It lives at module
     ''' level, so entries last for the session and are not saved with the drawing.
     ''' </summary>
-    Private LayLokDic As Dictionary(Of String, List(Of ObjectId)) = New Dictionary(Of String, List(Of ObjectId))()
-    Private LayFrzDic As Dictionary(Of String, List(Of ObjectId)) = New Dictionary(Of String, List(Of ObjectId))()
-    Private LayOffDic As Dictionary(Of String, List(Of ObjectId)) = New Dictionary(Of String, List(Of ObjectId))()
+    Private LayLokDic As Dictionary(Of String, List(Of Handle)) = New Dictionary(Of String, List(Of Handle))()
+    Private LayFrzDic As Dictionary(Of String, List(Of Handle)) = New Dictionary(Of String, List(Of Handle))()
+    Private LayOffDic As Dictionary(Of String, List(Of Handle)) = New Dictionary(Of String, List(Of Handle))()
 
     Public Sub EraseObjects()
         TpSuppEdt.SetCommandHelp(TpSuppEdt.ActEdt(), "")
@@ -141,10 +141,10 @@ Public Module LayCmdUtils
     Public Sub TableProcess(UseOpt As Integer)
         TpSuppEdt.SetCommandHelp(TpSuppEdt.ActEdt(), "")
         Dim Stop1 As Boolean = False
-        Dim LayObjects As List(Of ObjectId) = New List(Of ObjectId)()
+        Dim LayObjects As List(Of Handle) = New List(Of Handle)()
         ' When set, each newly flagged layer is also highlighted.
         Dim ActLayLit As Boolean = AppDefault.LayLitObj
-        Dim LayDic As Dictionary(Of String, List(Of ObjectId)) = New Dictionary(Of String, List(Of ObjectId))()
+        Dim LayDic As Dictionary(Of String, List(Of Handle)) = New Dictionary(Of String, List(Of Handle))()
 
         Select Case UseOpt
             Case 1
@@ -165,7 +165,7 @@ Public Module LayCmdUtils
                     Dim Ent As Entity = CType(PER.ObjectId.GetObject(OpenMode.ForRead), Entity)
                     Dim LayId As ObjectId = Ent.LayerId
                     ' A layer picked twice in one run is flagged and listed once.
-                    If LayObjects.Contains(LayId) = False Then
+                    If LayObjects.Contains(LayId.Handle) = False Then
                         Dim LayRec As LayerTableRecord = CType(Ent.LayerId.GetObject(OpenMode.ForWrite), LayerTableRecord)
                         TpSuppEdt.EchoString(TpSuppEdt.ActEdt(), "DS> Adding Layer [" + LayRec.Name + "] to List", True)
                         Select Case UseOpt
@@ -179,7 +179,7 @@ Public Module LayCmdUtils
                         If ActLayLit Then
                             TpSuppLay.Highlight(LayRec)
                         End If
-                        LayObjects.Add(LayId)
+                        LayObjects.Add(LayId.Handle)
                     End If
                     Tr.Commit()
                 End Using
@@ -207,7 +207,7 @@ Public Module LayCmdUtils
     ''' </summary>
     Public Sub TableRestore(UseOpt As Integer)
         TpSuppEdt.SetCommandHelp(TpSuppEdt.ActEdt(), "")
-        Dim LayDic As Dictionary(Of String, List(Of ObjectId)) = New Dictionary(Of String, List(Of ObjectId))()
+        Dim LayDic As Dictionary(Of String, List(Of Handle)) = New Dictionary(Of String, List(Of Handle))()
         Select Case UseOpt
             Case 1
                 LayDic = LayLokDic
@@ -219,10 +219,10 @@ Public Module LayCmdUtils
 
         If LayDic.ContainsKey(TpSuppDbs.ActDbs().FingerprintGuid) Then
             TpSuppEdt.EchoString(TpSuppEdt.ActEdt(), "DS> Processing Previous Layers ...", True)
-            Dim LayObjects As List(Of ObjectId) = LayDic(TpSuppDbs.ActDbs().FingerprintGuid)
+            Dim LayObjects As List(Of Handle) = LayDic(TpSuppDbs.ActDbs().FingerprintGuid)
             Using Tr As Transaction = TpSuppDbs.ActDbs().TransactionManager.StartTransaction()
-                For Each LayObj As ObjectId In LayObjects
-                    Dim LayRec As LayerTableRecord = CType(LayObj.GetObject(OpenMode.ForWrite), LayerTableRecord)
+                For Each LayObj As Handle In LayObjects
+                    Dim LayRec As LayerTableRecord = CType(TpSuppDbs.ActDbs().GetObjectId(False, LayObj, 0).GetObject(OpenMode.ForWrite), LayerTableRecord)
                     Select Case UseOpt
                         Case 1
                             LayRec.IsLocked = False

@@ -13,19 +13,19 @@ Public Module LayCmdUtils
     ''' Per-drawing lists of the layers locked by TableProcess(1), keyed by the drawing's
     ''' FingerprintGuid. They live only in memory, and each drawing holds only its latest run.
     ''' </summary>
-    Dim LayLokDic As New Dictionary(Of String, List(Of ObjectId))
+    Dim LayLokDic As New Dictionary(Of String, List(Of Handle))
 #End Region
 #Region " Global Layer Freeze Tracking "
     ''' <summary>
     ''' Same as LayLokDic, for layers frozen by TableProcess(2).
     ''' </summary>
-    Dim LayFrzDic As New Dictionary(Of String, List(Of ObjectId))
+    Dim LayFrzDic As New Dictionary(Of String, List(Of Handle))
 #End Region
 #Region " Global Layer OFF Tracking "
     ''' <summary>
     ''' Same as LayLokDic, for layers turned off by TableProcess(3).
     ''' </summary>
-    Dim LayOffDic As New Dictionary(Of String, List(Of ObjectId))
+    Dim LayOffDic As New Dictionary(Of String, List(Of Handle))
 #End Region
 #Region " EraseObjects "
     Sub EraseObjects()
@@ -140,11 +140,11 @@ Public Module LayCmdUtils
     Sub TableProcess(ByVal UseOpt As Integer)
         SetCommandHelp(ActEdt(), "")
         Dim ess As Boolean = False
-        Dim SelLayLst As New List(Of ObjectId)
+        Dim SelLayLst As New List(Of Handle)
         ' The highlight setting is read once, so changing it mid-command has no effect until the
         ' next run.
         Dim ActLayLit As Boolean = AppDefault.LayLitObj
-        Dim UseDic As New Dictionary(Of String, List(Of ObjectId))
+        Dim UseDic As New Dictionary(Of String, List(Of Handle))
         Select Case UseOpt
             Case 1 : UseDic = LayLokDic
             Case 2 : UseDic = LayFrzDic
@@ -162,7 +162,7 @@ Public Module LayCmdUtils
                     Dim LayId As ObjectId = ActEnt.LayerId
                     ' A second pick on a layer already handled is ignored, so each layer is
                     ' changed and stored once.
-                    If SelLayLst.Contains(LayId) = False Then
+                    If SelLayLst.Contains(LayId.Handle) = False Then
                         Dim ActLay As LayerTableRecord = ActEnt.LayerId.GetObject(OpenMode.ForWrite)
                         EchoString(ActEdt(), "DS> Adding Layer [" & ActLay.Name & "] to List", True)
                         Select Case UseOpt
@@ -173,7 +173,7 @@ Public Module LayCmdUtils
                         If ActLayLit = True Then
                             Highlight(ActLay)
                         End If
-                        SelLayLst.Add(LayId)
+                        SelLayLst.Add(LayId.Handle)
                     End If
                     ' Each pick is committed on its own, so the change shows before the next
                     ' prompt.
@@ -196,7 +196,7 @@ Public Module LayCmdUtils
 #Region " TableRestore "
     Sub TableRestore(ByVal UseOpt As Integer)
         SetCommandHelp(ActEdt(), "")
-        Dim UseDic As New Dictionary(Of String, List(Of ObjectId))
+        Dim UseDic As New Dictionary(Of String, List(Of Handle))
         Select Case UseOpt
             Case 1 : UseDic = LayLokDic
             Case 2 : UseDic = LayFrzDic
@@ -205,12 +205,12 @@ Public Module LayCmdUtils
         ' If nothing is stored for this drawing, the command does nothing.
         If UseDic.ContainsKey(ActDbs.FingerprintGuid) Then
             EchoString(ActEdt(), "DS> Processing Previous Layers ...", True)
-            Dim LayLst As List(Of ObjectId) = UseDic.Item(ActDbs.FingerprintGuid)
+            Dim LayLst As List(Of Handle) = UseDic.Item(ActDbs.FingerprintGuid)
             Using ActTrn As Transaction = ActDbs.TransactionManager.StartTransaction
-                For Each oid As ObjectId In LayLst
+                For Each oid As Handle In LayLst
                     ' The flag is cleared whatever its state was before TableProcess, so a layer
                     ' that was already locked, frozen or off when picked ends up cleared too.
-                    Dim ReoLay As LayerTableRecord = oid.GetObject(OpenMode.ForWrite)
+                    Dim ReoLay As LayerTableRecord = ActDbs.GetObjectId(False, oid, 0).GetObject(OpenMode.ForWrite)
                     Select Case UseOpt
                         Case 1 : ReoLay.IsLocked = False
                         Case 2 : ReoLay.IsFrozen = False

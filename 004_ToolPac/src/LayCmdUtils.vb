@@ -11,13 +11,13 @@ Public Module LayCmdUtils
 
 #Region "Layer Variables"
     ''' <summary>
-    ''' Each state dictionary is keyed by the drawing's FingerprintGuid and holds the layer ids one
+    ''' Each state dictionary is keyed by the drawing's FingerprintGuid and holds the layer handles one
     ''' TableProcess run changed. That lets TableRestore undo them per drawing. The entries live
     ''' only in this module, so they last for the session.
     ''' </summary>
-    Private LayLokDic As New Generic.Dictionary(Of String, Generic.List(Of ObjectId))
-    Private LayFrzDic As New Generic.Dictionary(Of String, Generic.List(Of ObjectId))
-    Private LayOffDic As New Generic.Dictionary(Of String, Generic.List(Of ObjectId))
+    Private LayLokDic As New Generic.Dictionary(Of String, Generic.List(Of Handle))
+    Private LayFrzDic As New Generic.Dictionary(Of String, Generic.List(Of Handle))
+    Private LayOffDic As New Generic.Dictionary(Of String, Generic.List(Of Handle))
 #End Region
 
 #Region "Erase All Objects on Layer"
@@ -234,14 +234,14 @@ Public Module LayCmdUtils
         Dim LayCancelled As Boolean = False
         ' This holds the layer ids picked in this run. Picking a second object on the same layer
         ' is skipped, so each layer is changed and listed once.
-        Dim NewKeyObjDic As New Generic.List(Of ObjectId)
+        Dim NewKeyObjDic As New Generic.List(Of Handle)
         ' Lock and allow-on-locked options are left at default, so picks on locked layers are
         ' rejected here.
         Dim LayObjOpt As PromptEntityOptions, LayObjRes As PromptEntityResult
         'Adjust Code
         Dim HiLit As Boolean = AppDefault.LayLitObj
         'Set
-        Dim ChgLayDic As New Generic.Dictionary(Of String, Generic.List(Of ObjectId))
+        Dim ChgLayDic As New Generic.Dictionary(Of String, Generic.List(Of Handle))
         ' UseOpt picks the state: 1 lock, 2 freeze, 3 off. Assigning a module dictionary shares it
         ' by reference, so the save below updates that dictionary. Any other value changes no
         ' layer and saves nothing TableRestore can find.
@@ -270,7 +270,7 @@ Public Module LayCmdUtils
                     'Identify Layer
                     Dim LayID As ObjectId = LayEnt.LayerId
                     'Test that Layer of Pick is not already in list
-                    If NewKeyObjDic.Contains(LayID) = False Then
+                    If NewKeyObjDic.Contains(LayID.Handle) = False Then
                         'Get Layer Table Record
                         Dim LayTbl As LayerTableRecord = CType(LayEnt.LayerId.GetObject(OpenMode.ForWrite), LayerTableRecord)
                         'Get Layer Objects
@@ -287,7 +287,7 @@ Public Module LayCmdUtils
                         'If Highlight then ...
                         If HiLit = True Then SupExtLayer.Highlight(LayTbl)
                         'Add New Entity to List
-                        NewKeyObjDic.Add(LayID)
+                        NewKeyObjDic.Add(LayID.Handle)
                     End If
                     'End Transaction
                     Dbs.Commit()
@@ -323,7 +323,7 @@ Public Module LayCmdUtils
     Public Sub TableRestore(ByVal UseOpt As Integer)
 
         SupExtEditor.SetCommandHelp(SupExtEditor.ActEdt(), "")
-        Dim LayObjDic As New Generic.Dictionary(Of String, Generic.List(Of ObjectId))
+        Dim LayObjDic As New Generic.Dictionary(Of String, Generic.List(Of Handle))
         ' UseOpt must match the value TableProcess used. Only that one flag is cleared, so a layer
         ' both locked (1) and frozen (2) needs both restores.
         Select Case UseOpt
@@ -339,12 +339,12 @@ Public Module LayCmdUtils
             SupExtEditor.EchoString(SupExtEditor.ActEdt(), "DS> Processing Previous Layers ...", True)
             ' After the commit, the entry is removed, so a second restore with the same UseOpt
             ' does nothing until TableProcess runs again.
-            Dim LayLokList As Generic.List(Of ObjectId) = LayObjDic.Item(SupExtDatabase.ActDbs().FingerprintGuid)
+            Dim LayLokList As Generic.List(Of Handle) = LayObjDic.Item(SupExtDatabase.ActDbs().FingerprintGuid)
             Using Dbs As Transaction = SupExtDatabase.ActDbs.TransactionManager.StartTransaction()
                 'Go thru list of layers
-                For Each AppLay As ObjectId In LayLokList
+                For Each AppLay As Handle In LayLokList
                     'Get layer table record
-                    Dim LayTbl As LayerTableRecord = CType(AppLay.GetObject(OpenMode.ForWrite), LayerTableRecord)
+                    Dim LayTbl As LayerTableRecord = CType(SupExtDatabase.ActDbs().GetObjectId(False, AppLay, 0).GetObject(OpenMode.ForWrite), LayerTableRecord)
                     'Unlock it
                     Select Case UseOpt
                         Case 1
