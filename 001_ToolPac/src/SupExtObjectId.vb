@@ -140,7 +140,7 @@ Public Module SupExtObjectId
 	''' </summary>
 	''' <param name="OidInt">The numeric value of the ObjectId</param>
 	''' <returns>The ObjectId</returns>
-	Public Function ObjVal2Oid(ByVal OidInt As Int32) As Teigha.DatabaseServices.ObjectId
+	Public Function ObjVal2Oid(ByVal OidInt As Int64) As Teigha.DatabaseServices.ObjectId
 		' Builds the id straight from the number. Nothing here checks that it points to an object.
 		Return New ObjectId(New IntPtr(OidInt))
 	End Function

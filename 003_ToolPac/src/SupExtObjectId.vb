@@ -94,11 +94,11 @@ Public Module SupExtObjectId
         ' TypVal.Value must hold a hex handle string.
         Return ObjHnd2Oid(CStr(TypVal.Value))
     End Function
-    ''' <summary>Convert Integer value into Object ID</summary>
-    ''' <param name="OidInt">Integer value</param>
+    ''' <summary>Convert Long value into Object ID</summary>
+    ''' <param name="OidInt">Long value</param>
     ''' <returns>Returns Object ID Value</returns>
-    ''' <remarks>Function added for returning the given integer value to a ObjectID value.</remarks>
-    Public Function ObjVal2Oid(OidInt As Integer) As ObjectId '22-3-17
+    ''' <remarks>Function added for returning the given long value to a ObjectID value.</remarks>
+    Public Function ObjVal2Oid(OidInt As Long) As ObjectId '22-3-17
         ' The number is the in-memory id, so it is only meaningful when taken from a live ObjectId
         ' in this session.
         Return New ObjectId(New IntPtr(OidInt))

@@ -126,11 +126,11 @@ Public Module SupExtObjectId
     ''' <summary>
     ''' ObjectId value as an ObjectId
     ''' </summary>
-    ''' <param name="OidInt">ObjectId stored as an Integer</param>
+    ''' <param name="OidInt">ObjectId stored as a Long</param>
     ''' <returns>ObjectId</returns>
-    ''' <remarks>Get an ObjectId from a stored ObjectId that is an Integer</remarks>
-    <System.Runtime.CompilerServices.Extension()> Public Function ObjVal2Oid(ByVal OidInt As Integer) As ObjectId
-        'Convert ObjectId Integer value to ObjectId
+    ''' <remarks>Get an ObjectId from a stored ObjectId that is a Long</remarks>
+    <System.Runtime.CompilerServices.Extension()> Public Function ObjVal2Oid(ByVal OidInt As Long) As ObjectId
+        'Convert ObjectId Long value to ObjectId
         Return New ObjectId(New IntPtr(OidInt))
     End Function
     ''' <summary>
