@@ -95,8 +95,8 @@ Public Module SupExtObjectId
     End Function
 
     <Extension()> _
-    Public Function ToInteger(ByVal PrcOid As Teigha.DatabaseServices.ObjectId) As Int32
-        Return CInt(AsString(PrcOid))
+    Public Function ToInteger(ByVal PrcOid As Teigha.DatabaseServices.ObjectId) As Int64
+        Return CLng(AsString(PrcOid))
     End Function
 
 #End Region

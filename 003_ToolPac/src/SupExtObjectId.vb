@@ -66,8 +66,8 @@ Public Module SupExtObjectId
         Return New List(Of ObjectId)({PrcOid})
 
     End Function
-    Public Function ToInteger(PrcOid As ObjectId) As Integer
-        Return CInt(AsString(PrcOid))
+    Public Function ToInteger(PrcOid As ObjectId) As Long
+        Return CLng(AsString(PrcOid))
     End Function
     ''' <summary>
     ''' Returns the id's number as shown by ToString, not the handle value.

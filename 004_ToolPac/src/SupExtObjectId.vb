@@ -87,9 +87,9 @@ Public Module SupExtObjectId
     ''' <param name="PrcOid">ObjectId to convert</param>
     ''' <returns>Integer value of the ObjectId</returns>
     ''' <remarks>Get the integer value of an ObjectId</remarks>
-    <System.Runtime.CompilerServices.Extension()> Public Function ToInteger(ByVal PrcOid As ObjectId) As Integer
+    <System.Runtime.CompilerServices.Extension()> Public Function ToInteger(ByVal PrcOid As ObjectId) As Long
         'Convert the ObjectId to an integer
-        Return PrcOid.OldIdPtr.ToInt32()
+        Return PrcOid.OldIdPtr.ToInt64()
     End Function
     ''' <summary>
     ''' Convert a decimal Handle value to the ObjectId value as a long
