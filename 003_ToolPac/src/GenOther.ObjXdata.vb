@@ -178,8 +178,7 @@ Partial Public Module GenOther
         End If
     End Sub
     ''' <summary>
-    ''' Returns False when the dictionary is absent or the record is empty. RecNam must exist in the
-    ''' dictionary, since GetAt here has no Contains check.
+    ''' Returns False when the dictionary or the record is absent or the record is empty.
     ''' </summary>
     Public Function XRecordGetX(DicNam As String, RecNam As String, ByRef RetTyp As Array, ByRef RetDat As Array) As Boolean
         Dim TarDat As Array
@@ -189,6 +188,7 @@ Partial Public Module GenOther
             Using NodDic As DBDictionary = TrnAct.GetObject(DatBas.NamedObjectsDictionaryId, OpenMode.ForRead)
                 If NodDic.Contains(DicNam) = True Then
                     Using ActDic As DBDictionary = TrnAct.GetObject(NodDic.GetAt(DicNam), OpenMode.ForRead)
+                        If Not ActDic.Contains(RecNam) Then Exit Function
                         Using EdtRec As Xrecord = TrnAct.GetObject(ActDic.GetAt(RecNam), OpenMode.ForRead, False)
                             TarDat = EdtRec.Data.AsArray()
                             If TarDat.Length > 0 Then

@@ -427,8 +427,8 @@ Partial Public Module GenOther
                 If NamDic.Contains(DicNam) Then
 
                     Using DicAct As DBDictionary = TrnAct.GetObject(NamDic.GetAt(DicNam), OpenMode.ForRead)
-                        ' RecNam must exist in the dictionary, because GetAt throws otherwise and
-                        ' there is no Catch here.
+                        ' A missing RecNam returns False too.
+                        If Not DicAct.Contains(RecNam) Then Exit Function
                         Using Xrec1 As Xrecord = TrnAct.GetObject(DicAct.GetAt(RecNam), OpenMode.ForRead, False)
 
                             Dim rb As Array = Xrec1.Data.AsArray
