@@ -87,9 +87,9 @@ Public Module SupExtObjectId
     ''' <param name="PrcOid">ObjectId to convert</param>
     ''' <returns>Integer value of the ObjectId</returns>
     ''' <remarks>Get the integer value of an ObjectId</remarks>
-    <System.Runtime.CompilerServices.Extension()> Public Function ToInteger(ByVal PrcOid As ObjectId) As Integer
+    <System.Runtime.CompilerServices.Extension()> Public Function ToInteger(ByVal PrcOid As ObjectId) As Long
         'Convert the ObjectId to an integer
-        Return PrcOid.OldIdPtr.ToInt32()
+        Return PrcOid.OldIdPtr.ToInt64()
     End Function
     ''' <summary>
     ''' Convert a decimal Handle value to the ObjectId value as a long
@@ -126,11 +126,11 @@ Public Module SupExtObjectId
     ''' <summary>
     ''' ObjectId value as an ObjectId
     ''' </summary>
-    ''' <param name="OidInt">ObjectId stored as an Integer</param>
+    ''' <param name="OidInt">ObjectId stored as a Long</param>
     ''' <returns>ObjectId</returns>
-    ''' <remarks>Get an ObjectId from a stored ObjectId that is an Integer</remarks>
-    <System.Runtime.CompilerServices.Extension()> Public Function ObjVal2Oid(ByVal OidInt As Integer) As ObjectId
-        'Convert ObjectId Integer value to ObjectId
+    ''' <remarks>Get an ObjectId from a stored ObjectId that is a Long</remarks>
+    <System.Runtime.CompilerServices.Extension()> Public Function ObjVal2Oid(ByVal OidInt As Long) As ObjectId
+        'Convert ObjectId Long value to ObjectId
         Return New ObjectId(New IntPtr(OidInt))
     End Function
     ''' <summary>
