@@ -226,10 +226,6 @@ Namespace Teigha.Geometry
 
     Public Enum KnotParameterizationEnum
         Chord = 0
-        SqrtChord = 1
-        Uniform = 2
-        CustomParameterization = 15
-        NotDefinedParameterization = 16
     End Enum
 
 End Namespace
