@@ -317,6 +317,32 @@ Public Class ObjectTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GenLtpSclStepsByNothingWhenTheIncrementIsNoNumber()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0"})
+            Using f As New LtypeScale()
+                f.Show()
+                Ctl(Of System.Windows.Forms.TextBox)(f, "TxtInc").Text = ""
+                Ctl(Of System.Windows.Forms.Button)(f, "ValInc").PerformClick()
+                Assert.Equal("1.00", Ctl(Of System.Windows.Forms.TextBox)(f, "TxtScl").Text)
+            End Using
+            Assert.Equal(1.0, CDbl(Bricscad.ApplicationServices.Application.GetSystemVariable("LTSCALE")), 9)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GenLtpSclKeepsTheScaleWhenTheScaleTextIsNoNumber()
+        Using s As New HostSession({"Line|20||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0"})
+            Using f As New LtypeScale()
+                f.Show()
+                Ctl(Of System.Windows.Forms.TextBox)(f, "TxtScl").Text = "abc"
+                Ctl(Of System.Windows.Forms.Button)(f, "Process").PerformClick()
+                Assert.Equal("1.00", Ctl(Of System.Windows.Forms.TextBox)(f, "TxtScl").Text)
+            End Using
+            Assert.Equal(1.0, CDbl(Bricscad.ApplicationServices.Application.GetSystemVariable("LTSCALE")), 9)
+        End Using
+    End Sub
+
     Private Shared ReadOnly Mixed As String() = {
         "Line|63||Layer=0|StartPoint=0,0,0|EndPoint=10,0,0|XData=1001:s:ACAD;1000:s:hello",
         "Arc|62||Layer=0|Center=50,0,0|Radius=5|StartAngle=0|EndAngle=1.5707963267948966",
@@ -403,10 +429,40 @@ Public Class ObjectTests
     End Sub
 
     <Fact>
+    Public Sub ObjCnvTypTurnsAClosedPolylineIntoAClosedSpline()
+        Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10;0,10|Bulges=0;0;0;0|Closed=True"}, "Polyline", "Spline", "60")
+            ObjCmdUtils.Convert()
+            Dim sp = DirectCast(Obj(s, &H60), Spline)
+            Assert.True(sp.Closed)
+            Assert.Equal(40.0, sp.GetDistanceAtParameter(sp.EndParam), 6)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ObjCnvTypKeepsAPolylineTooShortForASolid()
         Using s As New HostSession({"Polyline|60||Points=0,0;10,0;10,10|Bulges=0;0;0"}, "Polyline", "sOlid", "60")
             ObjCmdUtils.Convert()
             Assert.False(Obj(s, &H60).IsErased)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObjCnvTypTurnsAOneSegmentArcPolylineIntoThatArc()
+        Using s As New HostSession({"Polyline|60||Points=0,0;2,0|Bulges=0.2;0"}, "Polyline", "Arc", "60")
+            ObjCmdUtils.Convert()
+            Dim arc = DirectCast(Obj(s, &H60), Arc)
+            Assert.Equal(2.6, arc.Radius, 9)
+            Assert.True(arc.Center.IsEqualTo(New Point3d(1, 2.4, 0)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ObjCnvTypTurnsAOneSegmentArcPolylineIntoItsCircle()
+        Using s As New HostSession({"Polyline|60||Points=0,0;2,0|Bulges=0.2;0"}, "Polyline", "Circle", "60")
+            ObjCmdUtils.Convert()
+            Dim circle = DirectCast(Obj(s, &H60), Circle)
+            Assert.Equal(2.6, circle.Radius, 9)
+            Assert.True(circle.Center.IsEqualTo(New Point3d(1, 2.4, 0)))
         End Using
     End Sub
     <Fact>

@@ -896,12 +896,13 @@ Module ImpCmdUtils
                                                         PolDat.Color = IIf(StkClr = Long.MinValue, 0, StkClr)
                                                         PolDat.Linetype = "Continuous"
                                                         PolDat.Width = StkWid
+                                                        GenOther.PolyAddX(ActDbs, acTrans, BlkSpc, PolDat)
                                                         PthPts.Clear()
                                                         PthCls = False
                                                     End If
                                                     ' M moves the current point and records it as the
                                                     ' first vertex of the new subpath. Points gathered
-                                                    ' before it are cleared first.
+                                                    ' before it are first drawn as their own polyline.
                                                     If TokStr = "M" Then
                                                         CurPnt.X = CDbl(TokLst(TokIdx + 1))
                                                         CurPnt.Y = 0 - CDbl(TokLst(TokIdx + 2))
@@ -1003,6 +1004,7 @@ Module ImpCmdUtils
                                     PolDat.Color = IIf(StkClr = Long.MinValue, 0, StkClr)
                                     PolDat.Linetype = "Continuous"
                                     PolDat.Width = StkWid
+                                    GenOther.PolyAddX(ActDbs, acTrans, BlkSpc, PolDat)
                                 End If
                             End If
                             ' Stroke is reset after each path, so a later path without its own
@@ -1040,6 +1042,7 @@ Module ImpCmdUtils
                             If PolCls Then
                                 PolDat.Closed = True
                             End If
+                            GenOther.PolyAddX(ActDbs, acTrans, BlkSpc, PolDat)
                         ElseIf TagStr.ToUpper.StartsWith("RECT") Then
                             TagStr = TagStr.Substring(5)
                             Dim RecPnt As New GenTypeDef.PointXYZ
@@ -1077,6 +1080,7 @@ Module ImpCmdUtils
                             PolDat.VtxPts(3).X = RecPnt.X
                             PolDat.VtxPts(3).Y = 0 - RecPnt.Y - RecHgt
                             PolDat.Closed = True
+                            GenOther.PolyAddX(ActDbs, acTrans, BlkSpc, PolDat)
                         ElseIf TagStr.ToUpper.StartsWith("TEXT") Then
                             TagStr = TagStr.Substring(5)
                             For Each AttStr As String In SvgParse(TagStr)
@@ -1125,6 +1129,7 @@ Module ImpCmdUtils
                             TxtDat.Attach = 7
                             TxtDat.Prefix = "\f" & FntNam & ";"
                             TxtDat.Height = FntSiz * 0.69
+                            GenOther.MtextAddX(ActDbs, acTrans, BlkSpc, TxtDat)
                         ElseIf TagStr.ToUpper.StartsWith("G") Then
                             For Each AttStr As String In TagStr.Split(" "c)
                                 If AttStr.Contains("=") Then
@@ -1149,6 +1154,7 @@ Module ImpCmdUtils
                         End If
                     End If
                 Next
+                BolVal = True
                 '
         End Select
         '

@@ -858,8 +858,9 @@ EndGrfFil:
                             Dim pntgrp() As String
                             Dim CirCX, CirCY, CirRad As Double
                             ' Attributes here are split on spaces, then on '=', with quotes
-                            ' removed from the value.
+                            ' removed from the value. A piece without '=' is skipped.
                             For Each seg In line.Split(" ")
+                                If Not seg.Contains("=") Then Continue For
                                 pntgrp = seg.Split("=")
                                 pntgrp(1) = pntgrp(1).Replace("""", "").Trim
                                 Select Case pntgrp(0).ToUpper
@@ -916,6 +917,7 @@ EndGrfFil:
                             Dim EldWdt, EldLen As Double
 
                             For Each seg In line.Split(" ")
+                                If Not seg.Contains("=") Then Continue For
                                 pntgrp = seg.Split("=")
                                 pntgrp(1) = pntgrp(1).Replace("""", "").Trim
                                 Select Case UCase(pntgrp(0))
@@ -1196,7 +1198,9 @@ EndGrfFil:
                                                         TrgPly.Color = If(fillcol = Long.MinValue, 0, fillcol)
                                                         TrgPly.Linetype = "Continuous"
                                                         TrgPly.Width = StkWdt
+                                                        PolyAddX(ActDbs, Trn, BlkSpc, TrgPly)
                                                         BezPnts.Clear()
+                                                        Closed = False
                                                     End If
                                                     If pathCmd = "M" Then
                                                         Pntlst.X = pathCmds(i + 1)
@@ -1274,11 +1278,12 @@ EndGrfFil:
                                                     BezPnts.Add(Pntlst)
                                                     i += 2
 
-                                                ' Z closes the path and ends parsing, so anything
-                                                ' after it in the same d attribute is ignored.
+                                                ' Z closes the subpath and goes back to its first
+                                                ' point; the commands after it are read on.
                                                 Case "Z", "z"
                                                     Closed = True
-                                                    Exit Do
+                                                    If BezPnts.Count > 0 Then Pntlst = BezPnts(0)
+                                                    i += 1
                                                 ' A token that is not a handled letter ends parsing
                                                 ' of this path. This includes arc commands and bare
                                                 ' numbers after commands other than L.
@@ -1323,6 +1328,7 @@ EndGrfFil:
                                     CrvPly.Color = If(fillcol = Long.MinValue, 0, fillcol)
                                     CrvPly.Linetype = "Continuous"
                                     CrvPly.Width = StkWdt
+                                    PolyAddX(ActDbs, Trn, BlkSpc, CrvPly)
 
                                 End If
                             End If
@@ -1362,6 +1368,7 @@ EndGrfFil:
                             Next
 
                             If IsPlg Then PlyTrc.Closed = True
+                            PolyAddX(ActDbs, Trn, BlkSpc, PlyTrc)
 
                         ElseIf line.ToUpper.StartsWith("RECT") Then
                             line = line.Substring(5)
@@ -1415,6 +1422,7 @@ EndGrfFil:
                             ReTtne.VtxPts(3).Y = -RctPnt.Y - RctLen
 
                             ReTtne.Closed = True
+                            PolyAddX(ActDbs, Trn, BlkSpc, ReTtne)
 
                         ElseIf line.ToUpper.StartsWith("TEXT") Then
 
@@ -1476,6 +1484,7 @@ EndGrfFil:
                             TxtInf.Prefix = "\f" & fntabr & ";"
                             ' Text height is 0.69 times the font size, e.g. 16px gives 11.04.
                             TxtInf.Height = FntSiz * 0.69
+                            MtextAddX(ActDbs, Trn, BlkSpc, TxtInf)
 
                         ElseIf line.ToUpper.StartsWith("G") Then
                             Dim Nvs As String
@@ -1507,6 +1516,7 @@ EndGrfFil:
 
                     End If
                 Next
+                ReDat = True
         End Select
 
         Return ReDat

@@ -224,4 +224,8 @@ Namespace Teigha.Geometry
         End Property
     End Class
 
+    Public Enum KnotParameterizationEnum
+        Chord = 0
+    End Enum
+
 End Namespace
