@@ -106,6 +106,14 @@ Public Class AnnotationTests
     End Sub
 
     <Fact>
+    Public Sub AnnNumCnvTurnsFeetInchesAndFractionsIntoDecimalFeet()
+        Using s As New HostSession({"DBText|30||Layer=0|TextString=5'-6"" wall 3/4|Position=0,0,0|Height=2.5"}, "30")
+            WithForms(Sub() AnnCmdUtils.NumericConv(), Sub(f) PickItem(f, "6."))
+            Assert.Equal("5.5000 wall 0.0625", Text(s.Database, &H30))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnnNumEvaReportsCountSumAndRange()
         Using s As New HostSession(Numbers, "30 31")
             Dim report = Assert.Single(MessagesOf(Sub() AnnCmdUtils.NumericEval()))

@@ -1039,7 +1039,8 @@ Public Module AnnCmdUtils
           '//
           Dim strWord As String = lstWords.Item(i)
           '//
-          If IsNumeric(strWord) Then
+          ' Options 4 to 6 also read fractions and feet-inches words such as 3/4, 1-1/2 or 5'-6".
+          If IsNumeric(strWord) OrElse (SupExtStrings.ToInteger(strMethod.Substring(0, 1)) > 3 AndAlso Regex.IsMatch(strWord, "^(?=-?\d)-?(\d+'-?)?(\d+(\.\d+)?)?(-?\d+/\d+)?""?$")) Then
             '//
             Dim strResult As String = strWord
             '//
