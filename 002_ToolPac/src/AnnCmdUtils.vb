@@ -837,7 +837,8 @@ Public Module AnnCmdUtils
                 Dim lParts As New List(Of String)(sText.Split(" "c))
                 For iNum As Integer = 0 To lParts.Count - 1
                     Dim sNum As String = lParts(iNum)
-                    If IsNumeric(sNum) = False Then Continue For
+                    ' Options 4 to 6 also read fractions and feet-inches words such as 3/4, 1-1/2 or 5'-6".
+                    If IsNumeric(sNum) = False AndAlso Not (SupExtStrings.ToInteger(sOpt.Substring(0, 1)) > 3 AndAlso Regex.IsMatch(sNum, "^(?=-?\d)-?(\d+'-?)?(\d+(\.\d+)?)?(-?\d+/\d+)?""?$")) Then Continue For
                     Dim sTmp As String = sNum
 
                     ' The leading digit of the chosen option key selects the conversion, so the

@@ -827,12 +827,13 @@ Public Module AnnCmdUtils
             For Each oObjId As ObjectId In oAntLst
                 Dim oEnt As Entity = TransAct.GetObject(oObjId, OpenMode.ForWrite)
                 sStrTxt = GetText(oEnt, True)
-                ' Text is split and rejoined on single spaces. Runs of spaces and non-numeric
-                ' words come back unchanged, and only tokens IsNumeric accepts are converted.
+                ' Text is split and rejoined on single spaces. Runs of spaces and other words come
+                ' back unchanged. Tokens IsNumeric accepts are converted, and for options 4 to 6
+                ' also fractions and feet-inches words such as 3/4, 1-1/2 or 5'-6".
                 Dim oWrdLst As New List(Of String)(sStrTxt.Split(CChar(" ")))
                 For ix As Integer = 0 To oWrdLst.Count - 1
                     Dim sWrdVal As String = oWrdLst(ix)
-                    If IsNumeric(sWrdVal) Then
+                    If IsNumeric(sWrdVal) OrElse (ToInteger(sConMod.Substring(0, 1)) > 3 AndAlso Regex.IsMatch(sWrdVal, "^(?=-?\d)-?(\d+'-?)?(\d+(\.\d+)?)?(-?\d+/\d+)?""?$")) Then
                         Dim sNumNew As String = sWrdVal
                         ' The option number is read from the first character of the chosen
                         ' key. The keys above must keep their leading digit.

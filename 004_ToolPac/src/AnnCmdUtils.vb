@@ -1046,14 +1046,15 @@ Public Module AnnCmdUtils
             For Each objId As ObjectId In selObjs
                 Dim ent As Entity = CType(acTrans.GetObject(objId, OpenMode.ForWrite), Entity)
                 Dim objTxt As String = SupExtEntity.GetText(ent, True)
-                ' Text is split on single spaces. Only tokens that IsNumeric accepts are
-                ' converted; the rest are rejoined unchanged.
+                ' Text is split on single spaces. Tokens that IsNumeric accepts are converted, and
+                ' for options 4 to 6 also fractions and feet-inches words such as 3/4, 1-1/2 or
+                ' 5'-6"; the rest are rejoined unchanged.
                 Dim txtAry As New List(Of String)(objTxt.Split(CChar(" ")))
 
                 '   Modify values of selected objects
                 For i As Integer = 0 To txtAry.Count - 1
                     Dim theValue As String = txtAry(i)
-                    If IsNumeric(theValue) Then
+                    If IsNumeric(theValue) OrElse (SupExtStrings.ToInteger(theOption.Substring(0, 1)) > 3 AndAlso System.Text.RegularExpressions.Regex.IsMatch(theValue, "^(?=-?\d)-?(\d+'-?)?(\d+(\.\d+)?)?(-?\d+/\d+)?""?$")) Then
                         Dim newText As String = theValue
                         ' The option number is the first character of the chosen key, so the keys
                         ' above must keep their leading digit and order.
