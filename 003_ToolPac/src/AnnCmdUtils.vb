@@ -677,7 +677,7 @@ Public Module AnnCmdUtils
                         ' The table must still have the shape it had when copied. The text
                         ' needs a line for every row and a "|"-separated cell for every
                         ' column, and a cell text that contains "|" shifts the cells after it.
-                        Dim oLinLst As New List(Of String)(sTxtVal.Split(CChar(vbCr)))
+                        Dim oLinLst As New List(Of String)(sTxtVal.Replace(vbLf, "").Split(CChar(vbCr)))
                         For ix As Integer = 0 To iRowNum - 1
                             Dim sTxt As String = oLinLst.Item(ix).Replace(" | ", "|")
                             Dim oRowLst As New List(Of String)(sTxt.Split(CChar("|")))

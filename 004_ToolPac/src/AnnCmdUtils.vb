@@ -851,7 +851,7 @@ Public Module AnnCmdUtils
                             Dim newTab As Table = CType(ent, Table)
                             Dim intRow As Integer = newTab.Rows.Count
                             Dim intClm As Integer = newTab.Columns.Count
-                            Dim strAry As New List(Of String)(strTmp.Split(CChar(vbCr)))
+                            Dim strAry As New List(Of String)(strTmp.Replace(vbLf, "").Split(CChar(vbCr)))
                             For i As Integer = 0 To intRow - 1
                                 Dim newRow As String = strAry(i).Replace(" | ", "|")
                                 Dim rowAry As New List(Of String)(newRow.Split(CChar("|")))
