@@ -1158,10 +1158,10 @@ Public Module AnnCmdUtils
                 End If
                 ' The object was opened for read and must be upgraded before it is changed.
                 oMtx.UpgradeOpen()
-                ' Setting width and height to the actual extents stops the box being larger
-                ' than its text.
-                oMtx.Width = oMtx.ActualWidth
-                oMtx.Height = oMtx.ActualHeight
+                ' Width and height are set to the actual extents times the scale factor, so the
+                ' box fits its text.
+                oMtx.Width = oMtx.ActualWidth * oDblRes.Value
+                oMtx.Height = oMtx.ActualHeight * oDblRes.Value
             Next
             TransAct.Commit()
         End Using
