@@ -26,6 +26,15 @@ Public Class GeometryTests
         End Using
     End Sub
 
+    ' a square that rises 10 over its 10 width: 100 in plan, about 141 along its slope
+    <Fact>
+    Public Sub PthSelCmdByAreaMeasuresASlopedFigureInPlan()
+        Using s As New HostSession({"Polyline3d|70||Layer=0|Positions=0,0,0;10,0,0;10,10,10;0,10,10|Closed=True"}, "70", "Area", "90", "110")
+            PathCmdUtils.SelectBy()
+            Assert.Contains("Total of (1) Figures Selected", s.Output)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DrwNetBufAndSurDrwEdgDissolveDrawOneOutlineOfOverlappingOrAdjoiningShapes()
         ' the buffer of an L: two strips that overlap, and a circle at each vertex

@@ -22,11 +22,11 @@ Public Module SupExtCurve
     Public Function Area2D(ByVal CrvObj As Curve) As Double
         Area2D = 0.0
 
-        If CrvObj.IsPlanar = True Then
+        If CrvObj.IsPlanar = True AndAlso CrvObj.GeometricExtents.MinPoint.Z = CrvObj.GeometricExtents.MaxPoint.Z Then
             Return (CrvObj.Area)
         Else
-            ' A non-planar curve is projected onto the WCS XY plane along Z, and the area of that
-            ' projection is returned.
+            ' A non-planar or sloped curve is projected onto the WCS XY plane along Z, and the area
+            ' of that projection is returned.
             Dim Nrm As New Vector3d(0.0, 0.0, 1.0)
             Dim Org As New Point3d(0.0, 0.0, 0.0)
             Dim Pln As New Plane(Org, Nrm)

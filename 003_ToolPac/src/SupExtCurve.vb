@@ -30,7 +30,7 @@ Public Module SupExtCurve
     <Runtime.CompilerServices.Extension()>
     Public Function Area2D(CrvObj As Autodesk.AutoCAD.DatabaseServices.Curve) As Double
         Area2D = 0
-        If CrvObj.IsPlanar Then
+        If CrvObj.IsPlanar AndAlso CrvObj.GeometricExtents.MinPoint.Z = CrvObj.GeometricExtents.MaxPoint.Z Then
             Area2D = CrvObj.Area
         Else
             Dim ExtDir As Geometry.Vector3d = New Geometry.Vector3d(0, 0, 1)
@@ -357,7 +357,7 @@ Public Module SupExtCurve
     <Runtime.CompilerServices.Extension()>
     Public Function Length2D(CrvObj As Autodesk.AutoCAD.DatabaseServices.Curve) As Double
         Length2D = 0
-        If CrvObj.IsPlanar Then
+        If CrvObj.IsPlanar AndAlso CrvObj.GeometricExtents.MinPoint.Z = CrvObj.GeometricExtents.MaxPoint.Z Then
             Length2D = CrvObj.GetDistanceAtParameter(CrvObj.EndParam)
         Else
             Dim ExtDir As Geometry.Vector3d = New Geometry.Vector3d(0, 0, 1)

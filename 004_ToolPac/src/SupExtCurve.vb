@@ -18,14 +18,14 @@ Public Module SupExtCurve
 	<System.Runtime.CompilerServices.Extension()> _
 	Public Function Area2D(ByVal CrvObj As Curve) As Double
 		Area2D = 0.0
-		If CrvObj.IsPlanar = True Then
+		If CrvObj.IsPlanar = True AndAlso CrvObj.GeometricExtents.MinPoint.Z = CrvObj.GeometricExtents.MaxPoint.Z Then
 			Area2D = CrvObj.Area
 		Else
 			Dim NorVec As New Vector3d(0.0, 0.0, 1.0)
 			Dim OriPnt As New Point3d(0.0, 0.0, 0.0)
 			Dim ObjPln As New Autodesk.AutoCAD.Geometry.Plane(OriPnt, NorVec)
-			' A non-planar curve is projected along Z onto the XY plane, and the area of that
-			' projection is returned.
+			' A non-planar or sloped curve is projected along Z onto the XY plane, and the area of
+			' that projection is returned.
 			Using FltCrv As Curve = CrvObj.GetProjectedCurve(ObjPln, NorVec)
 				Area2D = FltCrv.Area
 			End Using
