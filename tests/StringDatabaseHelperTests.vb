@@ -65,4 +65,18 @@ Public Class StringDatabaseHelperTests
             Assert.Equal(names, job.Result.ToArray())
         End Using
     End Sub
+
+    ' a keynote list that holds only its header line: its columns, and no row
+    <Fact>
+    Public Sub AnnKeyNotImportsACsvThatHoldsOnlyItsHeaderLine()
+        Using s As New HostSession({}), host As New Form(), keys As New AnnKeyNotes()
+            Dim csv = Path.Combine(s.Folder, "empty.csv")
+            File.WriteAllLines(csv, {"Code,Text"})
+            host.Controls.Add(keys)
+            host.Show()
+            Dim seen = DialogAnswers.RunAnswering(Sub() Fld(Of ToolStripButton)(keys, "DatImp").PerformClick(), csv)
+            Assert.Contains(seen, Function(m) m.Contains("empty.kds.xml] Created & Loaded."))
+            Assert.DoesNotContain("<CODE>", File.ReadAllText(Path.Combine(s.Folder, "empty.kds.xml")))
+        End Using
+    End Sub
 End Class

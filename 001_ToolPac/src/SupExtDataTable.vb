@@ -292,7 +292,7 @@ Public Module SupExtDataTable
                 While Not CsvRdr.EndOfData
                     Dim Fields = CsvRdr.ReadFields
                     'Add a column name
-                    If CsvRdr.LineNumber = 2 Then
+                    If DatTbl.Columns.Count = 0 Then
                         For Each ColumnHeader In Fields
                             DatTbl.Columns.Add(ColumnHeader, GetType(String))
                         Next

@@ -136,9 +136,9 @@ Public Module SupExtDataTable
             TxtObj.TrimWhiteSpace = True
             While Not TxtObj.EndOfData
                 Dim Fields() As String = TxtObj.ReadFields()
-                ' LineNumber points past the line just read, so 2 means the first line, which
-                ' supplies the column names.
-                If TxtObj.LineNumber = 2 Then
+                ' The first record, read while the table has no columns yet, supplies the column
+                ' names.
+                If DatTbl.Columns.Count = 0 Then
                     For Each Fld As String In Fields
                         DatTbl.Columns.Add(Fld, GetType(String))
                     Next
