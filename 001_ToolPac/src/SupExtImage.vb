@@ -67,13 +67,13 @@ Public Module SupExtImage
         Dim Info As ImageCodecInfo
         Dim Qty As Long
         Dim Myenc As [Encoder]
-        ' Only the extension decides the format. Anything other than the five cases below,
-        ' including .JPEG and .TIFF, falls through the Select and nothing is written.
+        ' Only the extension decides the format. Anything other than the five formats below
+        ' falls through the Select and nothing is written.
         Dim Ext As String = Path.GetExtension(ImgFil).ToUpper
         Select Case Ext
             Case ".BMP" : SrcBmp.Save(ImgFil, Imaging.ImageFormat.Bmp)
             Case ".GIF" : SrcBmp.Save(ImgFil, Imaging.ImageFormat.Gif)
-            Case ".JPG"
+            Case ".JPG", ".JPEG"
                 Qty = JpgQty
                 ' JPEG goes through the codec overload so that an EncoderParameters holding one
                 ' Quality entry can be passed. The other formats use the codec's defaults.
@@ -84,7 +84,7 @@ Public Module SupExtImage
                 EncParams.Param(0) = EncParam
                 SrcBmp.Save(ImgFil, Info, EncParams)
             Case ".PNG" : SrcBmp.Save(ImgFil, Imaging.ImageFormat.Png)
-            Case ".TIF" : SrcBmp.Save(ImgFil, Imaging.ImageFormat.Tiff)
+            Case ".TIF", ".TIFF" : SrcBmp.Save(ImgFil, Imaging.ImageFormat.Tiff)
         End Select
     End Sub
 

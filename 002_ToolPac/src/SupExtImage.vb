@@ -44,7 +44,7 @@ Public Module SupExtImage
             Case ".GIF" : SrcBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Gif)
             ' The Quality encoder takes a 64-bit value, so the Byte is widened first.
             ' EncoderParameters(1) holds exactly this one parameter, at index 0.
-            Case ".JPG"
+            Case ".JPG", ".JPEG"
 
                 'create a 64 bit integer as the quality
                 '----------------------------------------
@@ -71,7 +71,7 @@ Public Module SupExtImage
                 '-----------------------
                 SrcBmp.Save(ImgFil, JpgEnc, PrmArr)
             Case ".PNG" : SrcBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Png)
-            Case ".TIF" : SrcBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Tiff)
+            Case ".TIF", ".TIFF" : SrcBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Tiff)
         End Select
     End Sub
 

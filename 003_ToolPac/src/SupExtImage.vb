@@ -51,7 +51,7 @@ Public Module SupExtImage
                 SrcBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Bmp)
             Case ".GIF"
                 SrcBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Gif)
-            Case ".JPG"
+            Case ".JPG", ".JPEG"
                 'https://www.wiki.sharedcode.net/DotNet2D/3_TransformBitmapToBitmap#JPEG_quality_and_image_file_size
                 Dim JpgQtyEstimate As Long
                 Dim JpgParameter As Imaging.EncoderParameter
@@ -70,7 +70,7 @@ Public Module SupExtImage
                 SrcBmp.Save(ImgFil, ProcessEncoder, JpgEncoderParameters)
             Case ".PNG"
                 SrcBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Png)
-            Case ".TIF"
+            Case ".TIF", ".TIFF"
                 SrcBmp.Save(ImgFil, System.Drawing.Imaging.ImageFormat.Tiff)
         End Select
 
@@ -209,11 +209,11 @@ Public Module SupExtImage
                 FormatByExt = Imaging.ImageFormat.Emf
             Case "GIF", ".GIF"
                 FormatByExt = Imaging.ImageFormat.Gif
-            Case "JPG", ".JPG"
+            Case "JPG", ".JPG", "JPEG", ".JPEG"
                 FormatByExt = Imaging.ImageFormat.Jpeg
             Case "PNG", ".PNG"
                 FormatByExt = Imaging.ImageFormat.Png
-            Case "TIF", ".TIF"
+            Case "TIF", ".TIF", "TIFF", ".TIFF"
                 FormatByExt = Imaging.ImageFormat.Tiff
             Case "WMF", ".WMF"
                 FormatByExt = Imaging.ImageFormat.Wmf

@@ -34,12 +34,11 @@ Public Module SupExtImage
     <Runtime.CompilerServices.Extension>
     Public Sub SaveAs(SrcBmp As Bitmap, ImgFil As String, Optional JpgQty As Byte = 100)
         Dim filext As String = Path.GetExtension(ImgFil).ToUpper
-        ' Only these five extensions are written. ".JPEG", ".TIFF" and any other extension save
-        ' nothing, without error.
+        ' Only these five formats are written. Any other extension saves nothing, without error.
         Select Case filext
             Case ".BMP" : SrcBmp.Save(ImgFil, ImageFormat.Bmp)
             Case ".GIF" : SrcBmp.Save(ImgFil, ImageFormat.Gif)
-            Case ".JPG"
+            Case ".JPG", ".JPEG"
                 ' Quality needs a Long-typed parameter. Widening the Byte selects the Long
                 ' overload of EncoderParameter.
                 Dim qty As Long = JpgQty
@@ -50,7 +49,7 @@ Public Module SupExtImage
                 myEncoderParameters.Param(0) = myEncoderParameter
                 SrcBmp.Save(ImgFil, myImageCodecInfo, myEncoderParameters)
             Case ".PNG" : SrcBmp.Save(ImgFil, ImageFormat.Png)
-            Case ".TIF" : SrcBmp.Save(ImgFil, ImageFormat.Tiff)
+            Case ".TIF", ".TIFF" : SrcBmp.Save(ImgFil, ImageFormat.Tiff)
         End Select
     End Sub
 
@@ -125,7 +124,7 @@ Public Module SupExtImage
     Public Function FormatByExt(UseExt As String) As ImageFormat
         FormatByExt = Nothing
         ' Inputs over 4 characters are treated as a file name and reduced to the extension, so
-        ' "a.png" becomes ".png". "TIFF", "JPEG" and unknown extensions return Nothing.
+        ' "a.png" becomes ".png". Unknown extensions return Nothing.
         If UseExt.Length > 4 Then
             UseExt = IO.Path.GetExtension(UseExt)
         End If
@@ -133,9 +132,9 @@ Public Module SupExtImage
             Case "BMP", ".BMP" : FormatByExt = ImageFormat.Bmp
             Case "EMF", ".EMF" : FormatByExt = ImageFormat.Emf
             Case "GIF", ".GIF" : FormatByExt = ImageFormat.Gif
-            Case "JPG", ".JPG" : FormatByExt = ImageFormat.Jpeg
+            Case "JPG", ".JPG", "JPEG", ".JPEG" : FormatByExt = ImageFormat.Jpeg
             Case "PNG", ".PNG" : FormatByExt = ImageFormat.Png
-            Case "TIF", ".TIF" : FormatByExt = ImageFormat.Tiff
+            Case "TIF", ".TIF", "TIFF", ".TIFF" : FormatByExt = ImageFormat.Tiff
             Case "WMF", ".WMF" : FormatByExt = ImageFormat.Wmf
         End Select
     End Function
