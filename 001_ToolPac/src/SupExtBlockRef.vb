@@ -248,9 +248,10 @@ Public Module SupExtBlockRef
                 If PrpDic.ContainsKey(DynPro.PropertyName) AndAlso DynPro.ReadOnly = False Then
                     Select Case DynPro.PropertyTypeCode
                         Case 1
-                            ' For type code 1, numeric text is stored as Double and anything else
-                            ' as the raw string.
-                            If IsNumeric(PrpDic.Item(DynPro.PropertyName)) Then
+                            ' For type code 1, numeric text is stored as Double where the property
+                            ' holds a number, and anything else (a visibility state named "2") as
+                            ' the raw string.
+                            If IsNumeric(PrpDic.Item(DynPro.PropertyName)) AndAlso TypeOf DynPro.Value Is Double Then
                                 DynPro.Value = CDbl(PrpDic.Item(DynPro.PropertyName))
                             Else
                                 DynPro.Value = PrpDic.Item(DynPro.PropertyName)

@@ -276,9 +276,10 @@ Public Module SupExtBlockRef
                     If Not DPrRef.ReadOnly Then
                         Select Case DPrRef.PropertyTypeCode
                             Case 1
-                                ' Text that looks numeric is stored as Double, and other text
+                                ' Text that looks numeric is stored as Double where the property
+                                ' holds a number, and other text (a visibility state named "2")
                                 ' is stored as it is.
-                                If IsNumeric(PrpDic(DPrRef.PropertyName)) Then
+                                If IsNumeric(PrpDic(DPrRef.PropertyName)) AndAlso TypeOf DPrRef.Value Is Double Then
                                     DPrRef.Value = CDbl(PrpDic(DPrRef.PropertyName))
                                 Else
                                     DPrRef.Value = PrpDic(DPrRef.PropertyName)

@@ -228,9 +228,10 @@ Public Module SupExtBlockRef
                     If pr.ReadOnly = False Then
                         Select Case pr.PropertyTypeCode
                             Case 1 'could be any number
-                                ' Numeric text is stored as a double, anything else as a string;
+                                ' Numeric text is stored as a double where the property holds a
+                                ' number, anything else (a visibility state named "2") as a string;
                                 ' the conversion follows the current culture.
-                                If IsNumeric(PrpDic(pr.PropertyName)) Then pr.Value = CDbl(PrpDic(pr.PropertyName)) Else pr.Value = PrpDic(pr.PropertyName)
+                                If IsNumeric(PrpDic(pr.PropertyName)) AndAlso TypeOf pr.Value Is Double Then pr.Value = CDbl(PrpDic(pr.PropertyName)) Else pr.Value = PrpDic(pr.PropertyName)
                                 Exit Select
                             Case 11 'point
                                 Dim xStr As String = PrpDic(pr.PropertyName)
