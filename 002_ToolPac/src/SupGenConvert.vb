@@ -344,7 +344,7 @@ Public Module SupGenConvert
             For j As Integer = 0 To 7
 
                 RevAry(BytAry.Length - i - 1) +=
-                        (BytAry(i) >> j And &H1) * (&H80 >> j)
+                        (BytAry(i) >> j And &H1) * (&H1 << j)
 
             Next
         Next
@@ -353,8 +353,8 @@ Public Module SupGenConvert
     End Function
     Public Function EndianInteger(ByVal PrcInt As Integer) As Integer
         Dim DatAry As Byte() = BitConverter.GetBytes(PrcInt)
-        ' Only byte order is reversed here, unlike EndianInt32, which also mirrors the bits of
-        ' each byte.
+        ' Only byte order is reversed here, as in EndianInt32; the bits of each byte keep their
+        ' places.
         System.Array.Reverse(DatAry)
         Return BitConverter.ToInt32(DatAry, 0)
     End Function

@@ -240,15 +240,15 @@ Public Module SupGenConvert
     End Function
 
     ''' <summary>
-    ''' Reverses every bit of the value, not just the byte order. EndianInteger and EndianSingle
-    ''' swap bytes only.
+    ''' Reverses the byte order and keeps the bits of each byte in place, as EndianInteger and
+    ''' EndianSingle do.
     ''' </summary>
     Public Function EndianDouble(ByVal CnvDbl As Double) As Double
         Dim Bytes As Byte() = BitConverter.GetBytes(CnvDbl)
         Dim Result(Bytes.Length - 1) As Byte
         For ByteIndex As Integer = 0 To Bytes.Length - 1
             For BitIndex As Integer = 0 To 7
-                Result(Bytes.Length - ByteIndex - 1) += CByte(((Bytes(ByteIndex) >> BitIndex) And 1) << (7 - BitIndex))
+                Result(Bytes.Length - ByteIndex - 1) += CByte(((Bytes(ByteIndex) >> BitIndex) And 1) << BitIndex)
             Next
         Next
         Return BitConverter.ToDouble(Result, 0)
@@ -259,10 +259,10 @@ Public Module SupGenConvert
         Dim Result(Bytes.Length - 1) As Byte
         For ByteIndex As Integer = 0 To Bytes.Length - 1
             For BitIndex As Integer = 0 To 7
-                Result(Bytes.Length - ByteIndex - 1) += CByte(((Bytes(ByteIndex) >> BitIndex) And 1) << (7 - BitIndex))
+                Result(Bytes.Length - ByteIndex - 1) += CByte(((Bytes(ByteIndex) >> BitIndex) And 1) << BitIndex)
             Next
         Next
-        ' Example: 1 becomes Int32.MinValue, since bit 0 moves to bit 31.
+        ' Example: 1 becomes 16777216, since byte 0 moves to byte 3.
         Return BitConverter.ToInt32(Result, 0)
     End Function
 
