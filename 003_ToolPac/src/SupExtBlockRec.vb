@@ -361,7 +361,7 @@ Public Module SupExtBlockRec
 
         If InsRec.HasAttributeDefinitions Then
             For Each ObjID As ObjectId In InsRec
-                Dim Ent As Entity = DirectCast(ThsTrn.GetObject(ObjID, OpenMode.ForWrite), Entity)
+                Dim Ent As Entity = DirectCast(ThsTrn.GetObject(ObjID, OpenMode.ForRead), Entity)
                 If TypeOf Ent Is AttributeDefinition Then
                     Dim AttDef As AttributeDefinition = DirectCast(Ent, AttributeDefinition)
                     Dim AttRef As New AttributeReference
