@@ -1258,20 +1258,20 @@ Module ImpCmdUtils
                         DsCrl.Color = Value2Color(DsClr)
 
                         ' The fill is a closed two-vertex polyline with bulge 1 on both segments,
-                        ' forming two half circles from x−r to x+r and back. Its width of 1.6 × r
-                        ' covers radius 0.2r to 1.8r, so r = 10 gives width 16 and a band from 2
-                        ' to 18.
+                        ' forming two half circles from x−r/2 to x+r/2 and back. Its width of r
+                        ' covers radius 0 to r, so r = 10 gives width 10 and a disc of radius 10,
+                        ' in the fill colour.
                         If SvgClr > Long.MinValue Then
 
                             Dim PntLst As New List(Of Point3d)(2)
 
                             Dim BlgLst As New List(Of Double)(2)
 
-                            PntLst.Add(New Point3d(XPos - RadVal, YPos, 0))
+                            PntLst.Add(New Point3d(XPos - RadVal / 2, YPos, 0))
 
                             BlgLst.Add(1)
 
-                            PntLst.Add(New Point3d(XPos + RadVal, YPos, 0))
+                            PntLst.Add(New Point3d(XPos + RadVal / 2, YPos, 0))
 
                             BlgLst.Add(1)
 
@@ -1279,9 +1279,9 @@ Module ImpCmdUtils
 
                             LwpFil.Closed = True
 
-                            LwpFil.Color = Value2Color(DsClr)
+                            LwpFil.Color = Value2Color(SvgClr)
 
-                            LwpFil.ConstantWidth = RadVal * 1.6
+                            LwpFil.ConstantWidth = RadVal
 
                         End If
 

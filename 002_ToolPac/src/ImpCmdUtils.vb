@@ -649,20 +649,20 @@ Module ImpCmdUtils
                             Next
                             CenPnt = New Point3d(CirX, CirY, 0)
                             AddCircle(BlkSpc, CenPnt, CirRad).Color = Value2Color(ClrIdx)
-                            ' A fill is drawn as a closed two-vertex polyline with bulge 1 and
-                            ' width 1.6 times the radius. With r = 10 the band is 16 wide and
-                            ' covers radii 2 to 18 around the centre.
+                            ' A fill is drawn in the fill colour as a closed two-vertex polyline
+                            ' on half the radius with bulge 1 and width the radius. With r = 10
+                            ' the band is 10 wide and covers radii 0 to 10 around the centre.
                             If FilClr > Long.MinValue Then
                                 Dim VtxLst As New List(Of Point3d)(2)
                                 Dim BlgLst As New List(Of Double)(2)
-                                VtxLst.Add(New Point3d(CirX - CirRad, CirY, 0))
+                                VtxLst.Add(New Point3d(CirX - CirRad / 2, CirY, 0))
                                 BlgLst.Add(1)
-                                VtxLst.Add(New Point3d(CirX + CirRad, CirY, 0))
+                                VtxLst.Add(New Point3d(CirX + CirRad / 2, CirY, 0))
                                 BlgLst.Add(1)
                                 With AddLwPolyline(BlkSpc, VtxLst, BlgLst)
                                     .Closed = True
-                                    .Color = Value2Color(ClrIdx)
-                                    .ConstantWidth = CirRad * 1.6
+                                    .Color = Value2Color(FilClr)
+                                    .ConstantWidth = CirRad
                                 End With
                             End If
                         ElseIf TagStr.ToUpper.StartsWith("ELLIPSE") Then

@@ -890,20 +890,21 @@ EndGrfFil:
                             If Stkcol > Long.MinValue Then
                                 Dim Lodpt As New List(Of Autodesk.AutoCAD.Geometry.Point3d)(2)
                                 Dim LpnBlg As New List(Of Double)(2)
-                                ' The fill is drawn as a closed two-vertex polyline with bulge 1
-                                ' at each vertex, which forms two half circles on the circle. For
-                                ' r = 10 the width is 16, so the band covers radii 2 to 18.
-                                Lodpt.Add(New Point3d(CirCX - CirRad, CirCY, 0.0))
+                                ' The fill is drawn in the fill colour as a closed two-vertex
+                                ' polyline with bulge 1 at each vertex, which forms two half
+                                ' circles on half the radius. For r = 10 the width is 10, so the
+                                ' band covers radii 0 to 10.
+                                Lodpt.Add(New Point3d(CirCX - CirRad / 2, CirCY, 0.0))
                                 LpnBlg.Add(1.0)
 
-                                Lodpt.Add(New Point3d(CirCX + CirRad, CirCY, 0.0))
+                                Lodpt.Add(New Point3d(CirCX + CirRad / 2, CirCY, 0.0))
                                 LpnBlg.Add(1.0)
 
                                 Dim hvi As Polyline
                                 hvi = AddLwPolyline(BlkSpc, Lodpt, LpnBlg)
                                 hvi.Closed = True
-                                hvi.ColorIndex = Stkclr
-                                hvi.ConstantWidth = CirRad * 1.6
+                                hvi.ColorIndex = Svg2Aci(Stkcol)
+                                hvi.ConstantWidth = CirRad
 
                             End If
 
