@@ -862,7 +862,7 @@ Public Module SupExtEditor
         Select Case CurVer
             Case 15, 16, 17
                 RetVal.AddRange({"2000", "2004", "2007", "2010", "2013"})
-            Case 18
+            Case 18, 19
                 RetVal.AddRange({"2000", "2004", "2007", "2010", "2013", "2018"})
         End Select
         Return RetVal
@@ -877,7 +877,7 @@ Public Module SupExtEditor
             Case 17 : Return 19
             ' Return values use DwgKeyVers numbering: 19 is the 2013 format and 22 the 2018
             ' format. Unlisted host versions give 0.
-            Case 18 : Return 22
+            Case 18, 19 : Return 22
         End Select
         Return 0
     End Function
