@@ -405,7 +405,7 @@ Partial Public Module GenOther
 
                 Try
                     For Each LtpOid As ObjectId In LypTbl
-                        Dim LypTblr As LinetypeTableRecord = CType(TrnAct.GetObject(LtpOid, OpenMode.ForRead, False), LinetypeTableRecord)
+                        Dim LypTblr As LinetypeTableRecord = CType(TrnAct.GetObject(LtpOid, OpenMode.ForRead, True), LinetypeTableRecord)
                         If (LypTblr.IsErased = False) Then
                             Xref = True
                             ' Erased records are skipped before the xref filter is applied.

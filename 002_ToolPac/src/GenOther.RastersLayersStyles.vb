@@ -274,7 +274,7 @@ Partial Public Module GenOther
             Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
                 Using LtpTbl As LinetypeTable = CType(DatBas.LinetypeTableId.GetObject(OpenMode.ForRead), LinetypeTable)
                     For Each LtpOid As ObjectId In LtpTbl
-                        Dim LtpRec As LinetypeTableRecord = TrnAct.GetObject(LtpOid, OpenMode.ForRead, False)
+                        Dim LtpRec As LinetypeTableRecord = TrnAct.GetObject(LtpOid, OpenMode.ForRead, True)
                         ' Erased records can still be enumerated from the table, so they are
                         ' filtered out here.
                         If Not LtpRec.IsErased Then

@@ -12,7 +12,7 @@ Partial Public Module GenOther
         Using TrnAct As Transaction = DatBas.TransactionManager.StartTransaction
             Using TypTbl As LinetypeTable = DatBas.LinetypeTableId.GetObject(OpenMode.ForRead)
                 For Each TypOid As ObjectId In TypTbl
-                    Dim TypRcd As LinetypeTableRecord = TrnAct.GetObject(TypOid, OpenMode.ForRead, False)
+                    Dim TypRcd As LinetypeTableRecord = TrnAct.GetObject(TypOid, OpenMode.ForRead, True)
                     If TypRcd.IsErased Then Continue For
                     Dim BlnXrf As Boolean = True
                     ' Names containing "|" belong to external references; they are skipped unless

@@ -457,7 +457,7 @@ Partial Module GenOther
                 Using LyTips As LinetypeTable = DatBas.LinetypeTableId.GetObject(OpenMode.ForRead)
                     For Each LypLnk As ObjectId In LyTips
                         ' Iterating a symbol table can yield erased records, so they are skipped.
-                        Dim Lyprc As LinetypeTableRecord = TrnAct.GetObject(LypLnk, OpenMode.ForRead, False)
+                        Dim Lyprc As LinetypeTableRecord = TrnAct.GetObject(LypLnk, OpenMode.ForRead, True)
                         If Lyprc.IsErased = False Then
                             Dim Adda As Boolean = True
                             ' A "|" in the name marks a symbol that comes from an external
