@@ -853,6 +853,16 @@ Public Class DwgTests
         End Using
     End Sub
 
+    ' The batch processor on this version 19 host reads a drawing of the 2018 format, the newest it saves
+    <Fact>
+    Public Sub ProcessReadsADrawingOfTheNewestFormatThisHostSaves()
+        Using s As New HostSession(TwoLines)
+            Dim dwg = Path.Combine(s.Folder, "Job.dwg")
+            File.WriteAllText(dwg, "AC1032" & vbLf & File.ReadAllText(Path.Combine(s.Folder, "test.dwg")))
+            Assert.Equal("Processed, Drawing File Read!", RunProcess("Purge", dwg, Sub(f) Return))
+        End Using
+    End Sub
+
     ' DisZomCmd
     <Fact>
     Public Sub ZoomObjectsFitsTheViewAroundTheSelection()

@@ -205,7 +205,8 @@ Namespace Teigha.DatabaseServices
             LoadingDb = db
             For Each raw In File.ReadAllLines(path)
                 Dim line = raw.Trim()
-                If line = "" OrElse line.StartsWith("#") Then Continue For
+                ' A line holding only a version signature (AC1032), as a host's drawing begins, is no object.
+                If line = "" OrElse line.StartsWith("#") OrElse line Like "AC10##" Then Continue For
                 Dim parts = SplitEscaped(line, "|"c)
                 If parts.Count < 2 Then Throw New InvalidDataException("bad drawing line: " & line)
                 Dim data As New Dictionary(Of String, String)
