@@ -20,10 +20,10 @@ Public Class VariableEdit
         Close()
     End Sub
     Private Sub Cancel_Click(sender As Object, e As EventArgs) Handles Cancel.Click
-        ' Back is sent before End, so the group's changes are rolled back instead of being kept as
-        ' one step.
-        Call SendCommand(ActEdt(), "_.UNDO _B" & vbCr, False, False, False)
+        ' End closes the group first, so U then rolls back the group's changes as one step (Back with
+        ' no mark would undo the whole drawing).
         Call SendCommand(ActEdt(), "_.UNDO _E" & vbCr, False, False, False)
+        Call SendCommand(ActEdt(), "_.U" & vbCr, False, False, False)
         Close()
     End Sub
     Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
