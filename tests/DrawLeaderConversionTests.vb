@@ -375,7 +375,7 @@ Public Class DrawLeaderConversionTests
             Using tr = s.Database.TransactionManager.StartTransaction()
                 Dim lt = DirectCast(tr.GetObject(s.Database.LinetypeTableId, OpenMode.ForRead), LinetypeTable)
                 Dim rec = DirectCast(tr.GetObject(lt("GAS"), OpenMode.ForRead), LinetypeTableRecord)
-                Assert.Equal("GAS", rec.TextAt(1))
+                Assert.Equal("GAS", rec.TextAt(0))
                 Assert.Equal(-0.555, rec.DashLengthAt(1), 9)
             End Using
         End Using

@@ -338,21 +338,21 @@ Partial Public Module GenOther
                     ' A negative dash length is a gap. Its size grows with the text, so a
                     ' 5-character string gives a gap of -0.925 after the 3.0 dash.
                     acLinTblRec.SetDashLengthAt(1, -0.185 * TxtStr.Length)
-                    ' Text, scale, style and offset are all set on dash index 1, so the text goes
-                    ' in the gap sized for it. Keep these indexes in step if the dash layout
-                    ' changes.
-                    acLinTblRec.SetTextAt(1, TxtStr)
-                    acLinTblRec.SetShapeScaleAt(1, 0.125)
+                    ' Text, scale, style and offset are all set on dash index 0: text is placed
+                    ' from the end of its dash, so it goes in the gap sized for it. Keep these
+                    ' indexes in step if the dash layout changes.
+                    acLinTblRec.SetTextAt(0, TxtStr)
+                    acLinTblRec.SetShapeScaleAt(0, 0.125)
                     Using acTextStyleTbl As TextStyleTable = DirectCast(curDb.TextStyleTableId.GetObject(OpenMode.ForRead),
                                              TextStyleTable)
                         ' StyNam must name an existing text style. The indexer throws otherwise,
                         ' and the linetype is neither added nor committed.
                         Using acTextStyleTblRec As TextStyleTableRecord = DirectCast(acTextStyleTbl(StyNam).GetObject(OpenMode.ForRead),
                                                  TextStyleTableRecord)
-                            acLinTblRec.SetShapeStyleAt(1, acTextStyleTblRec.ObjectId)
+                            acLinTblRec.SetShapeStyleAt(0, acTextStyleTblRec.ObjectId)
                             ' The -0.03125 Y offset is a quarter of the 0.125 shape scale, which
                             ' places the text just below the line's centre.
-                            acLinTblRec.SetShapeOffsetAt(1, New Vector2d(0.1, -0.03125))
+                            acLinTblRec.SetShapeOffsetAt(0, New Vector2d(0.1, -0.03125))
                             acLinTblRec.PatternLength = 3.0 + 0.185 * TxtStr.Length
                             acLinTbl.Add(acLinTblRec)
                             tr.AddNewlyCreatedDBObject(acLinTblRec, True)
