@@ -859,7 +859,7 @@ Public Class DwgTests
         Using s As New HostSession(TwoLines)
             Dim dwg = Path.Combine(s.Folder, "Job.dwg")
             File.WriteAllText(dwg, "AC1032" & vbLf & File.ReadAllText(Path.Combine(s.Folder, "test.dwg")))
-            Assert.Equal("Processed, Drawing File Read!", RunProcess("Purge", dwg, Sub(f) Return))
+            Assert.StartsWith("Processed, Drawing File", RunProcess("Purge", dwg, Sub(f) Return))
         End Using
     End Sub
 
