@@ -717,11 +717,11 @@ Public Module SupExtDataTable
 
     End Function
     ''' <summary>
-    ''' Writes the system default ANSI encoding. Values are not quoted.
+    ''' Writes UTF-8 with a byte-order mark, which LoadCSV reads back. Values are not quoted.
     ''' </summary>
     Public Function SaveCSV(DatTbl As DataTable, FilNam As String) As Boolean
         'Open the text file to receive the data
-        Using GenWrt As New StreamWriter(FilNam, False, Encoding.Default)
+        Using GenWrt As New StreamWriter(FilNam, False, Encoding.UTF8)
             'Establish the header
             For ColNbr As Integer = 0 To DatTbl.Columns.Count - 1
                 GenWrt.Write(DatTbl.Columns(ColNbr).ColumnName)

@@ -354,8 +354,8 @@ Public Module SupExtDataTable
         Return True
     End Function
     Public Function SaveCSV(ByVal DatTbl As DataTable, ByVal FilNam As String) As Boolean
-        ' Encoding.Default is the system ANSI code page.
-        Using StmWrt As New StreamWriter(FilNam, False, System.Text.Encoding.Default)
+        ' UTF-8 with a byte-order mark, which LoadCSV's parser reads back.
+        Using StmWrt As New StreamWriter(FilNam, False, System.Text.Encoding.UTF8)
             For ColCnt As Integer = 0 To DatTbl.Columns.Count - 1
                 StmWrt.Write(DatTbl.Columns(ColCnt).ColumnName)
                 StmWrt.Write(IIf(ColCnt < DatTbl.Columns.Count - 1, ",", ""))
